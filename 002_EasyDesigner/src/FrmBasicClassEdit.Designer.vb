@@ -1,0 +1,74 @@
+Partial Class FrmBasicClassEdit
+    Inherits System.Windows.Forms.Form
+#Region " Windows 窗体设计器生成的代码 "
+
+    Friend WithEvents cmdExport As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdImportExportMenu As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents C1CommandLink2 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink4 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink8 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdDownloadAllDoc As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdLocate As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdFilterRow As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdMore As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdFilterExpandMenu As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents tlbPreview As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbPrint As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents lnkImportExportMenu As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbSearch As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink6 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink1 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink7 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbRefresh As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink10 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbNew As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbEdit As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink3 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbDelete As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbGridSet As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbOption As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink9 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbSelect As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbClose As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents GridCommand As Easy.Win.EasyGrid
+    Friend WithEvents btnDeleteCommand As System.Windows.Forms.Button
+    Friend WithEvents btnEditCommand As System.Windows.Forms.Button
+    Friend WithEvents btnAddCommand As System.Windows.Forms.Button
+    Friend WithEvents C1MainMenu1 As C1.Win.C1Command.C1MainMenu
+    Friend WithEvents C1CommandLink11 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents cmdAdd As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents C1CommandLink19 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink20 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdNewCopy As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandDock1 As C1.Win.C1Command.C1CommandDock
+    Friend WithEvents C1ToolBar2 As C1.Win.C1Command.C1ToolBar
+    Friend WithEvents C1CommandLink12 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbSave As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbTop As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbPrior As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbNext As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbEnd As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink13 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink14 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink15 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink16 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink17 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink18 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdPrintMenu As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents C1CommandLink21 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink22 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdBatchPrint As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink23 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdSave As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdMoveTop As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdMovePrior As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdMoveNext As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdEnd As C1.Win.C1Command.C1Command
+    Friend WithEvents btnDeleteEditorCommand As System.Windows.Forms.Button
+    Friend WithEvents btnEditEditorCommand As System.Windows.Forms.Button
+    Friend WithEvents btnAddEditorCommand As System.Windows.Forms.Button
+    Friend WithEvents GridCommand2 As Easy.Win.EasyGrid
+
+#End Region
+End Class

@@ -1,0 +1,59 @@
+Partial Class frmCommandDefined
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btnSelectFile As System.Windows.Forms.Button
+    Friend WithEvents txtPara As System.Windows.Forms.TextBox
+    Friend WithEvents txtFile As System.Windows.Forms.TextBox
+    Friend WithEvents Label48 As System.Windows.Forms.Label
+    Friend WithEvents Label53 As System.Windows.Forms.Label
+    Friend WithEvents C1DockingTabPage14 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents C1DockingTabPage15 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents cmbCheckBill_Level As System.Windows.Forms.ComboBox
+    Friend WithEvents Label58 As System.Windows.Forms.Label
+    Friend WithEvents rdoCheckBill_DynBillTypeField As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoCheckBill_FixedBillType As System.Windows.Forms.RadioButton
+    Friend WithEvents cmbCheckBill_DynBillTypeField As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbCheckBill_BillIDField As System.Windows.Forms.ComboBox
+    Friend WithEvents Label56 As System.Windows.Forms.Label
+    Friend WithEvents cmbCheckBill_BillType As Easy.Win.Input.EasyComboBox
+    Friend WithEvents cmbUnCheckBill_Level As System.Windows.Forms.ComboBox
+    Friend WithEvents Label59 As System.Windows.Forms.Label
+    Friend WithEvents rdoUnCheckBill_DynBillTypeField As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoUnCheckBill_FixedBillType As System.Windows.Forms.RadioButton
+    Friend WithEvents cmbUnCheckBill_DynBillTypeField As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbUnCheckBill_BillIDField As System.Windows.Forms.ComboBox
+    Friend WithEvents Label57 As System.Windows.Forms.Label
+    Friend WithEvents cmbUnCheckBill_BillType As Easy.Win.Input.EasyComboBox
+    Friend WithEvents chkCheckBill_Prompt As System.Windows.Forms.CheckBox
+    Friend WithEvents chkUnCheckBill_Prompt As System.Windows.Forms.CheckBox
+    Friend WithEvents C1DockingTabPage16 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents Label62 As System.Windows.Forms.Label
+    Friend WithEvents Label61 As System.Windows.Forms.Label
+    Friend WithEvents Label60 As System.Windows.Forms.Label
+    Friend WithEvents rdoBasic As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoBill As System.Windows.Forms.RadioButton
+    Friend WithEvents cmbRelDataKeyField As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbRelDataClassID As Easy.Win.Input.EasyComboBox
+    Friend WithEvents Label63 As System.Windows.Forms.Label
+    Friend WithEvents Label65 As System.Windows.Forms.Label
+    Friend WithEvents Label64 As System.Windows.Forms.Label
+    Friend WithEvents btnModiSelQuery As System.Windows.Forms.Button
+    Friend WithEvents btnNewSelReport As System.Windows.Forms.Button
+    Friend WithEvents btnModiSelReport As System.Windows.Forms.Button
+    Friend WithEvents btnNewSelQuery As System.Windows.Forms.Button
+    Friend WithEvents C1DockingTabPage17 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents C1DockingTabPage18 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents cmbBillImportGrid As System.Windows.Forms.ComboBox
+    Friend WithEvents Label66 As System.Windows.Forms.Label
+    Friend WithEvents C1DockingTabPage19 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents cmbImportGrid As System.Windows.Forms.ComboBox
+    Friend WithEvents Label67 As System.Windows.Forms.Label
+    Friend WithEvents Label68 As System.Windows.Forms.Label
+    Friend WithEvents cmbSetFlagTemplateID As Easy.Win.Input.ComboBox
+    Friend WithEvents cmbRptSetFlagTemplateID As Easy.Win.Input.ComboBox
+    Friend WithEvents Label69 As System.Windows.Forms.Label
+    Friend WithEvents chkImportGridDataUpdate As System.Windows.Forms.CheckBox
+    Friend WithEvents chkImportGridDataClear As System.Windows.Forms.CheckBox
+    Friend WithEvents chkImportGridDataAppend As System.Windows.Forms.CheckBox
+
+End Class

@@ -1,0 +1,54 @@
+Partial Class frmDocInfo
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents C1ToolBar1 As C1.Win.C1Command.C1ToolBar
+    Friend WithEvents C1CommandHolder1 As C1.Win.C1Command.C1CommandHolder
+    Friend WithEvents C1ContextMenu1 As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents C1CommandLink1 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink2 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents tvwDocInfo As System.Windows.Forms.TreeView
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents cmdAddFolder As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink7 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdAddChildFolder As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink8 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdAddDoc As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink9 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdDelete As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink10 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdSortChild As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdAddMenu As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents C1CommandLink4 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink5 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink6 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents grpExamineStep As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents txtDocInfoID As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents cmbQuery As Easy.Win.Input.EasyComboBox
+    Friend WithEvents cmbReport As Easy.Win.Input.EasyComboBox
+    Friend WithEvents rdoSrcType As Easy.Win.Input.EasyRadioButton
+    Friend WithEvents cmbBillTemplate As Easy.Win.Input.EasyComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents btnRemoveStep As System.Windows.Forms.Button
+    Friend WithEvents btnAddStep As System.Windows.Forms.Button
+    Friend WithEvents tvwOperator As System.Windows.Forms.TreeView
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents tvwStep As System.Windows.Forms.TreeView
+    Friend WithEvents chkCheckIntoDoc As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMustProc As System.Windows.Forms.CheckBox
+    Friend WithEvents btnOperator As System.Windows.Forms.Button
+    Friend WithEvents chkMultiIntoSameField As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbCheckCommentInto As Easy.Win.Input.EasyComboBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents cmbCheckerInto As Easy.Win.Input.EasyComboBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents cmbCheckerIDInto As Easy.Win.Input.EasyComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents cmbCheckdateInto As Easy.Win.Input.EasyComboBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents cmdSave As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdClose As C1.Win.C1Command.C1Command
+End Class

@@ -1,0 +1,161 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmReportParameterEdit
+    Inherits System.Windows.Forms.Form
+
+    'Form 重写 Dispose，以清理组件列表。
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+    Friend WithEvents txtComment As System.Windows.Forms.TextBox
+    Friend WithEvents txtQueryName As System.Windows.Forms.TextBox
+    Friend WithEvents txtQueryID As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents txtParentCode As Easy.Win.Input.EasyComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents btnOk As System.Windows.Forms.Button
+
+    'Windows 窗体设计器所必需的
+    Private components As System.ComponentModel.IContainer
+
+    '注意: 以下过程是 Windows 窗体设计器所必需的
+    '可以使用 Windows 窗体设计器修改它。  
+    '不要使用代码编辑器修改它。
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmReportParameterEdit))
+        Me.txtComment = New System.Windows.Forms.TextBox
+        Me.txtQueryName = New System.Windows.Forms.TextBox
+        Me.txtQueryID = New System.Windows.Forms.TextBox
+        Me.Label3 = New System.Windows.Forms.Label
+        Me.Label2 = New System.Windows.Forms.Label
+        Me.Label1 = New System.Windows.Forms.Label
+        Me.btnCancel = New System.Windows.Forms.Button
+        Me.btnOk = New System.Windows.Forms.Button
+        Me.txtParentCode = New Easy.Win.Input.EasyComboBox
+        Me.Label4 = New System.Windows.Forms.Label
+        Me.SuspendLayout()
+        '
+        'txtComment
+        '
+        Me.txtComment.Location = New System.Drawing.Point(63, 101)
+        Me.txtComment.Name = "txtComment"
+        Me.txtComment.Size = New System.Drawing.Size(348, 21)
+        Me.txtComment.TabIndex = 5
+        '
+        'txtQueryName
+        '
+        Me.txtQueryName.Location = New System.Drawing.Point(63, 71)
+        Me.txtQueryName.Name = "txtQueryName"
+        Me.txtQueryName.Size = New System.Drawing.Size(348, 21)
+        Me.txtQueryName.TabIndex = 3
+        '
+        'txtQueryID
+        '
+        Me.txtQueryID.Location = New System.Drawing.Point(63, 43)
+        Me.txtQueryID.Name = "txtQueryID"
+        Me.txtQueryID.Size = New System.Drawing.Size(348, 21)
+        Me.txtQueryID.TabIndex = 1
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Location = New System.Drawing.Point(13, 103)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(41, 12)
+        Me.Label3.TabIndex = 4
+        Me.Label3.Text = "备注："
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(13, 73)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(41, 12)
+        Me.Label2.TabIndex = 2
+        Me.Label2.Text = "名称："
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(13, 45)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(41, 12)
+        Me.Label1.TabIndex = 0
+        Me.Label1.Text = "代码："
+        '
+        'btnCancel
+        '
+        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCancel.Location = New System.Drawing.Point(321, 146)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.Size = New System.Drawing.Size(75, 23)
+        Me.btnCancel.TabIndex = 7
+        Me.btnCancel.Text = "放弃(&C)"
+        '
+        'btnOk
+        '
+        Me.btnOk.Location = New System.Drawing.Point(221, 146)
+        Me.btnOk.Name = "btnOk"
+        Me.btnOk.Size = New System.Drawing.Size(75, 23)
+        Me.btnOk.TabIndex = 6
+        Me.btnOk.Text = "确定(&O)"
+        '
+        'txtParentCode
+        '
+        Me.txtParentCode.ColumnInfo = resources.GetString("txtParentCode.ColumnInfo")
+        Me.txtParentCode.DB_AutoPostBack = False
+        Me.txtParentCode.LabelBackColor = System.Drawing.Color.White
+        Me.txtParentCode.LabelForeColor = System.Drawing.Color.Black
+        Me.txtParentCode.LabelText = "Label"
+        Me.txtParentCode.Location = New System.Drawing.Point(63, 12)
+        Me.txtParentCode.Name = "txtParentCode"
+        Me.txtParentCode.OriginalValue = 0
+        Me.txtParentCode.Size = New System.Drawing.Size(348, 21)
+        Me.txtParentCode.SourceString = "Select * from t_menu_tvw_group Where FClass='Para' Order by FCode"
+        Me.txtParentCode.TabIndex = 26
+        '
+        'Label4
+        '
+        Me.Label4.AutoSize = True
+        Me.Label4.Location = New System.Drawing.Point(1, 12)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(53, 12)
+        Me.Label4.TabIndex = 25
+        Me.Label4.Text = "上级组："
+        '
+        'frmReportParameterEdit
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.CancelButton = Me.btnCancel
+        Me.ClientSize = New System.Drawing.Size(434, 203)
+        Me.Controls.Add(Me.txtParentCode)
+        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.txtComment)
+        Me.Controls.Add(Me.txtQueryName)
+        Me.Controls.Add(Me.txtQueryID)
+        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.btnCancel)
+        Me.Controls.Add(Me.btnOk)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmReportParameterEdit"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "修改查询参数描述"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+End Class

@@ -1,0 +1,54 @@
+Partial Public Class BasicItemEditorForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cmdMoveNext As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdEnd As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdClose As C1.Win.C1Command.C1Command
+    Friend WithEvents tlbTop As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbPrior As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbNext As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbEnd As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbClose As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mniNew As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mniNewCopy As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbSave As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents lblMustInputColor As System.Windows.Forms.Label
+    Friend WithEvents btnSetDefMustInputColor As System.Windows.Forms.Button
+    Friend WithEvents C1ToolBarImage As C1.Win.C1Command.C1ToolBar
+    Friend WithEvents C1CommandLink6 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink8 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink7 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdImageGetFile As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdImageClear As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdImageSizeMode As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdImageMgr As C1.Win.C1Command.C1Command
+    Friend WithEvents C1ContextMenuImage As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents C1CommandLink1 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdImageSizeMode_Normal As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink2 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdImageSizeMode_Center As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink3 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdImageSizeMode_Stretch As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink4 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdCheck As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink9 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdUnCheck As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink10 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdPreview As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdPrint As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdBatchPrint As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink13 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdPrintMenu As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents C1CommandLink14 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents stbHelp As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents cmdLocate As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink11 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents numRowHeight As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents chkAutoDropDownAtFocus As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowDropDownArrow As System.Windows.Forms.CheckBox
+    Friend WithEvents C1CommandLink12 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdImageSizeMode_Zoom As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink15 As C1.Win.C1Command.C1CommandLink
+End Class

@@ -1,0 +1,53 @@
+Partial Public Class BasicItemManagerForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tlbDelete As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbSelect As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbGridSet As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents tlbClose As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1ContextMenu1 As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents mniNew As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mniSelect As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdDisable As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdUnDisable As C1.Win.C1Command.C1Command
+    Friend WithEvents mniDisable As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mniEdit As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mniDelete As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mniUnDisable As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mniSelAll As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdCheck As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdUnCheck As C1.Win.C1Command.C1Command
+    Friend WithEvents mniCheck As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents mniUnCheck As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdOption As C1.Win.C1Command.C1Command
+    Friend WithEvents tlbOption As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdImport As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdExport As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdImportExportMenu As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents C1CommandLink2 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink4 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents stbState As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stbClientName As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stbUserName As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stbAccountName As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents C1CommandLink5 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdBatchModi As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink3 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdLocate As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink1 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdFilterRow As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink6 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdMore As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink7 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink8 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdDownloadAllDoc As C1.Win.C1Command.C1Command
+    Friend WithEvents FastFilter1 As Easy.Win.EasyWhere.FastFilter
+    Friend WithEvents C1CommandLink9 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdFilterExpandMenu As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents C1CommandLink10 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents cmdGridSetMenu As C1.Win.C1Command.C1ContextMenu
+    Friend WithEvents cmdHelp As C1.Win.C1Command.C1Command
+    Friend WithEvents C1CommandLink11 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents lnkImportExportMenu As C1.Win.C1Command.C1CommandLink
+End Class

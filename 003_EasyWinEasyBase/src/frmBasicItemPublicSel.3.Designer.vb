@@ -1,0 +1,4 @@
+Partial Class frmBasicItemPublicSel
+    Inherits System.Windows.Forms.Form
+
+End Class

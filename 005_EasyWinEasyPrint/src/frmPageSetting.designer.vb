@@ -1,0 +1,54 @@
+Partial Class frmPageSetting
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents grdItem As EasyGrid
+    Friend WithEvents ckExporterShow As System.Windows.Forms.CheckBox
+    Friend WithEvents ckExportDateShow As System.Windows.Forms.CheckBox
+    Friend WithEvents ckColorPrint As System.Windows.Forms.CheckBox
+    Friend WithEvents ckGrdRepeatHeaderDoc As System.Windows.Forms.CheckBox
+    Friend WithEvents ckGrdBodyWrap As System.Windows.Forms.CheckBox
+    Friend WithEvents ckGrdHeaderFont As System.Windows.Forms.CheckBox
+    Friend WithEvents ckGrdBodyFont As System.Windows.Forms.CheckBox
+    Friend WithEvents ckGrdBodyLines As System.Windows.Forms.CheckBox
+    Friend WithEvents btnDefault As System.Windows.Forms.Button
+    Friend WithEvents btnOk As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents btnGrdDefault As System.Windows.Forms.Button
+    Friend WithEvents btnGrdExport As System.Windows.Forms.Button
+    Friend WithEvents grdList As EasyGrid
+    Friend WithEvents grdSimulation As EasyGrid
+    Friend WithEvents TabHelp As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents PropGrid As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents btnTextColor As System.Windows.Forms.Button
+    Friend WithEvents btnTextFont As System.Windows.Forms.Button
+    Friend WithEvents ckTextFixed As System.Windows.Forms.CheckBox
+    Friend WithEvents txtText As System.Windows.Forms.TextBox
+    Friend WithEvents lblTextFontDesc As System.Windows.Forms.Label
+    Friend WithEvents lblTextColorDesc As System.Windows.Forms.Label
+    Friend WithEvents cmbTextAlign As Easy.Win.Input.ComboBox
+    Friend WithEvents cmbExportDateFormat As Easy.Win.Input.ComboBox
+    Friend WithEvents txtPageNumberFormat As System.Windows.Forms.TextBox
+    Friend WithEvents ckPageNumberShow As System.Windows.Forms.CheckBox
+    Friend WithEvents ckCoverPrint As System.Windows.Forms.CheckBox
+    Friend WithEvents ckOrderColPrint As System.Windows.Forms.CheckBox
+    Friend WithEvents btnGrdBodyFont As System.Windows.Forms.Button
+    Friend WithEvents btnGrdHeaderFont As System.Windows.Forms.Button
+    Friend WithEvents ckPageSummary As System.Windows.Forms.CheckBox
+    Friend WithEvents ckFixedPrint As System.Windows.Forms.CheckBox
+    Friend WithEvents ckTextVisible As System.Windows.Forms.CheckBox
+    Friend WithEvents gb2 As System.Windows.Forms.GroupBox
+    Friend WithEvents GBItem As System.Windows.Forms.GroupBox
+    Friend WithEvents ckGrdRepeatFooterDoc As System.Windows.Forms.CheckBox
+    Friend WithEvents lblCurLeft As System.Windows.Forms.Label
+    Friend WithEvents lblCurRight As System.Windows.Forms.Label
+    Friend WithEvents btnShowAllCol As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents ckGrdAutoWidth As System.Windows.Forms.CheckBox
+    Friend WithEvents txtGrdHeaderRowHeight As System.Windows.Forms.NumericUpDown
+End Class

@@ -1,0 +1,4 @@
+Partial Class frmDocPackProc
+    Inherits System.Windows.Forms.Form
+
+End Class
