@@ -1,0 +1,18 @@
+#!/usr/bin/env bash
+# Builds (build/build.sh) and runs the tests under Mono inside Xvfb; the SQL Server stand-in is started for them.
+# Prints the runner's totals and, last, the line "N passed, N failed".
+set -u
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+build/build.sh --strict-only || exit 1
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe)
+log=$(mktemp)
+xvfb-run -a mono "$runner" out/Tests.dll -noshadow -parallel none 2>&1 | tee "$log"
+total=$(grep -A 20 '^=== TEST EXECUTION SUMMARY ===' "$log" | grep -E 'Total: *[0-9]+' | tail -1)
+t=$(echo "$total" | grep -oE 'Total: *[0-9]+' | grep -oE '[0-9]+'); t=${t:-0}
+e=$(echo "$total" | grep -oE 'Errors: *[0-9]+' | grep -oE '[0-9]+'); e=${e:-0}
+f=$(echo "$total" | grep -oE 'Failed: *[0-9]+' | grep -oE '[0-9]+'); f=${f:-0}
+s=$(echo "$total" | grep -oE 'Skipped: *[0-9]+' | grep -oE '[0-9]+'); s=${s:-0}
+rm -f "$log"
+echo "$((t - f - s)) passed, $((f + e)) failed"
+[ $((f + e)) = 0 ] && [ -n "$total" ]
