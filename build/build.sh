@@ -42,5 +42,5 @@ for p in "${PENDING[@]}"; do
   all=$(printf '%s\n%s\n' "$all" "$errs")
 done
 echo "== errors per part folder (projects not yet in the strict list):"
-printf '%s\n' "$all" | grep -E ': error ' | sort -u | grep -oE '(0[0-9][0-9]_[A-Za-z_]+|stubs/[A-Za-z0-9_.]+|[A-Za-z0-9_.]+\.vbproj)' | head -100000 | sort | uniq -c | sed 's/^/     /'
+printf '%s\n' "$all" | grep -E ': error ' | sort -u | sed -E 's#^([^ ]*/)?(0[0-9][0-9]_[A-Za-z_]+|stubs/[A-Za-z0-9_.]+)/.*#\2#; t; s#.*#other (build or reference)#' | sort | uniq -c | sed 's/^/     /'
 exit 0
