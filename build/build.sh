@@ -8,17 +8,12 @@ export DOTNET_CLI_TELEMETRY_OPTOUT=1 DOTNET_NOLOGO=1
 # Projects that compile: a project joins this list when it builds without errors.
 STRICT=(
   014_Easy/src/Easy.vbproj
-  stubs/C1PrintDocument/C1.C1PrintDocument.vbproj
-  stubs/C1PrintPreview/C1.Win.C1PrintPreview.vbproj
-  stubs/C1Report/C1.Win.C1Report.vbproj
-  stubs/C1Excel/C1.C1Excel.vbproj
-  stubs/C1Chart/C1.Win.C1Chart.vbproj
-  stubs/C1BarCode/C1.Win.C1BarCode.vbproj
+  stubs/*/*.vbproj
+  009_EasyWin/src/EasyWin.vbproj
   tests/Tests.vbproj
 )
 # Projects that do not compile yet: only their error counts are printed.
 PENDING=(
-  009_EasyWin/src/EasyWin.vbproj
   007_EasyWinEasyUser/src/EasyWinEasyUser.vbproj
   011_EasyWinOA/src/EasyWinOA.vbproj
   015_EasyWinMainMenu/src/EasyWinMainMenu.vbproj

@@ -73,7 +73,7 @@ Public Class EasyFC
     ''' <summary>
     ''' The return type has no As clause, so the result is Object and callers must convert it.
     ''' </summary>
-    Shared Function [IsNull](ByVal ChkValue, ByVal NullValue, Optional ByVal Seperate As String = "", Optional ByVal ChkDate As Boolean = False)
+    Shared Function [IsNull](ByVal ChkValue As Object, ByVal NullValue As Object, Optional ByVal Seperate As String = "", Optional ByVal ChkDate As Boolean = False)
         Return EasyMod.IsNull(ChkValue, NullValue, Seperate, ChkDate)
     End Function
     Shared Function IsHex(ByVal strHex As String) As Boolean

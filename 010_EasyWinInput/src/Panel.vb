@@ -62,6 +62,17 @@ Partial Public Class Panel
             MyBase.AutoScrollPosition = Value
         End Set
     End Property
+    ''' <summary>
+    ''' The wheel and a change of size move the scroll position without WndProc seeing a thumb
+    ''' drag, so pNew is brought up to the position they leave; a later drag of one bar then keeps
+    ''' the other bar where it is.
+    ''' </summary>
+    Private Sub Panel_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs)
+        pNew = Me.AutoScrollPosition
+    End Sub
+    Private Sub Panel_Resize(ByVal sender As Object, ByVal e As EventArgs)
+        pNew = Me.AutoScrollPosition
+    End Sub
     Private m_DB_Anchor As AnchorStyles = AnchorStyles.Top Or AnchorStyles.Left
     Public Property DB_Anchor() As AnchorStyles
         Get

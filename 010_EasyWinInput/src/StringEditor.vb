@@ -2,7 +2,7 @@ Imports System.Drawing.Design
 Imports System.Windows.Forms
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
-<System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> _
+<System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
 Public Class StringEditor
     Inherits System.Drawing.Design.UITypeEditor
     ''' <summary>

@@ -7,7 +7,7 @@ Imports System.Windows.Forms
 
 Partial Public Class EasyDBConnection
 
-    Public Function Execute(ByVal CommandText As String) As Integer
+    Public Overloads Function Execute(ByVal CommandText As String) As Integer
         Dim iResult As Integer
         If m_ConnectionType = ConnectionTypeEnum.WebService Then
             Dim sDateTime As String, sPassword As String

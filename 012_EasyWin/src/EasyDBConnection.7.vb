@@ -7,18 +7,6 @@ Imports Easy.Web.AccountLog
 
 Partial Public Class EasyDBConnection
 
- Public ReadOnly Property State() As ConnectionState
-  Get
-   Return m_Connection.State
-  End Get
- End Property
-
- Public ReadOnly Property Transaction() As Object
-  Get
-   Return m_Transaction
-  End Get
- End Property
-
  Public Overloads Function ExecuteProcedureWithResult(ByRef dataTable As DataTable, ByVal ProcedureName As String, ByVal Parameters As ParameterCollection) As Integer
   ' The web service branch never opens, logs or closes the local connection. It sends the current
   ' time string together with the value getPassword returns for it.
@@ -57,7 +45,7 @@ Partial Public Class EasyDBConnection
       ' A parameter whose Value is Nothing counts as not supplied, so the procedure would fall
       ' back to its default. DBNull.Value sends an explicit NULL instead.
       If IsNothing(para.Value) Then para.Value = DBNull.Value
-      cmd.Parameters.Add(New SqlParameter(para.Name, IIf(IsNothing(para.Value), "", para.Value)))
+      cmd.Parameters.Add(New SqlClient.SqlParameter(para.Name, IIf(IsNothing(para.Value), "", para.Value)))
      Next
     Case ConnectionTypeEnum.OracleClient
      For Each para As Parameter In Parameters
@@ -99,7 +87,7 @@ Partial Public Class EasyDBConnection
  End Function
 
  ' 2007/1/31 Win Version 執行SQL傳回REsult,使用自動組SQL語法
- Public Overloads Function Execute(ByVal CommandText As String, ByVal para() As SqlParameter) As Integer
+ Public Overloads Function Execute(ByVal CommandText As String, ByVal para() As SqlClient.SqlParameter) As Integer
 
   If m_ConnectionType = ConnectionTypeEnum.WebService Then
    Dim PasswordStr As String
@@ -128,7 +116,7 @@ Partial Public Class EasyDBConnection
   cmd.CommandText = SetValueSQLnChar(CommandText)
   Try
 
-   For Each para1 As SqlParameter In para
+   For Each para1 As SqlClient.SqlParameter In para
     ' This changes the caller's own parameter objects.
     If IsNothing(para1.Value) Then para1.Value = DBNull.Value
     cmd.Parameters.Add(para1)
@@ -154,7 +142,7 @@ Partial Public Class EasyDBConnection
 
  End Function
 
- Public Overloads Function ExecuteProcedure(ByVal ProcedureName As String, ByVal para() As SqlParameter) As Boolean
+ Public Overloads Function ExecuteProcedure(ByVal ProcedureName As String, ByVal para() As SqlClient.SqlParameter) As Boolean
 
   If m_ConnectionType = ConnectionTypeEnum.WebService Then
    Dim PasswordStr As String
@@ -190,7 +178,7 @@ Partial Public Class EasyDBConnection
   cmd.CommandText = ProcedureName
   cmd.CommandType = CommandType.StoredProcedure
   Try
-   For Each para1 As SqlParameter In para
+   For Each para1 As SqlClient.SqlParameter In para
     If IsNothing(para1.Value) Then para1.Value = DBNull.Value
     cmd.Parameters.Add(para1)
    Next

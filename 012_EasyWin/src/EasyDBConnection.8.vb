@@ -217,7 +217,7 @@ Partial Public Class EasyDBConnection
         Access = 2
     End Enum
 
-    Public Function ExecuteProcedureWithResult(ByVal ProcedureName As String, ByVal para() As System.Data.SqlClient.SqlParameter) As System.Data.DataTable
+    Public Overloads Function ExecuteProcedureWithResult(ByVal ProcedureName As String, ByVal para() As System.Data.SqlClient.SqlParameter) As System.Data.DataTable
 
         If Me.m_ConnectionType = Easy.Win.EasyDBConnection.ConnectionTypeEnum.WebService Then
             Dim Now, Password As String, sqlPara() As SqlParameter
@@ -302,7 +302,7 @@ Partial Public Class EasyDBConnection
     ''' This overload fills the caller's table by reference and returns a row count instead of the
     ''' table.
     ''' </summary>
-    Public Function ExecuteProcedureWithResult(ByRef dataTable As System.Data.DataTable, ByVal ProcedureName As String, ByVal para() As System.Data.SqlClient.SqlParameter) As Integer
+    Public Overloads Function ExecuteProcedureWithResult(ByRef dataTable As System.Data.DataTable, ByVal ProcedureName As String, ByVal para() As System.Data.SqlClient.SqlParameter) As Integer
 
         If Me.m_ConnectionType = Easy.Win.EasyDBConnection.ConnectionTypeEnum.WebService Then
             Dim Now, Password As String, sqlPara() As SqlParameter

@@ -254,10 +254,10 @@ FirstFlag:
                                             objImg = Nothing
                                         Else   '保存于文件
                                             If Item(i, j, BufferNameEnum.PrimaryBuffer, True) <> "" Then
-                                                If Me(i, j, BufferNameEnum.PrimaryBuffer) = "" Then  '新建文件名
+                                                If Me.Item(i, j, BufferNameEnum.PrimaryBuffer) = "" Then  '新建文件名
                                                     strDocFileName = System.Guid.NewGuid.ToString & System.IO.Path.GetExtension(Me.Item(i, j, BufferNameEnum.PrimaryBuffer, True))
                                                 Else  '重新使用原始文件名
-                                                    strDocFileName = System.IO.Path.GetFileNameWithoutExtension(Me(i, j, BufferNameEnum.PrimaryBuffer)) & System.IO.Path.GetExtension(Me.Item(i, j, BufferNameEnum.PrimaryBuffer, True))
+                                                    strDocFileName = System.IO.Path.GetFileNameWithoutExtension(Me.Item(i, j, BufferNameEnum.PrimaryBuffer)) & System.IO.Path.GetExtension(Me.Item(i, j, BufferNameEnum.PrimaryBuffer, True))
                                                 End If
                                             Else  '清空文件
                                                 strDocFileName = ""
@@ -280,10 +280,10 @@ FirstFlag:
                                             prmImg = Nothing
                                         Else '保存文件
                                             If Item(i, j, BufferNameEnum.PrimaryBuffer, True) <> "" Then
-                                                If Me(i, j, BufferNameEnum.PrimaryBuffer) = "" Then  '新建文件名
+                                                If Me.Item(i, j, BufferNameEnum.PrimaryBuffer) = "" Then  '新建文件名
                                                     strFileName = System.Guid.NewGuid.ToString & System.IO.Path.GetExtension(Me.Item(i, j, BufferNameEnum.PrimaryBuffer, True))
                                                 Else  '重新使用原始文件名
-                                                    strFileName = System.IO.Path.GetFileNameWithoutExtension(Me(i, j, BufferNameEnum.PrimaryBuffer)) & System.IO.Path.GetExtension(Me.Item(i, j, BufferNameEnum.PrimaryBuffer, True))
+                                                    strFileName = System.IO.Path.GetFileNameWithoutExtension(Me.Item(i, j, BufferNameEnum.PrimaryBuffer)) & System.IO.Path.GetExtension(Me.Item(i, j, BufferNameEnum.PrimaryBuffer, True))
                                                 End If
                                             Else  '清空文件
                                                 strFileName = ""

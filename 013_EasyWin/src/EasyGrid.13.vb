@@ -23,7 +23,7 @@ Partial Public Class EasyGrid
         For I = 0 To m_Cols.Count - 1
             If m_Cols(I).DBKey Then
                 Mark = EasyFC.GetMark(m_Cols(I).FieldType)
-                Where = Where & m_Cols(I).FieldName & "=" & Mark & EasyFC.SQLEncode(Me(Row, I, Buffer)) & Mark
+                Where = Where & m_Cols(I).FieldName & "=" & Mark & EasyFC.SQLEncode(Me.Item(Row, I, Buffer)) & Mark
                 Exit For
             End If
         Next
@@ -32,7 +32,7 @@ Partial Public Class EasyGrid
             If m_Cols(I).DBKey Then
                 j += 1
                 Mark = EasyFC.GetMark(m_Cols(I).FieldType)
-                Where = Where & " And " & m_Cols(I).FieldName & "=" & Mark & EasyFC.SQLEncode(Me(Row, I, Buffer)) & Mark
+                Where = Where & " And " & m_Cols(I).FieldName & "=" & Mark & EasyFC.SQLEncode(Me.Item(Row, I, Buffer)) & Mark
             End If
         Next
 
@@ -44,14 +44,14 @@ Partial Public Class EasyGrid
                             If m_Cols(I).Update Then
                                 Mark = EasyFC.GetMark(m_Cols(I).FieldType)
                                 Where = Where & " And " & m_Cols(I).FieldName & "=" _
-                                        & Mark & EasyFC.SQLEncode(Me(Row, I, Buffer)) & Mark
+                                        & Mark & EasyFC.SQLEncode(Me.Item(Row, I, Buffer)) & Mark
                             End If
                         Case WhereClauseEnum.KeyAndModifiedColumns
                             If Buffer = BufferNameEnum.PrimaryBuffer Then
                                 If m_Rows.nRowState(Row).CellState(I).ModifiedState = ModifiedStateEnum.DataModified Then
                                     Mark = EasyFC.GetMark(m_Cols(I).FieldType)
                                     Where = Where & " And " & m_Cols(I).FieldName & "=" _
-                                            & Mark & EasyFC.SQLEncode(Me(Row, I, Buffer)) & Mark
+                                            & Mark & EasyFC.SQLEncode(Me.Item(Row, I, Buffer)) & Mark
                                 End If
                             End If
                     End Select
@@ -75,7 +75,7 @@ Partial Public Class EasyGrid
                 Select Case m_Cols(I).FieldType
                     Case Column.FieldTypeEnum.Numeric, Column.FieldTypeEnum.Boolean
                         FieldList = FieldList & m_Cols(I).FieldName & ","
-                        Dim sValue As String = CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer, True))
+                        Dim sValue As String = CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True))
                         Dim dValue As Decimal
                         If Decimal.TryParse(sValue, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dValue) Then
                             ValuesList = ValuesList & sValue & ","
@@ -83,39 +83,39 @@ Partial Public Class EasyGrid
                             ValuesList = ValuesList & AddTextParameter(m_Cols(I).FieldName, sValue) & ","
                         End If
                     Case Column.FieldTypeEnum.Date
-                        If CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer, True)) <> "" Then
+                        If CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True)) <> "" Then
                             FieldList = FieldList & m_Cols(I).FieldName & ","
-                            ValuesList = ValuesList & "'" & EasyFC.SQLEncode(CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer, True))) & "',"
+                            ValuesList = ValuesList & "'" & EasyFC.SQLEncode(CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True))) & "',"
                         End If
                     Case Column.FieldTypeEnum.Document
                         Dim sFileName As String
                         FieldList = FieldList & m_Cols(I).FieldName & ","
-                        If m_Cols(I).DB_EditorType = DB_EditorTypeEnum.Type0 Then
+                        If m_Cols(I).DB_EditorType = Column.EditorTypeEnum.Standard Then
                             ValuesList = ValuesList & "@" & m_Cols(I).FieldName & ","
                             Dim parImage As Object = m_Connection.NewParameter("@" & m_Cols(I).FieldName, SqlDbType.Image)
-                            parImage.Value = Me(Row, I, BufferNameEnum.PrimaryBuffer, True)
+                            parImage.Value = Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True)
                             If parImage.Value Is Nothing Then parImage.Value = DBNull.Value
                             m_Connection.Command.Parameters.Add(parImage)
                             parImage = Nothing
                         Else
-                            If Me(Row, I, BufferNameEnum.PrimaryBuffer, True) <> "" Then
-                                If Me(Row, I, BufferNameEnum.PrimaryBuffer) = "" Then '只有在刚刚插入的时候,与后台缓冲不一样,该列为空(因为只能插入一行)
+                            If Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True) <> "" Then
+                                If Me.Item(Row, I, BufferNameEnum.PrimaryBuffer) = "" Then '只有在刚刚插入的时候,与后台缓冲不一样,该列为空(因为只能插入一行)
                                     Dim myGUID As Guid = Guid.NewGuid
-                                    sFileName = myGUID.ToString & System.IO.Path.GetExtension(CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer, True)))
+                                    sFileName = myGUID.ToString & System.IO.Path.GetExtension(CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True)))
                                 Else
-                                    sFileName = System.IO.Path.GetFileNameWithoutExtension(CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer))) & System.IO.Path.GetExtension(CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer, True)))
+                                    sFileName = System.IO.Path.GetFileNameWithoutExtension(CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer))) & System.IO.Path.GetExtension(CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True)))
                                 End If
                             Else
                                 sFileName = ""
                             End If
                             ValuesList = ValuesList & "'" & EasyFC.SQLEncode(sFileName) & "',"
-                            Me(Row, I, BufferNameEnum.PrimaryBuffer, True) = sFileName
+                            Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True) = sFileName
                         End If
                     Case Column.FieldTypeEnum.Image
                         Dim buffer() As Byte
                         Dim sFileName As String
                         FieldList = FieldList & m_Cols(I).FieldName & ","
-                        If m_Cols(I).DB_EditorType = DB_EditorTypeEnum.Type0 Then
+                        If m_Cols(I).DB_EditorType = Column.EditorTypeEnum.Standard Then
                             ValuesList = ValuesList & "@" & m_Cols(I).FieldName & ","
                             Dim parImage As Object = m_Connection.NewParameter("@" & m_Cols(I).FieldName, SqlDbType.Image)
                             buffer = CType(Me.FlexGrid.GetUserData(Row + Me.FlexGrid.Rows.Fixed, I + 1), Byte())
@@ -127,23 +127,23 @@ Partial Public Class EasyGrid
                             m_Connection.Command.Parameters.Add(parImage)
                             parImage = Nothing
                         Else
-                            If Me(Row, I, BufferNameEnum.PrimaryBuffer, True) <> "" Then
-                                If Me(Row, I, BufferNameEnum.PrimaryBuffer) = "" Then '只有在刚刚插入的时候,与后台缓冲不一样,该列为空(因为只能插入一行)
+                            If Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True) <> "" Then
+                                If Me.Item(Row, I, BufferNameEnum.PrimaryBuffer) = "" Then '只有在刚刚插入的时候,与后台缓冲不一样,该列为空(因为只能插入一行)
                                     Dim myGUID As Guid = Guid.NewGuid
-                                    sFileName = myGUID.ToString & System.IO.Path.GetExtension(CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer, True)))
+                                    sFileName = myGUID.ToString & System.IO.Path.GetExtension(CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True)))
                                 Else
-                                    sFileName = System.IO.Path.GetFileNameWithoutExtension(CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer))) & System.IO.Path.GetExtension(CStr(Me(Row, I, BufferNameEnum.PrimaryBuffer, True)))
+                                    sFileName = System.IO.Path.GetFileNameWithoutExtension(CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer))) & System.IO.Path.GetExtension(CStr(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True)))
                                 End If
                             Else
                                 sFileName = ""
                             End If
                             ValuesList = ValuesList & "'" & EasyFC.SQLEncode(sFileName) & "',"
-                            Me(Row, I, BufferNameEnum.PrimaryBuffer, True) = sFileName
+                            Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True) = sFileName
                         End If
                     Case Else
                         FieldList = FieldList & m_Cols(I).FieldName & ","
                         strMark = EasyFC.GetMark(m_Cols(I).FieldType)
-                        ValuesList = ValuesList & strMark & EasyFC.SQLEncode(Me(Row, I, BufferNameEnum.PrimaryBuffer, True)) & strMark & ","
+                        ValuesList = ValuesList & strMark & EasyFC.SQLEncode(Me.Item(Row, I, BufferNameEnum.PrimaryBuffer, True)) & strMark & ","
                 End Select
             End If
         Next

@@ -424,14 +424,14 @@ Partial Public Class EasyGrid
                             ' "@DB:" and "@KEY(" values pass unquoted.
                             If Strings.Left(UCase(TipoValor), 4) <> "@DB:" AndAlso Strings.Left(UCase(TipoValor), 5) <> "@KEY(" Then
                                 Select Case .m_Cols(j).FieldType
-                                    Case Column.FieldTypeEnum.Object, Column.FieldTypeEnum.String, Column.FieldTypeEnum.Text
+                                    Case Column.FieldTypeEnum.Object, Column.FieldTypeEnum.String
                                         '// Es tipo texto
                                         TipoValor = Chr(34) & TipoValor & Chr(34)
                                 End Select        '// Asigno el DefaultValue con o sin comillas
                             End If
 
                             e = New GetDefaultValueEventArgs
-                            e.DefaultValue = CStr(GetExpressionValue(m_Grid, TipoValor, .Row))
+                            e.DefaultValue = CStr(ModGrid.GetExpressionValue(m_Grid, TipoValor, .Row))
                             ' The handler may replace e.DefaultValue before it is written to the
                             ' cell.
                             m_Grid._GetDefaultValue(e)
@@ -446,7 +446,7 @@ Partial Public Class EasyGrid
                     If .m_Cols(j).Expression <> "" Then
                         ' Expressions fill only cells not marked modified in the row's state.
                         If nRowState(Row).CellState(j).ModifiedState = ModifiedStateEnum.NotModified Then
-                            .Item(Row, j, BufferNameEnum.PrimaryBuffer, True) = GetExpressionValue(m_Grid, .m_Cols(j).Expression, Row)
+                            .Item(Row, j, BufferNameEnum.PrimaryBuffer, True) = ModGrid.GetExpressionValue(m_Grid, .m_Cols(j).Expression, Row)
                         End If
                     End If
                 Next

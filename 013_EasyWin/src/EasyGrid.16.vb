@@ -280,10 +280,37 @@ Partial Public Class EasyGrid
                 m_MustInput = Value
             End Set
         End Property
-        <System.ComponentModel.Browsable(False)> ReadOnly Property Editor() As Object
+        <System.ComponentModel.Browsable(False)> Property Editor() As Object
             Get
                 Return m_Grid.C1FlexGrid.Cols(m_Index + 1).Editor
             End Get
+            Set(ByVal Value As Object)
+                ' The grid listens to the editor it is given: keys move between cells, text and value
+                ' changes mark the cell as edited (documents and colours are written at once).
+                Dim Old As Object = m_Grid.C1FlexGrid.Cols(m_Index + 1).Editor
+                If Old Is Value Then Exit Property
+                If TypeOf Old Is Control Then
+                    RemoveHandler CType(Old, Control).KeyDown, AddressOf m_Grid.UserEditor_KeyDown
+                    RemoveHandler CType(Old, Control).TextChanged, AddressOf m_Grid.UserEditor_TextChanged
+                End If
+                If TypeOf Old Is Input.EasyInputBase Then
+                    RemoveHandler CType(Old, Input.EasyInputBase).ValueChanged, AddressOf m_Grid.UserEditor_ValueChanged
+                    RemoveHandler CType(Old, Input.EasyInputBase).ValueChanged, AddressOf m_Grid.EasyDocument_ValueChanged
+                    RemoveHandler CType(Old, Input.EasyInputBase).ValueChanged, AddressOf m_Grid.EasyColor_ValueChanged
+                End If
+                m_Grid.C1FlexGrid.Cols(m_Index + 1).Editor = Value
+                If TypeOf Value Is Input.EasyComboBox OrElse TypeOf Value Is Input.EasyTextBox OrElse TypeOf Value Is Input.EasyNumericBox OrElse TypeOf Value Is Input.EasyDatePicker Then
+                    AddHandler CType(Value, Control).KeyDown, AddressOf m_Grid.UserEditor_KeyDown
+                End If
+                If TypeOf Value Is Control Then AddHandler CType(Value, Control).TextChanged, AddressOf m_Grid.UserEditor_TextChanged
+                If TypeOf Value Is Input.EasyDocument Then
+                    AddHandler CType(Value, Input.EasyInputBase).ValueChanged, AddressOf m_Grid.EasyDocument_ValueChanged
+                ElseIf TypeOf Value Is Input.EasyColor Then
+                    AddHandler CType(Value, Input.EasyInputBase).ValueChanged, AddressOf m_Grid.EasyColor_ValueChanged
+                ElseIf TypeOf Value Is Input.EasyInputBase Then
+                    AddHandler CType(Value, Input.EasyInputBase).ValueChanged, AddressOf m_Grid.UserEditor_ValueChanged
+                End If
+            End Set
         End Property
         Public Property Expression() As String
             Get

@@ -16,9 +16,7 @@ Partial Public Class EasyGrid
             Right = C1.Win.C1FlexGrid.TextAlignEnum.RightCenter
         End Enum
 
-        <System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> Public m_Grid As EasyGrid
-        <System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> Public m_Index As Integer
-        <ComponentModel.DefaultValue(GetType(System.Drawing.Font), "宋体, 9pt")> Public Property Font As System.Drawing.Font
+        <System.ComponentModel.DefaultValue(GetType(System.Drawing.Font), "宋体, 9pt")> Public Property Font As System.Drawing.Font
             Get
                 ' Grid column 0 is the fixed column kept by OnClearComplete, so column N of this
                 ' collection is grid column N + 1.
@@ -50,8 +48,15 @@ Partial Public Class EasyGrid
             Document
             Color
         End Enum
+        ''' <summary>
+        ''' Values of DB_EditorType. Standard (0) keeps an image or document in the database field
+        ''' itself; any other value keeps only a file name there and the content on the file server.
+        ''' </summary>
+        Enum EditorTypeEnum
+            Standard = 0
+        End Enum
 
-        <ComponentModel.Browsable(False)> Public Property Selected() As Boolean
+        <System.ComponentModel.Browsable(False)> Public Property Selected() As Boolean
             Get
                 Return m_Grid.C1FlexGrid.Cols(m_Index + 1).Selected
             End Get
@@ -59,7 +64,7 @@ Partial Public Class EasyGrid
                 m_Grid.C1FlexGrid.Cols(m_Index + 1).Selected = Value
             End Set
         End Property
-        <ComponentModel.Browsable(False)> Public Property Sort As C1.Win.C1FlexGrid.SortFlags
+        <System.ComponentModel.Browsable(False)> Public Property Sort As C1.Win.C1FlexGrid.SortFlags
             Get
                 Return m_Grid.C1FlexGrid.Cols(m_Index + 1).Sort
             End Get
@@ -80,7 +85,7 @@ Partial Public Class EasyGrid
         Inherits System.Collections.CollectionBase
         Private m_Grid As EasyGrid
 
-        <System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> Public Sub New(EasyGrid As EasyGrid)
+        <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> Public Sub New(EasyGrid As EasyGrid)
             m_Grid = EasyGrid
         End Sub
 

@@ -87,7 +87,7 @@ Partial Public Class EasyGrid
                         Case Column.FieldTypeEnum.Document
                             Return .GetUserData(Row, Col + 1)
                         Case Column.FieldTypeEnum.Image
-                            If m_Cols.Item(Col).DB_EditorType = Easy.DB_EditorType.PictureBox Then
+                            If m_Cols.Item(Col).DB_EditorType = Column.EditorTypeEnum.Standard Then
                                 Return .GetCellImage(Row, Col + 1)
                             Else
                                 Return EasyFC.IsNull(.GetUserData(Row, Col + 1), "", "", False)
@@ -208,7 +208,7 @@ Partial Public Class EasyGrid
                         If .GetCellCheck(ActualRow, Col + 1) = CheckEnum.None Then
                             If .Cols(Col + 1).Editor Is Nothing Then
                                 If m_Cols.Item(Col).FieldType = Column.FieldTypeEnum.Image Then
-                                    If m_Cols.Item(Col).DB_EditorType = Easy.DB_EditorType.PictureBox Then
+                                    If m_Cols.Item(Col).DB_EditorType = Column.EditorTypeEnum.Standard Then
                                         .SetCellImage(ActualRow, Col + 1, v2)
                                     Else
                                         .SetUserData(ActualRow, Col + 1, v2)
@@ -226,7 +226,7 @@ Partial Public Class EasyGrid
                                 ElseIf m_Cols.Item(Col).FieldType = Column.FieldTypeEnum.Document Then
                                     .SetUserData(ActualRow, Col + 1, v2)
                                 ElseIf m_Cols.Item(Col).FieldType = Column.FieldTypeEnum.Image Then
-                                    If m_Cols.Item(Col).DB_EditorType = Easy.DB_EditorType.PictureBox Then
+                                    If m_Cols.Item(Col).DB_EditorType = Column.EditorTypeEnum.Standard Then
                                         .SetCellImage(ActualRow, Col + 1, v2)
                                     Else
                                         .SetUserData(ActualRow, Col + 1, v2)
@@ -367,7 +367,7 @@ Partial Public Class EasyGrid
         Get
             Select Case Buffer
                 Case BufferNameEnum.PrimaryBuffer
-                    Return m_Rows.nRowState.Item(Row).CellState.Item(Col).ModifiedState
+                    Return m_Rows.nRowState(Row).CellState(Col).ModifiedState
                 Case BufferNameEnum.DeletedBuffer
                     Return m_Rows.nDeletedRowState(Row).CellState(Col).ModifiedState
             End Select

@@ -345,7 +345,7 @@ Partial Public Class EasyGrid
             If sender.DB_UserFileNameStoreField <> "" Then
                 .Item(Row, sender.DB_UserFileNameStoreField, BufferNameEnum.PrimaryBuffer, True) = sender.UserFileName
             End If
-            If m_Cols(Col).DB_EditorType <> DB.Column.EditorTypeEnum.Standard Then
+            If m_Cols(Col).DB_EditorType <> Column.EditorTypeEnum.Standard Then
                 ' An empty document clears the cell text.
                 If sender.Value(True) Is Nothing Then
                     Me.Item(Row, Col, BufferNameEnum.PrimaryBuffer, True) = ""
@@ -389,7 +389,7 @@ Partial Public Class EasyGrid
             If m_ExtendColName <> Value OrElse SetCol Then
                 m_ExtendColName = Value
                 ' A new name takes effect only while ExtendCols is on.
-                If m_ExtendCols Then ExtendCol()
+                If m_ExtendCols Then ExtendCol(True)
             End If
         End Set
     End Property

@@ -7,14 +7,6 @@ Imports C1.Win.C1FlexGrid
 Partial Public Class EasyGrid
     Inherits System.Windows.Forms.UserControl
 
-    Public WriteOnly Property ExtendColName(Optional ByVal SetCol As Boolean = False) As String
-        Set(ByVal Value As String)
-            ' Assigning the current name does nothing unless SetCol forces ExtendCol again.
-            If m_ExtendColName <> Value OrElse SetCol Then
-                m_ExtendColName = Value : ExtendCol(True)
-            End If
-        End Set
-    End Property
     Private Sub C1FlexGrid_BeforeAutosizeColumn(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles C1FlexGrid.BeforeAutosizeColumn
         '自动列宽完成,同步因CAPTION的原因造成的变宽----------------------------------------
         C1FooterGrid.AutoSizeCol(e.Col) : AutosizeColumn = True

@@ -89,7 +89,7 @@ Partial Public Class EasyGrid
 
             If Prompt >= 0 Then
                 If PromptMsg <> "" Then
-                    If Not GetExpressionValue(Me, PromptMsg, Row) Then
+                    If Not ModGrid.GetExpressionValue(Me, PromptMsg, Row) Then
                         If Trim(m_Cols.Item(Me.Col).ValidationMessage) <> "" Then
                             ' Mode 0 always rejects. Modes 1 and 2 reject only on No; Yes keeps
                             ' the value and does not set the error flag.
@@ -438,7 +438,6 @@ Partial Public Class EasyGrid
 
         Args = Nothing
     End Sub
-    <EditorBrowsable(ComponentModel.EditorBrowsableState.Never), Browsable(False)> Public CancelEdit As Boolean
 
     Private Sub C1FlexGrid_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles C1FlexGrid.KeyPress
         RaiseEvent KeyPress(Me, e)

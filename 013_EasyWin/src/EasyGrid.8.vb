@@ -197,7 +197,7 @@ Partial Public Class EasyGrid
                         ' The document value comes from the grid cell's UserData unless the row
                         ' has cell state and that cell carries its own UserData, which then takes
                         ' precedence.
-                        If m_Rows.nRowState.Item(Row).CellState Is Nothing OrElse Cell(Row, Col).UserData Is Nothing Then
+                        If m_Rows.nRowState(Row).CellState Is Nothing OrElse Cell(Row, Col).UserData Is Nothing Then
                             cEditor.Value(False) = C1FlexGrid.GetUserData(Row + C1FlexGrid.Rows.Fixed, Col + 1)
                         Else
                             cEditor.Value(False) = Cell(Row, Col).UserData

@@ -11,28 +11,6 @@ Imports Easy.Win.DB
 Partial Public Class [EasyGrid]
     Inherits System.Windows.Forms.UserControl
 
-    Private m_SourceString As String
-
-    ''' <summary>
-    ''' Easy Data Form Cols
-    ''' </summary>
-    Private m_Cols As ColumnCollection
-
-    Public Event BeforeEdit As BeforeEditEventHandler
-    Public Shadows Event Click As ClickEventHandler
-    Public Shadows Event DoubleClick As DoubleClickEventHandler
-
-    Private WithEvents C1FlexGrid As C1.Win.C1FlexGrid.C1FlexGrid
-    Private WithEvents C1FooterGrid As C1.Win.C1FlexGrid.C1FlexGrid
-
-    Friend _C1Processing As Boolean
-    Private _CancelEdit As Boolean
-    Private m_FocusAutoEdit As Boolean
-
-    Private WithEvents m_Rows As RowCollection
-
-    Private GridSourceString As String
-
     Private Sub C1FlexGrid_Click(ByVal sender As Object, ByVal e As EventArgs) Handles C1FlexGrid.Click
         ' Clicks are handled only when no edit is being cancelled, a row state exists, and the
         ' mouse is over a data cell: past the fixed rows and columns and inside the row and column

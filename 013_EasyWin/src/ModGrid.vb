@@ -22,6 +22,24 @@ Module ModGrid
         Next
     End Function
 
+    ''' <summary>
+    ''' 还原ColumnInfo中被双写转义的分隔符：两个Tab还原为一个Tab，两个";"还原为一个";"
+    ''' </summary>
+    Public Function UnTranMark(ByVal Value As String) As String
+        Dim i As Integer
+        i = InStr(1, Value, vbTab & vbTab)
+        Do While i > 0
+            Value = Left(Value, i - 1) & vbTab & Mid(Value, i + 2)
+            i = InStr(i + 1, Value, vbTab & vbTab)
+        Loop
+        i = InStr(1, Value, ";" & ";")
+        Do While i > 0
+            Value = Left(Value, i - 1) & ";" & Mid(Value, i + 2)
+            i = InStr(i + 1, Value, ";" & ";")
+        Loop
+        Return Value
+    End Function
+
     '-------------------------------------------------------------------
     '   从Exp表达式(字符串)中提取Locate位置处的"域/属性/列"名字
     '   并返回该list在Grid中的index数
@@ -886,7 +904,7 @@ Module ModGrid
                         EasyGrid.SynLoadImage Then
                         EasyGrid.FlexGrid.DrawMode = DrawModeEnum.OwnerDraw
                     End If
-                Case EasyGrid.Column.FieldTypeEnum.Lookup  'lookup数据类型处理
+                Case EasyGrid.Column.FieldTypeEnum.Object  'lookup数据类型处理
                     .Cols(Col + 1).DataType = Nothing
                 Case Else
                     .Cols(Col + 1).DataType = Nothing

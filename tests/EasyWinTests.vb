@@ -1,0 +1,97 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Easy.Win
+Imports Easy.Win.Input
+Imports Xunit
+
+' Easy.Win (parts 009, 010, 012, 013): the input controls and the grid that every form places.
+Public Class EasyWinTests
+
+    Friend Shared Sub Pump()
+        For i As Integer = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Next
+    End Sub
+
+    Private Shared Function Fruits() As DataTable
+        Dim dt As New DataTable
+        dt.Columns.Add("FID", GetType(Integer))
+        dt.Columns.Add("FName", GetType(String))
+        dt.Rows.Add(1, "Apple")
+        dt.Rows.Add(2, "Pear")
+        dt.Rows.Add(3, "Plum")
+        Return dt
+    End Function
+
+    <Fact>
+    Public Sub ComboBoxPickFromItsListSetsValueAndRaisesValueChanged()
+        Using f As New Form
+            Dim cb As New EasyComboBox
+            cb.TextField = "FName"
+            cb.ValueField = "FID"
+            f.Controls.Add(cb)
+            Dim events As New List(Of String)
+            AddHandler cb.ValueChanged, Sub(s, e) events.Add(CStr(e.NewValue))
+            cb.Fill(Fruits())
+            f.Show()
+            Pump()
+
+            cb.OpenDropDown()
+            Pump()
+            Dim dd As Form = Application.OpenForms.OfType(Of EasyComboBoxDropDownForm)().Single()
+            Dim list = CType(dd.GetType.GetProperty("FlexGrid1", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(dd, Nothing), C1.Win.C1FlexGrid.C1FlexGrid)
+            Assert.Equal(4, list.Rows.Count)
+            list.Row = 2
+            list.GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(list, New Object() {EventArgs.Empty})
+            Pump()
+
+            Assert.False(dd.Visible)
+            Assert.Equal("2", CStr(cb.Value))
+            Assert.Equal("Pear", cb.Text)
+            Assert.Equal({"2"}, events.ToArray())
+
+            ' a typed name is looked up when the box is left; an unknown one is refused
+            Dim other As New TextBox
+            f.Controls.Add(other)
+            cb.TextBox.Focus() : Pump()
+            cb.TextBox.Text = "Kiwi"
+            other.Focus() : Pump()
+            Assert.True(cb.DataError)
+            Assert.Equal("2", CStr(cb.Value))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GridEditMarksTheRowModified()
+        Using f As New Form
+            Dim g As New EasyGrid
+            f.Controls.Add(g)
+            With g.Cols.Add
+                .Name = "FID" : .FieldName = "FID" : .FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
+            End With
+            With g.Cols.Add
+                .Name = "FName" : .FieldName = "FName" : .FieldType = EasyGrid.Column.FieldTypeEnum.String
+            End With
+            Dim changed As String = ""
+            AddHandler g.ItemChanged, Sub(s, e) changed = e.Row & "," & e.Col
+            g.Fill(Fruits())
+            f.Show()
+            Pump()
+
+            Assert.Equal(3, g.Rows.Count)
+            Assert.Equal(EasyGrid.ModifiedStateEnum.NotModified, g.ItemState(1, 1))
+            Assert.Equal(-1, g.GetNextModified(-1))
+            g.Item(1, "FName") = "Pear2"
+            Assert.Equal(EasyGrid.ModifiedStateEnum.DataModified, g.ItemState(1, 1))
+            Assert.Equal(1, g.GetNextModified(-1))
+            Assert.Equal("1,1", changed)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EvaluateComputesTheExpressionsThatReportsBuild()
+        Assert.Equal("7", CStr(EasyFC.Evaluate("1+2*3")))
+    End Sub
+
+End Class
