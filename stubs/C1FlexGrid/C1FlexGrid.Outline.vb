@@ -296,7 +296,9 @@ Namespace C1.Win.C1FlexGrid
         ''' <summary>
         ''' The block of cells merged with this one (the cell itself when it is not merged). Equal neighbouring texts merge
         ''' down a column whose AllowMerging is set and across a row whose AllowMerging is set (the callers set it on
-        ''' header rows for captions split with "|"); Spill merges like Free and also lets long text run on into empty cells.
+        ''' header rows for captions split with "|"). FixedOnly and Spill merge only fixed cells; Spill also lets long text
+        ''' of scrollable cells run on into empty neighbours (the callers' data columns allow merging by default, and
+        ''' switch to RestrictRows/Free when they want data merged).
         ''' </summary>
         Public Function GetMergedRange(ByVal row As Integer, ByVal col As Integer) As CellRange
             Return GetMergedRange(row, col, True)
@@ -308,7 +310,7 @@ Namespace C1.Win.C1FlexGrid
             Select Case m_AllowMerging
                 Case AllowMergingEnum.None, AllowMergingEnum.Custom
                     Return cr
-                Case AllowMergingEnum.FixedOnly
+                Case AllowMergingEnum.FixedOnly, AllowMergingEnum.Spill
                     If row >= m_Rows.Fixed AndAlso col >= m_Cols.Fixed Then Return cr
             End Select
             Dim text As String = MergeText(row, col)

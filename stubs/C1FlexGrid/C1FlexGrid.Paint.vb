@@ -137,7 +137,7 @@ Namespace C1.Win.C1FlexGrid
         Private Sub PaintBorder(ByVal g As Graphics)
             Dim r As Rectangle = ClientRectangle
             Select Case m_BorderStyle
-                Case Util.BaseControls.BorderStyleEnum.FixedSingle
+                Case Util.BaseControls.BorderStyleEnum.FixedSingle, Util.BaseControls.BorderStyleEnum.[Single]
                     ControlPaint.DrawBorder(g, r, SystemColors.WindowFrame, ButtonBorderStyle.Solid)
                 Case Util.BaseControls.BorderStyleEnum.Fixed3D
                     ControlPaint.DrawBorder3D(g, r, Border3DStyle.Sunken)

@@ -194,6 +194,7 @@ Namespace C1.Win.C1FlexGrid.Util.BaseControls
         FixedSingle = 1
         Fixed3D = 2
         Light3D = 3
+        [Single] = 4
     End Enum
 
 End Namespace
