@@ -12,13 +12,10 @@ Namespace ADOX
         Private m_ActiveConnection As Object
 
         ''' <summary>The connection that Create opened; Nothing until a database was created.</summary>
-        Public Property ActiveConnection() As Object
+        Public ReadOnly Property ActiveConnection() As Object
             Get
                 Return m_ActiveConnection
             End Get
-            Set(ByVal Value As Object)
-                m_ActiveConnection = Value
-            End Set
         End Property
 
         ''' <summary>

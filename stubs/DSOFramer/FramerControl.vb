@@ -26,11 +26,6 @@ Namespace AxDSOFramer
     Public Class _DFramerCtlEvents_OnFileCommandEvent
         Public item As DSOFramer.dsoFileCommandType
         Public cancel As Boolean
-
-        Public Sub New(ByVal item As DSOFramer.dsoFileCommandType, ByVal cancel As Boolean)
-            Me.item = item
-            Me.cancel = cancel
-        End Sub
     End Class
 
     Public Delegate Sub _DFramerCtlEvents_OnFileCommandEventHandler(ByVal sender As Object, ByVal e As _DFramerCtlEvents_OnFileCommandEvent)
@@ -59,13 +54,8 @@ Namespace AxDSOFramer
             End Set
         End Property
 
-        ''' <summary>Whether a file command is offered; all are until switched off.</summary>
-        Public Property EnableFileCommand(ByVal Item As DSOFramer.dsoFileCommandType) As Boolean
-            Get
-                Dim Value As Boolean = True
-                If m_Enabled.TryGetValue(Item, Value) Then Return Value
-                Return True
-            End Get
+        ''' <summary>Switches a file command of the (absent) menu on or off.</summary>
+        Public WriteOnly Property EnableFileCommand(ByVal Item As DSOFramer.dsoFileCommandType) As Boolean
             Set(ByVal Value As Boolean)
                 m_Enabled(Item) = Value
             End Set

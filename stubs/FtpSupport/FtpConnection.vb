@@ -2,7 +2,7 @@
 ' the members this project calls: connecting with a user name and password (port 21 or another), the
 ' current directory, uploading a stream or a file, downloading to a file, asking whether a file exists,
 ' deleting a file and closing. It is a small working replacement over .NET's FTP client classes
-' (FtpWebRequest): every call is one FTP request in binary mode, passive where the server allows it.
+' (FtpWebRequest): every call is one FTP request (a fresh login) in binary, passive mode.
 ' Remote names are relative to the current directory unless they start with "/".
 
 Imports System.IO

@@ -8,7 +8,7 @@
 ' =formulas become such, other text stays text. Rows, columns and sheets count from 1.
 ' There is no COM here: Application carries the ProgId "Excel.Application", so CreateObject finds it.
 ' Not done: printing, charts, calculation beyond NPOI's formula evaluator, and pictures are not copied
-' with copied rows (whole sheets keep theirs).
+' with copied rows (whole sheets keep theirs) and do not move when rows are inserted.
 
 Imports System.IO
 Imports NPOI.SS.UserModel
@@ -145,7 +145,7 @@ Namespace Microsoft.Office.Interop.Excel
             m_App = App
         End Sub
 
-        Public ReadOnly Property Count() As Integer
+        Friend ReadOnly Property Count() As Integer
             Get
                 Return m_List.Count
             End Get
@@ -1044,10 +1044,17 @@ Namespace Microsoft.Office.Interop.Excel
             End Select
         End Sub
 
+        ''' <summary>Writes a date (before 1900: a time of day only) with a date or time format unless the cell has one.</summary>
         Private Sub WriteDate(ByVal Cell As ICell, ByVal Value As Date)
-            Cell.SetCellValue(Value)
+            Dim Format As String
+            If Value.Year < 1900 Then
+                Cell.SetCellValue(Value.TimeOfDay.TotalDays)
+                Format = "hh:mm:ss"
+            Else
+                Cell.SetCellValue(Value)
+                Format = If(Value.TimeOfDay.Ticks = 0, "yyyy-mm-dd", "yyyy-mm-dd hh:mm:ss")
+            End If
             If Not DateUtil.IsCellDateFormatted(Cell) Then
-                Dim Format As String = If(Value.TimeOfDay.Ticks = 0, "yyyy-mm-dd", If(Value.Date = Date.MinValue.Date OrElse Value.Year < 1900, "hh:mm:ss", "yyyy-mm-dd hh:mm:ss"))
                 Dim Index As Short = Owner.Parent.Book.CreateDataFormat().GetFormat(Format)
                 Cell.CellStyle = Owner.Parent.DerivedStyle(Cell.CellStyle, "f" & Index, Sub(s) s.DataFormat = Index)
             End If
@@ -1069,8 +1076,9 @@ Namespace Microsoft.Office.Interop.Excel
                 Return
             End If
             Dim Number As Double
-            If Double.TryParse(Trimmed, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.CurrentCulture, Number) _
-                AndAlso Not Trimmed.EndsWith(".") Then
+            If (Char.IsDigit(Trimmed(0)) OrElse "+-.".IndexOf(Trimmed(0)) >= 0) AndAlso Not Trimmed.EndsWith(".") _
+                AndAlso Double.TryParse(Trimmed, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.CurrentCulture, Number) _
+                AndAlso Not Double.IsNaN(Number) AndAlso Not Double.IsInfinity(Number) Then
                 Cell.SetCellValue(Number)
                 If Trimmed.Contains(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberGroupSeparator) Then
                     Dim Point As Integer = Trimmed.IndexOf(Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
@@ -1090,7 +1098,7 @@ Namespace Microsoft.Office.Interop.Excel
                 If Trimmed.Contains("-") OrElse Trimmed.Contains("/") Then
                     WriteDate(Cell, Parsed)
                 Else
-                    WriteDate(Cell, New Date(1899, 12, 31).Add(Parsed.TimeOfDay))
+                    WriteDate(Cell, Date.MinValue.Add(Parsed.TimeOfDay))
                 End If
                 Return
             End If
