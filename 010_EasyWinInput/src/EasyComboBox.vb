@@ -24,7 +24,7 @@ Public Class EasyComboBox
     ''' list as well.
     ''' </summary>
     Public Class EditBox
-        Inherits System.Windows.Forms.TextBox
+        Inherits C1.Win.C1Input.C1TextBox
 
         <DefaultValue(False)> Public Property ShowModalButton() As Boolean
             Get

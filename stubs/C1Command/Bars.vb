@@ -11,6 +11,7 @@ Namespace C1.Win.C1Command
 
         Private ReadOnly m_Links As C1CommandLinks
         Private m_Holder As C1CommandHolder
+        Private m_Dirty As Boolean
 
         Public Sub New()
             m_Links = New C1CommandLinks(Me)
@@ -34,8 +35,19 @@ Namespace C1.Win.C1Command
             End Set
         End Property
 
+        ''' <summary>Rebuilds the items; before the bar's window exists, once when it is created.</summary>
         Friend Sub LinksChanged() Implements ILinkOwner.LinksChanged
+            If Not IsHandleCreated Then
+                m_Dirty = True
+                Return
+            End If
+            m_Dirty = False
             CommandItems.Fill(Me, m_Links, BarKind.MainMenu)
+        End Sub
+
+        Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+            MyBase.OnHandleCreated(e)
+            If m_Dirty Then LinksChanged()
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
@@ -51,6 +63,7 @@ Namespace C1.Win.C1Command
 
         Private ReadOnly m_Links As C1CommandLinks
         Private m_Holder As C1CommandHolder
+        Private m_Dirty As Boolean
         Private m_LookHorz As ButtonLookFlags = ButtonLookFlags.Default
         Private m_LookVert As ButtonLookFlags = ButtonLookFlags.Default
         Private m_LayoutHorz As ButtonLayoutEnum = ButtonLayoutEnum.NoLayout
@@ -162,8 +175,19 @@ Namespace C1.Win.C1Command
             Next
         End Sub
 
+        ''' <summary>Rebuilds the items; before the bar's window exists, once when it is created.</summary>
         Friend Sub LinksChanged() Implements ILinkOwner.LinksChanged
+            If Not IsHandleCreated Then
+                m_Dirty = True
+                Return
+            End If
+            m_Dirty = False
             CommandItems.Fill(Me, m_Links, BarKind.ToolBar)
+        End Sub
+
+        Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+            MyBase.OnHandleCreated(e)
+            If m_Dirty Then LinksChanged()
         End Sub
 
         Protected Overrides Sub OnParentChanged(ByVal e As EventArgs)

@@ -144,14 +144,20 @@ Namespace C1.Win.C1Command
         ''' <summary>While the form shows, asks the CommandStateQuery handlers of the commands (not menus) for their state.</summary>
         Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
             Dim f As Form = OwnerForm()
-            If f Is Nothing Then Return
-            If f.IsDisposed Then
+            If f Is Nothing AndAlso m_Owner Is Nothing AndAlso Bars.Count = 0 OrElse f IsNot Nothing AndAlso f.IsDisposed Then
                 [Stop]()
                 Return
             End If
-            If Not f.Visible Then Return
+            If f Is Nothing OrElse Not f.Visible Then Return
             For Each c As C1Command In m_Commands.ToArray()
-                If Not TypeOf c Is C1CommandMenu AndAlso c.HasStateQuery() Then c.QueryState()
+                If Not TypeOf c Is C1CommandMenu AndAlso c.HasStateQuery() Then
+                    ' A handler that fails now is asked again at the next tick.
+                    Try
+                        c.QueryState()
+                    Catch ex As Exception
+                        Debug.WriteLine(ex.Message)
+                    End Try
+                End If
             Next
         End Sub
 

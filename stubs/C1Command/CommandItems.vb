@@ -61,17 +61,14 @@ Namespace C1.Win.C1Command
             Dim hosted As C1CommandControl = TryCast(cmd, C1CommandControl)
             Dim menu As C1CommandMenu = TryCast(cmd, C1CommandMenu)
             If hosted IsNot Nothing AndAlso hosted.Control IsNot Nothing AndAlso kind = BarKind.ToolBar Then
-                ' Under Mono a hosted label that sizes itself draws no text: it gets a fixed size that fits its text.
                 Dim lbl As Label = TryCast(hosted.Control, Label)
-                If lbl IsNot Nothing AndAlso lbl.AutoSize Then
-                    Dim m As Size = TextRenderer.MeasureText(lbl.Text, lbl.Font)
-                    lbl.AutoSize = False
-                    lbl.Size = New Size(Math.Max(lbl.PreferredSize.Width, m.Width + 6), Math.Max(lbl.PreferredSize.Height, m.Height))
-                End If
-                it = New ToolStripControlHost(hosted.Control)
                 If lbl IsNot Nothing Then
-                    it.AutoSize = False
-                    it.Size = New Size(lbl.Width + it.Padding.Horizontal, lbl.Height + it.Padding.Vertical)
+                    ' A label shows as a toolbar label with its text (under Mono a hosted label draws no text).
+                    lbl.Visible = False
+                    it = New ToolStripLabel(lbl.Text)
+                    it.ForeColor = lbl.ForeColor
+                Else
+                    it = New ToolStripControlHost(hosted.Control)
                 End If
             ElseIf menu IsNot Nothing Then
                 Dim ddi As ToolStripDropDownItem
@@ -141,7 +138,7 @@ Namespace C1.Win.C1Command
             If cmd Is Nothing Then Return
             it.Available = cmd.Visible
             it.Enabled = link.Enabled
-            If TypeOf it Is ToolStripControlHost Then
+            If TypeOf it Is ToolStripControlHost OrElse TypeOf it Is ToolStripLabel Then
                 FixSeparators(it.Owner)
                 Return
             End If
