@@ -4,7 +4,7 @@ Imports Easy.Win.EasyUser
 Partial Public Class BasicItemEditorForm
     Inherits System.Windows.Forms.Form
 
-    Private Const CommentMinHeight As Int32 = 50
+    ' CommentMinHeight (50) is declared in BasicItemEditorForm.vb.
 
     Private Sub BasicItemEditorForm_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
 

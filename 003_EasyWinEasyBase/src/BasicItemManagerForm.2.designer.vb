@@ -13,7 +13,7 @@ Partial Class BasicItemManagerForm
         Me.lblLeft = New System.Windows.Forms.Label
         Me.PanelRight = New System.Windows.Forms.Panel
         Me.lblRight = New System.Windows.Forms.Label
-        Me.Grid = New Easy.Win.EasyGrid.EasyGrid
+        Me.Grid = New Easy.Win.EasyGrid
         Me.Splitter1 = New System.Windows.Forms.Splitter
         Me.C1CommandDock1 = New C1.Win.C1Command.C1CommandDock
         Me.C1ToolBar1 = New C1.Win.C1Command.C1ToolBar

@@ -36,7 +36,7 @@ Partial Public Class BasicItemManagerForm
     ''' Grid is Public, unlike the other controls, which are Friend, so code outside this assembly
     ''' can reach the grid directly.
     ''' </summary>
-    Public WithEvents Grid As Easy.Win.EasyGrid.EasyGrid
+    Public WithEvents Grid As Easy.Win.EasyGrid
     Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
     Friend WithEvents C1CommandDock1 As C1.Win.C1Command.C1CommandDock
     Friend WithEvents C1ToolBar1 As C1.Win.C1Command.C1ToolBar

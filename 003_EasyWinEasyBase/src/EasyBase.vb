@@ -9,30 +9,30 @@ Public Class EasyBase
     ''' <summary>
     ''' 访问的数据库连接（可以是和系统主库的连接,也可以是和账套库的连接）
     ''' </summary>
-    Public Property Connection() As Easy.Win.DB.EasyDBConnection
+    Public Property Connection() As Easy.Win.EasyDBConnection
         Get
             Return CnnMain
         End Get
-        Set(ByVal Value As Easy.Win.DB.EasyDBConnection)
+        Set(ByVal Value As Easy.Win.EasyDBConnection)
             ' Sets both connections to the same object. Set ConnectionAccount afterwards when the
             ' account database differs. The getter returns only the main connection.
             CnnMain = Value
             CnnAccount = Value
         End Set
     End Property
-    Public Property ConnectionMain() As Easy.Win.DB.EasyDBConnection
+    Public Property ConnectionMain() As Easy.Win.EasyDBConnection
         Get
             Return CnnMain
         End Get
-        Set(ByVal Value As Easy.Win.DB.EasyDBConnection)
+        Set(ByVal Value As Easy.Win.EasyDBConnection)
             CnnMain = Value
         End Set
     End Property
-    Public Property ConnectionAccount() As Easy.Win.DB.EasyDBConnection
+    Public Property ConnectionAccount() As Easy.Win.EasyDBConnection
         Get
             Return CnnAccount
         End Get
-        Set(ByVal Value As Easy.Win.DB.EasyDBConnection)
+        Set(ByVal Value As Easy.Win.EasyDBConnection)
             CnnAccount = Value
         End Set
     End Property
@@ -432,7 +432,7 @@ Public Class EasyBase
     Public Function GetBasicSQL(ByVal ItemClassID As String, Optional ByVal ExceptImageColumn As Boolean = True) As String
         Return ModBase.GetBasicSQL(ItemClassID, ExceptImageColumn, False, False)
     End Function
-    Public Function GetBasicSQL(ByVal Cnn As Win.DB.EasyDBConnection, ByVal ItemClassID As String, Optional ByVal ExceptImageColumn As Boolean = True) As String
+    Public Function GetBasicSQL(ByVal Cnn As Win.EasyDBConnection, ByVal ItemClassID As String, Optional ByVal ExceptImageColumn As Boolean = True) As String
         Return ModBase.GetBasicSQL(Cnn, ItemClassID, ExceptImageColumn, False, False)
     End Function
     ''' <summary>
@@ -462,11 +462,11 @@ Public Class EasyBase
     ''' <summary>
     ''' 快捷菜单的处理
     ''' </summary>
-    Public ReadOnly Property [Commands](ByVal Form As Object) As Common.Commands
+    Public ReadOnly Property [Commands](ByVal Form As Object) As Commands
         Get
             ' A new Commands object is built on every read, so anything set through one access is
             ' not seen through the next.
-            Dim m_Command As New Easy.Win.EasyBase.Common.Commands
+            Dim m_Command As New Easy.Win.EasyBase.Commands
             m_Command.Form = Form
             Return m_Command
         End Get

@@ -18,7 +18,7 @@ Imports System.Math
 
 Partial Module ModBase
 
-    Public Function GetBasicSQL(ByVal CnnMain As DB.EasyDBConnection, ByVal ItemClassID As String, Optional ByVal ExceptImageColumn As Boolean = True, Optional ByVal ShowNodeDataFullPath As Boolean = False, Optional ByVal JoinPublicTable As Boolean = False) As String
+    Public Function GetBasicSQL(ByVal CnnMain As EasyDBConnection, ByVal ItemClassID As String, Optional ByVal ExceptImageColumn As Boolean = True, Optional ByVal ShowNodeDataFullPath As Boolean = False, Optional ByVal JoinPublicTable As Boolean = False) As String
         Dim RecordProtectJoinPart As String
         Dim DataStyle As Int16
         Dim ItemPropList As DataTable

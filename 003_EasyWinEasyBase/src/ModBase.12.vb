@@ -10,7 +10,7 @@ Partial Module ModBase
     ''' Saves every document and image attachment of the selected grid rows into a folder the user
     ''' picks. Each file is named after the record's FCode.
     ''' </summary>
-    Public Sub DownloadAllDoc(ByVal ItemClassID As String, ByVal Grid As Easy.Win.EasyGrid.EasyGrid)
+    Public Sub DownloadAllDoc(ByVal ItemClassID As String, ByVal Grid As Easy.Win.EasyGrid)
         Dim i, iSel, iErr As Integer
         Dim CodeStr As String
         Dim DrText As DataRow

@@ -152,7 +152,7 @@ Partial Module ModBase
         Dim row, col, l, cr As Integer
         Dim ptsql As String
         Dim PrintTable As DataTable
-        Dim Msg As frmSplash
+        Dim Msg As MiriBex.frmSplash
         Dim dw As Easy.Win.MiriBex.DataWindow
         Dim dr As DataRow
         ptsql = "Select IsNull(FUserSourceString,'0') from t_pnt_form Where FClass=2 And FParentID='" & Replace(ItemClassID, "'", "''") & "' And FFormatID='" & Replace(FormatID, "'", "''") & "'"
@@ -166,7 +166,7 @@ Partial Module ModBase
             Exit Sub
         End If
         '显示提示条信息，防止过多操作
-        Msg = New frmSplash
+        Msg = New MiriBex.frmSplash
         Msg.Label1.Text = "正在生成打印数据..."
         Msg.Show()
         Msg.Refresh()
@@ -327,7 +327,7 @@ Partial Module ModBase
         Dim l As Integer
         Dim ptsql As String
         Dim PrintTable As DataTable
-        Dim Msg As frmSplash
+        Dim Msg As MiriBex.frmSplash
         Dim dw As Easy.Win.MiriBex.DataWindow
         Dim newdr As DataRow
         ptsql = "Select IsNull(FUserSourceString,'0') from t_pnt_form Where FClass=2 And FParentID='" & Replace(ItemClassID, "'", "''") & "' And FFormatID='" & Replace(FormatID, "'", "''") & "'"
@@ -340,7 +340,7 @@ Partial Module ModBase
             Exit Sub
         End If
         '显示提示条信息，防止过多操作
-        Msg = New frmSplash
+        Msg = New MiriBex.frmSplash
         Msg.Label1.Text = "正在生成打印数据..."
         Msg.Show()
         Msg.Refresh()

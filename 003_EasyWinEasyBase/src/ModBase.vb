@@ -6,7 +6,7 @@ Partial Module ModBase
     ''' </summary>
     Public InitParas As Easy.Win.EasyWhere.InitParas
 
-    Public Function BasicItemAdd(ByVal ItemClassID As String, ByVal ParentID As Integer, Optional ByVal RecLocateGrid As Easy.Win.EasyGrid.EasyGrid = Nothing, _
+    Public Function BasicItemAdd(ByVal ItemClassID As String, ByVal ParentID As Integer, Optional ByVal RecLocateGrid As Easy.Win.EasyGrid = Nothing, _
     Optional ByVal CheckPower As Boolean = True, Optional ByVal InitParas As Easy.Win.EasyWhere.InitParas = Nothing) As Integer
         ' Cleared first because the result is read from EditItemID after the dialog closes. This
         ' stops an ID left over from an earlier call from being reported when nothing was saved.
@@ -103,7 +103,7 @@ Partial Module ModBase
             ' FTemplateName, FWidth, FHeight and FFixedWindow, not the t_itemclass ones.
             drItemClass = CnnMain.GetSingleRow("Select FTemplateName,FWidth,FHeight,FFixedWindow from t_m_form Where FTemplateID='" & Replace(ItemClassID, "'", "''") & "' And FClass=1")
             If Not drItemClass Is Nothing Then
-                Dim dlgSplash As New frmSplash
+                Dim dlgSplash As New MiriBex.frmSplash
                 dlgSplash.Label1.Text = EasyUser.GetLanguageText("Bill.frmBill.String1", "正在加载界面及数据，请稍等...")
                 dlgSplash.Show()
                 dlgSplash.Refresh()
@@ -152,7 +152,7 @@ Partial Module ModBase
         End If
     End Function
 
-    Public Function BasicItemEdit(ByVal ItemClassID As String, ByVal ItemID As Integer, Optional ByVal RecLocateGrid As Easy.Win.EasyGrid.EasyGrid = Nothing, _
+    Public Function BasicItemEdit(ByVal ItemClassID As String, ByVal ItemID As Integer, Optional ByVal RecLocateGrid As Easy.Win.EasyGrid = Nothing, _
     Optional ByVal SingleRecord As Boolean = False, Optional ByVal CheckPower As Boolean = True) As Boolean
         ' Cleared so the EditItemID > 0 test reflects only this dialog.
         EditItemID = 0
@@ -182,7 +182,7 @@ Partial Module ModBase
         Else
             drItemClass = CnnMain.GetSingleRow("Select FTemplateName,FWidth,FHeight,FFixedWindow from t_m_form Where FTemplateID='" & Replace(ItemClassID, "'", "''") & "' And FClass=1")
             If Not drItemClass Is Nothing Then
-                Dim dlgSplash As New frmSplash
+                Dim dlgSplash As New MiriBex.frmSplash
                 dlgSplash.Label1.Text = EasyUser.GetLanguageText("Bill.frmBill.String1", "正在加载界面及数据，请稍等...")
                 dlgSplash.Show()
                 dlgSplash.Refresh()
@@ -288,7 +288,7 @@ Partial Module ModBase
             Else
                 drItemClass = CnnMain.GetSingleRow("Select FTemplateName,FWidth,FHeight,FFixedWindow from t_m_form Where FTemplateID='" & Replace(ItemClassID, "'", "''") & "' And FClass=1")
                 If Not drItemClass Is Nothing Then
-                    Dim dlgSplash As New frmSplash
+                    Dim dlgSplash As New MiriBex.frmSplash
                     dlgSplash.Label1.Text = EasyUser.GetLanguageText("Bill.frmBill.String1", "正在加载界面及数据，请稍等...")
                     dlgSplash.Show()
                     dlgSplash.Refresh()

@@ -79,7 +79,7 @@ Partial Class frmBasicItemPublicSel
     Friend WithEvents C1CommandLink13 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents PanelRight As System.Windows.Forms.Panel
     Friend WithEvents lblRight As System.Windows.Forms.Label
-    Friend WithEvents Grid As Easy.Win.EasyBase.EasyGrid
+    Friend WithEvents Grid As Easy.Win.EasyGrid
     Friend WithEvents C1CommandLink14 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents C1CommandLink15 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents C1CommandLink16 As C1.Win.C1Command.C1CommandLink

@@ -95,7 +95,7 @@ Public Class frmBasicItemShow
     End Sub
 
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdHelp.Click
-        Dim Cancel As New Easy.EventHandler.CommandClickEventArgs
+        Dim Cancel As New EventHandler.CommandClickEventArgs
         Cancel.CommandName = sender.Name
         Call IEventHandler._OnHelpClick(Cancel)
         ' An event handler can set UnDoDefault to replace the built-in help.

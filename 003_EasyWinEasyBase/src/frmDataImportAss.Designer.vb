@@ -28,7 +28,7 @@ Partial Class frmDataImportAss
         Me.btnGetExcelFile = New System.Windows.Forms.Button
         Me.txtImportFile = New System.Windows.Forms.TextBox
         Me.Label1 = New System.Windows.Forms.Label
-        Me.EasyGrid1 = New Easy.Win.EasyBase.EasyGrid
+        Me.EasyGrid1 = New Easy.Win.EasyGrid
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar
         Me.cmbSheet = New System.Windows.Forms.ComboBox
         Me.Label3 = New System.Windows.Forms.Label
@@ -189,7 +189,7 @@ Partial Class frmDataImportAss
     Friend WithEvents btnGetExcelFile As System.Windows.Forms.Button
     Friend WithEvents txtImportFile As System.Windows.Forms.TextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents EasyGrid1 As Easy.Win.EasyBase.EasyGrid
+    Friend WithEvents EasyGrid1 As Easy.Win.EasyGrid
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
     Friend WithEvents cmbSheet As System.Windows.Forms.ComboBox
     Friend WithEvents Label3 As System.Windows.Forms.Label

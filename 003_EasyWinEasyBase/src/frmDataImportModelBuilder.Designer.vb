@@ -21,7 +21,7 @@ Partial Class frmDataImportModelBuilder
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmDataImportModelBuilder))
-        Me.EasyGrid1 = New Easy.Win.EasyBase.EasyGrid
+        Me.EasyGrid1 = New Easy.Win.EasyGrid
         Me.btnBuild = New System.Windows.Forms.Button
         Me.btnClose = New System.Windows.Forms.Button
         Me.btnSelAll = New System.Windows.Forms.Button
@@ -124,7 +124,7 @@ Partial Class frmDataImportModelBuilder
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents EasyGrid1 As Easy.Win.EasyBase.EasyGrid
+    Friend WithEvents EasyGrid1 As Easy.Win.EasyGrid
     Friend WithEvents btnBuild As System.Windows.Forms.Button
     Friend WithEvents btnClose As System.Windows.Forms.Button
     Friend WithEvents btnSelAll As System.Windows.Forms.Button

@@ -53,7 +53,7 @@ Public Class frmDataImportModelBuilder
     ''' <summary>
     ''' Required properties other than FCode cannot be unticked, so they stay in the template.
     ''' </summary>
-    Private Sub EasyGrid1_BeforeEdit(ByVal sender As Object, ByVal e As Easy.Win.EasyBase.EasyGrid.RowColEventArgs) Handles EasyGrid1.BeforeEdit
+    Private Sub EasyGrid1_BeforeEdit(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.RowColEventArgs) Handles EasyGrid1.BeforeEdit
         If e.Col = Me.EasyGrid1.Cols.IndexOf("FSelected", True) Then
             If Me.EasyGrid1.Item(e.Row, "FMustInput") = 1 And Me.EasyGrid1.Item(e.Row, "FSQLColumnName") <> "FCode" Then
                 e.Cancel = True

@@ -79,7 +79,7 @@ Partial Class frmNodeDataListSel
         Me.TreeView1 = New System.Windows.Forms.TreeView
         Me.ImageList_tv = New System.Windows.Forms.ImageList(Me.components)
         Me.Splitter1 = New System.Windows.Forms.Splitter
-        Me.Grid = New Easy.Win.EasyBase.EasyGrid
+        Me.Grid = New Easy.Win.EasyGrid
         Me.FastFilter1 = New Easy.Win.EasyWhere.FastFilter
         CType(Me.C1CommandHolder1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.StatusStrip1.SuspendLayout()
@@ -594,7 +594,7 @@ Partial Class frmNodeDataListSel
     Friend WithEvents tlbGridSet As C1.Win.C1Command.C1CommandLink
     Friend WithEvents tlbSelect As C1.Win.C1Command.C1CommandLink
     Friend WithEvents tlbClose As C1.Win.C1Command.C1CommandLink
-    Friend WithEvents Grid As Easy.Win.EasyBase.EasyGrid
+    Friend WithEvents Grid As Easy.Win.EasyGrid
     Friend WithEvents cmdDisable As C1.Win.C1Command.C1Command
     Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
     Friend WithEvents TreeView1 As System.Windows.Forms.TreeView

@@ -1267,7 +1267,7 @@ Public Class frmNodeDataListSel
         pointFindForm = Nothing
     End Sub
 
-    Private Sub Grid_RetrieveRowEnd(ByVal sender As Object, ByVal e As Easy.Win.EasyBase.EasyGrid.RetrieveRowEventArgs) Handles Grid.RetrieveRowEnd
+    Private Sub Grid_RetrieveRowEnd(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.RetrieveRowEventArgs) Handles Grid.RetrieveRowEnd
         Dim rowArgs As New EventHandler.BasicAfterRetrieveRowEventArgs
         rowArgs._ItemClassID = Me.ItemClassID
         rowArgs.m_Grid = Me.Grid

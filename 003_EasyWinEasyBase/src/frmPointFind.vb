@@ -3,7 +3,7 @@ Imports Easy.Win.FC
 
 Friend Class frmPointFind
     Friend ItemClassID As String
-    Friend Grid As Easy.Win.EasyGrid.EasyGrid
+    Friend Grid As Easy.Win.EasyGrid
     Private CurRow As Integer
 
     Private Function FindRow(ByVal SearchKey As String, ByVal rowStart As Integer, ByVal Col As Integer, _

@@ -51,7 +51,7 @@ Partial Public Class DataWindow
         Try
             ' DefSQL and DBPWFilter get values in this method only through this call.
             Select Case ModFunctionLibs.GetSrcDataStyle(sender.DB_SrcTable, sender.DB_AttachFilter, DefSQL, DBPWFilter)
-                Case QueryTypeEnum.System
+                Case Win.EasyWhere.QueryTypeEnum.Basic
                     ' Reset before querying, so a true value afterwards comes only from this
                     ' lookup.
                     ComboDataChanged = False
@@ -87,7 +87,7 @@ Partial Public Class DataWindow
                         TmpDS = Nothing
                     End If
                     If ComboDataChanged Then sender.DataLoaded = False
-                Case QueryTypeEnum.Report
+                Case Win.EasyWhere.QueryTypeEnum.BillBase
                     ComboDataChanged = False
                     TmpDS = SelBill(DefSQL, DBPWFilter & IIf(DBPWFilter <> "" And DBPWFilter2 <> "", " And ", "") & DBPWFilter2, sender.DB_TempAttachFilter & IIf(sender.DB_TempAttachFilter <> "" And DBTFilter2 <> "", " And ", "") & DBTFilter2, False)
                     If TmpDS IsNot Nothing Then
@@ -113,7 +113,7 @@ Partial Public Class DataWindow
                         TmpDS = Nothing
                     End If
                     If ComboDataChanged Then sender.DataLoaded = False
-                Case QueryTypeEnum.Bill
+                Case Win.EasyWhere.QueryTypeEnum.BillDetail
                     ' For bills, DefSQL holds two tab-separated parts, passed as the first and
                     ' second arguments.
                     TmpDS = SelBillDetail(GetSubString(DefSQL, vbTab, 1), GetSubString(DefSQL, vbTab, 2), DBPWFilter & IIf(DBPWFilter <> "" And DBPWFilter2 <> "", " And ", "") & DBPWFilter2, sender.DB_TempAttachFilter & IIf(sender.DB_TempAttachFilter <> "" And DBTFilter2 <> "", " And ", "") & DBTFilter2, True)
@@ -136,7 +136,7 @@ Partial Public Class DataWindow
                         TmpDS = Nothing
                     End If
                     '如果Combobox 定义定义在CustomQuery上
-                Case QueryTypeEnum.CustomQuery
+                Case Win.EasyWhere.QueryTypeEnum.CustomQuery
                     TmpDS = ModBillList.SelCustomData(DefSQL, DBPWFilter & IIf(DBPWFilter <> "" And DBPWFilter2 <> "", " And ", "") & DBPWFilter2, sender.DB_TempAttachFilter & IIf(sender.DB_TempAttachFilter <> "" And DBTFilter2 <> "", " And ", "") & DBTFilter2)
                     If TmpDS IsNot Nothing Then
                         If sender.Value <> TmpDS.Rows(0).Item(sender.ValueField) Then

@@ -243,7 +243,7 @@ Partial Public Class DataWindow
 
                 ' Database storage decodes the image from the bytes. Otherwise the picture loads
                 ' from the path, and the path is kept in DB_ImageUrl.
-                If _ActivePictureBox.DB_StoreType = DB_StoreTypeEnum.DB_STORETYPE_INTO_DATABASE Then
+                If _ActivePictureBox.DB_StoreType = EasyImage.StoreTypeEnum.SingleField Then
                     Dim ms As New MemoryStream(_ActivePictureBox.StoreFileData)
                     _ActivePictureBox.Image = Bitmap.FromStream(ms)
                     ms = Nothing
@@ -255,15 +255,15 @@ Partial Public Class DataWindow
                 If _ActivePictureBox.DB_FileNameStoreField <> "" Then
                     Select Case _ActivePictureBox.DB_FileNameStoreType
                         Case "全路径名称"
-                            BaseItemValue(Me, _ActivePictureBox.DB_FileNameStoreField) = .FileName
+                            ModDW.BaseItemValue(Me, _ActivePictureBox.DB_FileNameStoreField) = .FileName
 
                         ' An empty store type is treated as file name only. Any store type not
                         ' listed here leaves the field unchanged.
                         Case "文件名", ""
-                            BaseItemValue(Me, _ActivePictureBox.DB_FileNameStoreField) = System.IO.Path.GetFileName(.FileName)
+                            ModDW.BaseItemValue(Me, _ActivePictureBox.DB_FileNameStoreField) = System.IO.Path.GetFileName(.FileName)
 
                         Case "扩展名"
-                            BaseItemValue(Me, _ActivePictureBox.DB_FileNameStoreField) = System.IO.Path.GetExtension(.FileName)
+                            ModDW.BaseItemValue(Me, _ActivePictureBox.DB_FileNameStoreField) = System.IO.Path.GetExtension(.FileName)
 
                     End Select
                 End If

@@ -10,7 +10,8 @@ Imports AForge.Video
 Partial Public Class DataWindow
 Inherits UserControl
 
-<EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never), Browsable(False)> Public BeforeDataID As Object
+' BeforeDataID is declared in DataWindow.vb; this repeat stays out of the build.
+'<EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never), Browsable(False)> Public BeforeDataID As Object
 '*******************************************************
 '-----插入数据
 '*******************************************************
@@ -40,7 +41,7 @@ ArgsBefore = Nothing
 BeforeDataID = m_CurDataID
 m_CurDataID = 0
 ''????????????
-SetReadOnly(Me, False)
+ModDW.SetReadOnly(Me, False)
 SetDefaultValue(Me, Copy)
 '????????
 v = Me(UserPrimaryKey)
@@ -64,7 +65,7 @@ For Each v In ControlsX
 If TypeOf v Is EasyGrid Then
 	G = v
 	''???????????EasyGrid.Expression??????
-	ExplanGridColExpressionForExpand(Me, v)
+	ModDW.ExplanGridColExpressionForExpand(Me, v)
 	v.Redraw = False
 	If G.AllowEditing Then
 		' Grids are cleared and reloaded unless this is a copy and the grid is
@@ -138,13 +139,13 @@ If TypeOf v Is EasyGrid Then
 			For j = 0 To G.Cols.Count - 1
 				If G.Cols(j).DB_IsCopy Then
 					'Copyʱ????ͼ???ֶ?????????,?????????????????Guid?????????Ϣ
-					If (G.Cols(j).FieldType = EasyGrid.Column.FieldTypeEnum.Attachment OrElse G.Cols(j).FieldType = EasyGrid.Column.FieldTypeEnum.Icon) AndAlso G.Cols(j).DB_EditorType = 1 AndAlso G.Cols(j).Update Then
+					If (G.Cols(j).FieldType = EasyGrid.Column.FieldTypeEnum.Document OrElse G.Cols(j).FieldType = EasyGrid.Column.FieldTypeEnum.Image) AndAlso G.Cols(j).DB_EditorType = 1 AndAlso G.Cols(j).Update Then
 						For i = 0 To G.Rows.Count - 1
 							If G.Item(i, j, , True) <> "" Then
 								If G.Cell(i, j).UserData Is Nothing Then
 									G.Cell(i, j).UserData = EasyFC.GetServerFileBytes(CnnMain, G.Cols(j).DB_TempAttachFilter & "/" & G.Item(i, j, , True))
 								End If
-								G.ItemState(i, j) = EasyGrid.ModifiedStateEnum.Modified
+								G.ItemState(i, j) = EasyGrid.ModifiedStateEnum.DataModified
 								G.ItemOriginal(i, j) = ""
 							End If
 						Next
@@ -180,7 +181,7 @@ If TypeOf v Is EasyGrid Then
 			Next
 			''?????δ?
 			For i = 0 To G.Rows.Count - 1
-				G.ItemState(i) = EasyGrid.ModifiedStateEnum.Modified
+				G.ItemState(i) = EasyGrid.ModifiedStateEnum.DataModified
 			Next
 			If G.DB_EditDefaultRows > 0 Then
 				'?????????????????????????ʾ
@@ -225,7 +226,7 @@ If TypeOf v Is EasyTextBox OrElse TypeOf v Is EasyComboBox OrElse TypeOf v Is Ea
 	Else
 		' Only editors already holding a value after defaults (non-empty text, or
 		' a non-zero Int) trigger lookups and expression recalculation.
-		If (TypeOf v Is EasyTextBox OrElse TypeOf v Is EasyComboBox OrElse TypeOf v Is EasyDatePicker) AndAlso (((v.DataType = EasyFC.FieldType.String Or v.DataType = EasyFC.FieldType.LongString) AndAlso v.Text <> "") OrElse (v.DataType = EasyFC.FieldType.Int AndAlso v.Value <> 0)) Then
+		If (TypeOf v Is EasyTextBox OrElse TypeOf v Is EasyComboBox OrElse TypeOf v Is EasyDatePicker) AndAlso (((v.DataType = EasyFC.FieldType.String Or v.DataType = EasyFC.FieldType.String) AndAlso v.Text <> "") OrElse (v.DataType = EasyFC.FieldType.Numeric AndAlso v.Value <> 0)) Then
 			''??ǹؼ?????ͬʱ?????Ĭ????
 			If Trim(v.DB_FieldName) <> "" Then
 				SelDataInfoToBaseItem(Me, v, True)
@@ -239,7 +240,7 @@ Next
 SetVisible(Me, OperateModeEnum.Add)
 '?ý?????????
 If m_ActiveEditorBeginNew <> "" Then
-v = BaseItemEditor(Me, m_ActiveEditorBeginNew)
+v = ModDW.BaseItemEditor(Me, m_ActiveEditorBeginNew)
 If Not v Is Nothing Then
 	' _BeginAddNew is True only while AddNew moves the focus.
 	_BeginAddNew = True
@@ -247,7 +248,7 @@ If Not v Is Nothing Then
 	Me.ActiveControl = v
 	_BeginAddNew = False
 Else
-	v = Grid(Me, m_ActiveEditorBeginNew)
+	v = ModDW.Grid(Me, m_ActiveEditorBeginNew)
 	If Not v Is Nothing Then
 		v.Focus()
 	End If

@@ -47,7 +47,7 @@ Partial Public Class DataWindow
             ' Without an FModifyDate editor the lock check alone decides. Otherwise the locking
             ' machine and user are fetched, so a lock held by this machine and this user can be
             ' overridden after confirmation.
-            Dim ctl As Object = BaseItemEditor(Me, "FModifyDate")
+            Dim ctl As Object = ModDW.BaseItemEditor(Me, "FModifyDate")
             If ctl Is Nothing Then
                 If EasyUser.IsDataLocked(m_UpdateTableName, CurDataID, True) Then
                     Return False
@@ -88,7 +88,7 @@ Partial Public Class DataWindow
                     End If
 
                     ' 展开表格、隐藏非必须列
-                    ExplanGridColExpressionForExpand(Me, ctl)
+                    ModDW.ExplanGridColExpressionForExpand(Me, ctl)
 
                     If ctl.DB_AllowEditing AndAlso ctl.DB_EditDefaultRows > 0 Then
                         ' The second tab-separated field of DB_EditableExpress is a condition.

@@ -42,9 +42,9 @@ Partial Public Class DataWindow
                     ' value) that is not must-input falls back to the column's own source at
                     ' SelLoop. The same empty value on a must-input field ends the call without
                     ' filling anything.
-                    If Col >= 0 AndAlso (SelActiveByObj Is Nothing OrElse (((SelActiveByObj.DataType = EasyComboBox.FieldTypeEnum.Bool AndAlso SelActiveByObj.Value = 0) OrElse SelActiveByObj.Value = Nothing) AndAlso Not SelActiveByObj.DB_MustInput)) Then
+                    If Col >= 0 AndAlso (SelActiveByObj Is Nothing OrElse (((SelActiveByObj.DataType = EasyComboBox.FieldTypeEnum.Boolean AndAlso SelActiveByObj.Value = 0) OrElse SelActiveByObj.Value = Nothing) AndAlso Not SelActiveByObj.DB_MustInput)) Then
                         GoTo SelLoop
-                    ElseIf SelActiveByObj.DataType = EasyComboBox.FieldTypeEnum.Bool AndAlso SelActiveByObj.Value = 0 Then
+                    ElseIf SelActiveByObj.DataType = EasyComboBox.FieldTypeEnum.Boolean AndAlso SelActiveByObj.Value = 0 Then
                         Exit Function
                     ElseIf SelActiveByObj.Value = Nothing Then
                         Exit Function
@@ -68,7 +68,7 @@ Partial Public Class DataWindow
                 Try
                     Select Case True
                         Case LCase(Strings.Left(ToGrid.DB_SelSourceString, 5)) = "bill:"
-                            ifield = Easy.Win.EasyWhere.QueryTypeEnum.QueryBill
+                            ifield = Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                             tmpSelArgs = Mid(ToGrid.DB_SelSourceString, 6)
                             If ToGrid.DB_FilterField = "" Then
                                 ' The header table name comes from t_m_form for the template and
@@ -79,7 +79,7 @@ Partial Public Class DataWindow
                                 tmpSelSqlExpress = ToGrid.DB_FilterField & "=" & GetMarkedValue(SelActiveByObj)
                             End If
                         Case LCase(Strings.Left(ToGrid.DB_SelSourceString, 11)) = "billdetail:"
-                            ifield = Easy.Win.EasyWhere.QueryTypeEnum.QueryBillDetail
+                            ifield = Easy.Win.EasyWhere.QueryTypeEnum.BillDetail
                             tmpSelArgs = Mid(ToGrid.DB_SelSourceString, 12)
                             If ToGrid.DB_FilterField = "" Then
                                 ' Without a filter field, the link uses the update table of the
@@ -89,7 +89,7 @@ Partial Public Class DataWindow
                                 tmpSelSqlExpress = ToGrid.DB_FilterField & "=" & GetMarkedValue(SelActiveByObj)
                             End If
                         Case LCase(Strings.Left(ToGrid.DB_SelSourceString, 11)) = "billdetail."
-                            ifield = Easy.Win.EasyWhere.QueryTypeEnum.QueryBillDetail
+                            ifield = Easy.Win.EasyWhere.QueryTypeEnum.BillDetail
                             c = InStr(ToGrid.DB_SelSourceString, ":")
                             ' For "billdetail.T1:X", c is 14, so tmpSrcBill is "T1" and tmpSelArgs
                             ' is "X".
@@ -101,7 +101,7 @@ Partial Public Class DataWindow
                                 tmpSelSqlExpress = ToGrid.DB_FilterField & "=" & GetMarkedValue(SelActiveByObj)
                             End If
                         Case LCase(Strings.Left(ToGrid.DB_SelSourceString, 6)) = "query:"
-                            ifield = Easy.Win.EasyWhere.QueryTypeEnum.QueryCustomData
+                            ifield = Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery
                             tmpSelArgs = Mid(ToGrid.DB_SelSourceString, 7)
                             If ToGrid.DB_FilterField <> "" Then
                                 tmpSelSqlExpress = ToGrid.DB_FilterField & "=" & GetMarkedValue(SelActiveByObj)
@@ -124,26 +124,27 @@ Partial Public Class DataWindow
                     If Trim(ToGrid.DB_SelSrcTempAttachFilter) <> "" Then tmpTempAttachFilter = ToGrid.DB_SelSrcTempAttachFilter
                     '加载下拉的数据
                     Select Case ifield
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryBaseData
-                            Dim tmpRs As DataTable = ModFunctionLibs.EasyBase.BaseSelect(ToGrid.Cols(Col).DB_SrcTable, tmpSelSqlExpress & IIf(tmpSelSqlExpress <> "" AndAlso tmpSelFixTempFilter <> "", " And ", "") & tmpSelFixTempFilter, tmpTempAttachFilter & IIf(tmpTempAttachFilter <> "" AndAlso tmpSelAllTempFilter <> "", " And ", "") & tmpSelAllTempFilter, True, ToGrid.Cols(Col).Editor.Text, True, RetrieveAtOpenEnum.NotShow)
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.Basic
+                            ' The selection opens modal with the table's own load-at-open setting (RetrieveAtOpen left at None).
+                            Dim tmpRs As DataTable = ModFunctionLibs.EasyBase.BaseSelect(ToGrid.Cols(Col).DB_SrcTable, tmpSelSqlExpress & IIf(tmpSelSqlExpress <> "" AndAlso tmpSelFixTempFilter <> "", " And ", "") & tmpSelFixTempFilter, tmpTempAttachFilter & IIf(tmpTempAttachFilter <> "" AndAlso tmpSelAllTempFilter <> "", " And ", "") & tmpSelAllTempFilter, True, ToGrid.Cols(Col).Editor.Text, True)
                             ' Returning Nothing from a Boolean function yields False.
                             If tmpRs Is Nothing Then Return Nothing
                             ModFunctionLibs.FillGrid(Me, ToGrid, tmpRs, Nothing, True, False, False, False, True)
                             tmpRs.Dispose() : tmpRs = Nothing
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryBill
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                             ComboDataChanged = False
                             Dim tmpRs As DataTable = ModBillList.SelBill(tmpSelArgs, tmpSelSqlExpress & IIf(tmpSelSqlExpress <> "" AndAlso tmpSelFixTempFilter <> "", " And ", "") & tmpSelFixTempFilter, tmpTempAttachFilter & IIf(tmpTempAttachFilter <> "" AndAlso tmpSelAllTempFilter <> "", " And ", "") & tmpSelAllTempFilter, True)
                             If tmpRs Is Nothing Then Return Nothing
                             ModFunctionLibs.FillGrid(Me, ToGrid, tmpRs, Nothing, True, False, False, False, True)
                             tmpRs.Dispose() : tmpRs = Nothing
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryBillDetail
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.BillDetail
                             ' An empty tmpSrcBill means grid ID 0, matching the FGridID=0 lookup
                             ' used for "billdetail:".
                             Dim tmpRs As DataTable = ModBillList.SelBillDetail(tmpSelArgs, IIf(tmpSrcBill = "", 0, ModFunctionLibs.GetGridID(tmpSelArgs, tmpSrcBill)), tmpSelSqlExpress & IIf(tmpSelSqlExpress <> "" AndAlso tmpSelFixTempFilter <> "", " And ", "") & tmpSelFixTempFilter, tmpTempAttachFilter & IIf(tmpTempAttachFilter <> "" AndAlso tmpSelAllTempFilter <> "", " And ", "") & tmpSelAllTempFilter, True)
                             If tmpRs Is Nothing Then Return Nothing
                             ModFunctionLibs.FillGrid(Me, ToGrid, tmpRs, Nothing, True, False, False, False, True)
                             tmpRs.Dispose() : tmpRs = Nothing
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryCustomData
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery
                             Dim tmpRs As DataTable = ModBillList.SelCustomData(tmpSelArgs, tmpSelSqlExpress & IIf(tmpSelSqlExpress <> "" AndAlso tmpSelFixTempFilter <> "", " And ", "") & tmpSelFixTempFilter, tmpTempAttachFilter & IIf(tmpTempAttachFilter <> "" AndAlso tmpSelAllTempFilter <> "", " And ", "") & tmpSelAllTempFilter, Nothing, Nothing, True, RetrieveAfterOpenEnum.NotShowFilterDialog)
                             If tmpRs Is Nothing Then Return Nothing
                             ModFunctionLibs.FillGrid(Me, ToGrid, tmpRs, Nothing, True, False, False, False, True)
@@ -173,7 +174,7 @@ Partial Public Class DataWindow
                             ModFunctionLibs.FillGrid(Me, ToGrid, tmpDT, Nothing, True, False, False, False, True)
                             tmpDT.Dispose() : tmpDT = Nothing
                         Case 0 '无下拉数据
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryCustomSql
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.CustomFilter
                     End Select
                 Catch ex As Exception
                     ' Query errors are shown to the user and not rethrown, so the function returns
@@ -204,10 +205,11 @@ SelLoop:
                     ' The returned query type picks the loader. tmpSelTable and tmpSelSqlExpress
                     ' are read afterwards as the source and condition.
                     Select Case ModFunctionLibs.GetSrcDataStyle(ToGrid.Cols(Col).DB_SrcTable, ToGrid.Cols(Col).DB_AttachFilter, tmpSelTable, tmpSelSqlExpress)
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryBaseData
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.Basic
                             ' Reset so that only changes made during this fill count.
                             ComboDataChanged = False
-                            Dim tmpRs As DataTable = ModFunctionLibs.EasyBase.BaseSelect(ToGrid.Cols(Col).DB_SrcTable, tmpSelSqlExpress & IIf(Not tmpSelSqlExpress = "" And Not tmpSelFixTempFilter = "", " And ", "") & tmpSelFixTempFilter, tmpTempAttachFilter & IIf(Not tmpTempAttachFilter = "" And Not tmpSelAllTempFilter = "", " And ", "") & tmpSelAllTempFilter, True, ToGrid.Cols(Col).Editor.Text, True, RetrieveAtOpenEnum.NotShow)
+                            ' The selection opens modal with the table's own load-at-open setting (RetrieveAtOpen left at None).
+                            Dim tmpRs As DataTable = ModFunctionLibs.EasyBase.BaseSelect(ToGrid.Cols(Col).DB_SrcTable, tmpSelSqlExpress & IIf(Not tmpSelSqlExpress = "" And Not tmpSelFixTempFilter = "", " And ", "") & tmpSelFixTempFilter, tmpTempAttachFilter & IIf(Not tmpTempAttachFilter = "" And Not tmpSelAllTempFilter = "", " And ", "") & tmpSelAllTempFilter, True, ToGrid.Cols(Col).Editor.Text, True)
                             If Not tmpRs Is Nothing Then
                                 ' Cleared before FillGrid so that afterwards it shows whether the
                                 ' fill itself raised the item-change handling.
@@ -218,21 +220,21 @@ SelLoop:
                                 ' data and _RaiseEvent is still False, so the item-change handling
                                 ' runs once per fill.
                                 If ComboDataChanged And Not _RaiseEvent Then
-                                    Dim e As New EasyGrid.ItemChangedEventArgs(_EditRow, Col, ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.Primary, True), ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.Primary, True), ToGrid.ItemOriginal(_EditRow, Col, EasyGrid.BufferNameEnum.Primary))
+                                    Dim e As New EasyGrid.ItemChangedEventArgs(_EditRow, Col, ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer, True), ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer, True), ToGrid.ItemOriginal(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer))
                                     EasyGrid_ItemChanged(ToGrid, e)
                                     e = Nothing
                                 End If
                                 tmpRs.Dispose() : tmpRs = Nothing
                                 ToGrid.StartEditing()
                             ElseIf ComboDataChanged Then
-                                Dim e As New EasyGrid.ItemChangedEventArgs(_EditRow, Col, ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.Primary, True), ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.Primary, True), ToGrid.ItemOriginal(_EditRow, Col, EasyGrid.BufferNameEnum.Primary))
+                                Dim e As New EasyGrid.ItemChangedEventArgs(_EditRow, Col, ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer, True), ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer, True), ToGrid.ItemOriginal(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer))
                                 EasyGrid_ItemChanged(ToGrid, e)
                                 e = Nothing
                             End If
                             ' After a combo change the column editor is flagged as not loaded.
                             If ComboDataChanged Then ToGrid.Cols(Col).Editor.DataLoaded = False
                             Exit Function
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryBill
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                             ComboDataChanged = False
                             Dim tmpRs As DataTable = ModBillList.SelBill(tmpSelTable, tmpSelSqlExpress & IIf(Not tmpSelSqlExpress = "" And Not tmpSelFixTempFilter = "", " And ", "") & tmpSelFixTempFilter, tmpTempAttachFilter & IIf(Not tmpTempAttachFilter = "" And Not tmpSelAllTempFilter = "", " And ", "") & tmpSelAllTempFilter, True)
                             If Not tmpRs Is Nothing Then
@@ -240,20 +242,20 @@ SelLoop:
                                 _EditRow = ToGrid.Row : _EditCol = Col
                                 ModFunctionLibs.FillGrid(Me, ToGrid, tmpRs, tmpStr2, True, False, False, True, True)
                                 If ComboDataChanged And Not _RaiseEvent Then
-                                    Dim e As New EasyGrid.ItemChangedEventArgs(_EditRow, Col, ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.Primary, True), ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.Primary, True), ToGrid.ItemOriginal(_EditRow, Col, EasyGrid.BufferNameEnum.Primary))
+                                    Dim e As New EasyGrid.ItemChangedEventArgs(_EditRow, Col, ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer, True), ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer, True), ToGrid.ItemOriginal(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer))
                                     EasyGrid_ItemChanged(ToGrid, e)
                                     e = Nothing
                                 End If
                                 tmpRs.Dispose() : tmpRs = Nothing
                                 ToGrid.StartEditing()
                             ElseIf ComboDataChanged Then
-                                Dim e As New EasyGrid.ItemChangedEventArgs(_EditRow, Col, ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.Primary, True), ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.Primary, True), ToGrid.ItemOriginal(_EditRow, Col, EasyGrid.BufferNameEnum.Primary))
+                                Dim e As New EasyGrid.ItemChangedEventArgs(_EditRow, Col, ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer, True), ToGrid.Item(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer, True), ToGrid.ItemOriginal(_EditRow, Col, EasyGrid.BufferNameEnum.PrimaryBuffer))
                                 EasyGrid_ItemChanged(ToGrid, e)
                                 e = Nothing
                             End If
                             If ComboDataChanged Then ToGrid.Cols(Col).Editor.DataLoaded = False
                             Exit Function
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryBillDetail
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.BillDetail
                             ' tmpSelTable holds two tab-separated parts, the template and a grid
                             ' ID. For example "T" & vbTab & "2" gives SelBillDetail("T", 2). A
                             ' non-numeric second part makes CInt throw, which the Catch below
@@ -265,7 +267,7 @@ SelLoop:
                                 ToGrid.StartEditing()
                                 Exit Function
                             End If
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryCustomData
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery
                             ' Custom data receives only the fixed filter as its permanent
                             ' condition, and tmpSelSqlExpress is not passed.
                             Dim tmpRs As DataTable = ModBillList.SelCustomData(tmpSelTable, tmpSelFixTempFilter, tmpTempAttachFilter & IIf(Not tmpTempAttachFilter = "" And Not tmpSelAllTempFilter = "", " And ", "") & tmpSelAllTempFilter, Nothing, Nothing, True, RetrieveAfterOpenEnum.NotShowFilterDialog)
@@ -273,7 +275,7 @@ SelLoop:
                                 ModFunctionLibs.FillGrid(Me, ToGrid, tmpRs, tmpStr2, True, False, False, True, True)
                                 tmpRs.Dispose() : tmpRs = Nothing
                             End If
-                        Case Easy.Win.EasyWhere.QueryTypeEnum.QueryCustomSql
+                        Case Easy.Win.EasyWhere.QueryTypeEnum.CustomFilter
                         Case Else
                             Exit Function
                     End Select

@@ -117,7 +117,7 @@ Partial Public Class DataWindow
     Friend EditableAfterCheckLevel As Integer ' 变更可修改的跨单元数据 模块级别
     Friend FinalCheckLevel As Short     ' 审核级别
     Friend ClosedChkLevel As Short      ' 监控级别
-    Friend m_Modification As ModificationEnum
+    Friend m_Modification As EasyGrid.ModificationEnum
     Friend ScaleControlStyle As Integer '不同显示比例的控件样式
     Friend DBFixedAttachFilter As String '数据增加或查询后的固定附加过滤条件
     Friend DBTempAttachFilter As String  '数据增加或查询后的临时附加过滤条件
@@ -166,7 +166,7 @@ Partial Public Class DataWindow
     Private _EditRow, _EditCol As Integer
 
     '用于SetDynamicFiter
-    Private Event ButtonClick As ButtonClickEventHandler
+    Public Event ButtonClick As ButtonClickEventHandler
 
     '设置Dynamicfilter的按钮的反色
     Private ActiveObjBackColor As Color

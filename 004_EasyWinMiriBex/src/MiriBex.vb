@@ -168,7 +168,7 @@ Public Class MiriBex
     ''' Owner is typed as Form here, and SourceStyle is forwarded to a separate ModBillList
     ''' overload that takes no bounds or toolbar options.
     ''' </summary>
-    Public Sub CustomDataList(ByVal Modal As FormShowConstants, ByVal Owner As Windows.Forms.Form, ByVal QueryID As String, ByVal SourceStyle As QueryTypeEnum, Optional ByVal FixedAttachFilterWhere As String = Nothing, Optional ByVal FixedAttachFilterHaving As String = Nothing, Optional ByVal FormText As String = Nothing, Optional ByVal RetrieveAfterOpen As RetrieveAfterOpenEnum = RetrieveAfterOpenEnum.ShowFilterDialog)
+    Public Sub CustomDataList(ByVal Modal As FormShowConstants, ByVal Owner As Windows.Forms.Form, ByVal QueryID As String, ByVal SourceStyle As Win.EasyWhere.QueryTypeEnum, Optional ByVal FixedAttachFilterWhere As String = Nothing, Optional ByVal FixedAttachFilterHaving As String = Nothing, Optional ByVal FormText As String = Nothing, Optional ByVal RetrieveAfterOpen As RetrieveAfterOpenEnum = RetrieveAfterOpenEnum.ShowFilterDialog)
         ModBillList.CustomDataList(Modal, Owner, QueryID, SourceStyle, FixedAttachFilterWhere, FixedAttachFilterHaving, FormText, RetrieveAfterOpen)
     End Sub
     ''' <summary>
@@ -178,7 +178,7 @@ Public Class MiriBex
     Public Function SelCustomData(ByVal QueryID As String, Optional ByVal FixedAttachFilterWhere As String = Nothing, Optional ByVal TempAttachFilterWhere As String = Nothing, Optional ByVal FixedAttachFilterHaving As String = Nothing, Optional ByVal TempAttachFilterHaving As String = Nothing, Optional ByVal MultiSel As Boolean = False, Optional ByVal RetrieveAfterOpen As RetrieveAfterOpenEnum = RetrieveAfterOpenEnum.NotShowFilterDialog) As DataTable
         Return ModBillList.SelCustomData(QueryID, FixedAttachFilterWhere, TempAttachFilterWhere, FixedAttachFilterHaving, TempAttachFilterHaving, MultiSel, RetrieveAfterOpen)
     End Function
-    Public Function SelCustomData(ByVal QueryID As String, ByVal SourceStyle As QueryTypeEnum, Optional ByVal FixedAttachFilterWhere As String = Nothing, Optional ByVal TempAttachFilterWhere As String = Nothing, Optional ByVal FixedAttachFilterHaving As String = Nothing, Optional ByVal TempAttachFilterHaving As String = Nothing, Optional ByVal MultiSel As Boolean = False, Optional ByVal RetrieveAfterOpen As RetrieveAfterOpenEnum = RetrieveAfterOpenEnum.NotShowFilterDialog) As DataTable
+    Public Function SelCustomData(ByVal QueryID As String, ByVal SourceStyle As Win.EasyWhere.QueryTypeEnum, Optional ByVal FixedAttachFilterWhere As String = Nothing, Optional ByVal TempAttachFilterWhere As String = Nothing, Optional ByVal FixedAttachFilterHaving As String = Nothing, Optional ByVal TempAttachFilterHaving As String = Nothing, Optional ByVal MultiSel As Boolean = False, Optional ByVal RetrieveAfterOpen As RetrieveAfterOpenEnum = RetrieveAfterOpenEnum.NotShowFilterDialog) As DataTable
         Return ModBillList.SelCustomData(QueryID, SourceStyle, FixedAttachFilterWhere, TempAttachFilterWhere, FixedAttachFilterHaving, TempAttachFilterHaving, MultiSel, RetrieveAfterOpen)
     End Function
 
@@ -186,7 +186,7 @@ Public Class MiriBex
         Return Win.MiriBex.GetGridID(TemplateID, GridName)
     End Function
 
-    Public Sub ContructGrid(ByVal QueryID As String, ByVal Grid As EasyGrid, ByVal SourceStyle As QueryTypeEnum, Optional ByVal GridID As Integer = 0)
+    Public Sub ContructGrid(ByVal QueryID As String, ByVal Grid As EasyGrid, ByVal SourceStyle As Win.EasyWhere.QueryTypeEnum, Optional ByVal GridID As Integer = 0)
         Win.MiriBex.ContructGrid(QueryID, Grid, SourceStyle, GridID)
     End Sub
 
@@ -641,7 +641,7 @@ Public Class MiriBex
     Public Sub FillGrid(ByVal dw As BillDataWindow, ByVal Grid As EasyGrid, ByVal SourceString As String, Optional ByVal NotFillCols As String = Nothing, Optional ByVal FillByRelSrcField As Boolean = True, Optional ByVal CheckExistsByUnique As Boolean = False, Optional ByVal OverWriterExists As Boolean = False, Optional ByVal RaiseItemChanged As Boolean = True)
         Win.MiriBex.FillGrid(dw, Grid, SourceString, NotFillCols, FillByRelSrcField, CheckExistsByUnique, OverWriterExists, RaiseItemChanged)
     End Sub
-    Public Sub FillGrid(ByVal dw As BillDataWindow, ByVal Grid As EasyGrid, ByVal QueryID As String, ByVal SourceStyle As QueryTypeEnum, Optional ByVal GridID As Integer = 0, Optional ByVal AttachFilter As String = Nothing, Optional ByVal NotFillCols As String = Nothing, Optional ByVal FillByRelSrcField As Boolean = True, Optional ByVal CheckExistsByUnique As Boolean = False, Optional ByVal OverWriterExists As Boolean = False, Optional ByVal RaiseItemChanged As Boolean = True)
+    Public Sub FillGrid(ByVal dw As BillDataWindow, ByVal Grid As EasyGrid, ByVal QueryID As String, ByVal SourceStyle As Win.EasyWhere.QueryTypeEnum, Optional ByVal GridID As Integer = 0, Optional ByVal AttachFilter As String = Nothing, Optional ByVal NotFillCols As String = Nothing, Optional ByVal FillByRelSrcField As Boolean = True, Optional ByVal CheckExistsByUnique As Boolean = False, Optional ByVal OverWriterExists As Boolean = False, Optional ByVal RaiseItemChanged As Boolean = True)
         Win.MiriBex.FillGrid(dw, Grid, QueryID, SourceStyle, GridID, AttachFilter, NotFillCols, FillByRelSrcField, CheckExistsByUnique, OverWriterExists, RaiseItemChanged)
     End Sub
     Public Sub FillGrid(ByVal Grid As EasyGrid, ByVal dt As DataTable, Optional ByVal NotFillCols As String = Nothing, Optional ByVal FillByRelSrcField As Boolean = True, Optional ByVal CheckExistsByUnique As Boolean = False, Optional ByVal OverWriterExists As Boolean = False, Optional ByVal RaiseItemChanged As Boolean = True)
@@ -650,7 +650,7 @@ Public Class MiriBex
     Public Sub FillGrid(ByVal Grid As EasyGrid, ByVal SourceString As String, Optional ByVal NotFillCols As String = Nothing, Optional ByVal FillByRelSrcField As Boolean = True, Optional ByVal CheckExistsByUnique As Boolean = False, Optional ByVal OverWriterExists As Boolean = False, Optional ByVal RaiseItemChanged As Boolean = True)
         Win.MiriBex.FillGrid(Grid, SourceString, NotFillCols, FillByRelSrcField, CheckExistsByUnique, OverWriterExists, RaiseItemChanged)
     End Sub
-    Public Sub FillGrid(ByVal Grid As EasyGrid, ByVal QueryID As String, ByVal SourceStyle As QueryTypeEnum, Optional ByVal GridID As Integer = 0, Optional ByVal AttachFilter As String = Nothing, Optional ByVal NotFillCols As String = Nothing, Optional ByVal FillByRelSrcField As Boolean = True, Optional ByVal CheckExistsByUnique As Boolean = False, Optional ByVal OverWriterExists As Boolean = False, Optional ByVal RaiseItemChanged As Boolean = True)
+    Public Sub FillGrid(ByVal Grid As EasyGrid, ByVal QueryID As String, ByVal SourceStyle As Win.EasyWhere.QueryTypeEnum, Optional ByVal GridID As Integer = 0, Optional ByVal AttachFilter As String = Nothing, Optional ByVal NotFillCols As String = Nothing, Optional ByVal FillByRelSrcField As Boolean = True, Optional ByVal CheckExistsByUnique As Boolean = False, Optional ByVal OverWriterExists As Boolean = False, Optional ByVal RaiseItemChanged As Boolean = True)
         Win.MiriBex.FillGrid(Grid, QueryID, SourceStyle, GridID, AttachFilter, NotFillCols, FillByRelSrcField, CheckExistsByUnique, OverWriterExists, RaiseItemChanged)
     End Sub
     Public Property MdiParent() As Object

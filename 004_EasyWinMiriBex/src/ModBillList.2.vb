@@ -72,12 +72,12 @@ Partial Module ModBillList
                 Case 2 '实数（浮点）
                     C.Caption = CStr(Dr("FCaption"))
                     If Dr("FCtlClass") <> "ComboBox" Then
-                        C.FieldType = EasyGrid.Column.FieldTypeEnum.Float
-                        C.TextAlign = EasyGrid.Column.AlignEnum.CenterRight
+                        C.FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
+                        C.TextAlign = EasyGrid.Column.AlignEnum.Right
                     End If
                 Case 3 '日期
                     C.Caption = CStr(Dr("FCaption"))
-                    C.FieldType = EasyGrid.Column.FieldTypeEnum.Datetime
+                    C.FieldType = EasyGrid.Column.FieldTypeEnum.Date
                 Case 4 'Boolean
                     C.Caption = CStr(IIf(Dr("FCaption") = Dr("FFieldName"), Dr("FColumnInfo"), Dr("FCaption")))
                     C.FieldType = EasyGrid.Column.FieldTypeEnum.Boolean
@@ -99,7 +99,7 @@ Partial Module ModBillList
                     Case "fbillid"
                         '1.找到条件表达式
                         Dim Filter As String = CStr(CnnMain.GetSingleValue("Select isnull(FAttachFilter,'') as FAttachFilter from t_m_ctl_base Where FTemplateID='" & SQLTemplateID & "' And FFieldName='" & Replace(CStr(Dr("FSQLFieldName")), "'", "''") & "'"))
-                        Dim strBillID As String = GetFilterValueFromSQLWhere(Filter, "FBillType")
+                        Dim strBillID As String = Easy.Win.EasyBase.ModBase.GetFilterValueFromSQLWhere(Filter, "FBillType")
                         If strBillID = "" Then
                             strBillID = CStr(CnnMain.GetSingleValue("Select FTemplateID from t_m_form Where FUpdateTableName='" & Replace(CStr(Dr("FSrcTable")), "'", "''") & "'"))
                         End If
@@ -224,7 +224,7 @@ Partial Module ModBillList
 
             Select Case Dr("FFieldType")
                 Case 2 '实数（浮点）
-                    C.TextAlign = EasyGrid.Column.AlignEnum.CenterRight
+                    C.TextAlign = EasyGrid.Column.AlignEnum.Right
                 Case 4 'Boolean
                     C.TextAlign = EasyGrid.Column.AlignEnum.Center
             End Select

@@ -31,7 +31,7 @@ Partial Friend Module ModBillList
             ' query has parameter rows.
             If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para Where FQueryID='" & Replace(QueryID, "'", "''") & "' And FQueryType=1") > 0 Then
                 Dim Param As New ParameterCollection
-                strWhereDepiction = EasyWhere.SetInitParameter(QueryID, ParameterTypeEnum.Simple, Param, , strWhere, Nothing)
+                strWhereDepiction = EasyWhere.SetInitParameter(QueryID, ParameterTypeEnum.Custom, Param, , strWhere, Nothing)
                 Param = Nothing
             End If
         End If

@@ -14,7 +14,7 @@ Partial Module ModBillList
     ''' Opens a list window for one saved query. SQL queries are built and shown here. Source types
     ''' 1, 3 and 4 are handed to the grid list, master-data manager or document list.
     ''' </summary>
-    Public Sub CustomDataList(ByVal Modal As FormShowConstants, ByVal Owner As Object, ByVal QueryID As String, ByVal SourceStyle As QueryTypeEnum, Optional ByVal FixedAttachFilterWhere As String = Nothing, Optional ByVal FixedAttachFilterHaving As String = Nothing, Optional ByVal FormText As String = Nothing, Optional ByVal RetrieveAfterOpen As RetrieveAfterOpenEnum = RetrieveAfterOpenEnum.ShowFilterDialog)
+    Public Sub CustomDataList(ByVal Modal As FormShowConstants, ByVal Owner As Object, ByVal QueryID As String, ByVal SourceStyle As Win.EasyWhere.QueryTypeEnum, Optional ByVal FixedAttachFilterWhere As String = Nothing, Optional ByVal FixedAttachFilterHaving As String = Nothing, Optional ByVal FormText As String = Nothing, Optional ByVal RetrieveAfterOpen As RetrieveAfterOpenEnum = RetrieveAfterOpenEnum.ShowFilterDialog)
         Dim rsReportInfo As DataRow
         Dim rsGridInfo As DataTable
 
@@ -36,7 +36,7 @@ Partial Module ModBillList
         Dim strWhereString As String
 		
         Select Case SourceStyle
-            Case QueryTypeEnum.SQLQuery
+            Case Win.EasyWhere.QueryTypeEnum.Report
                 rsReportInfo = CnnMain.GetSingleRow("Select FReportName,FSourceString from t_r_main where FReportID='" & Replace(QueryID, "'", "''") & "' And FReportStyle=0")
 
                 If rsReportInfo Is Nothing Then
@@ -48,7 +48,7 @@ Partial Module ModBillList
                 ' the parameter defaults are applied, and only when the query has parameters;
                 ' otherwise no user filter is added.
                 If RetrieveAfterOpen = RetrieveAfterOpenEnum.ShowFilterDialog Then
-                    If EasyWhere.GetWhere(QueryID, QueryTypeEnum.SQLQuery, Nothing, False, Nothing) = False Then
+                    If EasyWhere.GetWhere(QueryID, Win.EasyWhere.QueryTypeEnum.Report, Nothing, False, Nothing) = False Then
                         Exit Sub
                     End If
                     strWhereString = EasyWhere.WhereString
@@ -58,7 +58,7 @@ Partial Module ModBillList
                 ElseIf RetrieveAfterOpen = RetrieveAfterOpenEnum.NotShowFilterDialog Then
                     If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para Where FQueryID='" & Replace(QueryID, "'", "''") & "' And FQueryType=0") > 0 Then
                         lParameterCollection = New ParameterCollection
-                        strWhereDepiction = EasyWhere.SetInitParameter(QueryID, ParameterTypeEnum.SQLQuery, lParameterCollection, Nothing, strWhereString)
+                        strWhereDepiction = EasyWhere.SetInitParameter(QueryID, ParameterTypeEnum.Report, lParameterCollection, Nothing, strWhereString)
                         lParameterCollection = Nothing
                     End If
                 End If
@@ -178,13 +178,13 @@ Partial Module ModBillList
                                 .TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.RightCenter
                             Case 4
                                 .TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
-                            Case Easy.Win.EasyGrid.Column.FieldTypeEnum.sys_refbill
+                            Case Easy.Win.EasyGrid.Column.FieldTypeEnum.Image
 								.DB_EditorType = rsReportInfo.Item("FSrcEditorType")
 
 								.DB_TempAttachFilter = rsReportInfo.Item("FSrcTable")
                                 .TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.GeneralTop
 
-                            Case Easy.Win.EasyGrid.Column.FieldTypeEnum.sys_refreport
+                            Case Easy.Win.EasyGrid.Column.FieldTypeEnum.Document
                                 .DB_EditorType = rsReportInfo.Item("FSrcEditorType")
 								.DB_TempAttachFilter = rsReportInfo.Item("FSrcTable")
 
@@ -221,10 +221,10 @@ Partial Module ModBillList
                 ' This key, the size key and the window-state key share the
                 ' "MiriBex-type-QueryID" prefix. Renaming them loses layouts users have already
                 ' saved.
-                EasyUser.ReadGridSetting(frmDataList.Grid, "MiriBex" & "-" & QueryTypeEnum.SQLQuery & "-" & QueryID & "-" & "CustomDataList")
+                EasyUser.ReadGridSetting(frmDataList.Grid, "MiriBex" & "-" & Win.EasyWhere.QueryTypeEnum.Report & "-" & QueryID & "-" & "CustomDataList")
 
                 frmDataList.stbState.Text = EasyUser.GetLanguageText("Bill.frmBillBaseList.StringFolder.String3", "返回") & CStr(frmDataList.Grid.Rows.Count) & EasyUser.GetLanguageText("Bill.frmBillBaseList.StringFolder.String4", "条记录")
-                strSaved = EasyUser.ReadLocalValue("MiriBex" & "-" & QueryTypeEnum.SQLQuery & "-" & QueryID & "-" & "CustomDataList", "")
+                strSaved = EasyUser.ReadLocalValue("MiriBex" & "-" & Win.EasyWhere.QueryTypeEnum.Report & "-" & QueryID & "-" & "CustomDataList", "")
                 If strSaved <> "" Then
                     ' The saved value is "width,height", for example "800,600" gives a window 800
                     ' wide and 600 high.
@@ -232,7 +232,7 @@ Partial Module ModBillList
                     frmDataList.Height = CInt(Val(EasyFC.GetSubString(strSaved, ",", 2)))
                 End If
                 ' When no state is saved, the default is 0.
-                frmDataList.WindowState = EasyUser.ReadLocalValue("MiriBex" & "-" & QueryTypeEnum.SQLQuery & "-" & QueryID & "-" & "CustomDataListWindowState", 0)
+                frmDataList.WindowState = EasyUser.ReadLocalValue("MiriBex" & "-" & Win.EasyWhere.QueryTypeEnum.Report & "-" & QueryID & "-" & "CustomDataListWindowState", 0)
 
                 ' A modal window is disposed as soon as ShowDialog returns.
                 If Modal = FormShowConstants.vbModal Then

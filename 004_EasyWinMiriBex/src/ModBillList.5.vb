@@ -20,7 +20,7 @@ Partial Module ModBillList
             Exit Function
         Else
             If RetrieveAfterOpen = RetrieveAfterOpenEnum.ShowFilterDialog Then
-                If Not EasyWhere.GetWhere(QueryID, QueryTypeEnum.CustomDataWhere, Nothing, False, Nothing) Then Exit Function
+                If Not EasyWhere.GetWhere(QueryID, QueryTypeEnum.CustomQuery, Nothing, False, Nothing) Then Exit Function
             End If
             Dim frm As frmSelCustomData
             frm = New frmSelCustomData
@@ -40,17 +40,17 @@ Partial Module ModBillList
             i = InStrRev(LCase(frm.SourceString), " order ")
             If i > 0 Then
                 frm.OrderByString = Mid(frm.SourceString, i)
-                frm.SourceString = Left(frm.SourceString, i - 1)
+                frm.SourceString = Strings.Left(frm.SourceString, i - 1)
             End If
             i = InStrRev(LCase(frm.SourceString), " having ")
             If i > 0 Then
                 frm.HavingString = Mid(frm.SourceString, i)
-                frm.SourceString = Left(frm.SourceString, i - 1)
+                frm.SourceString = Strings.Left(frm.SourceString, i - 1)
             End If
             i = InStrRev(LCase(frm.SourceString), " group by ")
             If i > 0 Then
                 frm.GroupByString = Mid(frm.SourceString, i)
-                frm.SourceString = Left(frm.SourceString, i - 1)
+                frm.SourceString = Strings.Left(frm.SourceString, i - 1)
             End If
             ' WithSQLWhere decides whether each later filter is joined with " Where " or " And
             ' ". It must be kept true after every append.
@@ -69,7 +69,7 @@ Partial Module ModBillList
             If FixedAttachFilterHaving <> "" Then frm.HavingString = frm.HavingString & IIf(frm.HavingString = "", " Having ", " And ") & FixedAttachFilterHaving
             '给快速查询赋制初始值
             frm.FastFilter1.QueryID = QueryID
-            frm.FastFilter1.QueryType = QueryTypeEnum.CustomDataFastFilter
+            frm.FastFilter1.QueryType = QueryTypeEnum.CustomQuery
             frm.FastFilter1.InitFastFilter()
             ' Without the dialog, the fast filter's own values build the conditions. With the
             ' dialog, the dialog's EasyWhere results are applied and also copied into the fast
@@ -128,14 +128,14 @@ Partial Module ModBillList
                 t.FieldType = dr("FDataType")
                 Select Case dr("FDataType")
                     Case 2
-                        t.TextAlign = EasyGrid.Column.AlignEnum.Far
+                        t.TextAlign = EasyGrid.Column.AlignEnum.Right
                     Case 4
                         t.TextAlign = EasyGrid.Column.AlignEnum.Center
-                    Case EasyGrid.Column.FieldTypeEnum.SelectList
+                    Case EasyGrid.Column.FieldTypeEnum.Image
                         t.DB_EditorType = dr("FSrcEditorType")
                         t.DB_TempAttachFilter = dr("FSrcTable")
-                        t.TextAlign = EasyGrid.Column.AlignEnum.General
-                    Case EasyGrid.Column.FieldTypeEnum.FileList
+                        t.TextAlign = EasyGrid.Column.AlignEnum.Left
+                    Case EasyGrid.Column.FieldTypeEnum.Document
                         t.DB_EditorType = dr("FSrcEditorType")
                         t.DB_TempAttachFilter = dr("FSrcTable")
                 End Select

@@ -9,7 +9,7 @@ Partial Module ModBillList
         Dim col As Easy.Win.EasyGrid.Column
         ' A SourceStyle not listed here returns Nothing.
         Select Case SourceStyle
-            Case Easy.Win.EasyWhere.QueryTypeEnum.SQLQuery
+            Case Easy.Win.EasyWhere.QueryTypeEnum.Report
                 ' Quotes in QueryID are doubled. FReportStyle=0 limits the lookup to SQL-statement
                 ' reports, and a missing row returns Nothing.
                 drQuery = CnnMain.GetSingleRow("Select FReportName,FSourceString from t_r_main Where FReportID='" & Replace(QueryID, "'", "''") & "' And FReportStyle=0")
@@ -19,8 +19,7 @@ Partial Module ModBillList
                 End If
                 If RetrieveAfterOpen = RetrieveAfterOpenEnum.ShowFilterDialog Then
                     ' If the filter dialog returns False, the function returns Nothing.
-                    If Not EasyWhere.GetWhere(QueryID, Easy.Win.EasyWhere.QueryTypeEnum.SQLQuery, _
-                                              RetrieveAtOpen:=False) Then Exit Function
+                    If Not EasyWhere.GetWhere(QueryID, Easy.Win.EasyWhere.QueryTypeEnum.Report) Then Exit Function
                 End If
                 frm = New frmSelCustomData
                 frm.QueryID = QueryID
@@ -77,7 +76,7 @@ Partial Module ModBillList
                 End If
                 '设置快捷筛选的可用性和初始化
                 frm.FastFilter1.QueryID = QueryID
-                frm.FastFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.FastFilter
+                frm.FastFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Report
                 frm.FastFilter1.InitFastFilter()
                 '根据设定调入数据
                 If RetrieveAfterOpen = RetrieveAfterOpenEnum.NotShowFilterDialog Then
@@ -141,15 +140,15 @@ Partial Module ModBillList
                     col.FieldName = dr("FFieldName")
                     col.FieldType = CType(dr("FDataType"), Easy.Win.EasyGrid.Column.FieldTypeEnum)
                     Select Case dr("FDataType")
-                        Case EasyGrid.Column.FieldTypeEnum.Int
-                            col.TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.RightCenter
-                        Case EasyGrid.Column.FieldTypeEnum.Money
-                            col.TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.CenterRight
-                        Case EasyGrid.Column.FieldTypeEnum.FunctionChoose
+                        Case EasyGrid.Column.FieldTypeEnum.Numeric
+                            col.TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.Right
+                        Case EasyGrid.Column.FieldTypeEnum.Numeric
+                            col.TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.Right
+                        Case EasyGrid.Column.FieldTypeEnum.Image
                             col.DB_EditorType = dr("FSrcEditorType")
                             col.DB_TempAttachFilter = dr("FSrcTable")
-                            col.TextAlign = EasyGrid.Column.AlignEnum.TextOnly
-                        Case EasyGrid.Column.FieldTypeEnum.ComboBox
+                            col.TextAlign = EasyGrid.Column.AlignEnum.Left
+                        Case EasyGrid.Column.FieldTypeEnum.Document
                             col.DB_EditorType = dr("FSrcEditorType")
                             col.DB_TempAttachFilter = dr("FSrcTable")
                     End Select
@@ -195,13 +194,13 @@ Partial Module ModBillList
                 SelCustomData = frm.ReturnDt
                 frm.Dispose()
                 frm = Nothing
-            Case Easy.Win.EasyWhere.QueryTypeEnum.ParameterQuery
+            Case Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery
                 ' Parameter queries always open without the filter dialog, whatever
                 ' RetrieveAfterOpen is.
                 SelCustomData = SelCustomData(QueryID, FixedAttachFilterWhere, TempAttachFilterWhere, FixedAttachFilterHaving, TempAttachFilterHaving, MultiSel, RetrieveAfterOpenEnum.NotShowFilterDialog)
-            Case Easy.Win.EasyWhere.QueryTypeEnum.BaseInfo
+            Case Easy.Win.EasyWhere.QueryTypeEnum.Basic
                 SelCustomData = EasyBase.BaseSelect(QueryID, FixedAttachFilterWhere, TempAttachFilterWhere, MultiSel, "", True)
-            Case Easy.Win.EasyWhere.QueryTypeEnum.BillQuery
+            Case Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                 SelCustomData = SelBill(QueryID, FixedAttachFilterWhere, TempAttachFilterWhere, MultiSel)
             Case Easy.Win.EasyWhere.QueryTypeEnum.BillDetail
                 SelCustomData = SelBillDetail(QueryID, 0, FixedAttachFilterWhere, TempAttachFilterWhere, MultiSel)

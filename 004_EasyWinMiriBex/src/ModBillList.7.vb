@@ -22,7 +22,7 @@ Partial Friend Module ModBillList
             Grid.Cols.Clear()
 
             Select Case SourceStyle
-                Case QueryTypeEnum.单据
+                Case QueryTypeEnum.BillBase
                     ' Captions fall back from FDescript, to FLabelText without a trailing
                     ' full-width or half-width colon, to the field name. For example, a label
                     ' "Qty:" becomes "Qty". FDisplayField, when set, replaces the bound field
@@ -35,18 +35,18 @@ Partial Friend Module ModBillList
                                 Case 2
                                     .Caption = Dr.Item("FCaption")
                                     If Dr.Item("FCtlClass") <> "ComboBox" Then
-                                        .FieldType = EasyGrid.Column.FieldTypeEnum.Integer
-                                        .TextAlign = EasyGrid.Column.AlignEnum.RightCenter
+                                        .FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
+                                        .TextAlign = EasyGrid.Column.AlignEnum.Right
                                     End If
                                 Case 3
                                     .Caption = Dr.Item("FCaption")
-                                    .FieldType = EasyGrid.Column.FieldTypeEnum.Data
+                                    .FieldType = EasyGrid.Column.FieldTypeEnum.Date
                                 Case 4
                                     ' A boolean column whose caption fell back to its field
                                     ' name takes FColumnInfo as its caption instead.
                                     .Caption = IIf(Dr.Item("FCaption") = Dr.Item("FFieldName"), Dr.Item("FColumnInfo"), Dr.Item("FCaption"))
-                                    .FieldType = EasyGrid.Column.FieldTypeEnum.Bool
-                                    .TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+                                    .FieldType = EasyGrid.Column.FieldTypeEnum.Boolean
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Center
                                 Case 8
                                     ' Image columns get no caption.
                                     .FieldType = EasyGrid.Column.FieldTypeEnum.Image
@@ -64,7 +64,7 @@ Partial Friend Module ModBillList
                         End With
                     Next
                     Grid.SourceString = GetBillBaseSQL(QueryID, True)
-                Case QueryTypeEnum.单据体
+                Case QueryTypeEnum.BillDetail
                     ' Field types 6 and 7 are left out of detail grids. Columns follow FIndex.
                     For Each Dr In CnnMain.GetDataTable("Select FCaption,FFieldName,FFieldType,FFormat,FVisible,FFooter1,FFooter2,FWidth,FProtect,FViewableUsers from t_m_ctl_gridcol where FTemplateID='" & Replace(QueryID, "'", "''") & "' And FGridID=" & GridID & " And FFieldType<>6 And FFieldType<>7 order by FIndex").Rows
                         With Grid.Cols.Add
@@ -73,11 +73,11 @@ Partial Friend Module ModBillList
                             .FieldType = Dr.Item("FFieldType")
                             Select Case .FieldType
                                 Case 1, 3
-                                    .TextAlign = EasyGrid.Column.AlignEnum.LeftCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Left
                                 Case 2
-                                    .TextAlign = EasyGrid.Column.AlignEnum.RightCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Right
                                 Case 4
-                                    .TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Center
                             End Select
                             .Format = Dr.Item("FFormat")
                             If Dr.Item("FProtect") Then
@@ -99,7 +99,7 @@ Partial Friend Module ModBillList
                     Next
                     Grid.ShowFooter = HasFooter
                     Grid.SourceString = GetBillDetailSQL(QueryID, GridID, True)
-                Case QueryTypeEnum.报表
+                Case QueryTypeEnum.Report
                     For Each Dr In CnnMain.GetDataTable("Select FCaption,FFieldName=case FFieldAlias when '' then FFieldName else FFieldAlias end,FDataType,FVisible,FVisibleExpress,FSrcTable,FSrcEditorType from t_r_sql_query_field where FQueryID='" & Replace(QueryID, "'", "''") & "' And FQueryType=1 And FOutPut=1 Order by FIndex").Rows
                         With Grid.Cols.Add
                             .FieldName = Dr.Item("FFieldName")
@@ -119,29 +119,29 @@ Partial Friend Module ModBillList
 
                             Select Case Dr.Item("FDataType")
                                 Case 2
-                                    .TextAlign = EasyGrid.Column.AlignEnum.RightCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Right
                                 Case 3
-                                    .TextAlign = EasyGrid.Column.AlignEnum.LeftCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Left
                                 Case 4
-                                    .TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Center
                                 ' Types 6 and 7 carry their editor type and source table on
                                 ' the column. Only type 6 is top-aligned.
                                 Case 6
                                     .DB_EditorType = Dr.Item("FSrcEditorType")
                                     .DB_TempAttachFilter = Dr.Item("FSrcTable")
-                                    .TextAlign = EasyGrid.Column.AlignEnum.GeneralTop
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Left
                                 Case 7
                                     .DB_EditorType = Dr.Item("FSrcEditorType")
                                     .DB_TempAttachFilter = Dr.Item("FSrcTable")
                                 Case Else
-                                    .TextAlign = EasyGrid.Column.AlignEnum.LeftCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Left
                             End Select
                         End With
                     Next
                     ' Report columns come from query fields with FQueryType=1. The condition
                     ' branch below uses FQueryType=0 and reads its source from t_r_main.
                     Grid.SourceString = EasyWhere.SetSysPara(GetQuerySQL(CnnMain, QueryID, 1, True))
-                Case QueryTypeEnum.条件
+                Case QueryTypeEnum.CustomFilter
                     For Each Dr In CnnMain.GetDataTable("Select FCaption,FFieldName=case FFieldAlias when '' then FFieldName else FFieldAlias end,FDataType,FVisible,FVisibleExpress,FSrcTable,FSrcEditorType from t_r_sql_query_field where FQueryID='" & Replace(QueryID, "'", "''") & "' And FQueryType=0 And FOutPut=1 Order by FIndex").Rows
                         With Grid.Cols.Add
                             .FieldName = Dr.Item("FFieldName")
@@ -157,25 +157,25 @@ Partial Friend Module ModBillList
                             End If
                             Select Case Dr.Item("FDataType")
                                 Case 2
-                                    .TextAlign = EasyGrid.Column.AlignEnum.RightCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Right
                                 Case 3
-                                    .TextAlign = EasyGrid.Column.AlignEnum.LeftCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Left
                                 Case 4
-                                    .TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Center
                                 Case 6
                                     .DB_EditorType = Dr.Item("FSrcEditorType")
                                     .DB_TempAttachFilter = Dr.Item("FSrcTable")
-                                    .TextAlign = EasyGrid.Column.AlignEnum.GeneralTop
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Left
                                 Case 7
                                     .DB_EditorType = Dr.Item("FSrcEditorType")
                                     .DB_TempAttachFilter = Dr.Item("FSrcTable")
                                 Case Else
-                                    .TextAlign = EasyGrid.Column.AlignEnum.LeftCenter
+                                    .TextAlign = EasyGrid.Column.AlignEnum.Left
                             End Select
                         End With
                     Next
                     Grid.SourceString = EasyWhere.SetSysPara(CnnMain.GetSingleValue("Select FSourceString from t_r_main Where FReportID='" & Replace(QueryID, "'", "''") & "'"))
-                Case QueryTypeEnum.物品类
+                Case QueryTypeEnum.Basic
                     Dim I As Integer, StrSelect As String, strFromTable As String, strFrom As String, SFName As String
                     StrSelect = "Select "
                     strFromTable = CnnMain.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & Replace(QueryID, "'", "''") & "'")
@@ -203,13 +203,13 @@ Partial Friend Module ModBillList
                             Grid.Cols(I).FieldName = Dt.Rows(I).Item("FSQLColumnName")
                             Select Case Dt.Rows(I).Item("FDataType")
                                 Case "整数", "实数", "货币"
-                                    Grid.Cols(I).FieldType = EasyGrid.Column.FieldTypeEnum.Integer
-                                    Grid.Cols(I).TextAlign = EasyGrid.Column.AlignEnum.RightCenter
+                                    Grid.Cols(I).FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
+                                    Grid.Cols(I).TextAlign = EasyGrid.Column.AlignEnum.Right
                                 Case "日期"
-                                    Grid.Cols(I).FieldType = EasyGrid.Column.FieldTypeEnum.Data
+                                    Grid.Cols(I).FieldType = EasyGrid.Column.FieldTypeEnum.Date
                                 Case "逻辑"
-                                    Grid.Cols(I).FieldType = EasyGrid.Column.FieldTypeEnum.Bool
-                                    Grid.Cols(I).TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+                                    Grid.Cols(I).FieldType = EasyGrid.Column.FieldTypeEnum.Boolean
+                                    Grid.Cols(I).TextAlign = EasyGrid.Column.AlignEnum.Center
                             End Select
                         Else
                             Dim StrTempName As String
@@ -250,7 +250,7 @@ Partial Friend Module ModBillList
                     Grid.Cols(1).Visible = False
                     ' Every select item ends with a comma, so the last character is dropped
                     ' before the FROM part is added.
-                    Grid.SourceString = Left$(StrSelect, Len(StrSelect) - 1) & " " & strFrom
+                    Grid.SourceString = Strings.Left(StrSelect, Len(StrSelect) - 1) & " " & strFrom
                     Grid.UpdateTableName = strFromTable
             End Select
             Dt = Nothing

@@ -47,7 +47,7 @@ Partial Module ModBillList
     ''' Returns Nothing after warning when the select or from part is empty. The later parts may be
     ''' empty, and system parameters are substituted last.
     ''' </summary>
-    Function GetQuerySQL(ByVal Cnn As DB.EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer, Optional ByVal SetSysPara As Boolean = True) As String
+    Function GetQuerySQL(ByVal Cnn As EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer, Optional ByVal SetSysPara As Boolean = True) As String
         Dim SQL As String, FromSQL As String, Str1 As String
         Str1 = GetSelect(Cnn, QueryID, QueryType)
         If Str1 = "" Then
@@ -64,7 +64,7 @@ Partial Module ModBillList
         Return SQL
     End Function
     '获取查询的Selete部分
-    Private Function GetSelect(ByVal Cnn As DB.EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
+    Private Function GetSelect(ByVal Cnn As EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
         Dim RS As DataTable
         Dim Sql As String
         Dim Row As DataRow
@@ -82,7 +82,7 @@ Partial Module ModBillList
         GetSelect = Sql
     End Function
     '获取查询的From部分
-    Private Function GetFrom(ByVal Cnn As DB.EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
+    Private Function GetFrom(ByVal Cnn As EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
         Dim SQL As String, WSQL As String
         Dim Ctl1 As String, Ctl2 As String, Ctl As String, Relation As String, TableName As String
         Dim Row As DataRow
@@ -161,7 +161,7 @@ Partial Module ModBillList
         GetFrom = SQL
     End Function
     '获取查询的Where部分
-    Private Function GetWhere(ByVal Cnn As DB.EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
+    Private Function GetWhere(ByVal Cnn As EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
         Dim RS As DataTable
         Dim SQL As String
         Dim Row As DataRow
@@ -178,7 +178,7 @@ Partial Module ModBillList
         RS.Dispose() : RS = Nothing
         GetWhere = SQL
     End Function
-    Private Function GetGroupBy(ByVal Cnn As DB.EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
+    Private Function GetGroupBy(ByVal Cnn As EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
         Dim RS As DataTable
         Dim SQL As String
         Dim Row As DataRow
@@ -190,7 +190,7 @@ Partial Module ModBillList
         RS.Dispose() : RS = Nothing
         GetGroupBy = SQL
     End Function
-    Private Function GetHaving(ByVal Cnn As DB.EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
+    Private Function GetHaving(ByVal Cnn As EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
         Dim RS As DataTable
         Dim SQL As String
         Dim Row As DataRow
@@ -204,7 +204,7 @@ Partial Module ModBillList
         RS.Dispose() : RS = Nothing
         GetHaving = SQL
     End Function
-    Private Function GetOrderBy(ByVal Cnn As DB.EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
+    Private Function GetOrderBy(ByVal Cnn As EasyDBConnection, ByVal QueryID As String, ByVal QueryType As Integer) As String
         Dim RS As DataTable
         Dim SQL As String
         Dim Row As DataRow

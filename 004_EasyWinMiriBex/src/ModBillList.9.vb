@@ -2,7 +2,7 @@ Imports Easy.Win.EasyWhere
 Imports Easy.Win.FC
 Partial Module ModBillList
 
-    Public Function SetRelReportInitFilter(ByVal strSQL As String, ByVal Parameters As Easy.Win.EasyWhere.ParameterCollection, ByVal Grid As Easy.Win.EasyGrid.EasyGrid) As String
+    Public Function SetRelReportInitFilter(ByVal strSQL As String, ByVal Parameters As Easy.Win.EasyWhere.ParameterCollection, ByVal Grid As Easy.Win.EasyGrid) As String
         Dim strText As String, strRow As String
         Dim strCol As String
         Dim nSumStart As Integer, nSumEnd As Integer, i As Integer
@@ -29,7 +29,7 @@ Partial Module ModBillList
                 If CDbl(strRow) >= 0 And CDbl(strRow) < Grid.Rows.Count Then
                     strCol = Trim(EasyFC.GetSubString(strText, ",", 2))
                     If Grid.Cols.IndexOf(strCol, True) >= 0 Then
-                        strText = CStr(Grid.Item(strRow, strCol, Easy.Win.EasyGrid.EasyGrid.BufferNameEnum.Current, True))
+                        strText = CStr(Grid.Item(strRow, strCol, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                         strSQL = Left(strSQL, nSumStart - 1) & strText & Mid(strSQL, nSumEnd + 2)
                     Else
                         MsgBox("没有定义的表格列：" & strCol & "，请修改关联设置！", MsgBoxStyle.Exclamation, "提示")

@@ -468,7 +468,7 @@ Partial Module ModCheck
                                 ' 1, so index 0 is reported as row 1.
                                 If IsDBNull(vObject.Item(lIL, tmpColSeq)) OrElse _
                                         Trim(vObject.ItemDisplay(lIL, tmpColSeq)) = "" OrElse _
-                                        (vObject.Cols(tmpColSeq).FieldType >= EasyGrid.Column.FieldTypeEnum.ComboBox AndAlso vObject.Item(lIL, tmpColSeq) Is Nothing) Then
+                                        (vObject.Cols(tmpColSeq).FieldType >= EasyGrid.Column.FieldTypeEnum.Image AndAlso vObject.Item(lIL, tmpColSeq) Is Nothing) Then
 
                                     If Not ShowPrompt Then
                                         PromptMsg = IIf(vObject.DB_Descript <> "", "[" & vObject.DB_Descript & "]", "") & "第" & lIL + 1 & "行[" & as1 & "]不可空！"

@@ -107,7 +107,7 @@ Partial Friend Module ModCheck
         For i = 0 To Grid.Rows.Count - 1
             ' With OnlySelectedRow, unselected rows are skipped and neither counted nor approved.
             If OnlySelectedRow = True And Grid.Rows(i).Selected = False Then Continue For
-            BillForm.DataWindow1.MoveToRecord(Grid(i, "FBillID", EasyGrid.BufferNameEnum.Primary, True))
+            BillForm.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             ' The result counts only successful approvals, while Count counts attempts. With 5
             ' selected rows and 3 approved, the splash ends at 5/5 and the function returns 3.
             If CheckBill(BillForm, Level, CheckComment, False, Nothing, False, True, True, True) Then CheckBill += 1

@@ -37,13 +37,13 @@ Partial Module ModDW
                                 '如果附加条件是Select开始的语句，则不是附加条件
                                 '如果附加条件是Order开始的语句，则不是附加条件
                                 Select Case 1 = 1
-                                    Case LCase(Left(Trim(Grid.Cols(Col).DB_AttachFilter), 7)) = "select "
-                                    Case LCase(Left(Trim(Grid.Cols(Col).DB_AttachFilter), 6)) = "order "
-                                    Case LCase(Left(Trim(Grid.Cols(Col).DB_AttachFilter), 6)) = "query:"
-                                    Case LCase(Left(Grid.Cols(Col).DB_AttachFilter, 5)) = "bill:"
-                                    Case LCase(Left(Grid.Cols(Col).DB_AttachFilter, 11)) = "billdetail:"
-                                    Case LCase(Left(Grid.Cols(Col).DB_AttachFilter, 6)) = "basic:"
-                                    Case LCase(Left(Grid.Cols(Col).DB_AttachFilter, 11)) = "billdetail."
+                                    Case LCase(Strings.Left(Trim(Grid.Cols(Col).DB_AttachFilter), 7)) = "select "
+                                    Case LCase(Strings.Left(Trim(Grid.Cols(Col).DB_AttachFilter), 6)) = "order "
+                                    Case LCase(Strings.Left(Trim(Grid.Cols(Col).DB_AttachFilter), 6)) = "query:"
+                                    Case LCase(Strings.Left(Grid.Cols(Col).DB_AttachFilter, 5)) = "bill:"
+                                    Case LCase(Strings.Left(Grid.Cols(Col).DB_AttachFilter, 11)) = "billdetail:"
+                                    Case LCase(Strings.Left(Grid.Cols(Col).DB_AttachFilter, 6)) = "basic:"
+                                    Case LCase(Strings.Left(Grid.Cols(Col).DB_AttachFilter, 11)) = "billdetail."
                                     Case Else
                                         AddWhere = Trim(Grid.Cols(Col).DB_AttachFilter)
                                 End Select
@@ -129,7 +129,7 @@ Partial Module ModDW
                                                 End If
                                             End If
                                         End If
-                                    Case EasyGrid.Column.FieldTypeEnum.Attachment
+                                    Case EasyGrid.Column.FieldTypeEnum.Document
                                         If Grid.Cols(ColIndex).DB_EditorType = 0 Then '本地附件，不用提供文件夹
                                             If IsDBNull(RS.Item(Grid.Cols(ColIndex).DB_SrcField)) Then
                                                 Grid.FlexGrid.Item(Row + Grid.FlexGrid.Rows.Fixed, ColIndex + 1) = ""
@@ -188,7 +188,7 @@ Partial Module ModDW
                                         End If
                                     ' DBNull is turned into Nothing so the date cell becomes empty
                                     ' instead of holding DBNull.
-                                    Case EasyGrid.Column.FieldTypeEnum.DateTime
+                                    Case EasyGrid.Column.FieldTypeEnum.Date
                                         If IsDBNull(RS.Item(Grid.Cols(ColIndex).DB_SrcField)) Then
                                             Grid.Item(Row, ColIndex) = Nothing
                                         Else
@@ -218,7 +218,7 @@ Partial Module ModDW
                                         Grid.FlexGrid.SetCellImage(Row + Grid.FlexGrid.Rows.Fixed, ColIndex + 1, Nothing)
                                         Grid.FlexGrid.SetUserData(Row + Grid.FlexGrid.Rows.Fixed, ColIndex + 1, Nothing)
                                         Grid.Cell(Row, ColIndex).UserData = Nothing
-                                    Case EasyGrid.Column.FieldTypeEnum.Attachment
+                                    Case EasyGrid.Column.FieldTypeEnum.Document
                                         Grid.FlexGrid.Item(Row + Grid.FlexGrid.Rows.Fixed, ColIndex + 1) = ""
                                         Grid.Item(Row, ColIndex) = Nothing
                                         '清空图片列表中的路径
@@ -242,13 +242,13 @@ Partial Module ModDW
                                         If Not blnExecSQL Then
                                             Mark = EasyFC.GetMark(Grid.Cols(Col).FieldType)
                                             Select Case 1 = 1
-                                                Case LCase(Left(Trim(Grid.Cols(Col).DB_AttachFilter), 7)) = "select "
-                                                Case LCase(Left(Trim(Grid.Cols(Col).DB_AttachFilter), 6)) = "order "
-                                                Case LCase(Left(Trim(Grid.Cols(Col).DB_AttachFilter), 6)) = "query:"
-                                                Case LCase(Left(Grid.Cols(Col).DB_AttachFilter, 5)) = "bill:"
-                                                Case LCase(Left(Grid.Cols(Col).DB_AttachFilter, 11)) = "billdetail:"
-                                                Case LCase(Left(Grid.Cols(Col).DB_AttachFilter, 6)) = "basic:"
-                                                Case LCase(Left(Grid.Cols(Col).DB_AttachFilter, 11)) = "billdetail."
+                                                Case LCase(Strings.Left(Trim(Grid.Cols(Col).DB_AttachFilter), 7)) = "select "
+                                                Case LCase(Strings.Left(Trim(Grid.Cols(Col).DB_AttachFilter), 6)) = "order "
+                                                Case LCase(Strings.Left(Trim(Grid.Cols(Col).DB_AttachFilter), 6)) = "query:"
+                                                Case LCase(Strings.Left(Grid.Cols(Col).DB_AttachFilter, 5)) = "bill:"
+                                                Case LCase(Strings.Left(Grid.Cols(Col).DB_AttachFilter, 11)) = "billdetail:"
+                                                Case LCase(Strings.Left(Grid.Cols(Col).DB_AttachFilter, 6)) = "basic:"
+                                                Case LCase(Strings.Left(Grid.Cols(Col).DB_AttachFilter, 11)) = "billdetail."
                                                 Case Else
                                                     AddWhere = Trim(Grid.Cols(Col).DB_AttachFilter)
                                             End Select

@@ -118,7 +118,7 @@ Partial Module ModDW
                 tValue = ""
                 If BaseItemNames <> "" Then
                     If LCase(Left(BaseItemNames, 4)) = "row." Then
-                        tValue = CType(Grid.Item(Row, Mid(BaseItemNames, 5), EasyGrid.BufferNameEnum.Primary, True), System.String)
+                        tValue = CType(Grid.Item(Row, Mid(BaseItemNames, 5), EasyGrid.BufferNameEnum.PrimaryBuffer, True), System.String)
                     ElseIf Left(BaseItemNames, 1) <> "@" Then
                         tValue = CType(BaseItemValue(dw, BaseItemNames), System.String)
                     Else

@@ -184,9 +184,9 @@ Partial Module ModDW
                                         ' expression syntax below.
                                         If Left(strExpression, 4) <> "@DB:" Then
                                             Select Case CType(edtItem, Object).DataType
-                                                Case EasyComboBox.FieldTypeEnum.DbVarChar, EasyComboBox.FieldTypeEnum.VarChar
+                                                Case EasyComboBox.FieldTypeEnum.String, EasyComboBox.FieldTypeEnum.String
                                                     strData = edtItem.Value
-                                                Case EasyComboBox.FieldTypeEnum.DateTime
+                                                Case EasyComboBox.FieldTypeEnum.Date
                                                     ' An empty date becomes the literal "" rather than
                                                     ' CDate("").
                                                     If edtItem.Value <> Nothing Then

@@ -42,9 +42,9 @@ Partial Module ModDW
                                             If Left(Expression, 4) <> "@DB:" Then
 
                                                 Select Case BaseItem.DataType
-                                                    Case EasyComboBox.FieldTypeEnum.ftNumeric, EasyComboBox.FieldTypeEnum.ftBoolean
+                                                    Case EasyComboBox.FieldTypeEnum.Numeric, EasyComboBox.FieldTypeEnum.Boolean
                                                         FieldValue = BaseItem.Value
-                                                    Case EasyComboBox.FieldTypeEnum.ftDateTime
+                                                    Case EasyComboBox.FieldTypeEnum.Date
                                                         ' A date becomes CDate("value"), and an empty date
                                                         ' becomes the empty string literal "".
                                                         If BaseItem.Value <> Nothing Then
@@ -59,7 +59,7 @@ Partial Module ModDW
                                                 Expression = Left(Expression, PosIndex - 1) & FieldValue & _
                                                              Mid(Expression, PosIndex1 + 1)
                                             Else
-                                                MarkString = Easy.Win.Input.EasyFC.GetMark(BaseItem.DataType)
+                                                MarkString = EasyFC.GetMark(BaseItem.DataType)
                                                 Expression = Left(Expression, PosIndex - 1) & MarkString & BaseItem.Value & MarkString & Mid(Expression, PosIndex1 + 1)
                                             End If
                                             ' The column is recalculated only if the changed field
@@ -303,10 +303,10 @@ Partial Module ModDW
                LCase(Grid.Cols(c).FieldName) <> LCase(dw.DBPrimaryKey) AndAlso _
                 Grid.Cols(c).DB_IsCopy AndAlso Grid.Cols(c).DefaultValue <> "@GUID" AndAlso Grid.Cols(c).DefaultValue <> "@SUID" AndAlso Left(Grid.Cols(c).DefaultValue, 5) <> "@Key(" AndAlso Left(Grid.Cols(c).DefaultValue, 6) <> "@Key2(" Then
                 Select Case Grid.Cols(c).FieldType
-                    Case EasyGrid.Column.FieldTypeEnum.ftImage
+                    Case EasyGrid.Column.FieldTypeEnum.Image
                         ' Without an editor (DB_EditorType False), the image and user data are
                         ' copied cell to cell.
-                        If Grid.Cols(c).DB_EditorType = EasyBase.VBEnum.VBEnumValue.False Then
+                        If Grid.Cols(c).DB_EditorType = EasyGrid.Column.EditorTypeEnum.Standard Then
                             ' FlexGrid coordinates differ from EasyGrid ones. Data row r is
                             ' FlexGrid row r + Rows.Fixed, and column c is FlexGrid column c + 1.
                             Grid.FlexGrid.SetCellImage(r + Grid.FlexGrid.Rows.Fixed, c + 1, Grid.FlexGrid.GetCellImage(CopyRow.Index + Grid.FlexGrid.Rows.Fixed, c + 1))
@@ -317,7 +317,7 @@ Partial Module ModDW
                                 ' so its file is read from the server. A cell changed in this
                                 ' session already has its image and bytes in memory, and those are
                                 ' copied instead.
-                                If Grid.ItemState(CopyRow.Index, c, EasyGrid.BufferNameEnum.Display) = EasyGrid.ModifiedStateEnum.Unknown Then
+                                If Grid.ItemState(CopyRow.Index, c, EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.NotModified Then
                                     Dim ds As String, Data() As Byte
                                     ' With exactly two |-separated parts, only the part
                                     ' GetSubString returns for index 1 is the folder. Otherwise
@@ -332,7 +332,7 @@ Partial Module ModDW
                                     ' An empty name or no bytes from the server clears the target
                                     ' cell's value, image and bytes.
                                     If CopyRow(c, True) <> "" AndAlso Data IsNot Nothing AndAlso Data.Length > 0 Then
-                                        Grid.Item(r, c, EasyGrid.BufferNameEnum.Display, RaiseItemChanged) = CopyRow(c, True)
+                                        Grid.Item(r, c, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = CopyRow(c, True)
 
                                         Dim Stream As New IO.MemoryStream(Data)
                                         ' Image.FromStream needs its stream to stay open while the
@@ -343,7 +343,7 @@ Partial Module ModDW
                                         Grid.Cell(r, c).UserData = Data
                                         Data = Nothing
                                     Else
-                                        Grid.Item(r, c, EasyGrid.BufferNameEnum.Display, RaiseItemChanged) = ""
+                                        Grid.Item(r, c, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = ""
                                         Grid.FlexGrid.SetCellImage(r + Grid.FlexGrid.Rows.Fixed, c + 1, Nothing)
                                         Grid.Cell(r, c).UserData = Nothing
                                     End If
@@ -353,27 +353,27 @@ Partial Module ModDW
                                 End If
                             Else
                                 ' A column that is not updated copies only the value.
-                                Grid.Item(r, c, EasyGrid.BufferNameEnum.Display, RaiseItemChanged) = CopyRow(c, True)
+                                Grid.Item(r, c, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = CopyRow(c, True)
                             End If
                         End If
-                    Case EasyGrid.Column.FieldTypeEnum.ftAttachFile
-                        If Grid.Cols(c).DB_EditorType = EasyBase.VBEnum.VBEnumValue.False Then
-                            Grid.Item(r, c, EasyGrid.BufferNameEnum.Display, RaiseItemChanged) = CopyRow(c, True)
+                    Case EasyGrid.Column.FieldTypeEnum.Document
+                        If Grid.Cols(c).DB_EditorType = EasyGrid.Column.EditorTypeEnum.Standard Then
+                            Grid.Item(r, c, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = CopyRow(c, True)
                             Grid.FlexGrid.SetUserData(r + Grid.FlexGrid.Rows.Fixed, c + 1, Grid.FlexGrid.GetUserData(CopyRow.Index + Grid.FlexGrid.Rows.Fixed, c + 1))
                         Else
                             ' An empty source clears the target's display text, value and bytes.
                             If CopyRow(c, True) = "" Then
                                 Grid.FlexGrid(r + Grid.FlexGrid.Rows.Fixed, c + 1) = ""
-                                Grid.Item(r, c, EasyGrid.BufferNameEnum.Display, RaiseItemChanged) = ""
+                                Grid.Item(r, c, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = ""
                                 Grid.Cell(r, c).UserData = Nothing
                             Else
                                 Grid.FlexGrid(r + Grid.FlexGrid.Rows.Fixed, c + 1) = Grid.FlexGrid(CopyRow.Index + Grid.FlexGrid.Rows.Fixed, c + 1)
                                 Grid.FlexGrid.SetUserData(r + Grid.FlexGrid.Rows.Fixed, c + 1, Grid.FlexGrid.GetUserData(CopyRow.Index + Grid.FlexGrid.Rows.Fixed, c + 1))
-                                Grid.Item(r, c, EasyGrid.BufferNameEnum.Display, RaiseItemChanged) = CopyRow(c, True)
+                                Grid.Item(r, c, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = CopyRow(c, True)
                                 ' Bytes are carried only for updated columns, read from the server
                                 ' for unchanged source cells and copied from memory otherwise.
                                 If Grid.Cols(c).Update Then
-                                    If Grid.ItemState(CopyRow.Index, c, EasyGrid.BufferNameEnum.Display) = EasyGrid.ModifiedStateEnum.Unknown Then
+                                    If Grid.ItemState(CopyRow.Index, c, EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.NotModified Then
                                         Dim ds As String
                                         If EasyFC.GetSubStringN(Grid.Cols(c).DB_TempAttachFilter, "|") = 2 Then
                                             ds = EasyFC.GetSubString(Grid.Cols(c).DB_TempAttachFilter, "|", 1)
@@ -388,7 +388,7 @@ Partial Module ModDW
                             End If
                         End If
                     Case Else
-                        Grid.Item(r, c, EasyGrid.BufferNameEnum.Display, RaiseItemChanged) = CopyRow(c, True)
+                        Grid.Item(r, c, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = CopyRow(c, True)
                 End Select
             End If
         Next c

@@ -328,7 +328,7 @@ Partial Module ModDW
                         ' and no user validation string ends with Validation = False. In every
                         ' other case the control keeps its own default.
                         If row("FUserValidationString") <> "@MustExists" Then
-                            If Not (.ComboStyle = EasyComboBox.ComboStyleEnum.List AndAlso Left(LCase(.DB_AttachFilter), 5) = "list:") Then
+                            If Not (.ComboStyle = EasyComboBox.ComboStyleEnum.List AndAlso Strings.Left(LCase(.DB_AttachFilter), 5) = "list:") Then
                                 If LCase(.TextField) = LCase(.ValueField) AndAlso row("FUserValidationString") = "" Then .Validation = False
                             End If
                         End If
@@ -1101,7 +1101,7 @@ Partial Module ModDW
                     ' Editors depend on the field type. Date and color editors are made only for
                     ' editable columns, while a document editor is made for every document column.
                     Select Case column.FieldType
-                        Case EasyGrid.Column.FieldTypeEnum.DateTime
+                        Case EasyGrid.Column.FieldTypeEnum.Date
                             column.ValidationExpression = ColsRow("FValidationExpression")
                             column.ValidationMessage = ColsRow("FValidationMessage")
                             If column.DB_AllowEditing Then
@@ -1132,9 +1132,9 @@ Partial Module ModDW
                             ' Only center and right alignment are carried over, and any other
                             ' alignment leaves the editor's default.
                             Select Case column.TextAlign
-                                Case EasyGrid.Column.AlignEnum.CenterCenter
+                                Case EasyGrid.Column.AlignEnum.Center
                                     edit.TextAlign = HorizontalAlignment.Center
-                                Case EasyGrid.Column.AlignEnum.RightCenter
+                                Case EasyGrid.Column.AlignEnum.Right
                                     edit.TextAlign = HorizontalAlignment.Right
                             End Select
                             edit.MultiSel = True
@@ -1152,7 +1152,7 @@ Partial Module ModDW
                             ' list without an editor, so "LIST:abc" gives "abc". Any other source
                             ' string gets a combo editor, but only for editable columns.
                             If Trim(ColsRow("FSourceString")) <> "" Then
-                                If LCase(Left(ColsRow("FSourceString"), 5)) = "list:" Then
+                                If LCase(Strings.Left(ColsRow("FSourceString"), 5)) = "list:" Then
                                     column.ValidationExpression = ColsRow("FValidationExpression")
                                     column.ValidationMessage = ColsRow("FValidationMessage")
                                     column.ComboList = Mid(ColsRow("FSourceString"), 6)

@@ -170,7 +170,7 @@ Partial Friend Module ModDW
                         Name = Mid(Expression, Ls, Ft - Ls + 1)
                         ' The footer number is the function name's last character, so GridItem
                         ' gives Val("m") = 0.
-                        Footer = Val(Right(N, 1))
+                        Footer = Val(Strings.Right(N, 1))
                     End If
                 End If
                 Locate = Ls

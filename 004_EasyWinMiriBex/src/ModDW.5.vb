@@ -11,7 +11,7 @@ Imports Easy.Win.EasyWhere
 Partial Module ModDW
 
     Public Function GetBaseItemExpressionValue(ByVal dw As Easy.Win.MiriBex.DataWindow, ByVal Expression As String) As Object
-        If Left(Expression, 4) <> "@DB:" Then
+        If Strings.Left(Expression, 4) <> "@DB:" Then
             Expression = EasyWhere.SetSysPara(Expression)
             Dim str, txt As String
             Dim pos As Integer = InStr(LCase(Expression), "gridfooter")
@@ -26,7 +26,7 @@ Partial Module ModDW
                     End If
                     ' Advancing past the inserted text keeps the next search from matching inside
                     ' the substituted value.
-                    Expression = Left(Expression, pos - 1) & txt & Mid(Expression, pos + Len(str))
+                    Expression = Strings.Left(Expression, pos - 1) & txt & Mid(Expression, pos + Len(str))
                     pos += Len(txt)
                 End If
                 pos = InStr(pos + 1, LCase(Expression), "gridfooter")
@@ -41,14 +41,14 @@ Partial Module ModDW
                     ' otherwise, so the expression still parses.
                     If IsNothing(txt) Then
                         Select Case Obj.Cols(col).FieldType
-                            Case EasyFC.FieldType.Decimal, EasyFC.FieldType.Integer
+                            Case EasyFC.FieldType.Numeric, EasyFC.FieldType.Numeric
                                 txt = "0"
                             Case Else
                                 txt = """"""
                         End Select
                     Else
                         Select Case Obj.Cols(col).FieldType
-                            Case EasyFC.FieldType.DateTime
+                            Case EasyFC.FieldType.Date
                                 ' Dates are wrapped in CDate so they compare as dates, not as
                                 ' text.
                                 txt = "CDate(""" & txt & """)"
@@ -56,7 +56,7 @@ Partial Module ModDW
                                 txt = """" & EasyFC.ExprEncode(txt) & """"
                         End Select
                     End If
-                    Expression = Left(Expression, pos - 1) & txt & Mid(Expression, pos + Len(str))
+                    Expression = Strings.Left(Expression, pos - 1) & txt & Mid(Expression, pos + Len(str))
                     pos += Len(txt)
                 End If
                 pos = InStr(pos + 1, LCase(Expression), "griditem")
@@ -66,9 +66,9 @@ Partial Module ModDW
             Dim obj1 As Object = GetBaseItemInExpression(dw, Expression, str, pos)
             Do While Not obj1 Is Nothing
                 Select Case obj1.DataType
-                    Case EasyFC.FieldType.Decimal, EasyFC.FieldType.Integer
+                    Case EasyFC.FieldType.Numeric, EasyFC.FieldType.Numeric
                         txt = CStr(obj1.Value)
-                    Case EasyFC.FieldType.DateTime
+                    Case EasyFC.FieldType.Date
                         If obj1.Value <> Nothing Then
                             txt = "CDate(""" & obj1.Value & """)"
                         Else
@@ -77,7 +77,7 @@ Partial Module ModDW
                     Case Else
                         txt = """" & EasyFC.ExprEncode(CStr(obj1.Value)) & """"
                 End Select
-                Expression = Left(Expression, pos - 1) & txt & Mid(Expression, pos + Len(str))
+                Expression = Strings.Left(Expression, pos - 1) & txt & Mid(Expression, pos + Len(str))
                 ' The next search starts after the inserted literal, so text taken from a field
                 ' value is never treated as another reference.
                 pos += Len(txt) + 1
@@ -99,7 +99,7 @@ Partial Module ModDW
             Dim DBSysID As Integer
             ' A "$code$" prefix sends the call to another system's database. For "$BillDB$C_GetDW"
             ' the second "$" is at 8, so the code read is "BillDB" (6 characters from position 2).
-            If Left(Expression, 1) = "$" AndAlso InStr(2, Expression, "$") >= 2 Then
+            If Strings.Left(Expression, 1) = "$" AndAlso InStr(2, Expression, "$") >= 2 Then
                 '可以调用其它系统的数据库中的函数，格式如："DW,@DB:$BillDB$C_GetDW"
                 DBSysID = CnnMain.GetSingleValue("Select FSystemID from t_DBSource Where FSystemCode='" & Replace(Mid(Expression, 2, InStr(2, Expression, "$") - 2), "'", "''") & "'")
                 ' This keeps the text from position 9 on, here "C_GetDW". Without a prefix DBSysID
@@ -133,22 +133,22 @@ Partial Module ModDW
                                 Else
                                     str = EasyFC.SQLEncode(CStr(ckdw.Value))
                                 End If
-                                Expression = Left(Expression, pos - 1) & d & str & d & Mid(Expression, endpos + 1)
+                                Expression = Strings.Left(Expression, pos - 1) & d & str & d & Mid(Expression, endpos + 1)
                             Else
                                 Dim p As Integer = InStr(fieldname, ".")
                                 If p > 0 Then
-                                    ckGrid = dw.Grid(Left(fieldname, p - 1))
+                                    ckGrid = dw.Grid(Strings.Left(fieldname, p - 1))
                                     If Not ckGrid Is Nothing Then
                                         fieldname = Mid(fieldname, p + 1)
                                         p = ckGrid.Cols.IndexOf(fieldname)
                                         If p >= 0 Then
                                             d = EasyFC.GetMark(ckGrid.Cols(p).FieldType)
                                             If d = "" Then
-                                                str = CStr(ckGrid.Item(DataColIndex:=p))
+                                                str = CStr(ckGrid.Item(Col:=p))
                                             Else
-                                                str = EasyFC.SQLEncode(CStr(ckGrid.Item(DataColIndex:=p)))
+                                                str = EasyFC.SQLEncode(CStr(ckGrid.Item(Col:=p)))
                                             End If
-                                            Expression = Left(Expression, pos - 1) & d & str & d & Mid(Expression, endpos + 1)
+                                            Expression = Strings.Left(Expression, pos - 1) & d & str & d & Mid(Expression, endpos + 1)
                                         Else
                                             ' An unknown reference shows a message and returns
                                             ' Nothing without running any SQL.
@@ -173,7 +173,7 @@ Partial Module ModDW
             s1 = Expression
             ' A bare call such as "C_GetDW(1)" becomes "Select dbo.C_GetDW(1)". A full select
             ' statement is sent unchanged.
-            If LCase(Left(s1, 7)) <> "select " Then
+            If LCase(Strings.Left(s1, 7)) <> "select " Then
                 s1 = "Select dbo." & s1
             End If
             '类库中的函数调用，用类库的数据库连接即可.

@@ -34,12 +34,12 @@ Partial Module ModDW
                 strTmp = Mid(Expression, Start + 4, i - Start - 4)
                 If Grid.Cols.IndexOf(strTmp, False) >= 0 Then
                     Select Case Grid.Cols(strTmp).FieldType
-                        Case EasyGrid.Column.FieldTypeEnum.Number, EasyGrid.Column.FieldTypeEnum.NumberWithComma
+                        Case EasyGrid.Column.FieldTypeEnum.Numeric, EasyGrid.Column.FieldTypeEnum.Numeric
                             strInfo = ""
                         Case Else
                             strInfo = """"
                     End Select
-                    Expression = (Left(Expression, Start - 1) & strInfo) & Grid.Item(Row, strTmp, EasyGrid.BufferNameEnum.Primary, True) & strInfo & Mid(Expression, i)
+                    Expression = (Left(Expression, Start - 1) & strInfo) & Grid.Item(Row, strTmp, EasyGrid.BufferNameEnum.PrimaryBuffer, True) & strInfo & Mid(Expression, i)
                 End If
                 Start = InStr(Start + 1, Expression, "Row.")
             Loop
@@ -48,9 +48,9 @@ Partial Module ModDW
             obj = GetBaseItemInExpression(dw, Expression, strTmp, Start)
             Do While Not obj Is Nothing
                 Select Case obj.DataType
-                    Case EasyComboBox.FieldTypeEnum.Number, EasyComboBox.FieldTypeEnum.NumberWithComma
+                    Case EasyComboBox.FieldTypeEnum.Numeric, EasyComboBox.FieldTypeEnum.Numeric
                         strInfo = obj.Value
-                    Case EasyComboBox.FieldTypeEnum.DateTime
+                    Case EasyComboBox.FieldTypeEnum.Date
                         If obj.Value <> Nothing Then
                             strInfo = "CDate(""" & obj.Value & """)"
                         Else

@@ -65,9 +65,9 @@ Partial Module ModDW
                         ' This is evaluated against the current Row. When it is false, Enter stops
                         ' moving across and goes down instead.
                         If TV <> "" AndAlso Not GetBaseItemExpressionValue(dw, Control, Control.Row, TV) Then
-                            If Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveAcrossOnly Then
-                                Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.EditNextRow
-                            ElseIf Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveAcrossThenDown Then
+                            If Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveAcross Then
+                                Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveDown
+                            ElseIf Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveAcrossAddNew Then
                                 Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveAcross
                             End If
                         End If
@@ -93,7 +93,7 @@ Partial Module ModDW
                             Control.AllowDragging = AllowDraggingEnum.Both
                         End If
                     Else
-                        Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.EditNextRow
+                        Control.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveDown
                         Control.AllowDragging = AllowDraggingEnum.Columns
                     End If
             End Select

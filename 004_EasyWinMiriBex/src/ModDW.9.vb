@@ -60,10 +60,10 @@ Partial Friend Module ModDW
                     ' False, MoveRight becomes None and MoveDown becomes MoveNext. Other Enter
                     ' actions stay as configured.
                     If (strColumnAlreadyEnter <> "") AndAlso Not GetBaseItemExpressionValue(dw, objControl, objControl.Row, strColumnAlreadyEnter) Then
-                        If objControl.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveRight Then
+                        If objControl.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveAcross Then
                             objControl.KeyActionEnter = EasyGrid.KeyActionEnterEnum.None
                         ElseIf objControl.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveDown Then
-                            objControl.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveNext
+                            objControl.KeyActionEnter = EasyGrid.KeyActionEnterEnum.MoveAcross
                         End If
                     End If
                     For IndexCol = 0 To objControl.Cols.Count - 1

@@ -60,14 +60,14 @@ Partial Module ModFunctionLibs
                         ' "Qty", read from that grid's current row.
                         If p > 0 Then
                             '从主网格缓冲区中获取数据
-                            td = Left(c.DB_FieldName, p - 1)
+                            td = Strings.Left(c.DB_FieldName, p - 1)
                             otd = bdw.Grid(td)
                             ' Without a current row the control keeps its existing value.
                             If Not otd Is Nothing AndAlso otd.Row >= 0 Then
                                 '得到截取字符串
                                 tf = Mid(c.DB_FieldName, p + 1)
                                 i = otd.Cols.IndexOf(tf, False)
-                                If i >= 0 Then c.Value = otd(, i)
+                                If i >= 0 Then c.Value = otd.Item(, i)
                             End If
                         ElseIf dw.CurDataID = 0 Then
                             '显示第一笔记录
@@ -86,7 +86,7 @@ Partial Module ModFunctionLibs
                         p = InStr(c.DB_FieldName, ".")
                         If p > 0 Then
                             '从主网格缓冲区中获取数据
-                            xtd = Left(c.DB_FieldName, p - 1)
+                            xtd = Strings.Left(c.DB_FieldName, p - 1)
                             otx = bdw.Grid(xtd)
                             If Not otx Is Nothing AndAlso otx.Row >= 0 Then
                                 '得到截取字符串
@@ -94,18 +94,18 @@ Partial Module ModFunctionLibs
                                 i = otx.Cols.IndexOf(xf, False)
                                 If i >= 0 Then
                                     '初始化文本字段
-                                    If otx.Cols(i).DB_EditorType = EditorTypeEnum.TextBoxImage Then
+                                    If otx.Cols(i).DB_EditorType = EasyGrid.Column.EditorTypeEnum.Standard Then
                                         '设置图像字段
-                                        c.Image = otx(, i)
+                                        c.Image = otx.Item(, i)
                                     Else
                                         ' A non-embedded image column holds a file name, resolved
                                         ' as server & "/" & the first "|" segment of
                                         ' DB_TempAttachFilter & "/" & name; an empty name clears
                                         ' both the location and the image.
-                                        If otx(, i) <> "" Then
+                                        If otx.Item(, i) <> "" Then
                                             c.ImageLocation = EasyFC.ImageLoadServer(CnnMain) & "/" _
                                              & EasyFC.GetSubString(otx.Cols(i).DB_TempAttachFilter, "|", 1) & "/" _
-                                             & otx(, i)
+                                             & otx.Item(, i)
                                         Else
                                             c.ImageLocation = ""
                                             c.Image = Nothing
@@ -116,7 +116,7 @@ Partial Module ModFunctionLibs
                         ElseIf dw.CurDataID = 0 Then
                             sti = bdw.BaseItemImage(c.DB_FieldName)
                             If Not sti Is Nothing Then
-                                If sti.DB_StoreType = StoreTypeEnum.Image Then
+                                If sti.DB_StoreType = EasyImage.StoreTypeEnum.SingleField Then
                                     '设置图像字段
                                     c.Image = sti.Image
                                 Else
@@ -133,7 +133,7 @@ Partial Module ModFunctionLibs
                 End If
                 ' This runs even when bdw is Nothing, so file-based images with a preset location
                 ' are still loaded.
-                If c.DB_StoreType = StoreTypeEnum.File AndAlso c.ImageLocation <> "" Then
+                If c.DB_StoreType = EasyImage.StoreTypeEnum.MultiField AndAlso c.ImageLocation <> "" Then
                     c.Load()
                 End If
             ElseIf TypeOf c Is BarCode Or TypeOf c Is BarCode2 Then
@@ -143,13 +143,13 @@ Partial Module ModFunctionLibs
                         p = InStr(c.DB_FieldName, ".")
                         If p > 0 Then
                             '从主网格缓冲区中获取数据
-                            ptd = Left(c.DB_FieldName, p - 1)
+                            ptd = Strings.Left(c.DB_FieldName, p - 1)
                             optd = bdw.Grid(ptd)
                             If Not optd Is Nothing AndAlso optd.Row >= 0 Then
                                 '得到截取字符串
                                 pf = Mid(c.DB_FieldName, p + 1)
                                 i = optd.Cols.IndexOf(pf, False)
-                                If i >= 0 Then c.Text = optd(, i)
+                                If i >= 0 Then c.Text = optd.Item(, i)
                             End If
                         ElseIf dw.CurDataID = 0 Then
                             stb = bdw.Item(c.DB_FieldName)

@@ -122,7 +122,7 @@ Partial Module ModFunctionLibs
                 ' The match is case-insensitive. Mid from position 6 drops the five-character
                 ' prefix, so "@SQL: select 1" runs " select 1". On failure a message box is shown,
                 ' the control keeps its old value and the loop goes on.
-                If LCase(Left(Trim(obj.DB_Expression), 5)) = "@sql:" Then
+                If LCase(Strings.Left(Trim(obj.DB_Expression), 5)) = "@sql:" Then
                     '输入SQL表达式
                     Try
                         obj.Value = CnnAccount.GetSingleValue(Mid(Trim(obj.DB_Expression), 6))

@@ -266,7 +266,7 @@ Partial Module ModFunctionLibs
         For i = 0 To Grid.Rows.Count - 1
             If OnlySelectedRow = False Or (OnlySelectedRow And Grid.Rows(i).Selected) Then
                 ' The grid must have an FBillID column holding each bill's internal ID.
-                BFC.DataWindow1.MoveToRecord(Grid(i, "FBillID"))
+                BFC.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID"))
                 ' ShowFormatSelDlg is False, so no format dialog appears for each bill.
                 PrintBill(BFC, False, FormatID, True, False)
                 j += 1

@@ -52,12 +52,12 @@ Partial Module ModFunctionLibs
                         If iPos = 0 Then
                             strTemplateID = dw.BaseItemValue(strFullGrdKey)
                         Else
-                            sGrdName = Left(strFullGrdKey, iPos - 1)
+                            sGrdName = Strings.Left(strFullGrdKey, iPos - 1)
                             sSrcField = Mid(strFullGrdKey, iPos + 1)
                             Grd = dw.Grid(sGrdName)
                             If Grd IsNot Nothing Then
                                 If Grd.Rows.Count > 0 Then
-                                    strTemplateID = (Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.Current, True))
+                                    strTemplateID = (Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                 End If
                             Else
                                 MsgBox("无效的表格名称！", MsgBoxStyle.Exclamation, "提示")
@@ -69,17 +69,17 @@ Partial Module ModFunctionLibs
                 If strTemplateID <> "" Then
                     strKeyValue = EasyFC.GetSubString(strCommandDefine, vbTab, 3)
                     If strKeyValue <> "" Then
-                        If Left(LCase(strKeyValue), 7) <> "select " Then
+                        If Strings.Left(LCase(strKeyValue), 7) <> "select " Then
                             iKeyPos = InStr(strKeyValue, ".")
                             If iKeyPos = 0 Then
                                 iKeyID = CInt(dw.BaseItemValue(strKeyValue))
                             Else
-                                sGrdName = Left(strKeyValue, iKeyPos - 1)
+                                sGrdName = Strings.Left(strKeyValue, iKeyPos - 1)
                                 sKeyField = Mid(strKeyValue, iKeyPos + 1)
                                 Grd = dw.Grid(sGrdName)
                                 If Grd IsNot Nothing Then
                                     If Grd.Rows.Count > 0 Then
-                                        iKeyID = CInt(Grd.Item(, sKeyField, EasyGrid.BufferNameEnum.Current, True))
+                                        iKeyID = CInt(Grd.Item(, sKeyField, EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                     End If
                                 Else
                                     MsgBox("无效的表格名称！", MsgBoxStyle.Exclamation, "提示")
@@ -132,9 +132,9 @@ Partial Module ModFunctionLibs
                     End If
                     For i = 1 To iDetailPairCount * 2 Step 2
                         strStartRow = EasyFC.GetSubString(strCommandDefine, vbTab, i + 3)
-                        If LCase(Left(strStartRow, 7)) = "select " Then
+                        If LCase(Strings.Left(strStartRow, 7)) = "select " Then
                             objInitValue = CnnAccount.GetDataTable(SetRelReportInitFilter(EasyWhere.SetSysPara(strStartRow), dw))
-                            iInitParaType = Easy.Win.EasyWhere.InitParaType.Table
+                            iInitParaType = Easy.Win.EasyWhere.InitParaType.Grid
                         Else
                             iPos = InStr(strStartRow, ".")
                             If iPos = 0 Then
@@ -145,12 +145,12 @@ Partial Module ModFunctionLibs
                                     objInitValue = strStartRow
                                 End If
                             Else
-                                sGrdName = Left(strStartRow, iPos - 1)
+                                sGrdName = Strings.Left(strStartRow, iPos - 1)
                                 sSrcField = Mid(strStartRow, iPos + 1)
                                 Grd = dw.Grid(sGrdName)
                                 If Grd IsNot Nothing Then
                                     If Grd.Rows.Count > 0 Then
-                                        objInitValue = (Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.Current, True))
+                                        objInitValue = (Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                     Else
                                         MsgBox("没有关联信息！", MsgBoxStyle.Information, "提示")
                                         Exit Sub
@@ -159,7 +159,7 @@ Partial Module ModFunctionLibs
                                     MsgBox("无效的表格名称！", MsgBoxStyle.Exclamation, "提示")
                                 End If
                             End If
-                            iInitParaType = Easy.Win.EasyWhere.InitParaType.Value
+                            iInitParaType = Easy.Win.EasyWhere.InitParaType.BaseField
                         End If
                         objInitPara = New Easy.Win.EasyWhere.InitPara(EasyFC.GetSubString(strCommandDefine, vbTab, i + 2), objInitValue, iInitParaType)
                         arrInitPara.Add(objInitPara)
@@ -217,12 +217,12 @@ Partial Module ModFunctionLibs
                     If iPos = 0 Then
                         strTemplateID = dw.BaseItemValue(strFullGrdKey)
                     Else
-                        sGrdName = Left(strFullGrdKey, iPos - 1)
+                        sGrdName = Strings.Left(strFullGrdKey, iPos - 1)
                         sSrcField = Mid(strFullGrdKey, iPos + 1)
                         Grd = dw.Grid(sGrdName)
                         If Grd IsNot Nothing Then
                             If Grd.Rows.Count > 0 Then
-                                strTemplateID = (Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.Current, True))
+                                strTemplateID = (Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                             End If
                         Else
                             MsgBox("无效的表格名称！", MsgBoxStyle.Exclamation, "提示")
@@ -231,17 +231,17 @@ Partial Module ModFunctionLibs
                 End If
                 If strTemplateID <> "" Then
                     strKeyValue = EasyFC.GetSubString(strCommandDefine, vbTab, 3)
-                    If Left(LCase(strKeyValue), 7) <> "select " Then
+                    If Strings.Left(LCase(strKeyValue), 7) <> "select " Then
                         iKeyPos = InStr(strKeyValue, ".")
                         If iKeyPos = 0 Then
                             iKeyID = CInt(dw.BaseItemValue(strKeyValue))
                         Else
-                            sGrdName = Left(strKeyValue, iKeyPos - 1)
+                            sGrdName = Strings.Left(strKeyValue, iKeyPos - 1)
                             sSrcField = Mid(strKeyValue, iKeyPos + 1)
                             Grd = dw.Grid(sGrdName)
                             If Grd IsNot Nothing Then
                                 If Grd.Rows.Count > 0 Then
-                                    iKeyID = CInt(Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.Current, True))
+                                    iKeyID = CInt(Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                 End If
                             Else
                                 MsgBox("无效的表格名称！", MsgBoxStyle.Exclamation, "提示")
@@ -259,7 +259,7 @@ Partial Module ModFunctionLibs
                     If iKeyID > 0 Then
                         If EasyFC.GetSubString(strCommandDefine, vbTab, 4) <> "" OrElse EasyFC.GetSubString(strCommandDefine, vbTab, 5) = "1" Then
                             EasyBase.BasicItemShow(strTemplateID, iKeyID, EasyFC.GetSubString(strCommandDefine, vbTab, 4), _
-                                                Val(EasyFC.GetSubString(strCommandDefine, vbTab, 6)) = 1, EasyBase.FormShowConstants.vbModal, Nothing)
+                                                Val(EasyFC.GetSubString(strCommandDefine, vbTab, 6)) = 1, Win.EasyBase.FormShowConstants.vbModal, Nothing)
                         Else
                             EasyBase.BasicItemEdit(strTemplateID, iKeyID, Nothing, True)
                         End If
@@ -286,12 +286,12 @@ Partial Module ModFunctionLibs
                         If iPos = 0 Then
                             objInitValue = dw.BaseItemValue(strStartRow)
                         Else
-                            sGrdName = Left(strStartRow, iPos - 1)
+                            sGrdName = Strings.Left(strStartRow, iPos - 1)
                             sSrcField = Mid(strStartRow, iPos + 1)
                             Grd = dw.Grid(sGrdName)
                             If Grd IsNot Nothing Then
                                 If Grd.Rows.Count > 0 Then
-                                    objInitValue = (Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.Current, True))
+                                    objInitValue = (Grd.Item(, sSrcField, EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                 Else
                                     MsgBox("没有关联信息！", MsgBoxStyle.Information, "提示")
                                     Exit Sub
@@ -341,8 +341,8 @@ Partial Module ModFunctionLibs
                     sBillSelFields = EasyFC.GetSubString(strCommandDefine, vbTab, 16)
                     sTemp = ""
                     For i = 0 To Grid.Rows.Count - 1
-                        If CStr(Grid.Item(i, sBillSelFields, EasyGrid.BufferNameEnum.Current, True)) <> "" Then
-                            sTemp = sTemp & IIf(sTemp <> "", ",", "") & "'" & EasyFC.SQLEncode(CStr(Grid.Item(i, sBillSelFields, EasyGrid.BufferNameEnum.Current, True))) & "'"
+                        If CStr(Grid.Item(i, sBillSelFields, EasyGrid.BufferNameEnum.PrimaryBuffer, True)) <> "" Then
+                            sTemp = sTemp & IIf(sTemp <> "", ",", "") & "'" & EasyFC.SQLEncode(CStr(Grid.Item(i, sBillSelFields, EasyGrid.BufferNameEnum.PrimaryBuffer, True))) & "'"
                         End If
                     Next
                     If sTemp <> "" Then
@@ -370,7 +370,7 @@ Partial Module ModFunctionLibs
                     Case 1
                         dt = ModBillList.SelCustomData(EasyFC.GetSubString(strCommandDefine, vbTab, 2), strWhere, strCustomFilter, sOrderField, strInitFilter, EasyFC.GetSubString(strCommandDefine, vbTab, 8) <> "0", RetrieveAfterOpenEnum.NotShowFilterDialog)
                     Case 0
-                        dt = ModBillList.SelCustomData(EasyFC.GetSubString(strCommandDefine, vbTab, 2), Easy.Win.EasyWhere.QueryTypeEnum.ListQuery, strWhere, strCustomFilter, sOrderField, strInitFilter, EasyFC.GetSubString(strCommandDefine, vbTab, 8) <> "0", RetrieveAfterOpenEnum.NotShowFilterDialog)
+                        dt = ModBillList.SelCustomData(EasyFC.GetSubString(strCommandDefine, vbTab, 2), Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery, strWhere, strCustomFilter, sOrderField, strInitFilter, EasyFC.GetSubString(strCommandDefine, vbTab, 8) <> "0", RetrieveAfterOpenEnum.NotShowFilterDialog)
                     Case 3
                         dt = EasyBase.BaseSelect(CnnMain.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & EasyFC.GetSubString(strCommandDefine, vbTab, 2) & "'"), _
                                 strWhere, strCustomFilter, EasyFC.GetSubString(strCommandDefine, vbTab, 8) <> "0", , True)
@@ -472,13 +472,13 @@ Partial Module ModFunctionLibs
                         End If
                     Else
                         If sBasicItemName <> "" Then
-                            sSql = Left(sBasicItemName, iTmp - 1)
+                            sSql = Strings.Left(sBasicItemName, iTmp - 1)
                         ElseIf strValue <> "" Then
-                            sSql = Left(strValue, iTmp - 1)
+                            sSql = Strings.Left(strValue, iTmp - 1)
                         ElseIf sValue <> "" Then
-                            sSql = Left(sValue, iTmp - 1)
+                            sSql = Strings.Left(sValue, iTmp - 1)
                         ElseIf sKeyName <> "" Then
-                            sSql = Left(sKeyName, iTmp - 1)
+                            sSql = Strings.Left(sKeyName, iTmp - 1)
                         End If
                         Grx = dw.Grid(sSql)
                         If sFlagSetTemplateID <> "" Then
@@ -494,7 +494,7 @@ Partial Module ModFunctionLibs
                             DlgSetFlag.Text = strCommandDefine2
                             DlgSetFlag.TemplateID = sFlagSetTemplateID
                             DlgSetFlag.KeyFieldName = "FRowKey"
-                            DlgSetFlag.KeyValue = Grx.Item(Grx.Row, iRowKeyColpos, EasyGrid.BufferNameEnum.Current, True)
+                            DlgSetFlag.KeyValue = Grx.Item(Grx.Row, iRowKeyColpos, EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                             '传入标记注释字段
                             DlgSetFlag.FlagCommentSaveField = sKeyName
                             If DlgSetFlag.ShowDialog() <> Windows.Forms.DialogResult.OK Then
@@ -543,12 +543,12 @@ Partial Module ModFunctionLibs
                                 If gd.SelectionMode = SelectionModeEnum.ListBox Then
                                     For iSelRow = 0 To gd.Rows.Count - 1
                                         If gd.Rows(iSelRow).Selected Then
-                                            CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(iSelRow, "FOrder", EasyGrid.BufferNameEnum.Current, True))
+                                            CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(iSelRow, "FOrder", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                             gd.RetrieveRow(iSelRow, sSql & ".FBillID," & sSql & ".FOrder", Nothing)
                                         End If
                                     Next
                                 Else
-                                    CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(gd.Row, "FOrder", EasyGrid.BufferNameEnum.Current, True))
+                                    CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(gd.Row, "FOrder", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                     gd.RetrieveRow(gd.Row, sSql & ".FBillID," & sSql & ".FOrder", Nothing)
                                 End If
                                 gd = Nothing
@@ -614,13 +614,13 @@ Partial Module ModFunctionLibs
                         End If
                     Else
                         If sBasicItemName <> "" Then
-                            strTemp = Left(sBasicItemName, iTmp - 1)
+                            strTemp = Strings.Left(sBasicItemName, iTmp - 1)
                         ElseIf strValue <> "" Then
-                            strTemp = Left(strValue, iTmp - 1)
+                            strTemp = Strings.Left(strValue, iTmp - 1)
                         ElseIf sValue <> "" Then
-                            strTemp = Left(sValue, iTmp - 1)
+                            strTemp = Strings.Left(sValue, iTmp - 1)
                         ElseIf sKeyName <> "" Then
-                            strTemp = Left(sKeyName, iTmp - 1)
+                            strTemp = Strings.Left(sKeyName, iTmp - 1)
                         End If
                         If sBasicItemName <> "" Then
                             strWhereAdd = Mid(sBasicItemName, iTmp + 1) & "=0"
@@ -642,12 +642,12 @@ Partial Module ModFunctionLibs
                                 If gd.SelectionMode = SelectionModeEnum.ListBox Then
                                     For iSelRow = 0 To gd.Rows.Count - 1
                                         If gd.Rows(iSelRow).Selected Then
-                                            CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(iSelRow, "FOrder", EasyGrid.BufferNameEnum.Current, True))
+                                            CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(iSelRow, "FOrder", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                             gd.RetrieveRow(iSelRow, strTemp & ".FBillID," & strTemp & ".FOrder", Nothing)
                                         End If
                                     Next
                                 Else
-                                    CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(gd.Row, "FOrder", EasyGrid.BufferNameEnum.Current, True))
+                                    CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(gd.Row, "FOrder", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                     gd.RetrieveRow(gd.Row, strTemp & ".FBillID," & strTemp & ".FOrder", Nothing)
                                 End If
                                 gd = Nothing
@@ -684,7 +684,7 @@ Partial Module ModFunctionLibs
                         End If
                     Else
                         ParaNames = New Easy.Win.EasyWhere.ParameterCollection
-                        EasyWhere.SetInitParameter(strReportID, , ParaNames)
+                        EasyWhere.SetInitParameter(strReportID, ParameterTypeEnum.Report, ParaNames)
                         strReportQueryID = strReportID
                         iFilterQueryType = 0
                     End If
@@ -700,11 +700,11 @@ Partial Module ModFunctionLibs
                                     dr = CnnMain.GetSingleRow("Select FOperator,FSourceString,FFilterField,FSrcField,FDisplayField from t_r_sql_para_field Where FQueryID='" & strReportQueryID & "' And FQueryType=" & iFilterQueryType & " And FParaName='" & strPara & "'")
                                     If dr IsNot Nothing Then
                                         Select Case objPara.DataType
-                                            Case EasyFC.FieldType.DateField
+                                            Case EasyFC.FieldType.Date
                                                 If InStr(strField, " ") > 0 OrElse InStr(strField, ",") > 0 Then
                                                     strField = Format(CDate(strField), "yyyy-MM-dd HH:mm:ss")
-                                                    If Right(strField, 8) = "00:00:00" Then
-                                                        strField = Left(strField, 10)
+                                                    If Strings.Right(strField, 8) = "00:00:00" Then
+                                                        strField = Strings.Left(strField, 10)
                                                     End If
                                                 End If
                                         End Select
@@ -712,7 +712,7 @@ Partial Module ModFunctionLibs
                                             objPara.InputValue = strField
                                             objPara.Value = strField
                                             objPara.Descript = strField
-                                        ElseIf UCase(Left(Trim(dr("FSourceString")), 5)) = "LIST:" Then
+                                        ElseIf UCase(Strings.Left(Trim(dr("FSourceString")), 5)) = "LIST:" Then
                                             If EasyFC.GetSubStringN(EasyFC.GetSubString(Mid(Trim(dr("FSourceString")), 6), "|", 1), ";") = 2 Then
                                                 objPara.InputValue = strField
                                                 objPara.Value = objPara.InputValue
@@ -732,7 +732,7 @@ Partial Module ModFunctionLibs
                                             End If
                                         Else
                                             If InStrRev(UCase(dr("FSourceString")), " ORDER ") <> 0 Then
-                                                DisplayText3 = Left(dr("FSourceString"), InStrRev(UCase(dr("FSourceString")), " ORDER "))
+                                                DisplayText3 = Strings.Left(dr("FSourceString"), InStrRev(UCase(dr("FSourceString")), " ORDER "))
                                             Else
                                                 DisplayText3 = dr("FSourceString")
                                             End If
@@ -774,7 +774,7 @@ Partial Module ModFunctionLibs
                                             End If
                                         End If
                                     End If
-                                    If Left(strPara, 1) <> "@" AndAlso CStr(objPara.Value) <> "" Then
+                                    If Strings.Left(strPara, 1) <> "@" AndAlso CStr(objPara.Value) <> "" Then
                                         sMark = EasyFC.GetMark(objPara.DataType)
                                         strNotCond = strNotCond & IIf(strNotCond <> "", " And ", "") & strPara & GetOperater(objPara.[Operator]) & sMark & objPara.Value & sMark
                                     End If

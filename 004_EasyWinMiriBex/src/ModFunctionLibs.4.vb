@@ -88,7 +88,7 @@ Partial Module ModFunctionLibs
         End If
         For i = 0 To Grid.Rows.Count - 1
             If OnlySelectedRow = False Or (OnlySelectedRow = True And Grid.Rows(i).Selected = True) Then
-                BillForm.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.Primary, True))
+                BillForm.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                 ' Each bill runs without prompts, so failures are skipped silently and only
                 ' successes are counted. sum1 counts attempts for the progress text.
                 If DisableBill(BillForm, False, True, True, Nothing) Then DisableBill += 1
@@ -347,7 +347,7 @@ Partial Module ModFunctionLibs
         End If
         For i = 0 To Grid.Rows.Count - 1
             If OnlySelectedRow = False Or (OnlySelectedRow = True And Grid.Rows(i).Selected = True) Then
-                BillForm.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.Primary, True))
+                BillForm.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                 ' One hidden form is reused for every row. Each call moves it to that row's
                 ' FBillID first.
                 If UnDisableBill(BillForm, False, True, True, Nothing) Then UnDisableBill += 1

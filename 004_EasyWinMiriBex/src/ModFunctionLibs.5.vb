@@ -60,7 +60,7 @@ Partial Module ModFunctionLibs
                 End If
             ElseIf TypeOf _Control Is EasyGrid Then
                 For i As Integer = 0 To _Control.Cols.Count - 1
-                    If _Control.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Attachment Or _Control.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.BlobTxt Then
+                    If _Control.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Document Or _Control.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Document Then
                         If _Control.Cols(i).Update AndAlso _Control.Cols(i).DB_EditorType = 1 Then
                             For k As Integer = 0 To _Control.Rows.Count - 1
                                 ' Empty cells are skipped, so rows without an attachment delete

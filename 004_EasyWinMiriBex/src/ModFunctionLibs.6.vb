@@ -373,7 +373,7 @@ Partial Module ModFunctionLibs
             ' it is still inside the grid and is selected.
             If Not OnlySelectedRow Or i < Grid.Rows.Count AndAlso OnlySelectedRow AndAlso Grid.Rows(i).Selected Then
                 ' Reads FBillID from the Primary buffer of the grid.
-                BillMng.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.Primary, True))
+                BillMng.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                 If DeleteBill(BillMng, False, True, True, PromptMsg) Then
                     DeleteBill = DeleteBill + 1
                     i = i - 1

@@ -101,7 +101,7 @@ Partial Module ModFunctionLibs
         ' before any row is inserted. If there is none, it starts at the current row.
         RowIndex = Grid.Row
         For n = 0 To Grid.Rows.Count - 1
-            If Grid.ItemState(n, BufferNameEnum.Current) = ModifiedStateEnum.Added Then
+            If Grid.ItemState(n, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.NewModified Then
                 RowIndex = n
                 Exit For
             End If
@@ -147,7 +147,7 @@ Partial Module ModFunctionLibs
                             Grid.Row = RowIndex
                         End If
                     ElseIf RowIndex = Grid.Rows.Count - 1 Then
-                        If Grid.ItemState(RowIndex, BufferNameEnum.Current) <> ModifiedStateEnum.Added Then
+                        If Grid.ItemState(RowIndex, BufferNameEnum.PrimaryBuffer) <> ModifiedStateEnum.NewModified Then
                             If Not FillRow Then
                                 Exit For
                             Else
@@ -156,7 +156,7 @@ Partial Module ModFunctionLibs
                             End If
                         End If
                     Else
-                        If Grid.ItemState(RowIndex, BufferNameEnum.Current) <> ModifiedStateEnum.Added Then
+                        If Grid.ItemState(RowIndex, BufferNameEnum.PrimaryBuffer) <> ModifiedStateEnum.NewModified Then
                             If Not FillRow Then
                                 Exit For
                             Else
@@ -196,13 +196,13 @@ Partial Module ModFunctionLibs
 
                         If Not IsNothing(Value) Then
                             Select Case Grid.Cols(n_Cols).FieldType
-                                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.vbImage
+                                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.Image
                                     ' With editor type 0, the value is the image bytes themselves.
                                     ' Any other editor type treats the value as a file name to
                                     ' load from the server.
                                     If Grid.Cols(n_Cols).DB_EditorType = 0 Then
                                         If IsDBNull(Value) Then
-                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = Nothing
+                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Nothing
                                             ' FlexGrid coordinates add the fixed rows and one
                                             ' column. With one fixed row, grid cell (0, 2) is
                                             ' FlexGrid cell (1, 3).
@@ -210,7 +210,7 @@ Partial Module ModFunctionLibs
                                         Else
                                             FileByte = Value
                                             MyStream = New MemoryStream(FileByte)
-                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = Image.FromStream(MyStream)
+                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Image.FromStream(MyStream)
                                             MyStream = Nothing
                                             ' Only columns marked Update keep the raw bytes in
                                             ' FlexGrid user data.
@@ -221,7 +221,7 @@ Partial Module ModFunctionLibs
                                         End If
                                     Else
                                         If IsNull(Value, "", "", False) = "" Then
-                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = ""
+                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = ""
                                             Grid.FlexGrid.SetCellImage(RowIndex + Grid.FlexGrid.Rows.Fixed, n_Cols + 1, Nothing)
                                             Grid.Cell(RowIndex, n_Cols).UserData = Nothing
                                         Else
@@ -239,27 +239,27 @@ Partial Module ModFunctionLibs
                                                 ' text, image and user data instead of showing a
                                                 ' partial value.
                                                 If Not Value_Bytes Is Nothing AndAlso Value_Bytes.Length > 0 Then
-                                                    Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = Value
+                                                    Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Value
                                                     MyStream2 = New MemoryStream(Value_Bytes)
                                                     Grid.FlexGrid.SetCellImage(RowIndex + Grid.FlexGrid.Rows.Fixed, n_Cols + 1, Image.FromStream(MyStream2))
                                                     MyStream2 = Nothing
                                                     Grid.Cell(RowIndex, n_Cols).UserData = Value_Bytes
                                                     Value_Bytes = Nothing
                                                 Else
-                                                    Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = ""
+                                                    Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = ""
                                                     Grid.FlexGrid.SetCellImage(RowIndex + Grid.FlexGrid.Rows.Fixed, n_Cols + 1, Nothing)
                                                     Grid.Cell(RowIndex, n_Cols).UserData = Nothing
                                                 End If
                                             Else
-                                                Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = Value
+                                                Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Value
                                             End If
                                         End If
                                     End If
-                                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.vbfile
+                                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.Document
                                     If Grid.Cols(n_Cols).DB_EditorType = 0 Then
                                         If IsDBNull(Value) Then
                                             Grid.FlexGrid(RowIndex + Grid.FlexGrid.Rows.Fixed, n_Cols + 1) = ""
-                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = Nothing
+                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Nothing
                                         Else
                                             Value_Str = ""
                                             ' The column named by DB_DynFixedAttachFilter is
@@ -292,13 +292,13 @@ Partial Module ModFunctionLibs
                                             Else
                                                 Grid.FlexGrid(RowIndex + Grid.FlexGrid.Rows.Fixed, n_Cols + 1) = Mid(Value_Str, 2) & EasyDocument.MessageText1
                                             End If
-                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = Value
+                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Value
 
                                         End If
                                     Else
                                         If IsNull(Value, "", "", False) = "" Then
                                             Grid.FlexGrid(RowIndex + Grid.FlexGrid.Rows.Fixed, n_Cols + 1) = ""
-                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = ""
+                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = ""
                                             Grid.Cell(RowIndex, n_Cols).UserData = Nothing
                                         Else
                                             If Grid.Cols(n_Cols).Format = "0" Then
@@ -332,7 +332,7 @@ Partial Module ModFunctionLibs
                                             Else
                                                 Grid.FlexGrid(RowIndex + Grid.FlexGrid.Rows.Fixed, n_Cols + 1) = Mid(Path.GetExtension(Value), 2) & EasyDocument.MessageText1
                                             End If
-                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = Value
+                                            Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Value
                                             If Grid.Cols(n_Cols).Update Then
                                                 If GetSubStringN(Grid.Cols(n_Cols).DB_TempAttachFilter, "|") = 2 Then
                                                     Temp_FilePath = GetSubString(Grid.Cols(n_Cols).DB_TempAttachFilter, "|", 2S)
@@ -347,7 +347,7 @@ Partial Module ModFunctionLibs
                                         End If
                                     End If
                                 Case Else
-                                    Grid.Item(RowIndex, n_Cols, BufferNameEnum.Current, RaiseItemChanged) = Value
+                                    Grid.Item(RowIndex, n_Cols, BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Value
                             End Select
                         End If
                     End If
@@ -366,7 +366,7 @@ Partial Module ModFunctionLibs
                         If Not FillRow Then
                             Exit For
                         Else
-                            If Grid.ItemState(RowIndex, BufferNameEnum.Current) <> ModifiedStateEnum.Added Then
+                            If Grid.ItemState(RowIndex, BufferNameEnum.PrimaryBuffer) <> ModifiedStateEnum.NewModified Then
                                 RowIndex = Grid.Rows.Insert()
                                 Grid.Row = RowIndex
                             End If
@@ -399,14 +399,14 @@ DetailFill_NextRow:
     Public Sub FillGrid(ByVal dw As DataWindow, ByVal Grid As EasyGrid, ByVal QueryID As String, ByVal SourceStyle As QueryTypeEnum, Optional ByVal GridID As Integer = 0, Optional ByVal AttachFilter As String = Nothing, Optional ByVal NotFillCols As String = Nothing, Optional ByVal FillByRelSrcField As Boolean = True, Optional ByVal CheckExistsByUnique As Boolean = False, Optional ByVal OverWriterExists As Boolean = False, Optional ByVal RaiseItemChanged As Boolean = True)
         Dim SQL As String
         Select Case SourceStyle
-            Case QueryTypeEnum.Bill
+            Case QueryTypeEnum.BillBase
                 SQL = GetBillBaseSQL(QueryID, True, Nothing)
-            Case QueryTypeEnum.GridEye
+            Case QueryTypeEnum.BillDetail
                 SQL = GetBillDetailSQL(QueryID, GridID, False)
                 ' The detail SQL is cut just before its own WHERE clause, so only AttachFilter can
                 ' filter it.
-                SQL = Left(SQL, EasyWhere.FindSQLWhere(SQL) - 1)
-            Case QueryTypeEnum.RichEye
+                SQL = Strings.Left(SQL, EasyWhere.FindSQLWhere(SQL) - 1)
+            Case QueryTypeEnum.CustomQuery
                 SQL = GetQuerySQL(CnnMain, QueryID, 1, True)
         End Select
         If AttachFilter <> "" Then

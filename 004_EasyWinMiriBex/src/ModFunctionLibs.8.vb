@@ -130,7 +130,7 @@ Partial Module ModFunctionLibs
 					ElseIf iRow = Grid.Rows.Count - 1 Then
 						' The last row is reused only while it is in the Add state. Otherwise a
 						' row is appended after it.
-						If Grid.ItemState(iRow, EasyGrid.BufferNameEnum.Edit) <> EasyGrid.ModifiedStateEnum.Add Then
+						If Grid.ItemState(iRow, EasyGrid.BufferNameEnum.PrimaryBuffer) <> EasyGrid.ModifiedStateEnum.NewModified Then
 							iRow = Grid.Rows.Insert()
 							Grid.Row = iRow
 						End If
@@ -139,7 +139,7 @@ Partial Module ModFunctionLibs
 						' inserted there, so existing rows are pushed down rather than
 						' overwritten.
 						iRow += 1
-						If Grid.ItemState(iRow, EasyGrid.BufferNameEnum.Edit) <> EasyGrid.ModifiedStateEnum.Add Then
+						If Grid.ItemState(iRow, EasyGrid.BufferNameEnum.PrimaryBuffer) <> EasyGrid.ModifiedStateEnum.NewModified Then
 							iRow = Grid.Rows.Insert(iRow)
 
 							Grid.Row = iRow
@@ -191,7 +191,7 @@ Partial Module ModFunctionLibs
 
 									If Grid.Cols(ic).DB_EditorType = 0 Then
 										If IsDBNull(vd) Then
-											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = Nothing
+											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Nothing
 											' FlexGrid cells are addressed with the row shifted by
 											' Rows.Fixed and the column by one. With one fixed
 											' row, grid cell (0, 2) is FlexGrid cell (1, 3).
@@ -207,7 +207,7 @@ Partial Module ModFunctionLibs
 
 										Dim ms As New MemoryStream(blob)
 
-										Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = System.Drawing.Image.FromStream(ms)
+										Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = System.Drawing.Image.FromStream(ms)
 										' The stream is left open on purpose, because
 										' Image.FromStream needs its stream for as long as the
 										' image lives.
@@ -219,7 +219,7 @@ Partial Module ModFunctionLibs
 										blob = Nothing
 									Else
 										If IsNull(vd, "", "", False) = "" Then
-											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = ""
+											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = ""
 											Grid.FlexGrid.SetCellImage(iRow + Grid.FlexGrid.Rows.Fixed, ic + 1, Nothing)
 
 											Grid.Cell(iRow, ic).UserData = Nothing
@@ -239,7 +239,7 @@ Partial Module ModFunctionLibs
 												' A missing or empty file clears the cell instead of
 												' leaving a name with no picture.
 												If Not blob Is Nothing AndAlso blob.Length > 0 Then
-													Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = vd
+													Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = vd
 
 													Dim ms As New IO.MemoryStream(blob)
 
@@ -248,23 +248,23 @@ Partial Module ModFunctionLibs
 													Grid.Cell(iRow, ic).UserData = blob
 													blob = Nothing
 												Else
-													Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = ""
+													Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = ""
 													Grid.FlexGrid.SetCellImage(iRow + Grid.FlexGrid.Rows.Fixed, ic + 1, Nothing)
 													Grid.Cell(iRow, ic).UserData = Nothing
 												End If
 											Else
 												' Columns without Update keep only the file name,
 												' and nothing is fetched.
-												Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = vd
+												Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = vd
 											End If
 										End If
 									End If
-								Case EasyGrid.Column.FieldTypeEnum.ImageFileName
+								Case EasyGrid.Column.FieldTypeEnum.Document
 									If Grid.Cols(ic).DB_EditorType = 0 Then
 										If IsDBNull(vd) Then
 											Grid.FlexGrid(iRow + Grid.FlexGrid.Rows.Fixed, ic + 1) = ""
 
-											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = Nothing
+											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = Nothing
 											Continue For
 										End If
 
@@ -298,11 +298,11 @@ Partial Module ModFunctionLibs
 											= Mid(sd, 2) & EasyDocument.MessageText1
 										End If
 
-										Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = vd
+										Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = vd
 									Else
 										If IsNull(vd, "", "", False) = "" Then
 											Grid.FlexGrid(iRow + Grid.FlexGrid.Rows.Fixed, ic + 1) = ""
-											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = ""
+											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = ""
 
 											Grid.Cell(iRow, ic).UserData = Nothing
 										Else
@@ -339,7 +339,7 @@ Partial Module ModFunctionLibs
 												Mid(Path.GetExtension(vd), 2) & EasyDocument.MessageText1
 											End If
 
-											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = vd
+											Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = vd
 											If Grid.Cols(ic).Update Then
 												Dim sAttachFilter As String
 												If GetSubStringN(Grid.Cols(ic).DB_TempAttachFilter, "|") = 2 Then
@@ -358,7 +358,7 @@ Partial Module ModFunctionLibs
 									End If
 
 								Case Else
-									Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.Edit, RaiseItemChanged) = vd
+									Grid.Item(iRow, ic, EasyGrid.BufferNameEnum.PrimaryBuffer, RaiseItemChanged) = vd
 
 							End Select
 						End If
@@ -371,7 +371,7 @@ Partial Module ModFunctionLibs
 			If iExistRow = -1 Then
 				If OverWriterCurRow _
 				AndAlso iRow = Grid.Rows.Count - 1 _
-				AndAlso Grid.ItemState(iRow, EasyGrid.BufferNameEnum.Edit) <> EasyGrid.ModifiedStateEnum.Add Then
+				AndAlso Grid.ItemState(iRow, EasyGrid.BufferNameEnum.PrimaryBuffer) <> EasyGrid.ModifiedStateEnum.NewModified Then
 					iRow = Grid.Rows.Insert()
 					Grid.Row = iRow
 				End If
@@ -420,7 +420,7 @@ Partial Module ModFunctionLibs
 	End Sub
 	Public Sub FillGrid(ByVal Grid As EasyGrid, _
 	ByVal QueryID As String, _
-	ByVal SourceStyle As QueryTypeEnum, _
+	ByVal SourceStyle As Win.EasyWhere.QueryTypeEnum, _
 	Optional ByVal GridID As Integer = 0, _
 	Optional ByVal AttachFilter As String = Nothing, _
 	Optional ByVal NotFillCols As String = Nothing, _
@@ -432,14 +432,14 @@ Partial Module ModFunctionLibs
 		Dim qSql As String
 
 		Select Case SourceStyle
-			Case QueryTypeEnum.SingleBillBrowse
+			Case Win.EasyWhere.QueryTypeEnum.BillBase
 				qSql = GetBillBaseSQL(QueryID, True, Nothing)
-			Case QueryTypeEnum.BillDetailForList
+			Case Win.EasyWhere.QueryTypeEnum.BillDetail
 				qSql = GetBillDetailSQL(QueryID, GridID, False)
 				' Only the text before the Where clause found by FindSQLWhere is kept.
-				qSql = Left(qSql, EasyWhere.FindSQLWhere(qSql) - 1)
+				qSql = Strings.Left(qSql, EasyWhere.FindSQLWhere(qSql) - 1)
 
-			Case QueryTypeEnum.SQLBilllList
+			Case Win.EasyWhere.QueryTypeEnum.CustomQuery
 				qSql = GetQuerySQL(CnnMain, QueryID, 1, True)
 		End Select
 

@@ -30,7 +30,7 @@ Partial Friend Module ModFunctionLibs
                         Optional ByVal Modal As FormShowConstants = FormShowConstants.vbModeless, _
                         Optional ByVal OperateMode As OperateModeEnum = OperateModeEnum.Brow, _
                         Optional ByVal BillID As Integer = 0, _
-                        Optional ByVal RecLocateGrid As Easy.Win.EasyGrid.EasyGrid = Nothing, _
+                        Optional ByVal RecLocateGrid As Easy.Win.EasyGrid = Nothing, _
                         Optional ByVal FixedAttachFilter As String = Nothing, _
                         Optional ByVal TempAttachFilter As String = Nothing, _
                         Optional ByVal FormBound As Object = Nothing, _

@@ -12,6 +12,32 @@ Friend Class frmBatchEditGridItem
         AddHandler Me.Load, AddressOf frmBasicItemBatchModi_Load
     End Sub
 
+    ''' <summary>
+    ''' Lists the grid's visible, editable columns, lets rows be picked one by one for the
+    ''' "selected rows" choice, and listens to the basic-data events so a lookup list changed
+    ''' meanwhile is reloaded. The grid's selection mode is put back when the dialog closes.
+    ''' </summary>
+    Private Sub frmBasicItemBatchModi_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim dt As New DataTable
+        dt.Columns.Add("FFieldName", GetType(String))
+        dt.Columns.Add("FCaption", GetType(String))
+        For c As Integer = 0 To Grid.Cols.Count - 1
+            With Grid.Cols(c)
+                If .Visible AndAlso .AllowEditing AndAlso .FieldName <> "" Then
+                    dt.Rows.Add(.FieldName, IIf(.Caption <> "", .Caption, .FieldName))
+                End If
+            End With
+        Next
+        cmbField.DisplayMember = "FCaption"
+        cmbField.ValueMember = "FFieldName"
+        cmbField.DataSource = dt
+
+        Me.Tag = DataWindow.TemplateName
+        SelectionMode = Grid.SelectionMode
+        Grid.SelectionMode = C1.Win.C1FlexGrid.SelectionModeEnum.ListBox
+        BaseEvent = Easy.Win.EasyBase.ModMain.IEventHandler
+    End Sub
+
     Private Sub frmBasicItemBatchModi_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Grid.SelectionMode = SelectionMode
         BaseEvent = Nothing
@@ -73,7 +99,7 @@ Friend Class frmBatchEditGridItem
         If (drTemp IsNot Nothing) Then
             ' A protected field also needs update permission on this template and table; without
             ' it the click returns with no message.
-            If drTemp("FProtect") AndAlso (Not EasyUser.CheckEnabledBillDetailField(DataWindow.TemplateID, Grid.UpdateTableName, strField, EasyUser.Operate2Enum.EasyUpdate)) Then Return
+            If drTemp("FProtect") AndAlso (Not EasyUser.CheckEnabledBillDetailField(DataWindow.TemplateID, Grid.UpdateTableName, strField, Win.EasyUser.Operate2Enum.Edit)) Then Return
 
             If Trim(drTemp("FSrcTable")) = "" Then
                 Select Case drTemp("FFieldType")

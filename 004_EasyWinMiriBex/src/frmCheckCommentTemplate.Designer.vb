@@ -34,7 +34,7 @@ Partial Class frmCheckCommentTemplate
         Me.DataWindow1.DBPrimaryKey = "FBillID"
         Me.DataWindow1.FixedAttachFilter = Nothing
         Me.DataWindow1.Location = New System.Drawing.Point(8, 8)
-        Me.DataWindow1.Modification = Easy.Win.MiriBex.ModificationEnum.Update
+        Me.DataWindow1.Modification = Easy.Win.EasyGrid.ModificationEnum.Update
         Me.DataWindow1.Name = "DataWindow1"
         Me.DataWindow1.Size = New System.Drawing.Size(375, 300)
         Me.DataWindow1.TabIndex = 1

@@ -54,8 +54,8 @@ Friend Class frmCheckCommentTemplate
         DataWindow1.UserPrimaryKey = "FBillID"
         ' DeleteThenInsert is forced to Update, and the user is warned that the template should
         ' use Update to avoid losing data.
-        If DataWindow1.Modification = ModificationEnum.DeleteThenInsert Then
-            DataWindow1.Modification = ModificationEnum.Update
+        If DataWindow1.Modification = EasyGrid.ModificationEnum.DeleteThenInsert Then
+            DataWindow1.Modification = EasyGrid.ModificationEnum.Update
             MsgBox("批注模板及其中的字表的更新模式应当设置为Update模式，否则会造成数据丢失，请到模板中设置！", MsgBoxStyle.Exclamation)
         End If
         DataWindow1.MoveToRecord(BillID)

@@ -108,7 +108,7 @@ Friend Class frmImportGridData2
                 ' Clear every target first, so source columns missing from the scheme end up
                 ' unmapped.
                 For i = 0 To GridDetail.Rows.Count - 1
-                    GridDetail(i, "FTargetColumn") = ""
+                    GridDetail.Item(i, "FTargetColumn") = ""
                 Next
                 ' Stored format: pairs split by two tabs, source and target by one tab, as in
                 ' "Name<tab>Customer<tab><tab>Qty<tab>Amount". SaveProj writes the same format.
@@ -118,7 +118,7 @@ Friend Class frmImportGridData2
                     tmpTargCol = EasyFC.GetSubString(Cols(j), vbTab, 2)
                     tmpRIndex = GridDetail.FindRow(tmpCol, 0, "FSourceColumn", False, True, True)
                     If tmpRIndex >= 0 Then
-                        GridDetail(tmpRIndex, "FTargetColumn") = tmpTargCol
+                        GridDetail.Item(tmpRIndex, "FTargetColumn") = tmpTargCol
                     End If
                 Next
             End If
@@ -166,8 +166,8 @@ Friend Class frmImportGridData2
         If cmbProj.SelectedIndex > 0 Then
             tmpStr = ""
             For i = 0 To GridDetail.Rows.Count - 1
-                If GridDetail(i, "FTargetColumn") <> "" Then
-                    tmpStr = tmpStr & IIf(tmpStr <> "", vbTab & vbTab, "") & GridDetail(i, "FSourceColumn") & vbTab & GridDetail(i, "FTargetColumn")
+                If GridDetail.Item(i, "FTargetColumn") <> "" Then
+                    tmpStr = tmpStr & IIf(tmpStr <> "", vbTab & vbTab, "") & GridDetail.Item(i, "FSourceColumn") & vbTab & GridDetail.Item(i, "FTargetColumn")
                 End If
             Next
             EasyUser.SavePublicValue("MiriBex-Import-u-" & DataName & "-Proj-" & EasyFC.SQLEncode(cmbProj.Text), tmpStr)
@@ -232,8 +232,8 @@ Friend Class frmImportGridData2
                     Dim NewDR As Easy.Win.EasyGrid.RowCollection.Row
                     NewDR = Grid.Rows.Add
                     For i = 0 To GridDetail.Rows.Count - 1
-                        If GridDetail(i, "FSourceColumn") <> "" AndAlso GridDetail(i, "FTargetColumn") <> "" Then
-                            j = GetTargColIndex(GridDetail(i, "FTargetColumn"))
+                        If GridDetail.Item(i, "FSourceColumn") <> "" AndAlso GridDetail.Item(i, "FTargetColumn") <> "" Then
+                            j = GetTargColIndex(GridDetail.Item(i, "FTargetColumn"))
                             If j >= 0 Then
                                 ' GridDetail row i stands for sheet column i, because the header
                                 ' load adds one row per column in order. Sorting, inserting or

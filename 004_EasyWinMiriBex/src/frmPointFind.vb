@@ -96,7 +96,7 @@ Friend Class frmPointFind
         Dim dtFields As DataTable
         Dim i As Integer
         Select Case QueryType
-            Case QueryTypeEnum.Template
+            Case QueryTypeEnum.BillBase
                 ' The caption is FDescript, else FLabelText with a trailing colon removed
                 ' ("Amount:" becomes "Amount"), else FFieldName. QueryID has its quotes doubled so
                 ' it stays inside the SQL literal.
@@ -110,7 +110,7 @@ Friend Class frmPointFind
                     If CBool(dtFields.Rows(i)("FProtect")) AndAlso Not EasyUser.CheckEnabled(dtFields.Rows(i)("FViewableUsers"), 0) Then Continue For
                     Me.cmbField.AddItem(CStr(dtFields.Rows(i)("FCaption")), dtFields.Rows(i)("FFieldName"))
                 Next
-            Case QueryTypeEnum.Detail
+            Case QueryTypeEnum.BillDetail
                 SqlStr = "Select FCaption=case FCaption when '' then case FDescript when '' then FFieldName else FDescript end else FCaption end,FFieldName,FProtect,FViewableUsers" & _
                         " from t_m_ctl_gridcol where FTemplateID='" & Replace(QueryID, "'", "''") & "' And FGridID=" & DetailID & " And FFieldName<>''" & _
                         " Order by FIndex"
@@ -119,7 +119,7 @@ Friend Class frmPointFind
                     If CBool(dtFields.Rows(i)("FProtect")) AndAlso Not EasyUser.CheckEnabled(dtFields.Rows(i)("FViewableUsers"), 0) Then Continue For
                     Me.cmbField.AddItem(CStr(dtFields.Rows(i)("FCaption")), dtFields.Rows(i)("FFieldName"))
                 Next
-            Case QueryTypeEnum.Query
+            Case QueryTypeEnum.CustomQuery
                 ' FQueryType 1 selects query fields and 0 selects report fields; only visible
                 ' output fields are listed.
                 SqlStr = "Select FCaption,FFieldName=case isnull(FFieldAlias,'') when '' then FFieldName else FFieldAlias end from t_r_sql_query_field" & _

@@ -33,15 +33,15 @@ Friend Class frmRetrieveList
                     Case 2
                         .Caption = R("FCaption")
                         If R("FCtlClass") <> "ComboBox" Then
-                            .FieldType = EasyGrid.Column.FieldTypeEnum.MaskEdit
-                            .TextAlign = EasyGrid.Column.AlignEnum.LeftCenter
+                            .FieldType = EasyGrid.Column.FieldTypeEnum.String
+                            .TextAlign = EasyGrid.Column.AlignEnum.Left
                         End If
                     Case 4
                         ' A caption equal to the field name means no description or label text was
                         ' found, so memo columns use FColumnInfo instead.
                         .Caption = IIf(R("FCaption") = R("FFieldName"), R("FColumnInfo"), R("FCaption"))
-                        .FieldType = EasyGrid.Column.FieldTypeEnum.Memo
-                        .TextAlign = EasyGrid.Column.AlignEnum.Centered
+                        .FieldType = EasyGrid.Column.FieldTypeEnum.String
+                        .TextAlign = EasyGrid.Column.AlignEnum.Center
                     Case Else
                         .Caption = R("FCaption")
                         .FieldType = R("FDataType")
@@ -139,7 +139,7 @@ Friend Class frmRetrieveList
         EasyWhere.FilterProjName = FilterProjID
         ' Everything below runs only when the criteria dialog returns True. If the user cancels,
         ' the grid, the status text and the remembered scheme stay as they were.
-        If EasyWhere.GetWhere(pForm.TemplateID, Easy.Win.EasyWhere.QueryTypeEnum.BillManagerList, pForm.FilterParameters, Nothing, False, Nothing) Then
+        If EasyWhere.GetWhere(pForm.TemplateID, Easy.Win.EasyWhere.QueryTypeEnum.BillBase, pForm.FilterParameters, Nothing, False, Nothing) Then
             pForm.stbState.Text = EasyUser.GetLanguageText("Bill.frmRetrieveList.StatusBar.stbState", "正在提取数据...")
             pForm.StatusStrip1.Refresh()
             stbRow.Text = EasyUser.GetLanguageText("Bill.frmRetrieveList.StatusBar.stbState", "正在提取数据...")
@@ -242,7 +242,7 @@ Friend Class frmRetrieveList
     '定位主表当前记录.
     Private Sub cmdLocate_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdLocate.Click
         Dim f As New frmPointFind
-        f.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.BillManagerList
+        f.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.BillBase
         f.QueryID = pForm.TemplateID
         f.Grid = Grid1
         f.ShowDialog()
@@ -271,7 +271,7 @@ Friend Class frmRetrieveList
                 StatusStrip1.Refresh()
                 Dim Str1 As String, Str2 As String
 
-                Str1 = EasyWhere.SetParametersForProj(Easy.Win.EasyWhere.QueryTypeEnum.BillManagerList, pForm.TemplateID, "", _
+                Str1 = EasyWhere.SetParametersForProj(Easy.Win.EasyWhere.QueryTypeEnum.BillBase, pForm.TemplateID, "", _
                                                       FilterProjID, pForm.FilterParameters, "", Str2, "")
                 ' The scheme's SQL is joined with "And", and its description with "并且". The joiner
                 ' is left out when either side is empty.
@@ -322,7 +322,7 @@ Friend Class frmRetrieveList
     End Sub
 
     Private Sub WhereEvent_FilterExpandSetChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyWhere.EventHandler.FilterExpandSetChangedEventArgs) Handles WhereEvent.FilterExpandSetChanged
-        If e.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.BillManagerList AndAlso e.QueryID = pForm.TemplateID Then
+        If e.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.BillBase AndAlso e.QueryID = pForm.TemplateID Then
             '删除所有项目.
             '删除Command.Links
             cmdFilterExpandMenu.CommandLinks.Clear()

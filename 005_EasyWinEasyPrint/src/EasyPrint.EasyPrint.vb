@@ -1,9 +1,9 @@
 Public Class EasyPrint
-    Public Property Connection() As Easy.Win.DB.EasyDBConnection
+    Public Property Connection() As EasyDBConnection
         Get
             Return CnnMain
         End Get
-        Set(ByVal Value As Easy.Win.DB.EasyDBConnection)
+        Set(ByVal Value As EasyDBConnection)
             CnnMain = Value
             ' The user's real name is looked up only when both a connection and a user ID are set.
             ' Whichever of Connection, ConnectionMain or UserID is assigned last triggers the
@@ -11,11 +11,11 @@ Public Class EasyPrint
             If UserID > 0 Then UserName = EasyUser.GetLoginUserRealName(UserID)
         End Set
     End Property
-    Public Property ConnectionMain() As Easy.Win.DB.EasyDBConnection
+    Public Property ConnectionMain() As EasyDBConnection
         Get
             Return CnnMain
         End Get
-        Set(ByVal Value As Easy.Win.DB.EasyDBConnection)
+        Set(ByVal Value As EasyDBConnection)
             CnnMain = Value
             If UserID > 0 Then UserName = EasyUser.GetLoginUserRealName(UserID)
         End Set

@@ -30,6 +30,14 @@ Public Enum PrintTemplateClassEnum
     Basic
     ''' <summary>其他</summary>
     Other
+    ' Spellings the other parts use for the classes above (basic-item cards, bills and exports are
+    ' basic print templates; report grids are report templates).
+    eptcReport = Report
+    Grid = Report
+    BasicItem = Basic
+    BasicItemBill = Basic
+    Card = Basic
+    ExportFormat = Basic
 End Enum
 
 ''' <summary>导出类型</summary>

@@ -134,13 +134,13 @@ L0:
     End Sub
 
     Public Sub ReadProjSetting(ByVal doc As C1PrintDocument, ByVal Cnn As EasyDBConnection, _
-    ByVal ProjName As String, Optional ByRef PaperName As String = "", Optional ByRef PrintName As String = "")
+    Optional ByVal ProjName As String = "默认方案", Optional ByRef PaperName As String = "", Optional ByRef PrintName As String = "")
         Dim ret As Boolean
         Dim Dr As DataRow
         ' With no connection given, a local configuration connection is opened. If that fails, the
         ' method returns and leaves the document settings unchanged.
         If IsNothing(Cnn) Then
-            Dim Cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLNativeClient)
+            Dim Cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SqlClient)
             ret = EasyUser.GetLocalConfigConnection(Cnn1)
             If Not ret Then
                 Cnn1 = Nothing
@@ -199,11 +199,11 @@ L0:
     End Sub
     '为了直接使用Document而做
     Public Sub ReadProjSetting(ByVal doc As System.Drawing.Printing.PrintDocument, ByVal Cnn As EasyDBConnection, _
-ByVal ProjName As String, Optional ByRef PaperName As String = "", Optional ByRef PrintName As String = "")
+Optional ByVal ProjName As String = "默认方案", Optional ByRef PaperName As String = "", Optional ByRef PrintName As String = "")
         Dim ret As Boolean
         Dim Dr As DataRow
         If IsNothing(Cnn) Then
-            Dim Cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLNativeClient)
+            Dim Cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SqlClient)
             ret = EasyUser.GetLocalConfigConnection(Cnn1)
             If Not ret Then
                 Cnn1 = Nothing
@@ -274,7 +274,7 @@ ByVal ProjName As String, Optional ByRef PaperName As String = "", Optional ByRe
     ''' PrintInfo is created only on the first call, so NotSelectPrinters must be set before that
     ''' call. Later changes to it have no effect.
     ''' </summary>
-    Public Sub ReadPrintOption(ByVal Cnn As EasyDBConnection, ByVal ProjName As String)
+    Public Sub ReadPrintOption(ByVal Cnn As EasyDBConnection, Optional ByVal ProjName As String = "默认方案")
         If IsNothing(PrintInfo) Then
             PrintInfo = New PrintInfo(NotSelectPrinters)
         End If

@@ -21,7 +21,7 @@ Partial Friend Module ModPrint
 	''' <param name="FormatedDataWindow">要打印的数据窗体对象</param>
 	''' <returns>仅供内部预览调用传回是否有打印动作</returns>
 	''' <remarks></remarks>
-	Public Function PreviewFormated(ByVal ClassID As PrintTemplateClassEnum, ByVal ParentID As String, ByVal FormatID As String, ByVal AttachPrintID As String, ByVal FormatedDataWindow) As Boolean
+	Public Function PreviewFormated(ByVal ClassID As PrintTemplateClassEnum, ByVal ParentID As String, ByVal FormatID As String, ByVal AttachPrintID As String, ByVal FormatedDataWindow As Object) As Boolean
 		PreviewFormated = False
 		If EasyUser.ClientSN = "" Then
 			If EasyUser.CheckEnabled() >= 0 Then
@@ -131,7 +131,7 @@ Partial Friend Module ModPrint
 		End Try
 		dr = Nothing
 
-		Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.mdb)
+		Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
 		' Without a local config connection only the template settings from the database apply.
 		If EasyUser.GetLocalConfigConnection(cnn) Then
 			ReadProjSetting(doc, cnn, "默认方案", "", "")
@@ -178,7 +178,7 @@ Partial Friend Module ModPrint
 	''' <param name="ShowProgress">可选，是否显示生成进度，缺省为真</param>
 	''' <returns>成功返回真，失败返回假，在控制台应用程序下调用可选的显示窗体参数缺省为假</returns>
 	''' <remarks></remarks>
-	Public Function PrintFormated(ByVal ClassID As PrintTemplateClassEnum, ByVal ParentID As String, ByVal FormatID As String, ByVal AttachPrintID As String, ByVal FormatedDataWindow, Optional ByVal ShowPrinterSettingsDialog As Boolean = True, Optional ByVal ShowProgress As Boolean = True) As Boolean
+	Public Function PrintFormated(ByVal ClassID As PrintTemplateClassEnum, ByVal ParentID As String, ByVal FormatID As String, ByVal AttachPrintID As String, ByVal FormatedDataWindow As Object, Optional ByVal ShowPrinterSettingsDialog As Boolean = True, Optional ByVal ShowProgress As Boolean = True) As Boolean
 		Dim cnn As EasyDBConnection = Nothing
 		' The about dialog is shown only when progress is visible, so calls without UI never block
 		' on it.
@@ -286,7 +286,7 @@ Partial Friend Module ModPrint
 			End Try
 			dr = Nothing
 
-			cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.mdb)
+			cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
 			If EasyUser.GetLocalConfigConnection(cnn) Then
 				ReadProjSetting(doc, cnn, "默认方案", "", "")
 				ReadPrintOption(cnn, "默认方案")

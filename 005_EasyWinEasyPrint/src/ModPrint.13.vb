@@ -93,7 +93,7 @@ Partial Module ModPrint
                 ' A field opts in when its Format starts with the four characters 中文金额. Any text
                 ' after that must be wrapped in one delimiter on each side. For example,
                 ' 中文金额(#0.00) leaves #0.00, which is applied before the conversion.
-                vstrFormat = Left(C1Report.Fields(iCol).Format, 4)
+                vstrFormat = Strings.Left(C1Report.Fields(iCol).Format, 4)
                 If vstrFormat = "中文金额" Then
                     vstrFormat = Mid(C1Report.Fields(iCol).Format, 5)
                     If vstrFormat <> "" Then vstrFormat = Mid(vstrFormat, 2, Len(vstrFormat) - 2)
@@ -169,7 +169,7 @@ Partial Module ModPrint
         If Not C1Report Is Nothing Then
             PrintForm = New frmPreview
             PrintForm.C1PrintPreview1.Document = C1Report.Document
-            Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.ADO)
+            Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
             ' The saved 默认方案 settings are read only when a local config connection is available.
             ' Otherwise the report prints with the settings it already has.
             If EasyUser.GetLocalConfigConnection(Cnn) = True Then
@@ -244,7 +244,7 @@ Partial Module ModPrint
             Else
                 C1Report.Document.PrinterSettings.Copies = CShort(PrintCopies)
             End If
-            Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.ADO)
+            Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
             If EasyUser.GetLocalConfigConnection(Cnn) = True Then
                 ModPrint.ReadProjSetting(ModPrint.doc, Cnn, "默认方案", "", "")
             End If

@@ -60,7 +60,7 @@ Partial Friend Module ModPrint
                             If Not i < 0 Then
                                 ' DBField images hold their bytes in the column; otherwise the
                                 ' column holds a file name on the image server.
-                                If obj.DB_StoreType = DBStoreTypeEnum.DBField Then
+                                If obj.DB_StoreType = EasyImage.StoreTypeEnum.SingleField Then
                                     If Not IsDBNull(RecordSource.Rows(0).Item(obj.DB_FieldName)) Then
                                         obj.StoreFileData = RecordSource.Rows(0).Item(obj.DB_FieldName)
                                         ' A zero-length byte array is treated the same as a DBNull

@@ -131,9 +131,9 @@ Partial Module ModPrint
                 xlWorkSheet.Columns(ColNum + mColOffset).ColumnWidth = Grid.FlexGrid.Cols(i + 1).WidthDisplay / 7
 
                 Select Case Grid.Cols(i).FieldType
-                    Case EasyGrid.Column.FieldTypeEnum.EasyTextBox, EasyGrid.Column.FieldTypeEnum.EasyTextBoxButton
+                    Case EasyGrid.Column.FieldTypeEnum.String, EasyGrid.Column.FieldTypeEnum.String
                         CType(xlWorkSheet.Columns(ColNum + mColOffset), Excel.Range).WrapText = Grid.FlexGrid.Cols(i + 1).Style.WordWrap
-                    Case EasyGrid.Column.FieldTypeEnum.EasyNumTextBox
+                    Case EasyGrid.Column.FieldTypeEnum.Numeric
                         CType(xlWorkSheet.Columns(ColNum + mColOffset), Excel.Range).NumberFormat = Grid.Cols(i).Format
                 End Select
                 ColNum = ColNum + 1
@@ -158,12 +158,12 @@ Partial Module ModPrint
 
         '导出内容...
         '处理临时目录
-        tmpPath = My.Computer.FileSystem.SpecialDirectories.Temp & "\EasyOA\"
+        tmpPath = Global.Easy.Win.EasyUser.My.Computer.FileSystem.SpecialDirectories.Temp & "\EasyOA\"
         If Not IO.Directory.Exists(tmpPath) Then
             IO.Directory.CreateDirectory(tmpPath)
         End If
         '先清除临时下的文件
-        For Each f In My.Computer.FileSystem.GetFiles(tmpPath, FileIO.SearchOption.SearchAllSubDirectories, "*.*")
+        For Each f In Global.Easy.Win.EasyUser.My.Computer.FileSystem.GetFiles(tmpPath, FileIO.SearchOption.SearchAllSubDirectories, "*.*")
             Try
                 IO.File.Delete(f)
             Catch ex As Exception
@@ -182,13 +182,13 @@ Partial Module ModPrint
                 If Grid.Cols(j).Visible Then
                     r = xlWorkSheet.Cells(i + mRowOffset, ColNum + mColOffset)
                     Select Case Grid.Cols(j).FieldType
-                        Case EasyGrid.Column.FieldTypeEnum.EasyImage            '图片
+                        Case EasyGrid.Column.FieldTypeEnum.Image            '图片
                             imgFile = ""
                             img = Grid.FlexGrid.GetCellImage(i + Grid.FlexGrid.Rows.Fixed, j + 1)
                             ' Without synchronous loading, or for list editors, the image already
                             ' in the cell is used. Otherwise a non-empty cell value is needed, and
                             ' the image is downloaded from the server when the cell has none.
-                            If Not Grid.SynLoadImage OrElse Grid.Cols(j).DB_EditorType = EasyGrid.Column.EditorTypeEnum.List Then
+                            If Not Grid.SynLoadImage OrElse Grid.Cols(j).DB_EditorType = EasyGrid.Column.EditorTypeEnum.Standard Then
                                 If Not img Is Nothing Then
                                     ' A GUID name keeps the image files of different cells from
                                     ' overwriting each other.
@@ -196,12 +196,12 @@ Partial Module ModPrint
                                     img.Save(imgFile, ImageFormat.Jpeg)
                                 End If
                             Else
-                                If Grid.Item(i, j, EasyGrid.BufferNameEnum.Buffer, True) <> "" Then
+                                If Grid.Item(i, j, EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "" Then
                                     If Not img Is Nothing Then
                                         imgFile = tmpPath & System.Guid.NewGuid.ToString & ".jpg"
                                         img.Save(imgFile, ImageFormat.Jpeg)
                                     Else
-                                        f = GetSubString(Grid.Cols(j).DB_TempAttachFilter, "|", 1) & "/" & Grid.Item(i, j, EasyGrid.BufferNameEnum.Buffer, True)
+                                        f = GetSubString(Grid.Cols(j).DB_TempAttachFilter, "|", 1) & "/" & Grid.Item(i, j, EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                         imgFile = tmpPath & System.Guid.NewGuid.ToString & ".jpg"
                                         DownloadServerFile(CnnMain, f, imgFile)
                                     End If
@@ -218,7 +218,7 @@ Partial Module ModPrint
                             If ExportDisplayText Then
                                 r.Value = Grid.ItemDisplay(i, j)
                             Else
-                                r.Value = Grid.Item(i, j, EasyGrid.BufferNameEnum.Buffer, True)
+                                r.Value = Grid.Item(i, j, EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                             End If
                     End Select
                     ColNum = ColNum + 1

@@ -469,7 +469,7 @@ Partial Module ModPrint
                                 DocStyle.Borders.Bottom.WidthPt = 1
                                 ' Extra 2 units keep the bottom line clear of the text.
                                 ObjH = ObjH + 2
-                            Case EasyTextBox.BorderStyleEnum.Sunken3D
+                            Case EasyTextBox.BorderStyleEnum.Fixed3D
                         End Select
                     End If
 
@@ -542,7 +542,7 @@ Partial Module ModPrint
                                 DocStyle.Borders.AllEmpty = False
                             Case EasyTextBox.BorderStyleEnum.FixedBottomLine
                                 DocStyle.Borders.Bottom.WidthPt = 1
-                            Case EasyTextBox.BorderStyleEnum.Sunken3D
+                            Case EasyTextBox.BorderStyleEnum.Fixed3D
                         End Select
                     End If
                     For i = 0 To rbo.RadioButtons.Count - 1
@@ -701,7 +701,7 @@ Partial Module ModPrint
 
                     ' RenderDirectLine takes end coordinates, so ObjW and ObjH hold the end point
                     ' here, not a size.
-                    If oo.LineStyle = Line.LineStyleEnum.Horizon Then
+                    If oo.LineStyle = Line.LineStyleEnum.Horizontal Then
                         ObjW = CInt(oo.Width / rt + LastLeft)
                         ObjH = LastTop
                     Else
@@ -713,7 +713,7 @@ Partial Module ModPrint
                     ld = New LineDef(oo.BorderColor, oo.BorderWidth)
                     If oo.DashStyle = System.Drawing.Drawing2D.DashStyle.Solid Then
                         blk = doc.RenderDirectLine(LastLeft, LastTop, ObjW, ObjH, ld)
-                    ElseIf oo.LineStyle = Line.LineStyleEnum.Horizon Then
+                    ElseIf oo.LineStyle = Line.LineStyleEnum.Horizontal Then
                         DashX = LastLeft
                         ' Every non-solid style prints the same pattern: 5-unit dashes every 10
                         ' units. A remainder shorter than 5 is not drawn. Example: from 0 to 23,

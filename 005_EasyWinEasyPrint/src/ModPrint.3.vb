@@ -134,7 +134,7 @@ Partial Module ModPrint
 										style.Borders.AllEmpty = False
 									Case EasyTextBox.BorderStyleEnum.Fixed3D
 										style.Borders.Bottom.WidthPt = 1
-									Case EasyTextBox.BorderStyleEnum.Flat
+									Case EasyTextBox.BorderStyleEnum.FixedSingle
 								End Select
 							End If
 							objtop = objtopM + tmpobj.TextBox.Top / rt
@@ -208,7 +208,7 @@ Partial Module ModPrint
 										' Fixed3D grows the height by 2 to make room for the 1 pt
 										' bottom rule.
 										objheight = objheight + 2
-									Case EasyTextBox.BorderStyleEnum.Flat
+									Case EasyTextBox.BorderStyleEnum.FixedSingle
 								End Select
 							End If
 							objtext = "□" & tmpobj.Text
@@ -267,7 +267,7 @@ Partial Module ModPrint
 									style.Borders.AllEmpty = False
 								Case EasyRadioButton.BorderStyleEnum.Fixed3D
 									style.Borders.Bottom.WidthPt = 1
-								Case EasyRadioButton.BorderStyleEnum.Flat
+								Case EasyRadioButton.BorderStyleEnum.FixedSingle
 							End Select
 						End If
 						' Each option is checked on its own, so one group can be split across
@@ -367,7 +367,7 @@ Partial Module ModPrint
 							' RenderDirectLine takes two end points, so objwidth and objheight now
 							' hold x2 and y2. Traverse is horizontal (same y); otherwise the line
 							' is vertical (same x).
-							If tmpobj.LineStyle = Input.Line.LineStyleEnum.Traverse Then
+							If tmpobj.LineStyle = Input.Line.LineStyleEnum.Horizontal Then
 								objwidth = tmpobj.Width / rt + objleft
 								objheight = objtop
 							Else
@@ -377,7 +377,7 @@ Partial Module ModPrint
 							Dim ld As New LineDef(If(tmpobj.BorderColor, forecolor), tmpobj.BorderWidth)
 							If tmpobj.DashStyle = Drawing2D.DashStyle.Solid Then
 								dr = doc.RenderDirectLine(objleft, objtop, objwidth, objheight, ld)
-							ElseIf tmpobj.LineStyle = Input.Line.LineStyleEnum.Traverse Then
+							ElseIf tmpobj.LineStyle = Input.Line.LineStyleEnum.Horizontal Then
 								dashX = objleft
 								' Dashes are 5 units long every 10 units. From 100 to 130 this
 								' draws 100-105, 110-115 and 120-125; a dash that would pass the

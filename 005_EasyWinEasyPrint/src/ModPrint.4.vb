@@ -203,10 +203,10 @@ Partial Module ModPrint
                         '边界<<
                         If Not PrintInfo.CoverPrint Then
                             Select Case o.BorderStyle
-                                Case EasyTextBox.BorderStyleEnum.None_
-                                Case EasyTextBox.BorderStyleEnum.Box
+                                Case EasyTextBox.BorderStyleEnum.None
+                                Case EasyTextBox.BorderStyleEnum.FixedSingle
                                     defstyle.Borders.AllEmpty = False
-                                Case EasyTextBox.BorderStyleEnum.Bottom
+                                Case EasyTextBox.BorderStyleEnum.FixedBottomLine
                                     defstyle.Borders.Bottom.WidthPt = 1
                                 Case EasyTextBox.BorderStyleEnum.Fixed3D
                             End Select
@@ -252,7 +252,7 @@ Partial Module ModPrint
                                         ' drops its bottom border when more lines follow. Middle
                                         ' lines drop both top and bottom. The last line keeps only
                                         ' its bottom. Together the lines form one box.
-                                        Case EasyTextBox.BorderStyleEnum.Box, EasyTextBox.BorderStyleEnum.Bottom
+                                        Case EasyTextBox.BorderStyleEnum.FixedSingle, EasyTextBox.BorderStyleEnum.FixedBottomLine
                                             If (n = 0) Then
                                                 If CType(o, EasyTextBox).TextBox.Lines.Length > 1 Then defstyle.Borders.Bottom.WidthPt = 0
                                             ElseIf n < CType(o, EasyTextBox).TextBox.Lines.Length - 1 Then
@@ -375,10 +375,10 @@ Partial Module ModPrint
                         '调整边界
                         If Not PrintInfo.CoverPrint Then
                             Select Case o.BorderStyle
-                                Case EasyTextBox.BorderStyleEnum.None_
-                                Case EasyTextBox.BorderStyleEnum.Box
+                                Case EasyTextBox.BorderStyleEnum.None
+                                Case EasyTextBox.BorderStyleEnum.FixedSingle
                                     defstyle.Borders.AllEmpty = False
-                                Case EasyTextBox.BorderStyleEnum.Bottom
+                                Case EasyTextBox.BorderStyleEnum.FixedBottomLine
                                     defstyle.Borders.Bottom.WidthPt = 1
                                     ' With a bottom border, the cell is 2 units taller so the
                                     ' border is not drawn over the text.
@@ -446,10 +446,10 @@ Partial Module ModPrint
                         '调整边界
                         If Not PrintInfo.CoverPrint Then
                             Select Case rad.BorderStyle
-                                Case EasyRadioButton.BorderStyleEnum.None_
-                                Case EasyRadioButton.BorderStyleEnum.Box
+                                Case EasyRadioButton.BorderStyleEnum.None
+                                Case EasyRadioButton.BorderStyleEnum.FixedSingle
                                     defstyle.Borders.AllEmpty = False
-                                Case EasyRadioButton.BorderStyleEnum.Bottom
+                                Case EasyRadioButton.BorderStyleEnum.FixedBottomLine
                                     defstyle.Borders.Bottom.WidthPt = 1
                                 Case EasyRadioButton.BorderStyleEnum.Fixed3D
                             End Select

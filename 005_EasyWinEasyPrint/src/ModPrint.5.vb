@@ -7,7 +7,7 @@ Imports C1.Win.C1FlexGrid.Util
 Partial Module ModPrint
 
 
-    Public Property doc As C1.C1PrintDocument.C1PrintDocument
+    ' doc is declared once, WithEvents, in ModPrint.vb
 
     Public Function GenerateTable(ByVal Grid As EasyGrid, ByRef CurRow As Integer, ByVal rows As Integer, ByVal GridInfo As GridInfo, ByVal Left As Integer, ByVal Top As Integer) As C1.C1PrintDocument.RenderTable
         Static GenerateTableName As String = ""

@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic.ControlChars
 Partial Module ModPrint
 
 #Region "变量定义 "
-    Public Property doc As C1.C1PrintDocument.C1PrintDocument
+    ' doc is declared once, WithEvents, in ModPrint.vb
 #End Region
 
 #Region "一行一行的打印grid内容 "
@@ -168,7 +168,7 @@ Partial Module ModPrint
                                             ' The field type is read from Grid.Cols at lCol - 1,
                                             ' while the image and data come from FlexGrid column
                                             ' lCol.
-                                            If Grid.Cols(lCol - 1).FieldType = EasyGrid.Column.FieldTypeEnum._属于外码信息文本框 OrElse Grid.Cols(lCol - 1).FieldType = EasyGrid.Column.FieldTypeEnum.图像文本框 OrElse Grid.Cols(lCol - 1).FieldType = EasyGrid.Column.FieldTypeEnum.图像文件 Then
+                                            If Grid.Cols(lCol - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image OrElse Grid.Cols(lCol - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image OrElse Grid.Cols(lCol - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image Then
 
                                                 ' With no image the cell is left without text, but
                                                 ' L0 still applies the column font and colours.

@@ -167,9 +167,9 @@ Partial Module ModPrint
                                     ' FlexGrid column j is matched against Grid.Cols(j - 1), so
                                     ' column 0 never takes the image path. Image cells skip the
                                     ' text below but still get the column font and colours.
-                                    If Grid.Cols(j - 1).FieldType = EasyGrid.Column.FieldTypeEnum.ImageCombo OrElse _
+                                    If Grid.Cols(j - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image OrElse _
                                         Grid.Cols(j - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image OrElse _
-                                        Grid.Cols(j - 1).FieldType = EasyGrid.Column.FieldTypeEnum.BoundImage Then
+                                        Grid.Cols(j - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image Then
                                         If Grid.FlexGrid.GetCellImage(Ri, j) IsNot Nothing Then
                                             RenderTable.Body.Cell(k, ColCount).Style.BackgroundImage = Grid.FlexGrid.GetCellImage(Ri, j)
                                             With RenderTable.Body.Cell(k, ColCount).Style.BackgroundImageAlign

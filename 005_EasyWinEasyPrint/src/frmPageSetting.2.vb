@@ -20,7 +20,7 @@ Partial Friend Class frmPageSetting
         Dim col As GridColInfo
         Dim iRow As Integer
         Dim li As InfoItem
-        Dim Grd As EasyGrid.EasyGrid = CType(GridInfo.Grd, EasyGrid.EasyGrid)
+        Dim Grd As EasyGrid = CType(GridInfo.Grd, EasyGrid)
         Dim AutoSizeFlag As Boolean = Grd.PrintAutoWidth
         Dim RowIndex As Integer
         Dim O_W As Integer = 0 '原始宽度
@@ -375,7 +375,7 @@ Partial Friend Class frmPageSetting
         Dim fd As FontDialog = New FontDialog
         Dim cvFont As New FontConverter
         Dim GridInfo As GridInfo = CType(ModPrint.GridInfoList.item(GridID).Tag, GridInfo)
-        Dim Grd As EasyGrid.EasyGrid = CType(GridInfo.Grd, EasyGrid.EasyGrid)
+        Dim Grd As EasyGrid = CType(GridInfo.Grd, EasyGrid)
         With grdList.Rows(grdList.Row)
             fd.Font = lblBodyFont.Font
             txtFontDemo.Font = fd.Font

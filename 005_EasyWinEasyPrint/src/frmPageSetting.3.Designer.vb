@@ -31,7 +31,7 @@ Partial Class frmPageSetting
         Me.cmbPrinter = New System.Windows.Forms.ComboBox
         Me.Label22 = New System.Windows.Forms.Label
         Me.TabOption = New C1.Win.C1Command.C1DockingTabPage
-        Me.grdItem = New Easy.Win.EasyGrid.EasyGrid
+        Me.grdItem = New Easy.Win.EasyGrid
         Me.btnDefault = New System.Windows.Forms.Button
         Me.GroupBox3 = New System.Windows.Forms.GroupBox
         Me.ckRedirect = New System.Windows.Forms.CheckBox
@@ -58,7 +58,7 @@ Partial Class frmPageSetting
         Me.Label8 = New System.Windows.Forms.Label
         Me.txtText = New System.Windows.Forms.TextBox
         Me.TabGrid = New C1.Win.C1Command.C1DockingTabPage
-        Me.grdList = New Easy.Win.EasyGrid.EasyGrid
+        Me.grdList = New Easy.Win.EasyGrid
         Me.GBItem = New System.Windows.Forms.GroupBox
         Me.Label13 = New System.Windows.Forms.Label
         Me.numGridLineWidth = New System.Windows.Forms.NumericUpDown
@@ -95,13 +95,13 @@ Partial Class frmPageSetting
         Me.btnGrdExport = New System.Windows.Forms.Button
         Me.ckGrdRepeatHeaderDoc = New System.Windows.Forms.CheckBox
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer
-        Me.grdSimulation = New Easy.Win.EasyGrid.EasyGrid
+        Me.grdSimulation = New Easy.Win.EasyGrid
         Me.PropGrid = New C1.Win.C1FlexGrid.C1FlexGrid
         Me.TabHelp = New C1.Win.C1Command.C1DockingTabPage
         Me.TextBox1 = New System.Windows.Forms.TextBox
         Me.lblBodyFont = New System.Windows.Forms.Label
         Me.lblHeaderFont = New System.Windows.Forms.Label
-        Me.EasyGrid1 = New Easy.Win.EasyGrid.EasyGrid
+        Me.EasyGrid1 = New Easy.Win.EasyGrid
         Me.btnOk = New System.Windows.Forms.Button
         Me.btnCancel = New System.Windows.Forms.Button
         Me.lblCurLeft = New System.Windows.Forms.Label

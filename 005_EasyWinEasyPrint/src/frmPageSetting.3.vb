@@ -294,13 +294,13 @@ Partial Friend Class frmPageSetting
         R.item("FSeperateLine", True) = ckSeperateLine.Checked
     End Sub
 
-    Private Sub numGridLineWidth_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub numGridLineWidth_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles numGridLineWidth.ValueChanged
         Dim R As EasyGrid.RowCollection.Row
         R = grdList.Rows(grdList.Row)
         R.item("FGridLineWidth", True) = numGridLineWidth.Value
     End Sub
 
-    Private Sub cmbPrinter_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbPrinter_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbPrinter.SelectedIndexChanged
         Dim PrintSetting As PrinterSettings
         PrintSetting = New PrinterSettings         '打印设置
 
@@ -327,15 +327,15 @@ Partial Friend Class frmPageSetting
         PrintSetting = Nothing
     End Sub
 
-    Private Sub txtmarginsLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtmarginsLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtmarginsLeft.Click, txtmarginsTop.Click, txtmarginsRight.Click, txtmarginsBottom.Click
         ' Late-bound call, so any control wired here must expose SelectAll.
         sender.SelectAll()
     End Sub
-    Private Sub txtmarginsLeft_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtmarginsLeft_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtmarginsLeft.Enter, txtmarginsTop.Enter, txtmarginsRight.Enter, txtmarginsBottom.Enter
         sender.SelectAll()
     End Sub
 
-    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         EasyUser.Help(Me, "EasyPrint", Me.Name, PrintID, Me.Text)
     End Sub
 

@@ -97,7 +97,7 @@ Friend Class frmProjMgr
 
                 ' False means this name already exists for the PrintID; on overwrite the old
                 ' scheme is deleted before being saved again, and its tree node already exists.
-                If ModMain.EasyUser.IsUnique(CNNLocal, "t_print_proj", "FPrintID", ModPrint.PrintID, Easy.Win.EasyUser.DBKeyAddOrEdit.KeyForAdd, "", "FProjName='" & SqlText(ProjName) & "'", "", Easy.Win.EasyUser.DBKeyDataType.DT_String) = False Then
+                If ModMain.EasyUser.IsUnique(CNNLocal, "t_print_proj", "FPrintID", ModPrint.PrintID, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FProjName='" & SqlText(ProjName) & "'", "", Easy.Win.EasyUser.DBKeyDataType.String) = False Then
                     If MsgBox(ModMain.EasyUser.GetLanguageText("Print.frmProjMgr.Prompt1", "该打印方案名称已存在，是否覆盖？"), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, ModMain.EasyUser.GetLanguageText("MsgBoxTitle", "提示")) <> MsgBoxResult.Yes Then Exit Sub
                     ModPrint.DeleteProj(CNNLocal, ProjName)
                 Else
@@ -110,7 +110,7 @@ Friend Class frmProjMgr
                 ModPrint.SaveProj(Me.C1Prev, CNNLocal, ProjName)
             End If
         Else  'ProjType=1 '共享方案
-            If ModMain.EasyUser.IsUnique(ModMain.CnnMain, "t_print_proj", "FPrintID", ModPrint.PrintID, Easy.Win.EasyUser.DBKeyAddOrEdit.KeyForAdd, "", "FProjName='" & SqlText(ProjName) & "'", "", Easy.Win.EasyUser.DBKeyDataType.DT_String) = False Then
+            If ModMain.EasyUser.IsUnique(ModMain.CnnMain, "t_print_proj", "FPrintID", ModPrint.PrintID, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FProjName='" & SqlText(ProjName) & "'", "", Easy.Win.EasyUser.DBKeyDataType.String) = False Then
                 If MsgBox(ModMain.EasyUser.GetLanguageText("Print.frmProjMgr.Prompt1", "该打印方案名称已存在，是否覆盖？"), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, ModMain.EasyUser.GetLanguageText("MsgBoxTitle", "提示")) <> MsgBoxResult.Yes Then Exit Sub
                 ModPrint.DeleteProj(ModMain.CnnMain, ProjName)
             Else
@@ -230,7 +230,7 @@ Friend Class frmProjMgr
             If ModMain.EasyUser.GetLocalConfigConnection(CNNLocal) Then
                 ' KeyForEdit with the current name lets the unchanged name pass, and the filter
                 ' limits the check to this PrintID.
-                If ModMain.EasyUser.IsUnique(CNNLocal, "t_print_proj", "FProjName", strNewProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.KeyForEdit, Me.TreeView1.SelectedNode.Text, "FPrintID='" & SqlText(ModPrint.PrintID) & "'", ModMain.EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.DT_String) Then
+                If ModMain.EasyUser.IsUnique(CNNLocal, "t_print_proj", "FProjName", strNewProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, Me.TreeView1.SelectedNode.Text, "FPrintID='" & SqlText(ModPrint.PrintID) & "'", ModMain.EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.String) Then
                     ' All six tables are keyed by FPrintID and FProjName and are renamed together
                     ' so none keeps rows under the old name. SelectedNode.Text is still the old
                     ' name here.
@@ -244,7 +244,7 @@ Friend Class frmProjMgr
                 End If
             End If
         ElseIf Me.TreeView1.SelectedNode.Parent Is Me.TreeView1.Nodes(1) Then
-            If ModMain.EasyUser.IsUnique(ModMain.CnnMain, "t_print_proj", "FProjName", strNewProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.KeyForEdit, Me.TreeView1.SelectedNode.Text, "FPrintID='" & SqlText(ModPrint.PrintID) & "'", ModMain.EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.DT_String) Then
+            If ModMain.EasyUser.IsUnique(ModMain.CnnMain, "t_print_proj", "FProjName", strNewProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, Me.TreeView1.SelectedNode.Text, "FPrintID='" & SqlText(ModPrint.PrintID) & "'", ModMain.EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.String) Then
                 ModMain.CnnMain.Execute("Update t_print_proj set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")
                 ModMain.CnnMain.Execute("Update t_print_option set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")
                 ModMain.CnnMain.Execute("Update t_print_item set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")

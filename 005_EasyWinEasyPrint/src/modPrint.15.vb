@@ -49,7 +49,7 @@ Partial Module ModPrint
         ' Cleared on every call so a printer name left from an earlier print does not carry over.
         PrinterNameSendTo = ""
         ' Returns before the splash or report exist, so there is nothing to dispose on this path.
-        If PrinterSettings.InstalledPrinters.Count = 0 Then
+        If Printing.PrinterSettings.InstalledPrinters.Count = 0 Then
             MsgBox(EasyUser.GetLanguageText("Print.frmPrint.StrFolder.Prompt3", "没有安装打印机！"), vbExclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             Exit Sub
         End If

@@ -199,9 +199,9 @@ Partial Module ModPrint
                     ' The first row on a page fixes the sort value for the whole page.
                     If CurRow = FirstRow Then
                         'print page head
-                        SortColValue = Grid.Item(FirstRow, SortCol, EasyGrid.BufferNameEnum.Current, True)
+                        SortColValue = Grid.Item(FirstRow, SortCol, EasyGrid.BufferNameEnum.PrimaryBuffer, True)
 
-                    ElseIf CurRow < Grid.Rows.Count AndAlso SortColValue <> Grid.Item(CurRow, SortCol, EasyGrid.BufferNameEnum.Current, True) Then
+                    ElseIf CurRow < Grid.Rows.Count AndAlso SortColValue <> Grid.Item(CurRow, SortCol, EasyGrid.BufferNameEnum.PrimaryBuffer, True) Then
                         ' A new sort value ends the page. It is padded with blank rows first, and
                         ' CurRow is not advanced, so that row starts the next page.
                         For IDbtTemp = 0 To RowsInThisPage - RowsInThisPartPage - 1
@@ -245,7 +245,7 @@ Partial Module ModPrint
                             If FirstRowOfSummery < 0 Or CurRow < FirstRowOfSummery Then
                                 ' Grid.Cols is read at col - 1 throughout this routine for
                                 ' FlexGrid column col.
-                                If col > 0 AndAlso (Grid.Cols(col - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image OrElse Grid.Cols(col - 1).FieldType = EasyGrid.Column.FieldTypeEnum.ImageFile OrElse Grid.Cols(col - 1).FieldType = EasyGrid.Column.FieldTypeEnum.ImageUrl) Then
+                                If col > 0 AndAlso (Grid.Cols(col - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image OrElse Grid.Cols(col - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image OrElse Grid.Cols(col - 1).FieldType = EasyGrid.Column.FieldTypeEnum.Image) Then
                                     If FlexGrid.GetCellImage(k, col) IsNot Nothing Then
                                         RenderTable.Body.Cell(i, j).Style.BackgroundImage = FlexGrid.GetCellImage(k, col)
                                         BackImageAlign = RenderTable.Body.Cell(i, j).Style.BackgroundImageAlign

@@ -27,7 +27,7 @@ Partial Class AlarmData
         Me.btnGridSet = New System.Windows.Forms.Button
         Me.btnOpen = New System.Windows.Forms.Button
         Me.btnPrint = New System.Windows.Forms.Button
-        Me.Grid = New Easy.Win.EasyGrid.EasyGrid
+        Me.Grid = New Easy.Win.EasyGrid
         Me.SplitContainer1.Panel1.SuspendLayout()
         Me.SplitContainer1.Panel2.SuspendLayout()
         Me.SplitContainer1.SuspendLayout()
@@ -142,7 +142,7 @@ Partial Class AlarmData
     Friend WithEvents btnGridSet As System.Windows.Forms.Button
     Friend WithEvents btnOpen As System.Windows.Forms.Button
     Friend WithEvents btnPrint As System.Windows.Forms.Button
-    Friend WithEvents Grid As Easy.Win.EasyGrid.EasyGrid
+    Friend WithEvents Grid As Easy.Win.EasyGrid
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents AlarmItem1 As Easy.Win.EasyReport.AlarmItem
 

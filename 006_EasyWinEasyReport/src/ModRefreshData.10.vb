@@ -90,7 +90,7 @@ Partial Friend Module ModRefreshData
 	End Function
 	
 	'@Method: 取设置关联报表时用于在第一次显示过滤器时加载默认值的SQL
-	Public Function SetRelReportInitFilter(ByVal strSQL As String, ByVal Parameters As ParameterCollection, ByVal Grid As Win.EasyGrid.EasyGrid, ByVal AttachFilter As String, ByVal Descript As Boolean) As String
+	Public Function SetRelReportInitFilter(ByVal strSQL As String, ByVal Parameters As ParameterCollection, ByVal Grid As Win.EasyGrid, ByVal AttachFilter As String, ByVal Descript As Boolean) As String
 		Dim temp As String
 		Dim i1, i2, i3, i4 As Integer
 		Dim Row As Object
@@ -134,7 +134,7 @@ Partial Friend Module ModRefreshData
 					
 					If Row >= 0 And Row < Grid.Rows.Count Then
 						If Grid.Cols.IndexOf(Col, True) >= 0 Then
-							temp = Grid.Item(Row, Col, Win.EasyGrid.EasyGrid.BufferNameEnum.Primary, True)
+							temp = Grid.Item(Row, Col, Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)
 							strSQL = Left(strSQL, i1 - 1) & temp & Mid(strSQL, i2 + 2)
 						Else
 							MsgBox("没有定义的表格列：" & Col & "，请修改关联设置！", MsgBoxStyle.OKOnly Or MsgBoxStyle.Exclamation, "提示")

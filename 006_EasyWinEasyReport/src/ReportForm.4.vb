@@ -463,7 +463,7 @@ Partial Public Class ReportForm
                 End If
                 If Me.HasFilterParas = True OrElse Not Me.FilterQueryID = "" Then
                     '清空过滤方案的默认方案
-                    Dim cnn As New DB.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConnection)
+                    Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConnection)
                     ' This removes the stored default scheme rows for this report's filter ID,
                     ' "w-<type>-<ReportID>". Errors are swallowed so a failing local store does
                     ' not stop the form from loading. The connection is disposed whether or not it

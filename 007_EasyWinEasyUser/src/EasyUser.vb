@@ -22,7 +22,7 @@ Public Class EasyUser
         ModMain.m_DBConnectionType = DBConnectionType
         ' For AccessODBC the DB user becomes "Admin" at construction. Set DBUser afterwards to
         ' use another account.
-        If ModMain.m_DBConnectionType = EasyDBConnection.ConnectionTypeEnum.AccessODBC Then m_DBUser = "Admin"
+        If ModMain.m_DBConnectionType = EasyDBConnection.ConnectionTypeEnum.Odbc Then m_DBUser = "Admin"
     End Sub
 
     Public Sub New(ByVal DBConnectionKeepType As EasyDBConnection.ConnectionKeepTypeEnum)
@@ -34,7 +34,7 @@ Public Class EasyUser
     Public Sub New(ByVal DBConnectionType As EasyDBConnection.ConnectionTypeEnum, ByVal DBConnectionKeepType As EasyDBConnection.ConnectionKeepTypeEnum)
         ModMain.m_DBConnectionType = DBConnectionType
         ModMain.m_DBConnectionKeepType = DBConnectionKeepType
-        If ModMain.m_DBConnectionType = EasyDBConnection.ConnectionTypeEnum.AccessODBC Then m_DBUser = "Admin"
+        If ModMain.m_DBConnectionType = EasyDBConnection.ConnectionTypeEnum.Odbc Then m_DBUser = "Admin"
     End Sub
 
 
@@ -990,7 +990,7 @@ Public Class EasyUser
 
     '连接的数据库引擎
     Public Function GetSqlConnectionString(ByVal DBConnectionType As EasyDBConnection.ConnectionTypeEnum, ByVal DBServer As String, ByVal DBUser As String, ByVal DBPWD As String, ByVal ConnectType As SQLConnectType, ByVal DBName As String) As String
-        If EasyDBConnection.ConnectionTypeEnum.SqlADO = DBConnectionType Then
+        If EasyDBConnection.ConnectionTypeEnum.WebService = DBConnectionType Then
             ' For SqlADO the DBServer argument becomes the leading part of the string, and
             ' only database and pwd are appended. DBUser and ConnectType are not used.
             ' Example: DBServer X, DBName Acc01 and DBPWD p give "X;database=Acc01;pwd=p".

@@ -53,4 +53,20 @@ Partial Friend Class FrmFunctionSet
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' The list with ID put in (Checked) or taken out of its part: users (Type 1) before the ';', groups after it.
+    ''' </summary>
+    Private Function BuildUserList(ByVal List As String, ByVal ID As Integer, ByVal Type As Integer, ByVal Checked As Boolean) As String
+        Dim Part(1) As String
+        Part(0) = EasyFC.GetSubString(List & "", ";", 1)
+        Part(1) = EasyFC.GetSubString(List & "", ";", 2)
+        Dim IDs As New List(Of String)
+        For Each s As String In Split(Part(IIf(Type = 1, 0, 1)), ",")
+            If Trim(s) <> "" AndAlso Val(s) <> ID Then IDs.Add(Trim(s))
+        Next
+        If Checked Then IDs.Add(CStr(ID))
+        Part(IIf(Type = 1, 0, 1)) = Join(IDs.ToArray(), ",")
+        Return Part(0) & ";" & Part(1)
+    End Function
+
 End Class

@@ -348,7 +348,7 @@ Partial Friend Class FrmFunctionSet
         Dim Node As TreeNode
         Dim tvwBasicNode As New TreeView()
         tvwBasicNode.Visible = False
-        tvwBasicNode.BorderStyle = BorderStyle.FixedSingle
+        tvwBasicNode.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         tvwBasicNode.CheckBoxes = True
         tvwBasicNode.ImageList = ImageListBasicNode
         ' Single quotes are doubled so ItemClassID stays inside the SQL string literal.

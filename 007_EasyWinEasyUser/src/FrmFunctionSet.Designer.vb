@@ -12,7 +12,7 @@ Partial Class FrmFunctionSet
         Me.TabControl1 = New C1.Win.C1Command.C1DockingTab
         Me.tbpBase = New C1.Win.C1Command.C1DockingTabPage
         Me.Panel3 = New System.Windows.Forms.Panel
-        Me.flxgrdBase = New Easy.Win.EasyGrid.EasyGrid
+        Me.flxgrdBase = New Easy.Win.EasyGrid
         Me.chkBaseAllCheckable = New System.Windows.Forms.CheckBox
         Me.chkBaseAllable = New System.Windows.Forms.CheckBox
         Me.chkBaseAllViewable = New System.Windows.Forms.CheckBox
@@ -28,7 +28,7 @@ Partial Class FrmFunctionSet
         Me.chkGroupAllEditable = New System.Windows.Forms.CheckBox
         Me.tbpBill = New C1.Win.C1Command.C1DockingTabPage
         Me.Panel2 = New System.Windows.Forms.Panel
-        Me.flxgrdBill = New Easy.Win.EasyGrid.EasyGrid
+        Me.flxgrdBill = New Easy.Win.EasyGrid
         Me.chkBillAllViewable = New System.Windows.Forms.CheckBox
         Me.chkBillAllDoable = New System.Windows.Forms.CheckBox
         Me.chkBillAllable = New System.Windows.Forms.CheckBox
@@ -39,7 +39,7 @@ Partial Class FrmFunctionSet
         Me.ImageListBill = New System.Windows.Forms.ImageList(Me.components)
         Me.tbpReport = New C1.Win.C1Command.C1DockingTabPage
         Me.Panel1 = New System.Windows.Forms.Panel
-        Me.flxgrdReport = New Easy.Win.EasyGrid.EasyGrid
+        Me.flxgrdReport = New Easy.Win.EasyGrid
         Me.chkReportAllViewable = New System.Windows.Forms.CheckBox
         Me.Splitter2 = New System.Windows.Forms.Splitter
         Me.tvwReportGroup = New System.Windows.Forms.TreeView

@@ -11,7 +11,7 @@ Imports Microsoft.Win32
 Friend Class FrmLoginSQLCenter
     Dim dt_DB As DataTable
     Dim LoginUserName As String = m_LoginUserName
-    Dim dpi As Integer = Registry.CurrentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics").GetValue("AppliedDPI")
+    Dim dpi As Integer = Registry.CurrentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics")?.GetValue("AppliedDPI")
     Dim rt As Double = IIf((dpi > 96), dpi, 96) / 96.0
 
     Public Sub New()
@@ -529,7 +529,7 @@ Friend Class FrmLoginSQLCenter
     End Sub
 
     Private Sub FrmLoginSQLCenter_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
-        If FrmFlash IsNot Nothing Then FrmFlash.Hide()
+        If m_FrmFlash IsNot Nothing Then m_FrmFlash.Hide()
     End Sub
 
 End Class

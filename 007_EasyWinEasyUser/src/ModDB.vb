@@ -105,64 +105,25 @@ Friend Module ModDB
 
     Private LocalConfigErr_Prompt As Boolean
 
+    ''' <summary>
+    ''' The local settings store EasyConfig.Inf beside the program, kept in SQLite here (the connection is made with
+    ''' ConnectionTypeEnum.SQLITELocal): a new file gets the sysinfo table.
+    ''' </summary>
     Public Function GetLocalConfigConnection(ByVal AccessCnn As EasyDBConnection) As Boolean
 
-        Dim strFileName As String = m_AppPath & "\EasyConfig.Inf"
-        If Not File.Exists(strFileName) Then
-            Try
-                Dim cat As New ADOX.Catalog
-                Try
-                    cat.Create("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strFileName & ";")
-                    cat = Nothing
-                    AccessCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & strFileName
-                    AccessCnn.Open()
-                    CreateSysTable(AccessCnn)
-
-                    Return True
-                Catch ex As Exception
-                    Try
-                        cat.Create("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strFileName & ";")
-                        cat = Nothing
-                        AccessCnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;User ID=Admin;Data Source=" & strFileName
-                        AccessCnn.Open()
-                        CreateSysTable(AccessCnn)
-
-                        Return True
-                    Catch ex2 As Exception
-                        If Not LocalConfigErr_Prompt Then
-                            MsgBox("创建配置文件" & strFileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, GetLanguageText("MsgBoxTitle", "提示"))
-                            LocalConfigErr_Prompt = True
-                        End If
-                        Return False
-                    End Try
-                End Try
-
-            Catch ex As Exception
-                If Not LocalConfigErr_Prompt Then
-                    MsgBox("创建配置文件" & strFileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, GetLanguageText("MsgBoxTitle", "提示"))
-                    LocalConfigErr_Prompt = True
-                End If
-                Return False
-            End Try
-        End If
-
-        AccessCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & strFileName
+        Dim strFileName As String = Path.Combine(m_AppPath, "EasyConfig.Inf")
+        Dim blnNew As Boolean = Not File.Exists(strFileName)
+        AccessCnn.ConnectionString = "Data Source=" & strFileName
         Try
             AccessCnn.Open()
+            If blnNew Then CreateSysTable(AccessCnn)
             Return True
         Catch ex As Exception
-            Try
-                AccessCnn.ConnectionString = "Provider=Microsoft.ACE.OLEDB.12.0;User ID=Admin;Data Source=" & strFileName
-                AccessCnn.Open()
-                Return True
-            Catch ex2 As Exception
-                If Not LocalConfigErr_Prompt Then
-                    MsgBox("连接本地配置文件失败！原因：" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, GetLanguageText("MsgBoxTitle", "提示"))
-                    LocalConfigErr_Prompt = True
-                End If
-                Return False
-
-            End Try
+            If Not LocalConfigErr_Prompt Then
+                MsgBox(IIf(blnNew, "创建配置文件" & strFileName & "出错，信息：", "连接本地配置文件失败！原因：") & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, GetLanguageText("MsgBoxTitle", "提示"))
+                LocalConfigErr_Prompt = True
+            End If
+            Return False
         End Try
 
     End Function
@@ -179,7 +140,7 @@ Friend Module ModDB
 
     Public Function SaveLocalValue(ByVal Key As String, ByVal Value As String) As Boolean
 
-        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDbConnectionMode, EasyDBConnection.ConnectionKeepTypeEnum.NoneConnKeep)
+        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysClose)
 
         If GetLocalConfigConnection(Cnn) Then
             SaveLocalValue = SaveLocalValue(Cnn, Key, Value)
@@ -209,7 +170,7 @@ Friend Module ModDB
 
     Public Function ReadLocalValue(ByVal Key As String, Optional ByVal DefaultValue As Object = "") As String
 
-        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDbConnectionMode, EasyDBConnection.ConnectionKeepTypeEnum.NoneConnKeep)
+        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysClose)
         Dim result As Object
 
         If GetLocalConfigConnection(Cnn) Then
@@ -253,7 +214,7 @@ Friend Module ModDB
 
     Public Sub DeleteLocalValue(ByVal Key As String)
 
-        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDbConnectionMode)
+        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
 
         If GetLocalConfigConnection(Cnn) Then
             Try
@@ -279,7 +240,7 @@ Friend Module ModDB
 
     Public Sub DeleteLocalValues(ByVal KeyLike As String)
 
-        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDbConnectionMode)
+        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
 
         If GetLocalConfigConnection(Cnn) Then
             Try
@@ -906,19 +867,19 @@ Friend Module ModDB
                 End If
 
             Case "Oracle"
-                BuildSrcConnection = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OracleConnectionMode)
+                BuildSrcConnection = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OracleClient)
                 BuildSrcConnection.ConnectionString = "Data Source=" & r("FServerName") & ";User ID=" & r("FDBUser") & ";password=" & Cryptogram(r("FDBPwd")) & ";Unicode=True"
 
             Case "Access"
-                BuildSrcConnection = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDbConnectionMode, EasyDBConnection.ConnectionKeepTypeEnum.NoneConnKeep)
+                BuildSrcConnection = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysClose)
                 BuildSrcConnection.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=" & r("FDBUser") & ";Jet OLEDB:Database Password=" & Cryptogram(r("FDBPwd")) & ";Data Source=" & r("FServerName")
 
             Case "Odbc"
-                BuildSrcConnection = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OdbcConnectionMode)
+                BuildSrcConnection = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Odbc)
                 BuildSrcConnection.ConnectionString = "Dsn=" & r("FServerName") & ";uid=" & r("FDBUser") & ";pwd=" & Cryptogram(r("FDBPwd"))
 
             Case "WebService"
-                BuildSrcConnection = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.WebServiceMode)
+                BuildSrcConnection = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.WebService)
                 BuildSrcConnection.ConnectionString = r("FServerName") & ";database=" & r("FDBName") & ";pwd=" & Cryptogram(r("FDBPwd"))
 
         End Select

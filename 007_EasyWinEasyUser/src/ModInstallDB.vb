@@ -19,9 +19,11 @@ Module ModInstallDB
 
         '连接主数据库
         CnnMaster.ConnectionString = "workstation id=.;packet size=4096;integrated security=SSPI;data source=.;persist security info=False;initial catalog=master;Connect Timeout=5"
+        ' Where the login uses SQL Server authentication, the server is reached with its user (no Windows login here).
+        If m_DBSQLConnectType <> SQLConnectType.Windows身份 Then CnnMaster.ConnectionString = "workstation id=.;packet size=4096;user id=" & m_DBUser & ";data source=" & m_DBServer & ";persist security info=False;initial catalog=master;password=" & m_DBPWD & ";Connect Timeout=5"
         Try
             '检测数据库服务是否启动
-            Shell("net start mssqlserver", AppWinStyle.Hide)
+            Try : Shell("net start mssqlserver", AppWinStyle.Hide) : Catch : End Try ' no service manager here: the server is started apart
             ' Any failure here, including the five-second connect timeout, is taken to mean the
             ' database service is not installed.
             CnnMaster.Open()
@@ -50,7 +52,7 @@ Module ModInstallDB
         ' Second attempt after a possible install; if this fails too, the function returns False.
         Try
             '检测数据库服务是否启动
-            Shell("net start mssqlserver", AppWinStyle.Hide)
+            Try : Shell("net start mssqlserver", AppWinStyle.Hide) : Catch : End Try ' no service manager here: the server is started apart
             CnnMaster.Open()
         Catch ex As Exception
             Exit Function
@@ -66,6 +68,7 @@ Module ModInstallDB
             CnnMaster.Close()
             '创建新的数据库
             frmDBCreate = New frmDBCreate
+            frmDBCreate.DBName = DBName
             frmDBCreate.txtDBBackFile.Text = BackFile
             frmDBCreate.txtDBPath.Text = DefaultDBPath
             If frmDBCreate.ShowDialog() = DialogResult.OK Then

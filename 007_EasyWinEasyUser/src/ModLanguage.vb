@@ -6,7 +6,7 @@ Friend Module ModLanguage
 
     Public Sub LoadLanguagesMenu(ByVal Menu As C1CommandMenu)
 
-        Dim sLanguageName As String = Easy.Win.ModDB.ReadLocalValue("Language", "")
+        Dim sLanguageName As String = ModDB.ReadLocalValue("Language", "")
 
         Dim dtLanguageType As DataTable = ModMain.m_Cnn.GetDataTable("Select * from t_languagetype Where FVisible=1 Order by FIndex")
         Dim drLanguageType As DataRow
@@ -85,14 +85,14 @@ Friend Module ModLanguage
         LanguageName = Microsoft.VisualBasic.Mid(sender.Category, 14)
         m_EventHandler.RaiseEventLanguageChanged(LanguageName)
         ' Saving the choice lets the next LoadLanguagesMenu check the same entry.
-        Easy.Win.ModDB.SaveLocalValue("Language", LanguageName)
+        ModDB.SaveLocalValue("Language", LanguageName)
 
         '复制语言数据
-        Dim cnn As New Easy.Win.DB.EasyDBConnection(Easy.Win.DB.EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         ' The local store keeps only the chosen language's login-screen strings. These are keys
         ' starting with User.FrmLoginSQLUser, so they can be read before a database connection
         ' exists.
-        If Easy.Win.DB.ModDB.GetLocalConfigConnection(cnn) Then
+        If ModDB.GetLocalConfigConnection(cnn) Then
             If Not cnn.TableExists("t_languagedata") Then
                 cnn.Execute("CREATE TABLE t_LanguageData (FKey LongText NOT NULL ,FLanguageName varchar (50) NOT NULL ,FText LongText NULL ,FClass int NOT NULL,CONSTRAINT pk PRIMARY KEY (FKey,FLanguageName,FClass))")
             Else
@@ -112,7 +112,7 @@ Friend Module ModLanguage
         Return GetLanguageText(ModMain.m_Cnn, Key, 0, LanguageName, DefaultText)
     End Function
 
-    Public Function GetLanguageText(ByVal Cnn As DB.EasyDBConnection, ByVal Key As String, ByVal DefaultText As String) As String
+    Public Function GetLanguageText(ByVal Cnn As EasyDBConnection, ByVal Key As String, ByVal DefaultText As String) As String
         Return GetLanguageText(Cnn, Key, 0, LanguageName, DefaultText)
     End Function
 
@@ -120,7 +120,7 @@ Friend Module ModLanguage
         Return GetLanguageText(ModMain.m_Cnn, Key, 0, LanguageName, DefaultText)
     End Function
 
-    Public Function GetLanguageText(ByVal m_Cnn As DB.EasyDBConnection, ByVal Key As String, ByVal [Class] As Integer, ByVal LanguageName As String, ByVal DefaultText As String) As String
+    Public Function GetLanguageText(ByVal m_Cnn As EasyDBConnection, ByVal Key As String, ByVal [Class] As Integer, ByVal LanguageName As String, ByVal DefaultText As String) As String
         ' For the default language no query runs and DefaultText comes back unchanged.
         If LanguageName = DefaultLanguageName Then Return DefaultText
         Dim sText As String = m_Cnn.GetSingleValue("Select FText from t_LanguageData Where FKey='" & SqlQuote(Key) & "' And FLanguageName='" & SqlQuote(LanguageName) & "' And FClass=" & [Class])
@@ -135,7 +135,7 @@ Friend Module ModLanguage
     ''' <summary>
     ''' This overload has no default-language shortcut and always queries with FClass=0.
     ''' </summary>
-    Public Function GetLanguageText(ByVal Cnn As DB.EasyDBConnection, ByVal Key As String, ByVal LanguageName As String, ByVal DefaultText As String) As String
+    Public Function GetLanguageText(ByVal Cnn As EasyDBConnection, ByVal Key As String, ByVal LanguageName As String, ByVal DefaultText As String) As String
         Dim sText As String = Cnn.GetSingleValue("Select FText from t_LanguageData Where FKey='" & SqlQuote(Key) & "' And FLanguageName='" & SqlQuote(LanguageName) & "' And FClass=0")
         If sText Is Nothing Then
             sText = DefaultText

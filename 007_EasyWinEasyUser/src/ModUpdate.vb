@@ -146,7 +146,7 @@ Cnt0:
     End Function
 
     Function ImportBasic(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim FItemClassID As String, FName As String
@@ -284,7 +284,7 @@ Cnt0:
 
 #Region "导入助理"
     Function ImportAssistant(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim FTypeID As String, FName As String
@@ -318,7 +318,7 @@ Cnt0:
 
 #Region "导入分组信息"
     Function ImportGroup(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim FClass As String
@@ -334,7 +334,7 @@ Cnt0:
 #Region "导入单据自定义模板"
 
     Function ImportBill(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim FTemplateID As String, sql As String, FStr As String, Child_FTemplateID As String
@@ -549,7 +549,7 @@ Cnt0:
 
 #Region "导入查询模板"
     Function ImportQuery(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim dr As DataRow, FQueryID As String, FQueryType As Integer
@@ -575,7 +575,7 @@ Cnt0:
 
 #Region "导入参数模板"
     Function ImportPara(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim dr As DataRow, FQueryID As String, FQueryType As Integer
@@ -597,19 +597,19 @@ Cnt0:
 
 #Region "导入打印格式"
     Function ImportPrintFormat(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim FFormatID As String, FParentID As String, FClass As Short
 
         FClass = c.GetSingleValue("Select FClass from t_pnt_form")
         FParentID = ""
-        If FClass <> M_PntFormat.FClassEnum.Class_ufFMT Then
+        If FClass <> Global.Easy.Win.EasyPrint.PrintTemplateClassEnum.Other Then
             FParentID = c.GetSingleValue("Select FParentID from t_pnt_form")
         End If
         FFormatID = c.GetSingleValue("Select FFormatID from t_pnt_form")
 
-        m_Cnn.Execute("Delete from t_pnt_form Where FClass=" & FClass & IIf(FClass <> M_PntFormat.FClassEnum.Class_ufFMT, " And FParentID='" & FParentID & "'", "") _
+        m_Cnn.Execute("Delete from t_pnt_form Where FClass=" & FClass & IIf(FClass <> Global.Easy.Win.EasyPrint.PrintTemplateClassEnum.Other, " And FParentID='" & FParentID & "'", "") _
         & " And FFormatID='" & FFormatID & "'")
         m_Cnn.Execute("Delete from t_pnt_ctl_label Where FClass=" & FClass & " And FParentID='" & FParentID & "' And FFormatID='" & FFormatID & "'")
         m_Cnn.Execute("Delete from t_pnt_ctl_base Where FClass=" & FClass & " And FParentID='" & FParentID & "' And FFormatID='" & FFormatID & "'")
@@ -634,7 +634,7 @@ Cnt0:
 
 #Region "导入报表格式"
     Function ImportReport(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim dr As DataRow, FReportID As String, FStr As String, ds As DataTable
@@ -726,7 +726,7 @@ Cnt0:
 
 #Region "导入事件"
     Function ImportNvgLayer(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim dr As DataRow, FLayerID As String
@@ -749,7 +749,7 @@ Cnt0:
 
 #Region "导入自定义函数"
     Function ImportUDFCmd(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
 
@@ -766,7 +766,7 @@ Cnt0:
 
 #Region "导入专家函数"
     Function ImportCustomPower(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
 
@@ -807,7 +807,7 @@ Cnt_0:
 
 #Region "导入自定义表"
     Function ImportCustomTable(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
 
@@ -927,7 +927,7 @@ Cnt_0:
 
 #Region "导入皮肤"
     Function ImportSkin(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
         Dim FProjName As String = c.GetSingleValue("Select FProjName from t_skinproj")
@@ -944,7 +944,7 @@ Cnt_0:
 
 #Region "导入语言包管理项"
     Function ImportLanguage(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
 
@@ -994,7 +994,7 @@ Cnt_0:
 
 #Region "导入外部函数定义"
     Function ImportOFC(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
 
@@ -1018,7 +1018,7 @@ Cnt_0:
 
 #Region "导入核心视图"
     Function ImportVMP(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
 
@@ -1042,7 +1042,7 @@ Cnt_0:
 
 #Region "导入预警定义"
     Function ImportAlarmSet(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
 
@@ -1063,7 +1063,7 @@ Cnt_0:
 
 #Region "导入系统参数"
     Function ImportVar(ByVal FileName As String) As Boolean
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access, EasyDBConnection.ConnectionKeepTypeEnum.Connection)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
         c.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
         c.Open()
 
@@ -1083,7 +1083,7 @@ Cnt_0:
 
 #Region "更新皮肤"
     Sub UpdateSkin()
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         If GetLocalConfigConnection(c) Then
             If c.TableExists("t_skindetail") Then
                 c.Execute("Delete from t_skindetail")
@@ -1093,5 +1093,30 @@ Cnt_0:
         c = Nothing
     End Sub
 #End Region
+
+    '升级设置中 FTP 密码的加密和解密(DES，Base64)，Key 和 IV 为 8 个字符
+    Public Function Encrypt(ByVal StrInput As String, ByVal Key As String, ByVal IV As String) As String
+        Dim des As New System.Security.Cryptography.DESCryptoServiceProvider
+        Dim ms As New System.IO.MemoryStream
+        Dim cs As New System.Security.Cryptography.CryptoStream(ms, des.CreateEncryptor(System.Text.Encoding.Default.GetBytes(Key), System.Text.Encoding.Default.GetBytes(IV)), System.Security.Cryptography.CryptoStreamMode.Write)
+        Dim bytes() As Byte = System.Text.Encoding.Default.GetBytes(StrInput & "")
+        cs.Write(bytes, 0, bytes.Length)
+        cs.FlushFinalBlock()
+        Return Convert.ToBase64String(ms.ToArray())
+    End Function
+
+    Public Function Decrypt(ByVal StrInput As String, ByVal Key As String, ByVal IV As String) As String
+        Try
+            Dim des As New System.Security.Cryptography.DESCryptoServiceProvider
+            Dim ms As New System.IO.MemoryStream
+            Dim cs As New System.Security.Cryptography.CryptoStream(ms, des.CreateDecryptor(System.Text.Encoding.Default.GetBytes(Key), System.Text.Encoding.Default.GetBytes(IV)), System.Security.Cryptography.CryptoStreamMode.Write)
+            Dim bytes() As Byte = Convert.FromBase64String(StrInput & "")
+            cs.Write(bytes, 0, bytes.Length)
+            cs.FlushFinalBlock()
+            Return System.Text.Encoding.Default.GetString(ms.ToArray())
+        Catch ex As Exception
+            Return ""
+        End Try
+    End Function
 
 End Module

@@ -197,6 +197,6 @@ Friend Class frmActAttachDB
 
     Private Sub frmActAttachDB_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetFormLanguage("User.frmActAttachDB", LanguageName, Me)
-        SetSkin(Me, Skin)
+        SetSkin(Me, ModSkin.Skin)
     End Sub
 End Class

@@ -3,7 +3,7 @@ Public Class frmActRestore
 
     Private Sub frmDBProperty_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetFormLanguage("User.frmActRestore", LanguageName, Me)
-        SetSkin(Me, Skin)
+        SetSkin(Me, ModSkin.Skin)
 
         cmbDBServerName.Text = UCase(GetDBServerName(True))
 
@@ -230,9 +230,9 @@ Public Class frmActRestore
         ' uncheck it. The fields are filled from the grid's current row.
         If Not chkNewReg.Checked AndAlso pForm.EasyGrid1.Rows.Count > 0 Then
             '连接本帐套已注册信息
-            txtCode.Text = pForm.EasyGrid1.Item(Nothing, "FCode", EasyGrid.BufferNameEnum.Primary, True)
-            txtName.Text = pForm.EasyGrid1.Item(Nothing, "FName", EasyGrid.BufferNameEnum.Primary, True)
-            txtDBName.Text = pForm.EasyGrid1.Item(Nothing, "FDBName", EasyGrid.BufferNameEnum.Primary, True)
+            txtCode.Text = pForm.EasyGrid1.Item(Nothing, "FCode", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+            txtName.Text = pForm.EasyGrid1.Item(Nothing, "FName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+            txtDBName.Text = pForm.EasyGrid1.Item(Nothing, "FDBName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
         Else
             txtCode.Text = ""
             txtName.Text = ""

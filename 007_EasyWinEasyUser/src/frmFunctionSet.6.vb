@@ -184,7 +184,7 @@ Partial Friend Class FrmFunctionSet
                 blnChildOnly = True
             End If
         End If
-        Dim tmpSaveFileDlg As New SaveFileDialog
+        Dim tmpSaveFileDlg As New System.Windows.Forms.SaveFileDialog
         With tmpSaveFileDlg
             .DefaultExt = "cmd"
             .FileName = "其它权限描述" & If(blnChildOnly, "-" & tvwExtendPower.SelectedNode.Text, "")
@@ -217,7 +217,7 @@ Partial Friend Class FrmFunctionSet
             Exit Sub
         End Try
 
-        Dim tmpAccessCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.ctAccess)
+        Dim tmpAccessCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             tmpAccessCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & tmpExportFile
             tmpAccessCnn.Open()
@@ -256,7 +256,7 @@ Partial Friend Class FrmFunctionSet
         tmpTable = Nothing
     End Sub
     Private Sub btnCustomPowerImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim tmpOpenFile As New OpenFileDialog
+        Dim tmpOpenFile As New System.Windows.Forms.OpenFileDialog
         tmpOpenFile.Filter = "其它权限描述(*.pwr)|*.pwr|所有文件(*.*)|*.*"
         If tmpOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             If ImportCustomPower(tmpOpenFile.FileName) Then
@@ -272,7 +272,7 @@ Partial Friend Class FrmFunctionSet
     End Sub
 
     Private Function ImportCustomPower(ByVal FileName As String) As Boolean
-        Dim tmpAccessCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.ctAccess, EasyDBConnection.ConnectionKeepTypeEnum.ckNewAlways)
+        Dim tmpAccessCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysClose)
         m_Cnn.BeginTrans()
         Try
             tmpAccessCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName

@@ -2,6 +2,7 @@ Imports Easy.Win.EasyBase
 Friend Class frmFunctionSetCondition
 
     Friend TemplateID As String
+    Private EasyWhere As New Global.Easy.Win.EasyWhere.EasyWhere
     Friend Condition As String
 
     Private Sub btnClearCondition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearCondition.Click
@@ -9,7 +10,7 @@ Friend Class frmFunctionSetCondition
     End Sub
 
     Private Sub btnSetCondition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetCondition.Click
-        If EasyWhere.GetWhere(TemplateID, Global.Easy.Win.EasyWhere.QueryTypeEnum.Condition, Nothing, True) Then
+        If EasyWhere.GetWhere(TemplateID, Global.Easy.Win.EasyWhere.QueryTypeEnum.BillBase, Nothing, True) Then
             txtConditionExpr.Text = EasyWhere.WhereString : txtConditionDesc.Text = EasyWhere.WhereDepiction
         End If
     End Sub
@@ -72,4 +73,9 @@ Friend Class frmFunctionSetCondition
             MsgBox("条件表达式错误，原因：" & m_Cnn.ErrDescription, MsgBoxStyle.Exclamation, GetLanguageText("MsgBoxTitle", "提示"))
         End If
     End Sub
+    '还原 ESCCondition 替换的逗号和分号
+    Private Function UnESCCondition(ByVal value As String) As String
+        Return Replace(Replace(value & "", "′", ","), "″", ";")
+    End Function
+
 End Class

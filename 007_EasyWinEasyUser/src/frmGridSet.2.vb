@@ -40,9 +40,9 @@ Partial Friend Class frmGridSet
                 ' When captions are not editable, the source grid's caption replaces the saved
                 ' one.
                 If Not AllowSetColCaption Then
-                    grid.Item(intRows, "FCaption", EasyGrid.BufferNameEnum.Primary, False) = SetGrid.Cols(intCols).Caption
+                    grid.Item(intRows, "FCaption", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = SetGrid.Cols(intCols).Caption
                 End If
-                grid.Item(intRows, "FWidth", EasyGrid.BufferNameEnum.Primary, False) = SetGrid.Cols(intCols).Width
+                grid.Item(intRows, "FWidth", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = SetGrid.Cols(intCols).Width
             Else
                 Dim r As EasyGrid.RowCollection.Row
                 r = grid.Rows.Add(intCols)
@@ -121,7 +121,7 @@ Partial Friend Class frmGridSet
             If cs Is Nothing Then
                 cs = grid.Styles.Add("Col_" & intCols & "_BackColor")
             End If
-            cs.BackColor = Color.FromArgb(grid.Item(intCols, "FBackColor", EasyGrid.BufferNameEnum.Primary, True))
+            cs.BackColor = Color.FromArgb(grid.Item(intCols, "FBackColor", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             grid.Cell(intCols, "FBackColorShow").Style = cs
             PreviewGrid.Cols(intCols).BackColor = cs.BackColor
 
@@ -129,31 +129,31 @@ Partial Friend Class frmGridSet
             If cs Is Nothing Then
                 cs = grid.Styles.Add("Col_" & intCols & "_ForeColor")
             End If
-            cs.BackColor = Color.FromArgb(grid.Item(intCols, "FForeColor", EasyGrid.BufferNameEnum.Primary, True))
+            cs.BackColor = Color.FromArgb(grid.Item(intCols, "FForeColor", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             grid.Cell(intCols, "FForeColorShow").Style = cs
             ' "*" flags rows that carry a dynamic cell style expression.
-            If grid.Item(intCols, "FDynamicCellStyleExpress", EasyGrid.BufferNameEnum.Primary, True) <> "" Then
-                grid.Item(intCols, "FDynamicCellStyleSet", EasyGrid.BufferNameEnum.Primary, True) = "*"
+            If grid.Item(intCols, "FDynamicCellStyleExpress", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "" Then
+                grid.Item(intCols, "FDynamicCellStyleSet", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "*"
             End If
 
             PreviewGrid.Cols(intCols).ForeColor = cs.BackColor
 
-            PreviewGrid.Cols(intCols).Caption = grid.Item(intCols, "FCaption", EasyGrid.BufferNameEnum.Primary, True)
-            PreviewGrid.Cols(intCols).Width = grid.Item(intCols, "FWidth", EasyGrid.BufferNameEnum.Primary, True)
+            PreviewGrid.Cols(intCols).Caption = grid.Item(intCols, "FCaption", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+            PreviewGrid.Cols(intCols).Width = grid.Item(intCols, "FWidth", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
             ' A preview column shows only when the source allows it and the scheme has it visible.
-            PreviewGrid.Cols(intCols).Visible = PreviewGrid.Cols(intCols).Visible2 And grid.Item(intCols, "FVisible", EasyGrid.BufferNameEnum.Primary, True)
+            PreviewGrid.Cols(intCols).Visible = PreviewGrid.Cols(intCols).Visible2 And grid.Item(intCols, "FVisible", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
 
             ' When format or footers are not editable, the preview keeps the source grid's values
             ' and ignores the saved ones.
             If AllowSetColFormat Then
-                PreviewGrid.Cols(intCols).Format = grid.Item(intCols, "FFormat", EasyGrid.BufferNameEnum.Primary, True)
+                PreviewGrid.Cols(intCols).Format = grid.Item(intCols, "FFormat", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
             Else
                 PreviewGrid.Cols(intCols).Format = SetGrid.Cols(intCols).Format
             End If
-            PreviewGrid.Cols(intCols).TextAlign = grid.Item(intCols, "FAlign", EasyGrid.BufferNameEnum.Primary, True)
+            PreviewGrid.Cols(intCols).TextAlign = grid.Item(intCols, "FAlign", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
             If AllowSetColFooter Then
-                PreviewGrid.Cols(intCols).Footer1 = grid.Item(intCols, "FFooter1", EasyGrid.BufferNameEnum.Primary, True)
-                PreviewGrid.Cols(intCols).Footer2 = grid.Item(intCols, "FFooter2", EasyGrid.BufferNameEnum.Primary, True)
+                PreviewGrid.Cols(intCols).Footer1 = grid.Item(intCols, "FFooter1", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                PreviewGrid.Cols(intCols).Footer2 = grid.Item(intCols, "FFooter2", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
             Else
                 PreviewGrid.Cols(intCols).Footer1 = SetGrid.Cols(intCols).Footer1
                 PreviewGrid.Cols(intCols).Footer2 = SetGrid.Cols(intCols).Footer2
@@ -174,7 +174,7 @@ Partial Friend Class frmGridSet
                 ' A stored value equal to its sentinel means "use the default". With no skin that
                 ' is a system colour; with a skin it is the skin's grid colour. Any other value is
                 ' taken as ARGB.
-                If Skin Is Nothing Then
+                If ModSkin.Skin Is Nothing Then
                     If dr("FAlternateBackColor") = -1 Then
                         .AlternateBackColor = Color.FromKnownColor(KnownColor.Window)
                     Else
@@ -222,47 +222,47 @@ Partial Friend Class frmGridSet
                     End If
                 Else
                     If dr("FAlternateBackColor") = -1 Then
-                        .AlternateBackColor = Skin.GridStyle.AlternateBackColor
+                        .AlternateBackColor = ModSkin.Skin.GridStyle.AlternateBackColor
                     Else
                         .AlternateBackColor = Color.FromArgb(CInt(dr("FAlternateBackColor")))
                     End If
                     If dr("FAlternateForeColor") = -16777216 Then
-                        .AlternateForeColor = Skin.GridStyle.AlternateForeColor
+                        .AlternateForeColor = ModSkin.Skin.GridStyle.AlternateForeColor
                     Else
                         .AlternateForeColor = Color.FromArgb(CInt(dr("FAlternateForeColor")))
                     End If
                     If dr("FFixedBackColor") = -2830136 Then
-                        .FixedBackColor = Skin.GridStyle.FixedBackColor
+                        .FixedBackColor = ModSkin.Skin.GridStyle.FixedBackColor
                     Else
                         .FixedBackColor = Color.FromArgb(CInt(dr("FFixedBackColor")))
                     End If
                     If dr("FFixedForeColor") = -16777216 Then
-                        .FixedForeColor = Skin.GridStyle.FixedForeColor
+                        .FixedForeColor = ModSkin.Skin.GridStyle.FixedForeColor
                     Else
                         .FixedForeColor = Color.FromArgb(CInt(dr("FFixedForeColor")))
                     End If
                     If dr("FFooterBackColor") = -1296 Then
-                        .FooterBackColor = Skin.GridStyle.FooterBackColor
+                        .FooterBackColor = ModSkin.Skin.GridStyle.FooterBackColor
                     Else
                         .FooterBackColor = Color.FromArgb(CInt(dr("FFooterBackColor")))
                     End If
                     If dr("FFooterForeColor") = -16777216 Then
-                        .FooterForeColor = Skin.GridStyle.FooterForeColor
+                        .FooterForeColor = ModSkin.Skin.GridStyle.FooterForeColor
                     Else
                         .FooterForeColor = Color.FromArgb(CInt(dr("FFooterForeColor")))
                     End If
                     If dr("FHighLightBackColor") = -5383962 Then
-                        .HighlightBackColor = Skin.GridStyle.HighlightBackColor
+                        .HighlightBackColor = ModSkin.Skin.GridStyle.HighlightBackColor
                     Else
                         .HighlightBackColor = Color.FromArgb(CInt(dr("FHighLightBackColor")))
                     End If
                     If dr("FHighLightForeColor") = -16777216 Then
-                        .HighlightForeColor = Skin.GridStyle.HighlightForeColor
+                        .HighlightForeColor = ModSkin.Skin.GridStyle.HighlightForeColor
                     Else
                         .HighlightForeColor = Color.FromArgb(CInt(dr("FHighLightForeColor")))
                     End If
                     If dr("FEmptyAreaBackColor") = -1 Then
-                        .Styles.EmptyArea.BackColor = Skin.GridStyle.EmptyAreaBackColor
+                        .Styles.EmptyArea.BackColor = ModSkin.Skin.GridStyle.EmptyAreaBackColor
                     Else
                         .Styles.EmptyArea.BackColor = Color.FromArgb(CInt(dr("FEmptyAreaBackColor")))
                     End If

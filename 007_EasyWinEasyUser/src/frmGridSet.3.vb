@@ -10,7 +10,7 @@ Partial Friend Class frmGridSet
         ' The caption is captured after SetFormLanguage so that Tag holds the translated text.
         btnDynStyleMgr.Tag = btnDynStyleMgr.Text
 
-        SetSkin(Me, Skin)
+        SetSkin(Me, ModSkin.Skin)
         grid.Connection = m_Cnn
         ' New column rows get the current language by default, which keeps them under the same
         ' language key as their scheme.
@@ -78,7 +78,7 @@ Partial Friend Class frmGridSet
             lblFooterForeColor.BackColor = SetGrid.FooterForeColor
             lblHighLightBackColor.BackColor = SetGrid.HighlightBackColor
             lblHighLightForeColor.BackColor = SetGrid.HighlightForeColor
-            chkHighLightTransparent.Checked = IIf(SetGrid.HighLight = EasyFC.EasyGrid.HighLightEnum.rowcolTransparent, True, False)
+            chkHighLightTransparent.Checked = IIf(SetGrid.HighLight = EasyGrid.HighLightEnum.Transparent, True, False)
             lblEmpyAreaBackColor.BackColor = SetGrid.Styles.EmptyArea.BackColor
             PreviewGrid.Font = SetGrid.Font
             PreviewGrid.FixedFont = SetGrid.Font
@@ -242,5 +242,41 @@ Partial Friend Class frmGridSet
         fc = Nothing
         m_Cnn.Execute(s)
     End Sub
+
+    ''' <summary>
+    ''' The colours saved with a scheme: one equal to the current skin's is saved as the value that, read back, means
+    ''' "the skin's colour" (the defaults frmGridSet.2's reading compares with).
+    ''' </summary>
+    Private Function SkinColor(ByVal Value As Color, ByVal SkinValue As Color, ByVal DefaultArgb As Integer) As Color
+        If Value.ToArgb = SkinValue.ToArgb Then Return Color.FromArgb(DefaultArgb)
+        Return Value
+    End Function
+    Private Function GetAlternateBackColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.AlternateBackColor, ModSkin.Skin.GridStyle.AlternateBackColor, -1)
+    End Function
+    Private Function GetAlternateForeColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.AlternateForeColor, ModSkin.Skin.GridStyle.AlternateForeColor, -16777216)
+    End Function
+    Private Function GetFixedBackColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.FixedBackColor, ModSkin.Skin.GridStyle.FixedBackColor, -2830136)
+    End Function
+    Private Function GetFixedForeColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.FixedForeColor, ModSkin.Skin.GridStyle.FixedForeColor, -16777216)
+    End Function
+    Private Function GetFooterBackColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.FooterBackColor, ModSkin.Skin.GridStyle.FooterBackColor, -1296)
+    End Function
+    Private Function GetFooterForeColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.FooterForeColor, ModSkin.Skin.GridStyle.FooterForeColor, -16777216)
+    End Function
+    Private Function GetHighlightBackColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.HighlightBackColor, ModSkin.Skin.GridStyle.HighlightBackColor, -5383962)
+    End Function
+    Private Function GetHighlightForeColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.HighlightForeColor, ModSkin.Skin.GridStyle.HighlightForeColor, -16777216)
+    End Function
+    Private Function GetEmptyAreaBackColor(ByVal Grid As EasyGrid) As Color
+        Return SkinColor(Grid.Styles.EmptyArea.BackColor, ModSkin.Skin.GridStyle.EmptyAreaBackColor, -1)
+    End Function
 
 End Class

@@ -232,102 +232,102 @@ Partial Friend Class frmGridSet
     Private Sub btnResetAlternateBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' With no Skin, the defaults come from a newly created EasyGrid. With a Skin, they come
         ' from the skin's GridStyle.
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblAlternateBackColor.BackColor = CurrentGrid.AlternateBackColor
             PreviewGrid.AlternateBackColor = CurrentGrid.AlternateBackColor
             CurrentGrid = Nothing
         Else
-            Me.lblAlternateBackColor.BackColor = Skin.GridStyle.AlternateBackColor
-            PreviewGrid.AlternateBackColor = Skin.GridStyle.AlternateBackColor
+            Me.lblAlternateBackColor.BackColor = ModSkin.Skin.GridStyle.AlternateBackColor
+            PreviewGrid.AlternateBackColor = ModSkin.Skin.GridStyle.AlternateBackColor
         End If
     End Sub
     Private Sub btnResetAlternateForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblAlternateForeColor.BackColor = CurrentGrid.AlternateForeColor
             PreviewGrid.AlternateForeColor = CurrentGrid.AlternateForeColor
             CurrentGrid = Nothing
         Else
-            Me.lblAlternateForeColor.BackColor = Skin.GridStyle.AlternateForeColor
-            PreviewGrid.AlternateForeColor = Skin.GridStyle.AlternateForeColor
+            Me.lblAlternateForeColor.BackColor = ModSkin.Skin.GridStyle.AlternateForeColor
+            PreviewGrid.AlternateForeColor = ModSkin.Skin.GridStyle.AlternateForeColor
         End If
     End Sub
     Private Sub btnResetFixedBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetFixedBackColor.Click
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblFixedBackColor.BackColor = CurrentGrid.FixedBackColor
             PreviewGrid.FixedBackColor = CurrentGrid.FixedBackColor
             CurrentGrid = Nothing
         Else
-            Me.lblFixedBackColor.BackColor = Skin.GridStyle.FixedBackColor
-            PreviewGrid.FixedBackColor = Skin.GridStyle.FixedBackColor
+            Me.lblFixedBackColor.BackColor = ModSkin.Skin.GridStyle.FixedBackColor
+            PreviewGrid.FixedBackColor = ModSkin.Skin.GridStyle.FixedBackColor
         End If
     End Sub
     Private Sub btnResetFixedForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetFixedForeColor.Click
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblFixedForeColor.BackColor = CurrentGrid.FixedForeColor
             PreviewGrid.FixedForeColor = CurrentGrid.FixedForeColor
             CurrentGrid = Nothing
         Else
-            Me.lblFixedForeColor.BackColor = Skin.GridStyle.FixedForeColor
-            PreviewGrid.FixedForeColor = Skin.GridStyle.FixedForeColor
+            Me.lblFixedForeColor.BackColor = ModSkin.Skin.GridStyle.FixedForeColor
+            PreviewGrid.FixedForeColor = ModSkin.Skin.GridStyle.FixedForeColor
         End If
     End Sub
     Private Sub btnResetFooterBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetFooterBackColor.Click
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblFooterBackColor.BackColor = CurrentGrid.FooterBackColor
             PreviewGrid.FooterBackColor = CurrentGrid.FooterBackColor
             CurrentGrid = Nothing
         Else
-            Me.lblFooterBackColor.BackColor = Skin.GridStyle.FooterBackColor
-            PreviewGrid.FooterBackColor = Skin.GridStyle.FooterBackColor
+            Me.lblFooterBackColor.BackColor = ModSkin.Skin.GridStyle.FooterBackColor
+            PreviewGrid.FooterBackColor = ModSkin.Skin.GridStyle.FooterBackColor
         End If
     End Sub
     Private Sub btnResetFooterForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetFooterForeColor.Click
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblFooterForeColor.BackColor = CurrentGrid.FooterForeColor
             PreviewGrid.FooterForeColor = CurrentGrid.FooterForeColor
             CurrentGrid = Nothing
         Else
-            Me.lblFooterForeColor.BackColor = Skin.GridStyle.FooterForeColor
-            PreviewGrid.FooterForeColor = Skin.GridStyle.FooterForeColor
+            Me.lblFooterForeColor.BackColor = ModSkin.Skin.GridStyle.FooterForeColor
+            PreviewGrid.FooterForeColor = ModSkin.Skin.GridStyle.FooterForeColor
         End If
     End Sub
     Private Sub btnResetHighLightBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblHighLightBackColor.BackColor = CurrentGrid.HighlightBackColor
             PreviewGrid.HighlightBackColor = CurrentGrid.HighlightBackColor
             CurrentGrid = Nothing
         Else
-            Me.lblHighLightBackColor.BackColor = Skin.GridStyle.HighlightBackColor
-            PreviewGrid.HighlightBackColor = Skin.GridStyle.HighlightBackColor
+            Me.lblHighLightBackColor.BackColor = ModSkin.Skin.GridStyle.HighlightBackColor
+            PreviewGrid.HighlightBackColor = ModSkin.Skin.GridStyle.HighlightBackColor
         End If
     End Sub
     Private Sub btnResetHighLightForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblHighLightForeColor.BackColor = CurrentGrid.HighlightForeColor
             PreviewGrid.HighlightForeColor = CurrentGrid.HighlightForeColor
             CurrentGrid = Nothing
         Else
-            Me.lblHighLightForeColor.BackColor = Skin.GridStyle.HighlightForeColor
-            PreviewGrid.HighlightForeColor = Skin.GridStyle.HighlightForeColor
+            Me.lblHighLightForeColor.BackColor = ModSkin.Skin.GridStyle.HighlightForeColor
+            PreviewGrid.HighlightForeColor = ModSkin.Skin.GridStyle.HighlightForeColor
         End If
     End Sub
     Private Sub btnResetEmpyAreaBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If Skin Is Nothing Then
+        If ModSkin.Skin Is Nothing Then
             Dim CurrentGrid As New EasyGrid
             Me.lblEmpyAreaBackColor.BackColor = CurrentGrid.Styles.EmptyArea.BackColor
             PreviewGrid.Styles.EmptyArea.BackColor = CurrentGrid.Styles.EmptyArea.BackColor
             CurrentGrid = Nothing
         Else
-            Me.lblEmpyAreaBackColor.BackColor = Skin.GridStyle.EmptyAreaBackColor
-            PreviewGrid.Styles.EmptyArea.BackColor = Skin.GridStyle.EmptyAreaBackColor
+            Me.lblEmpyAreaBackColor.BackColor = ModSkin.Skin.GridStyle.EmptyAreaBackColor
+            PreviewGrid.Styles.EmptyArea.BackColor = ModSkin.Skin.GridStyle.EmptyAreaBackColor
         End If
     End Sub
     Private Sub grid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles grid.DoubleClick

@@ -4,7 +4,7 @@ Partial Friend Class frmGridSet
     Inherits System.Windows.Forms.Form
 
     Private Sub PreviewGrid_AfterRowColChange(ByVal sender As Object, _
-        ByVal e As Easy.Win.EasyGrid.EasyGrid.AfterRowColChangeEventArgs) Handles PreviewGrid.AfterRowColChange
+        ByVal e As Easy.Win.EasyGrid.AfterRowColChangeEventArgs) Handles PreviewGrid.AfterRowColChange
         ' FlexGrid column numbers run one ahead of the event's column index, hence the +1 here and
         ' below.
         If e.OldCol >= 0 Then PreviewGrid.FlexGrid.Cols(e.OldCol + 1).StyleNew.Clear(C1.Win.C1FlexGrid.StyleElementFlags.Border)

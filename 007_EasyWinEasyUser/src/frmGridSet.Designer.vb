@@ -148,7 +148,7 @@ Partial Class frmGridSet
         Me.grid.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.grid.FooterFont = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.grid.FootStyleInfo = resources.GetString("grid.FootStyleInfo")
-        Me.grid.HighLight = EasyGrid.HighLightEnum.Row
+        Me.grid.HighLight = EasyGrid.HighLightEnum.Always
         Me.grid.Location = New System.Drawing.Point(2, 2)
         Me.grid.Name = "grid"
         Me.grid.RowNumberWidth = 32
@@ -826,7 +826,7 @@ Partial Class frmGridSet
         Me.PreviewGrid.FixedBackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.PreviewGrid.FooterFont = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.PreviewGrid.FootStyleInfo = resources.GetString("PreviewGrid.FootStyleInfo")
-        Me.PreviewGrid.HighLight = EasyGrid.HighLightEnum.Row
+        Me.PreviewGrid.HighLight = EasyGrid.HighLightEnum.Always
         Me.PreviewGrid.Location = New System.Drawing.Point(6, 14)
         Me.PreviewGrid.Name = "PreviewGrid"
         Me.PreviewGrid.RowNumberWidth = 32

@@ -12,7 +12,7 @@ Friend Class frmHelpDirSort
         Else
             Cnn = m_CnnAccount
         End If
-        SetSkin(Me, Skin)
+        SetSkin(Me, ModSkin.Skin)
         SetFormLanguage("User.frmHelpDirSort", LanguageName, Me)
 
         Dim Dt As DataTable

@@ -77,7 +77,7 @@ Friend Class frmUpdateModeSet
         If LanguageName <> DefaultLanguageName Then
             SetFormLanguage("User.frmUpdateModeSet", LanguageName, Me)
         End If
-        SetSkin(Me, Skin)
+        SetSkin(Me, ModSkin.Skin)
 
         Dim strPathFileName As String = Application.StartupPath + "\Start.ini"
 

@@ -48,7 +48,7 @@ Partial Class frmUser
     Friend WithEvents C1ContextMenu1 As C1.Win.C1Command.C1ContextMenu
     Friend WithEvents TreeView1 As System.Windows.Forms.TreeView
     Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
-    Friend WithEvents Grid As Easy.Win.EasyGrid.EasyGrid
+    Friend WithEvents Grid As Easy.Win.EasyGrid
     Friend WithEvents mniNew2 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents mniEdit2 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents mniDelete2 As C1.Win.C1Command.C1CommandLink
@@ -159,7 +159,7 @@ Partial Class frmUser
         Me.TreeView1 = New System.Windows.Forms.TreeView
         Me.ImageList2 = New System.Windows.Forms.ImageList(Me.components)
         Me.Splitter1 = New System.Windows.Forms.Splitter
-        Me.Grid = New Easy.Win.EasyGrid.EasyGrid
+        Me.Grid = New Easy.Win.EasyGrid
         Me.StatusStrip1 = New System.Windows.Forms.StatusStrip
         Me.stbCount = New System.Windows.Forms.ToolStripStatusLabel
         Me.stbClientName = New System.Windows.Forms.ToolStripStatusLabel

@@ -20,11 +20,11 @@ Friend Class frmUser
     ''' Assigned from m_EventHandler on load and cleared on close. While set, language, skin,
     ''' login and client changes update this form.
     ''' </summary>
-    Private WithEvents UserEvent As Easy.Win.EasyBase.EventHandler
+    Private WithEvents UserEvent As Easy.Win.EasyUser.EventHandler
     Private CurGrid As String
 #End Region
 
-    Private Sub UserEvent_LanguageChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyBase.EventHandler.LanguageChangedEventArgs) Handles UserEvent.LanguageChanged
+    Private Sub UserEvent_LanguageChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.LanguageChangedEventArgs) Handles UserEvent.LanguageChanged
         SetLanguage()
     End Sub
 
@@ -50,8 +50,8 @@ Friend Class frmUser
         stbClientName.Text = GetLanguageText("User.frmUser.StatusBar.stbClientName", "使用单位:") & ClientName
     End Sub
 
-    Private Sub UserEvent_SkinChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyBase.EventHandler.SkinChangedEventArgs) Handles UserEvent.SkinChanged
-        SetSkin(Me, Skin)
+    Private Sub UserEvent_SkinChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.SkinChangedEventArgs) Handles UserEvent.SkinChanged
+        SetSkin(Me, ModSkin.Skin)
     End Sub
 
     ''' <summary>
@@ -60,7 +60,7 @@ Friend Class frmUser
     ''' </summary>
     Private Sub FrmUser_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '设置皮肤
-        If Not Skin Is Nothing Then SetSkin(Me, Skin)
+        If Not ModSkin.Skin Is Nothing Then SetSkin(Me, ModSkin.Skin)
 
         '指定用户信息表的数据连接,可用数据库控件或类来指定
         Me.Grid.Connection = m_Cnn
@@ -138,7 +138,7 @@ Friend Class frmUser
             frmUser = New frmUserProperty
             ' Edits the grid's current row. Edit, delete and authorise are disabled when the
             ' grid is empty.
-            frmUser.UserID = Me.Grid(Grid.Row, "FId")
+            frmUser.UserID = Me.Grid.Item(Grid.Row, "FId")
 
             If frmUser.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Me.cmdRefresh_Click(cmdRefresh, Nothing)
@@ -146,7 +146,7 @@ Friend Class frmUser
             frmUser = Nothing
         Else
             frmUserGroup = New frmUserGroupProperty
-            frmUserGroup.GroupID = Me.Grid(Grid.Row, "FId")
+            frmUserGroup.GroupID = Me.Grid.Item(Grid.Row, "FId")
 
             If frmUserGroup.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Me.cmdRefresh_Click(cmdRefresh, Nothing)
@@ -224,7 +224,7 @@ Friend Class frmUser
                 If MsgBox(GetLanguageText("User.frmUser.Prompt2", "确定删除用户") & """" & Trim(CStr(Me.Grid.Item(, "FUserName"))) & """", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.No Then
                     Exit Sub
                 Else
-                    Dim EventArgs As Easy.Win.EasyBase.EventHandler.DeleteUserEventArgs
+                    Dim EventArgs As Easy.Win.EasyUser.EventHandler.DeleteUserEventArgs
 
                     UserID = Me.Grid.Item(, "FId")
                     ' The logged-in user cannot delete their own account.
@@ -233,7 +233,7 @@ Friend Class frmUser
                         Exit Sub
                     End If
 
-                    EventArgs = New Easy.Win.EasyBase.EventHandler.DeleteUserEventArgs
+                    EventArgs = New Easy.Win.EasyUser.EventHandler.DeleteUserEventArgs
                     EventArgs.UserID = UserID
                     ' BeforeDeleteUser handlers can cancel before anything is changed.
                     m_EventHandler._BeforeDeleteUser(EventArgs)
@@ -308,7 +308,7 @@ Friend Class frmUser
             MsgBox("存在下级子组，请先删除下级子组！", MsgBoxStyle.Information, GetLanguageText("MsgBoxTitle", "提示"))
             Exit Sub
         End If
-        Dim EventArgs As New Easy.Win.EasyBase.EventHandler.DeleteUserGroupEventArgs
+        Dim EventArgs As New Easy.Win.EasyUser.EventHandler.DeleteUserGroupEventArgs
 
         EventArgs.UserGroupID = ID
         m_EventHandler._BeforeDeleteUserGroup(EventArgs)
@@ -469,7 +469,7 @@ Friend Class frmUser
                     With .Cols.Add
                         .Caption = "<内码"
                         .FieldName = "FID"
-                        .FieldType = Easy.Win.EasyGrid.EasyGrid.Column.FieldTypeEnum.Float
+                        .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric
                         .Visible = False
                         .Update = True
                         .DBKey = True
@@ -483,7 +483,7 @@ Friend Class frmUser
                     With .Cols.Add
                         .Caption = "<对应人员内码"
                         .FieldName = "FEmpID"
-                        .FieldType = Easy.Win.EasyGrid.EasyGrid.Column.FieldTypeEnum.Float
+                        .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric
                         .Update = True
                         .Visible = False
                     End With
@@ -516,7 +516,7 @@ Friend Class frmUser
                     With .Cols.Add
                         .Caption = "<禁用"
                         .FieldName = "FDisabled"
-                        .FieldType = Easy.Win.EasyGrid.EasyGrid.Column.FieldTypeEnum.Bool
+                        .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Boolean
                         .Visible = False
                         .Update = True
                     End With
@@ -572,7 +572,7 @@ Friend Class frmUser
                     With .Cols.Add
                         .Caption = "<内码"
                         .FieldName = "FID"
-                        .FieldType = Easy.Win.EasyGrid.EasyGrid.Column.FieldTypeEnum.Float
+                        .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric
                         .Visible = False
                         .Update = True
                         .DBKey = True
@@ -803,7 +803,7 @@ Friend Class frmUser
         UserEvent = Nothing
     End Sub
 
-    Private Sub UserEvent_AfterLogin(ByVal sender As Object, ByVal e As Easy.Win.EasyBase.EventHandler.LoginEventArgs) Handles UserEvent.AfterLogin
+    Private Sub UserEvent_AfterLogin(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.LoginEventArgs) Handles UserEvent.AfterLogin
         ' 初始化状态条
         stbUserName.Text = GetLanguageText("User.frmUser.StatusBar.stbUserName", "操作员:") & GetLoginUserRealName(m_LoginUserID)
     End Sub
@@ -905,4 +905,13 @@ Friend Class frmUser
         Frm.Dispose()
         Frm = Nothing
     End Sub
+    '从逗号分隔的 ID 列表中去掉 ID
+    Private Function DelID(ByVal List As String, ByVal ID As Integer) As String
+        Dim IDs As New List(Of String)
+        For Each s As String In Split(List & "", ",")
+            If Trim(s) <> "" AndAlso Val(s) <> ID Then IDs.Add(Trim(s))
+        Next
+        Return Join(IDs.ToArray(), ",")
+    End Function
+
 End Class

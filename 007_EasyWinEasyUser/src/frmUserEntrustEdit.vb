@@ -8,7 +8,7 @@ Friend Class frmUserEntrustEdit
         If LanguageName <> DefaultLanguageName Then
             SetFormLanguage("User.frmUserEntrustMgr", LanguageName, Me)
         End If
-        SetSkin(Me, Skin)
+        SetSkin(Me, ModSkin.Skin)
 
         cmbUser.Connection = m_Cnn
         ' The list leaves out the logged-in user and disabled users, so no one can hand duties to

@@ -24,7 +24,7 @@ Partial Class frmUserGroupSort
         Me.btnMoveUp = New System.Windows.Forms.Button
         Me.btnCancel = New System.Windows.Forms.Button
         Me.btnOK = New System.Windows.Forms.Button
-        Me.EasyGrid1 = New Easy.Win.EasyUser.EasyGrid
+        Me.EasyGrid1 = New Easy.Win.EasyGrid
         Me.SuspendLayout()
         '
         'btnMoveDown
@@ -103,6 +103,6 @@ Partial Class frmUserGroupSort
     Friend WithEvents btnMoveUp As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents btnOK As System.Windows.Forms.Button
-    Friend WithEvents EasyGrid1 As Easy.Win.EasyUser.EasyGrid
+    Friend WithEvents EasyGrid1 As Easy.Win.EasyGrid
 
 End Class

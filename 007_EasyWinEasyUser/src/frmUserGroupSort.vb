@@ -6,7 +6,7 @@ Friend Class frmUserGroupSort
     Friend ParentID As Integer
 
     Private Sub frmNodeSort_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        SetSkin(Me, Skin)
+        SetSkin(Me, ModSkin.Skin)
         SetFormLanguage("User.frmUserGroupSort", LanguageName, Me)
         ' Groups with FID 1 or 2 are never listed, so their FIndex stays untouched.
         Dim dt As DataTable = m_Cnn.GetDataTable("Select FID,FGroupName from t_UserGroup Where FParentID=" & ParentID & " And FID>2 Order By FIndex")

@@ -442,11 +442,11 @@ Public Class EasyWhere
     ''' Without an explicit connection, the lookup runs on the main connection, not the account
     ''' one.
     ''' </summary>
-    Public Function GetSysVariableValue(ByVal VariableName As Object, Optional ByVal FindCustomParaName As Boolean = True, Optional ByVal DataType As EasyFC.FieldType = EasyFC.FieldType.Text) As Object
+    Public Function GetSysVariableValue(ByVal VariableName As Object, Optional ByVal FindCustomParaName As Boolean = True, Optional ByVal DataType As EasyFC.FieldType = EasyFC.FieldType.String) As Object
         Return ModMain.GetSysVariableValue(CnnMain, VariableName, FindCustomParaName, DataType)
     End Function
 
-    Public Function GetSysVariableValue(ByVal Cnn As EasyDBConnection, ByVal VariableName As Object, Optional ByVal FindCustomParaName As Boolean = True, Optional ByVal DataType As EasyFC.FieldType = EasyFC.FieldType.Text) As Object
+    Public Function GetSysVariableValue(ByVal Cnn As EasyDBConnection, ByVal VariableName As Object, Optional ByVal FindCustomParaName As Boolean = True, Optional ByVal DataType As EasyFC.FieldType = EasyFC.FieldType.String) As Object
         Return ModMain.GetSysVariableValue(Cnn, VariableName, FindCustomParaName, DataType)
     End Function
 

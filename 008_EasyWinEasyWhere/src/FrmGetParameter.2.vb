@@ -218,11 +218,11 @@ NextParamter:
         Return True
     End Function
 
-    Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
         Dim dbCon As EasyDBConnection
         '无法得到用户要求的数据信息
         If Me.GetSqlWhere() = False Then Exit Sub
-        dbCon = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SystemDB)
+        dbCon = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(dbCon) = True Then
             Me.SaveProject(dbCon, "默认方案")
         End If

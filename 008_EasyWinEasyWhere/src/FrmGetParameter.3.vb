@@ -85,7 +85,7 @@ Partial Friend Class FrmGetParameter
                             End If
                         Case TypeOf .FastFilters(I).ValueEditor Is Easy.Win.Input.ComboBox   ' 传递的是关键字，未传递描述，不是此窗口中的固定串
                             Select Case .FastFilters(I).DataType
-                                Case clsParasInfo.ParaDataTypeEnum.Bit, clsParasInfo.ParaDataTypeEnum.Integer
+                                Case EasyFC.FieldType.Boolean, EasyFC.FieldType.Numeric
                                     ' Val turns an empty or non-numeric key into "0".
                                     ReturnValue = CStr(Val(.FastFilters(I).ValueEditor.SelectedValue))
                                 Case Else

@@ -15,15 +15,15 @@ Partial Friend Class FrmGetParameter
 #End Region
 
 #Region " Grid "
-    Private Sub Grid_ItemChanged(ByVal sender As Object, ByVal e As EasyGrid.ItemChangedEventArgs)
+    Private Sub Grid_ItemChanged(ByVal sender As Object, ByVal e As EasyGrid.ItemChangedEventArgs) Handles Grid.ItemChanged
 
         If e.Col = sender.Cols.IndexOf("Operater") Then
 
             ' Leaving a list operator keeps a single value but clears a comma-separated list,
             ' which the new operator cannot use.
             If (e.OldValue = "包括" Or e.OldValue = "不包括") And e.NewValue <> "包括" And e.NewValue <> "不包括" Then
-                If InStr(Grid(e.Row, "InputValue"), ",") > 0 Then
-                    Grid(e.Row, "InputValue") = ""
+                If InStr(Grid.Item(e.Row, "InputValue"), ",") > 0 Then
+                    Grid.Item(e.Row, "InputValue") = ""
                 End If
             ElseIf e.OldValue <> "包括" And e.OldValue <> "不包括" And (e.NewValue = "包括" Or e.NewValue = "不包括") Then
                 ' Entering a list operator always clears the input, even a single value.

@@ -6,7 +6,7 @@ Imports Easy.Win.Input
 Partial Friend Class FrmGetParameter
     Inherits System.Windows.Forms.Form
 
-    Private Sub Grid_EnterCell(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Grid_EnterCell(ByVal sender As Object, ByVal e As System.EventArgs) Handles Grid.EnterCell
         Dim strSourceString As String
         Dim strOrderBy As String
         Dim nPos As Integer
@@ -135,9 +135,9 @@ Partial Friend Class FrmGetParameter
 
                         Select Case sender.Item(sender.Row, "DataType")
                             Case 2, 4
-                                EasyComboBox1.DataType = EasyComboBox.FieldTypeEnum.NumberField
+                                EasyComboBox1.DataType = EasyComboBox.FieldTypeEnum.Numeric
                             Case Else
-                                EasyComboBox1.DataType = EasyComboBox.FieldTypeEnum.StringField
+                                EasyComboBox1.DataType = EasyComboBox.FieldTypeEnum.String
                         End Select
 
                         If Grid.Item(Grid.Row, "Operater") <> "包括" And Grid.Item(Grid.Row, "Operater") <> "不包括" Then

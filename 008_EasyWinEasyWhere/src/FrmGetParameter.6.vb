@@ -5,7 +5,7 @@ Partial Friend Class FrmGetParameter
     ''' Sets which scheme commands apply to the clicked node, then loads that scheme's saved
     ''' conditions into the grid or the formula editor.
     ''' </summary>
-    Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub TreeView1_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
         If e.Node.Parent Is Nothing Then
             '根
             cmdDeleteProj.Enabled = False
@@ -28,7 +28,7 @@ Partial Friend Class FrmGetParameter
         ' Root nodes hold no saved conditions.
         If e.Node.Parent Is Nothing Then Exit Sub
 
-        Dim LocalCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalDB)
+        Dim LocalCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         Dim Cnn As EasyDBConnection
         ' Schemes under the first root come from the local config database, all others from the
         ' shared server connection. If the local connection cannot be opened, nothing is loaded.
@@ -52,9 +52,9 @@ Partial Friend Class FrmGetParameter
                     ' grid gives a negative index and is skipped.
                     rowIndex = .FindRow(dr.Item("FFieldAlias"), 0, "ParaName", False, True, True)
                     If rowIndex >= 0 Then
-                        .Item(rowIndex, "InputValue", EasyGrid.EasyGrid.BufferNameEnum.EditData, False) = dr.Item("FInputValue")
-                        .Item(rowIndex, "ReturnValue", EasyGrid.EasyGrid.BufferNameEnum.EditData, False) = dr.Item("FReturnValue")
-                        .Item(rowIndex, "DescriptValue", EasyGrid.EasyGrid.BufferNameEnum.EditData, False) = dr.Item("FDescriptValue")
+                        .Item(rowIndex, "InputValue", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = dr.Item("FInputValue")
+                        .Item(rowIndex, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = dr.Item("FReturnValue")
+                        .Item(rowIndex, "DescriptValue", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = dr.Item("FDescriptValue")
                     End If
                 Next
             End With
@@ -75,7 +75,7 @@ Partial Friend Class FrmGetParameter
     ''' Searches the "|"-separated combo list of the Item column for the entry whose first comma
     ''' part matches the alias.
     ''' </summary>
-    Private Function Item(ByVal Grid As EasyGrid.EasyGrid, ByVal FieldAlias As String) As String
+    Private Function Item(ByVal Grid As EasyGrid, ByVal FieldAlias As String) As String
         Dim i As Integer
         Dim Items() As String
         Dim s As String
@@ -95,7 +95,7 @@ Partial Friend Class FrmGetParameter
     ''' as not yet loaded. Removing it before the query means later expands find a named child and
     ''' skip the reload.
     ''' </summary>
-    Private Sub TreeView1_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub TreeView1_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterExpand
         If e.Node Is TreeView1.Nodes(1) Then
             If e.Node.Nodes(0).Text = "" Then
                 e.Node.Nodes.Remove(e.Node.Nodes(0))
@@ -117,13 +117,13 @@ Partial Friend Class FrmGetParameter
     ''' Right-click first selects the node under the pointer so that the context menu commands act
     ''' on it.
     ''' </summary>
-    Private Sub TreeView1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub TreeView1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
             TreeView1.SelectedNode = TreeView1.GetNodeAt(e.X, e.Y)
         End If
     End Sub
 
-    Private Sub TreeView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub TreeView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' The menu opens on mouse up, after mouse down has already moved the selection.
             C1ContextMenu1.ShowContextMenu(sender, New Point(e.X, e.Y))
@@ -131,7 +131,7 @@ Partial Friend Class FrmGetParameter
 
     End Sub
 
-    Private Sub EasyComboBox1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub EasyComboBox1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles EasyComboBox1.KeyDown
         If e.KeyCode <> Keys.F2 Then Exit Sub
         If Grid.Col <> Grid.Cols.IndexOf("InputValue") Then Exit Sub
 
@@ -144,7 +144,7 @@ Partial Friend Class FrmGetParameter
         Dim QueryTypeEnum As QueryTypeEnum
         Dim strEncrypt As String
 
-        QueryTypeEnum = GetSrcDataStyle(pClass, CStr(Grid.Item(Grid.Row, "FixedFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True)), strEncrypt)
+        QueryTypeEnum = GetSrcDataStyle(pClass, CStr(Grid.Item(Grid.Row, "FixedFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), strEncrypt)
 
         ' -1 means there is no lookup source for this column, so F2 does nothing.
         If QueryTypeEnum = -1 Then
@@ -158,7 +158,7 @@ Partial Friend Class FrmGetParameter
                 ' The fixed and dynamic filters are joined with " And " only when both are
                 ' non-empty. "A=1" and "B=2" give "A=1 And B=2". With one of them empty, the other
                 ' is used alone.
-                pDt = EasyBase.BaseSelect(pClass, Grid.Item(, "FixedFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True) & IIf((Grid.Item(, "FixedFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True) <> "") And (Grid.Item(, "DynamicFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True) <> ""), " And ", "") & Grid.Item(, "DynamicFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True), Grid.Cell(Grid.Row, "DynamicFilter").Tag, , sender.Text)
+                pDt = EasyBase.BaseSelect(pClass, Grid.Item(, "FixedFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & IIf((Grid.Item(, "FixedFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "") And (Grid.Item(, "DynamicFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> ""), " And ", "") & Grid.Item(, "DynamicFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(Grid.Row, "DynamicFilter").Tag, , sender.Text)
                 If Not pDt Is Nothing Then
                     If pDt.Rows.Count > 0 Then
                         Dim Editor As Easy.Win.Input.EasyComboBox = CType(Grid.Cols("InputValue").Editor, Easy.Win.Input.EasyComboBox)
@@ -173,7 +173,7 @@ Partial Friend Class FrmGetParameter
 
             Case Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                 Dim MiriBex As New Easy.Win.MiriBex.MiriBex
-                pDt = MiriBex.SelBill(strEncrypt, Grid.Item(, "FixedFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True) & IIf((Grid.Item(, "FixedFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True) <> "") And (Grid.Item(, "DynamicFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True) <> ""), " And ", "") & Grid.Item(, "DynamicFilter", EasyGrid.EasyGrid.BufferNameEnum.EditData, True), CStr(Grid.Cell(Grid.Row, "DynamicFilter").Tag), False)
+                pDt = MiriBex.SelBill(strEncrypt, Grid.Item(, "FixedFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & IIf((Grid.Item(, "FixedFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "") And (Grid.Item(, "DynamicFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> ""), " And ", "") & Grid.Item(, "DynamicFilter", EasyGrid.BufferNameEnum.PrimaryBuffer, True), CStr(Grid.Cell(Grid.Row, "DynamicFilter").Tag), False)
                 If Not pDt Is Nothing Then
                     If pDt.Rows.Count > 0 Then
                         Dim Editor As Easy.Win.Input.EasyComboBox = CType(Grid.Cols("InputValue").Editor, Easy.Win.Input.EasyComboBox)
@@ -190,7 +190,7 @@ Partial Friend Class FrmGetParameter
 
     End Sub
 
-    Private Sub cmdSaveAsProj_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdSaveAsProj_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdSaveAsProj.Click
         ' Commits a cell still being edited so its value is part of what is saved.
         Grid.FinishEditing()
 
@@ -222,13 +222,13 @@ Partial Friend Class FrmGetParameter
         FilterID = "w-" + CStr(QueryType) + "-" + QueryID
 
         If Place = 0 Then
-            Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalDB)
+            Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             If EasyUser.GetLocalConfigConnection(Cnn) Then
                 ' A name only has to be unique within this FilterID. Overwriting deletes the
                 ' header, detail and sort-field rows for that name, then inserts them again below.
                 ' The tree node already exists, so it is not added a second time.
                 If Not EasyUser.IsUnique(Cnn, "t_filterproj", "FProjName", ProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FFilterID='" + FilterID + "'", "", _
-                                         Easy.Win.EasyUser.DBKeyDataType.StringDataType) Then
+                                         Easy.Win.EasyUser.DBKeyDataType.String) Then
                     If MsgBox(EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt14", "该查询方案名称已存在，是否覆盖？"), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                         Cnn.Execute("Delete from t_filterproj Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(ProjName) + "'")
                         Cnn.Execute("Delete from t_filterprojDetail Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(ProjName) + "'")
@@ -250,7 +250,7 @@ Partial Friend Class FrmGetParameter
             End If
         Else
             If Not EasyUser.IsUnique(CnnMain, "t_filterproj", "FProjName", ProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FFilterID='" + FilterID + "'", "", _
-                                     Easy.Win.EasyUser.DBKeyDataType.StringDataType) Then
+                                     Easy.Win.EasyUser.DBKeyDataType.String) Then
                 If MsgBox(EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt14", "该查询方案名称已存在，是否覆盖？"), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                     CnnMain.Execute("Delete from t_filterproj Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(ProjName) + "'")
                     CnnMain.Execute("Delete from t_filterprojDetail Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(ProjName) + "'")
@@ -290,7 +290,7 @@ Partial Friend Class FrmGetParameter
 
     End Sub
 
-    Private Sub cmdDeleteProj_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdDeleteProj_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdDeleteProj.Click
         If MsgBox(EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt15", "确定删除选定方案：") + TreeView1.SelectedNode.Text + "？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
 
             Dim FilterID As String
@@ -300,7 +300,7 @@ Partial Friend Class FrmGetParameter
             ' The scheme is deleted from the database that matches its parent root. The node is
             ' then removed from the tree in every case.
             If TreeView1.SelectedNode.Parent Is TreeView1.Nodes(0) Then
-                Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalDB)
+                Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
                 If EasyUser.GetLocalConfigConnection(Cnn) Then
                     Cnn.Execute("Delete from t_filterproj Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
                     Cnn.Execute("Delete from t_filterprojDetail Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
@@ -315,7 +315,7 @@ Partial Friend Class FrmGetParameter
         End If
     End Sub
 
-    Private Sub cmdEditProjName_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdEditProjName_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdEditProjName.Click
         Dim ProjName As String
         ProjName = Trim(InputBox(EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.InputBoxPrompt", "新方案名称："), EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.InputBoxTitle", "方案名称"), TreeView1.SelectedNode.Text))
         ' InputBox returns an empty string on cancel, so cancel and a blank name both stop here.
@@ -325,10 +325,10 @@ Partial Friend Class FrmGetParameter
         FilterID = "w-" + CStr(QueryType) + "-" + QueryID
 
         If TreeView1.SelectedNode.Parent Is TreeView1.Nodes(0) Then
-            Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalDB)
+            Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             ' Edit mode with the current name as the old value lets the scheme keep its own name.
             ' Only a clash with another scheme under the same FilterID fails.
-            If EasyUser.IsUnique(Cnn, "t_filterproj", "FProjName", ProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, TreeView1.SelectedNode.Text, "FFilterID='" + FilterID + "'", EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.StringDataType) Then
+            If EasyUser.IsUnique(Cnn, "t_filterproj", "FProjName", ProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, TreeView1.SelectedNode.Text, "FFilterID='" + FilterID + "'", EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.String) Then
                 If EasyUser.GetLocalConfigConnection(Cnn) Then
                     ' Header, detail and sort-field rows are keyed by FFilterID plus FProjName, so
                     ' all three tables are renamed together to keep them linked.
@@ -340,7 +340,7 @@ Partial Friend Class FrmGetParameter
                 Exit Sub
             End If
         ElseIf TreeView1.SelectedNode.Parent Is TreeView1.Nodes(1) Then
-            If Not EasyUser.IsUnique(CnnMain, "t_filterproj", "FProjName", ProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, TreeView1.SelectedNode.Text, "FFilterID='" + FilterID + "'", EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.StringDataType) Then
+            If Not EasyUser.IsUnique(CnnMain, "t_filterproj", "FProjName", ProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, TreeView1.SelectedNode.Text, "FFilterID='" + FilterID + "'", EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.String) Then
                 Exit Sub
             Else
                 CnnMain.Execute("Update t_filterproj set FProjName='" + EasyFC.SQLEncode(ProjName) + "' Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
@@ -351,7 +351,7 @@ Partial Friend Class FrmGetParameter
         TreeView1.SelectedNode.Text = ProjName
     End Sub
 
-    Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdSave.Click
         ' Commits a pending cell edit before the contents are saved.
         Grid.FinishEditing()
 
@@ -360,7 +360,7 @@ Partial Friend Class FrmGetParameter
             ' published.
             If TreeView1.SelectedNode.Name <> "默认方案" Then
                 If MsgBox(EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt17", "确定保存当前方案内容？"), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
-                    Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalDB)
+                    Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
                     If EasyUser.GetLocalConfigConnection(Cnn) Then
                         SaveProject(Cnn, TreeView1.SelectedNode.Text)
                     End If
@@ -375,7 +375,7 @@ Partial Friend Class FrmGetParameter
         End If
     End Sub
 
-    Private Sub Grid_BeforeEdit(ByVal sender As Object, ByVal e As EasyGrid.EasyGrid.RowColEventArgs)
+    Private Sub Grid_BeforeEdit(ByVal sender As Object, ByVal e As EasyGrid.RowColEventArgs) Handles Grid.BeforeEdit
         Select Case e.Col
             Case Grid.Cols.IndexOf("Operater")
                 ' The operator cell is locked when its Tag is True.
@@ -383,7 +383,7 @@ Partial Friend Class FrmGetParameter
         End Select
     End Sub
 
-    Private Sub cmdFilterExpandMgr_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdFilterExpandMgr_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdFilterExpandMgr.Click
         Dim frmFilterProjExpandMgr1 As New frmFilterProjExpandMgr
         frmFilterProjExpandMgr1.Type = "p"
         frmFilterProjExpandMgr1.QueryID = QueryID
@@ -397,11 +397,11 @@ Partial Friend Class FrmGetParameter
         frmFilterProjExpandMgr1 = Nothing
     End Sub
 
-    Private Sub cmdSaveAsFilterExpand_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdSaveAsFilterExpand_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdSaveAsFilterExpand.Click
         ' Stops when the current conditions do not produce a valid where clause.
         If Not GetSqlWhere() Then Exit Sub
 
-        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalDB)
+        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(Cnn) Then
             ' The current conditions are stored as the local default scheme before the publish
             ' dialog opens.

@@ -2,13 +2,13 @@ Partial Friend Class FrmGetParameter
     Inherits System.Windows.Forms.Form
 
 #Region " 危险 "
-    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         ' The help topic key is the numeric enum value, a dash, then QueryID, e.g. "2-Q1".
         ModMain.EasyUser.Help(CType(Me, Form), "EasyWhere", Me.Name, CType(QueryType, String) & "-" & QueryID, Me.Text)
     End Sub
 #End Region
 
-    Private Sub MultiSelector1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MultiSelector1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MultiSelector1.ValueChanged
 
         Grid.FinishEditing()
         Grid.Item(Grid.Row, Grid.Col) = sender.Text '正常情况下   在Excel应该是值变化而不是Text

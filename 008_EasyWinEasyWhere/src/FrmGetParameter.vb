@@ -7,7 +7,7 @@ Imports Easy.Win.MainMenu
 Partial Friend Class FrmGetParameter
     Inherits System.Windows.Forms.Form
 
-    Private Sub FrmGetParameter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub FrmGetParameter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not (EasyUser.Skin Is Nothing) Then
             EasyUser.SetSkin(Me)
             C1ContextMenu1.BackColor = EasyUser.Skin.CommandBackColor
@@ -38,7 +38,7 @@ Partial Friend Class FrmGetParameter
             var_rs = CnnMain.GetDataTable("Select * from t_r_sql_para_field Where FQueryID='" & Replace(QueryID, "'", "''") & "' And FQueryType=" & CInt(QueryType) & " Order by FIndex")
             With Grid
                 For Each row As DataRow In var_rs.Rows
-                    Dim r As Easy.Win.EasyGrid.EasyGrid.RowCollection.Row
+                    Dim r As Easy.Win.EasyGrid.RowCollection.Row
                     r = .Rows.Add
                     r("ParaName") = row("FParaName")
                     r("Item") = row("FCaption")
@@ -234,7 +234,7 @@ Partial Friend Class FrmGetParameter
         TabNode.ImageIndex = 5
         TabNode.SelectedImageIndex = 5
         Dim CnnLocal As EasyDBConnection
-        CnnLocal = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.AccessConnection)
+        CnnLocal = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         var_rs = Nothing
         ' Without a local configuration database, only the default scheme is offered.
         If EasyUser.GetLocalConfigConnection(CnnLocal) Then

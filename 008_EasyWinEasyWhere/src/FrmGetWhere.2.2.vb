@@ -12,7 +12,7 @@ Partial Friend Class FrmGetWhere
 
 #Region "Easy自动生成事件处理代码"
 
-	Private Sub GridWhere_EnterCell(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub GridWhere_EnterCell(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GridWhere.EnterCell
 		' Records the grid last entered on a tab that holds a SplitContainer.
 		If TypeOf TabControlWhere.SelectedTab.Tag Is SplitContainer Then
 			TabControlWhere.SelectedTab.Tag.Tag = sender
@@ -222,9 +222,9 @@ Partial Friend Class FrmGetWhere
 								' DataType 2 and 4 make the combo box treat values as
 								' integers; every other type is treated as a string.
 								Case 2, 4
-									Cbo.DataType = Input.EasyComboBox.FieldTypeEnum.Int
+									Cbo.DataType = Input.EasyComboBox.FieldTypeEnum.Numeric
 								Case Else
-									Cbo.DataType = Input.EasyComboBox.FieldTypeEnum.Str
+									Cbo.DataType = Input.EasyComboBox.FieldTypeEnum.String
 							End Select
 							sender.Cols("InputValue").Editor = Cbo
 						Else

@@ -45,7 +45,7 @@ Partial Friend Class FrmGetWhere
 
         ZColumn = Grid.Cols.Add
         ZColumn.FieldName = "DataType"
-        ZColumn.FieldType = EasyGrid.Column.FieldTypeEnum.Number
+        ZColumn.FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
         ZColumn.Visible = False
 
         ZColumn = Grid.Cols.Add
@@ -66,8 +66,8 @@ Partial Friend Class FrmGetWhere
 
         ZColumn = Grid.Cols.Add
         ZColumn.FieldName = "InputValue"
-        ZColumn.FieldType = EasyGrid.Column.FieldTypeEnum.Default
-        ZColumn.TextAlign = EasyGrid.Column.AlignEnum.RightCenter
+        ZColumn.FieldType = EasyGrid.Column.FieldTypeEnum.Object
+        ZColumn.TextAlign = EasyGrid.Column.AlignEnum.Right
         ZColumn.Caption = EasyUser.GetLanguageText("Report.Parameters.TabControlWhere.TabPageWhere.Grid.InputValue", "值")
         ZColumn.Width = 150
 
@@ -88,14 +88,14 @@ Partial Friend Class FrmGetWhere
 
         ZColumn = Grid.Cols.Add
         ZColumn.FieldName = "MustInput"
-        ZColumn.FieldType = EasyGrid.Column.FieldTypeEnum.CheckBox
+        ZColumn.FieldType = EasyGrid.Column.FieldTypeEnum.Boolean
         ZColumn.Visible = False
 
         ' Parameters are created and given their defaults only on the first build. A collection
         ' that is already set keeps its values.
         If Parameters Is Nothing Then
             Parameters = New ParameterCollection
-            SetInitParameter(QueryID, QueryType, Parameters, Nothing, Nothing, Nothing, Nothing, ParameterTypeEnum.Report)
+            SetInitParameter(QueryID, QueryType, Parameters, Nothing, Nothing, Nothing, QueryID2, QueryType2)
 
             Me.InitSetParaGrid = True
         End If
@@ -182,7 +182,7 @@ Partial Friend Class FrmGetWhere
                                 End If
                                 If ZInStrN > 0 Then ZOrder = Trim(Mid(Zsql, ZInStrN + 1))
 
-                                Zsql = MiriBex.GetQuerySQL(ZQueryID, QueryTypeEnum.BillQuery)
+                                Zsql = MiriBex.GetQuerySQL(ZQueryID, QueryTypeEnum.CustomQuery)
                             Case LCase(Strings.Left(Zsql, 5)) = "bill:"
                                 ZInStrN = InStr(Zsql, " ")
                                 If ZInStrN = 0 Then

@@ -1,4 +1,3 @@
-Imports System.String
 Imports Easy.Win.Base
 Imports Easy.Win.FC
 Imports Easy.Win.EasyBase
@@ -13,7 +12,7 @@ Partial Friend Class FrmGetWhere
     ''' Runs after any cell edit; the edited column picks the branch. Because sender is typed as
     ''' Object, every grid member call here is late-bound and needs Option Strict Off.
     ''' </summary>
-    Private Sub GridWhere_ItemChanged(ByVal sender As Object, ByVal e As EasyGrid.ItemChangedEventArgs)
+    Private Sub GridWhere_ItemChanged(ByVal sender As Object, ByVal e As EasyGrid.ItemChangedEventArgs) Handles GridWhere.ItemChanged
         Dim i As Integer = e.Col
         Select Case i
             Case sender.Cols.IndexOf("Item") '第一列字符及Table Alias

@@ -41,7 +41,7 @@ Partial Friend Class FrmGetWhere
         Dim obj, obj2 As Object
         Dim whereType As ParameterTypeEnum
 
-        Dim dtbFilterGrid As DataTable, i As Integer, strGridCmbList As String, TabP As C1DockingTabPage, Grid1 As EasyGrid.EasyGrid, strUpdateTableName As String
+        Dim dtbFilterGrid As DataTable, i As Integer, strGridCmbList As String, TabP As C1DockingTabPage, Grid1 As EasyGrid, strUpdateTableName As String
         Dim arrC() As String, strText As String, strTextAlis As String, strTableAlias As String
         Dim strFieldAlias As String
 
@@ -49,8 +49,8 @@ Partial Friend Class FrmGetWhere
         Dim nIndex As Integer
         Dim nStartIndex As Integer
 
-        Dim Row As EasyGrid.EasyGrid.RowCollection.Row
-        Dim RowFilterField As EasyGrid.EasyGrid.RowCollection.Row
+        Dim Row As EasyGrid.RowCollection.Row
+        Dim RowFilterField As EasyGrid.RowCollection.Row
         Dim startIndex1 As Integer, endIndex1 As Integer
         Dim startIndex2 As Integer, endIndex2 As Integer
 
@@ -80,8 +80,8 @@ Partial Friend Class FrmGetWhere
                     ' EasyGrid is built by BuildParaGrid. Otherwise the ParasFilter control is
                     ' used.
                     If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryType=" & (CType(nQueryType2, Integer)) & " And FQueryID='" & Replace(QueryID, "'", "''") & "' And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
-                        obj = New EasyGrid.EasyGrid
-                        Me.BuildParaGrid(AppendQueryID, CType(nQueryType2, QueryTypeEnum), "", QueryTypeEnum.Report, CType(obj, EasyGrid.EasyGrid))
+                        obj = New EasyGrid
+                        Me.BuildParaGrid(AppendQueryID, CType(nQueryType2, QueryTypeEnum), "", QueryTypeEnum.Report, CType(obj, EasyGrid))
                     Else
                         obj = New Easy.Win.EasyWhere.ParasFilter
                         obj.QueryID = AppendQueryID
@@ -163,8 +163,8 @@ Partial Friend Class FrmGetWhere
                         ' The OR clause is added only when QueryID2 is set. The parentheses
                         ' make the FStyle test apply to both halves.
                         If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where (FQueryType=" & CType(whereType, Integer) & " And FQueryID='" & Replace(strFilterID, "'", "''") & "'" & IIf(QueryID2 <> "", " Or FQueryType=" & CType(QueryType2, Integer) & " And FQueryID='" & Replace(QueryID2, "'", "''") & "'", "") & ") And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
-                            obj = New EasyGrid.EasyGrid
-                            Me.BuildParaGrid(strFilterID, CType(whereType, QueryTypeEnum), QueryID2, CType(QueryType2, QueryTypeEnum), CType(obj, EasyGrid.EasyGrid))
+                            obj = New EasyGrid
+                            Me.BuildParaGrid(strFilterID, CType(whereType, QueryTypeEnum), QueryID2, CType(QueryType2, QueryTypeEnum), CType(obj, EasyGrid))
                         Else
                             obj = New Easy.Win.EasyWhere.ParasFilter
                             obj.QueryID = strFilterID
@@ -210,8 +210,8 @@ Partial Friend Class FrmGetWhere
                         AddHandler SplC.SplitterMoved, AddressOf Me.SplitContainer_SplitterMoved
 
                         If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryType=0 And FQueryID='" & Replace(QueryID, "'", "''") & "' And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
-                            obj = New EasyGrid.EasyGrid
-                            Me.BuildParaGrid(QueryID, QueryTypeEnum.Report, "", QueryTypeEnum.Report, CType(obj, EasyGrid.EasyGrid))
+                            obj = New EasyGrid
+                            Me.BuildParaGrid(QueryID, QueryTypeEnum.Report, "", QueryTypeEnum.Report, CType(obj, EasyGrid))
                         Else
                             obj = New Easy.Win.EasyWhere.ParasFilter
                             obj.QueryID = QueryID
@@ -252,8 +252,8 @@ Partial Friend Class FrmGetWhere
                     AddHandler SplC.SplitterMoved, AddressOf Me.SplitContainer_SplitterMoved
 
                     If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryType=4 And FQueryID='" & Replace(QueryID, "'", "''") & "' And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
-                        obj = New EasyGrid.EasyGrid
-                        Me.BuildParaGrid(QueryID, QueryTypeEnum.BillBase, "", QueryTypeEnum.Report, CType(obj, EasyGrid.EasyGrid))
+                        obj = New EasyGrid
+                        Me.BuildParaGrid(QueryID, QueryTypeEnum.BillBase, "", QueryTypeEnum.Report, CType(obj, EasyGrid))
                     Else
                         obj = New Easy.Win.EasyWhere.ParasFilter
                         obj.QueryID = QueryID
@@ -278,7 +278,7 @@ Partial Friend Class FrmGetWhere
                 For i = 0 To dtbFilterGrid.Rows.Count - 1
                     TabP = New C1DockingTabPage
                     TabP.Text = IIf(dtbFilterGrid.Rows(i).Item("FDescript") = "", EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.String5", "子表") & (i + 1), dtbFilterGrid.Rows(i).Item("FDescript")) & EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.String6", "条件")
-                    Grid1 = New EasyGrid.EasyGrid
+                    Grid1 = New EasyGrid
                     Grid1.AllowDragging = AllowDraggingEnum.None
                     Grid1.AllowEditing = True
                     Grid1.SelectionMode = SelectionModeEnum.Default
@@ -429,8 +429,8 @@ Partial Friend Class FrmGetWhere
                     SplC.Dock = DockStyle.Fill
                     AddHandler SplC.SplitterMoved, AddressOf Me.SplitContainer_SplitterMoved
                     If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryType=3 And FQueryID='" & Replace(QueryID, "'", "''") & "' And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
-                        obj = New EasyGrid.EasyGrid
-                        Me.BuildParaGrid(QueryID, QueryTypeEnum.Basic, "", QueryTypeEnum.Report, CType(obj, EasyGrid.EasyGrid))
+                        obj = New EasyGrid
+                        Me.BuildParaGrid(QueryID, QueryTypeEnum.Basic, "", QueryTypeEnum.Report, CType(obj, EasyGrid))
                     Else
                         obj = New Easy.Win.EasyWhere.ParasFilter
                         obj.QueryID = QueryID
@@ -514,7 +514,7 @@ Partial Friend Class FrmGetWhere
         Node = Me.TreeView1.Nodes(0).Nodes.Add("默认方案", EasyUser.GetLanguageText("Report.CustomFilter.DefaultProj", "默认方案"))
         Node.ImageIndex = 5
         Node.SelectedImageIndex = 5
-        Dim CnnLocal As New DB.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalAccess)
+        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         ' Without a local config connection, only the default scheme is listed.
         If EasyUser.GetLocalConfigConnection(CnnLocal) Then
             Try
@@ -552,7 +552,7 @@ Partial Friend Class FrmGetWhere
                 ' one decides the splitter position. The current distance is the default when
                 ' nothing is stored.
                 .SplitterDistance = EasyUser.ReadLocalValue(strFilterID & "-SplD", .SplitterDistance)
-                If TypeOf .Panel1.Tag Is EasyGrid.EasyGrid Then
+                If TypeOf .Panel1.Tag Is EasyGrid Then
                     ' Parameters are copied by row position. The list must have at least as
                     ' many entries as the parameter grid has rows, in the same order.
                     If Not Parameters Is Nothing Then

@@ -47,7 +47,7 @@ Partial Friend Class FrmGetWhere
             For row As Integer = 0 To aValueGrid.Rows.Count - 1
                 ' A row counts as an active filter unless its Item is blank or "000-无", the value
                 ' a cleared row gets. One such row is enough to mark the tab.
-                If Trim(aValueGrid(row, "Item")) <> "000-无" And Trim(aValueGrid(row, "Item")) <> "" Then
+                If Trim(aValueGrid.Item(row, "Item")) <> "000-无" And Trim(aValueGrid.Item(row, "Item")) <> "" Then
                     ' Check first so that repeated edits never append "(*)" twice.
                     If Strings.Right(aTabPage.Text, 3) <> "(*)" Then
                         aTabPage.Text = aTabPage.Text & "(*)"
@@ -106,7 +106,7 @@ Partial Friend Class FrmGetWhere
             If .Index = 0 Then
                 If aValueGrid.Rows.Count > 1 Then
                     aValueGrid.Cell(1, "Join").Style = GetJoin2()
-                    aValueGrid(1, "Join") = "并且"
+                    aValueGrid.Item(1, "Join") = "并且"
                 End If
             Else
                 .Cell("Join").Style = GetJoin2()

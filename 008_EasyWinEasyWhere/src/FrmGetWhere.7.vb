@@ -18,7 +18,7 @@ Partial Friend Class FrmGetWhere
 
     End Sub
 
-    Private Sub btnAddOrder_Click(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub btnAddOrder_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles btnAddOrder.Click
         Dim Row As Integer
         Dim n As Integer
         Dim i As Integer
@@ -54,11 +54,11 @@ Partial Friend Class FrmGetWhere
         End If
     End Sub
 
-    Private Sub btnRemoveOrder_Click(ByVal sender As System.Object, ByVal e As EventArgs)
+    Private Sub btnRemoveOrder_Click(ByVal sender As System.Object, ByVal e As EventArgs) Handles btnRemoveOrder.Click
         Dim Row As Integer
         ' The field row is found by FFieldAlias alone, reading the current order row before it is
         ' deleted.
-        Row = gridFields.FindRow(gridOrderByFields.Item(, "FFieldAlias"), , "FFieldAlias")
+        Row = gridFields.FindRow(gridOrderByFields.Item(, "FFieldAlias"), 0, "FFieldAlias")
         ' The field is unhidden so it can be picked again.
         gridFields.Rows(Row).Visible = True
         gridOrderByFields.Rows.Delete(gridOrderByFields.Row)
@@ -70,11 +70,11 @@ Partial Friend Class FrmGetWhere
     End Sub
 
 
-    Private Sub gridFields_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub gridFields_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles gridFields.DoubleClick
         btnAddOrder_Click(btnAddOrder, e)
     End Sub
 
-    Private Sub gridOrderByFields_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub gridOrderByFields_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles gridOrderByFields.DoubleClick
         btnRemoveOrder_Click(btnRemoveOrder, e)
     End Sub
 
@@ -229,7 +229,7 @@ Partial Friend Class FrmGetWhere
         End If
     End Sub
 
-    Private Sub TreeView1_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub TreeView1_AfterSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterSelect
         Dim i As Integer
         ' Root nodes are not schemes, so only Save As is offered there.
         If e.Node.Parent Is Nothing Then
@@ -251,7 +251,7 @@ Partial Friend Class FrmGetWhere
                 cmdSave.Enabled = True
                 cmdSaveAsProj.Enabled = True
             End If
-            Dim DBCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Local)
+            Dim DBCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             ' Schemes under the first root node are read from the local config database, and all
             ' others from CnnMain. If the local connection fails, the jump leaves the grids and
             ' buttons unchanged.

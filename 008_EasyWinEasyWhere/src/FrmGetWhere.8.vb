@@ -9,7 +9,7 @@ Partial Friend Class FrmGetWhere
     Inherits Form
 
 #Region "Functions"
-    Private Sub cmdSaveAsProj_Click(sender As Object, e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdSaveAsProj_Click(sender As Object, e As C1.Win.C1Command.ClickEventArgs) Handles cmdSaveAsProj.Click
         Dim ProjName As String
         Dim ProjType As Integer
         Dim oEdit As EasyGrid
@@ -50,13 +50,13 @@ Partial Friend Class FrmGetWhere
         TagID = "w-" & CInt(QueryType) & "-" & QueryID & IIf(AttachFilterID = "", "", "-" & AttachFilterID)
 
         If ProjType = 0 Then
-            Dim oCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.NoCache)
+            Dim oCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             ' If no local config connection is obtained, nothing is saved and no message is shown.
             If EasyUser.GetLocalConfigConnection(oCnn) Then
                 ' False means the name already exists for this filter, so its node is already in
                 ' the tree and only the rows are replaced.
                 If EasyUser.IsUnique(oCnn, "t_filterproj", "FProjName", ProjName, DBKeyAddOrEdit.Add, "", _
-                    "FFilterID='" & TagID & "'", "", 1) = False Then
+                    "FFilterID='" & TagID & "'", "", DBKeyDataType.String) = False Then
                     If MsgBox( _
                         EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt14", "该查询方案名称已存在，是否覆盖？"), _
                         MsgBoxStyle.Question + vbYesNo, _
@@ -80,7 +80,7 @@ Partial Friend Class FrmGetWhere
             End If
         Else
             If EasyUser.IsUnique(CnnMain, "t_filterproj", "FProjName", ProjName, DBKeyAddOrEdit.Add, "", _
-                    "FFilterID='" & TagID & "'", "", 1) = False Then
+                    "FFilterID='" & TagID & "'", "", DBKeyDataType.String) = False Then
                 If MsgBox( _
                     EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt14", "该查询方案名称已存在，是否覆盖？"), _
                     MsgBoxStyle.Question + vbYesNo, _
@@ -109,7 +109,7 @@ Partial Friend Class FrmGetWhere
         End If
     End Sub
 
-    Private Sub TreeView1_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub TreeView1_MouseDown(sender As Object, e As MouseEventArgs) Handles TreeView1.MouseDown
         If e.Button = MouseButtons.Right Then
             ' Selects the node under the cursor so the context menu acts on it; this is Nothing
             ' over empty space.
@@ -117,13 +117,13 @@ Partial Friend Class FrmGetWhere
         End If
     End Sub
 
-    Private Sub TreeView1_MouseUp(sender As Object, e As MouseEventArgs)
+    Private Sub TreeView1_MouseUp(sender As Object, e As MouseEventArgs) Handles TreeView1.MouseUp
         If e.Button = MouseButtons.Right Then
             C1ContextMenu1.ShowContextMenu(sender, New Point(e.X, e.Y))
         End If
     End Sub
 
-    Private Sub TreeView1_AfterExpand(sender As Object, e As TreeViewEventArgs)
+    Private Sub TreeView1_AfterExpand(sender As Object, e As TreeViewEventArgs) Handles TreeView1.AfterExpand
         ' The placeholder is removed on first expansion, so the branch is loaded only once.
         If e.Node Is TreeView1.Nodes(1) AndAlso e.Node.Nodes(0).Text = "" Then
             Dim Rcd As DataRow

@@ -37,7 +37,7 @@ Partial Friend Class FrmGetWhere
     Friend WithEvents btnRemoveOrder As System.Windows.Forms.Button
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents GridWhere As Easy.Win.EasyGrid.EasyGrid
+    Friend WithEvents GridWhere As Easy.Win.EasyGrid
     Friend WithEvents tlbSaveAs As C1.Win.C1Command.C1CommandLink
     Friend WithEvents cmdSaveAsProj As C1.Win.C1Command.C1Command
     Friend WithEvents cmdDeleteProj As C1.Win.C1Command.C1Command
@@ -49,8 +49,8 @@ Partial Friend Class FrmGetWhere
     Friend WithEvents cmdSave As C1.Win.C1Command.C1Command
     Friend WithEvents btnInserRow As System.Windows.Forms.Button
     Friend WithEvents btnEmpty As System.Windows.Forms.Button
-    Friend WithEvents gridOrderByFields As Easy.Win.EasyGrid.EasyGrid
-    Friend WithEvents gridFields As Easy.Win.EasyGrid.EasyGrid
+    Friend WithEvents gridOrderByFields As Easy.Win.EasyGrid
+    Friend WithEvents gridFields As Easy.Win.EasyGrid
     Friend WithEvents C1CommandLink2 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents C1CommandLink3 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents cmdEditProjName As C1.Win.C1Command.C1Command

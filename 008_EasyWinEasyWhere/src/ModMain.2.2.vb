@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports EasyFC
+Imports Easy.Win.FC
 Imports Easy.Win.EasyUser
 Imports Easy.Win.EasyBase
 
@@ -29,7 +29,7 @@ Partial Module ModMain
                     ' 先计算每一种数据类型公用的值
                     StrQuoteFlag = ""
                     If InStr(CI.Operator, "包括") = 0 Then
-                        StrQuoteFlag = CStr(IIf(CI.DataType = FieldType.Date_ Or CI.DataType = FieldType.String_, "'", ""))
+                        StrQuoteFlag = CStr(IIf(CI.DataType = FieldType.Date Or CI.DataType = FieldType.String, "'", ""))
                     End If
                     StrSuffix = ""
                     If InStr(CI.Operator, "相似") > 0 AndAlso InStr(CI.Value, "%") = 0 Then StrSuffix = "%"
@@ -86,7 +86,7 @@ Partial Module ModMain
                     Case "@@loginuserid"
                         VarValue = CStr(UserID)
                     Case Else
-                        VarValue = GetDefaultValue(CnnMain, VarName, FieldType.Date_)
+                        VarValue = GetDefaultValue(CnnMain, VarName, FieldType.Date)
                 End Select
                 Filter = Left(Filter, I - 1) & VarValue & Mid(Filter, J + 1)
             End If
@@ -139,13 +139,13 @@ Partial Module ModMain
                                 SQL = CStr(Left(SQL, StratIndex - 1) & Parameters(ParameterName).Value & Mid(SQL, J + 1))
                             Else
                                 Select Case Parameters(ParameterName).DataType
-                                    Case FieldType.Date_, FieldType.String_
+                                    Case FieldType.Date, FieldType.String
                                         'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                                         SQL = CStr(Left(SQL, StratIndex - 1) & "'" & Replace(CStr(Parameters(ParameterName).Value), "'", "''") & "'" & Mid(SQL, J + 1))
-                                    Case FieldType.Real_, FieldType.Integer_
+                                    Case FieldType.Numeric, FieldType.Numeric
                                         'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                                         SQL = CStr(Left(SQL, StratIndex - 1) & Parameters(ParameterName).Value & Mid(SQL, J + 1))
-                                    Case FieldType.Logic  '布尔值的特殊处理
+                                    Case FieldType.Boolean  '布尔值的特殊处理
                                         'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                                         SQL = CStr(Left(SQL, StratIndex - 1) & Parameters(ParameterName).Value & Mid(SQL, J + 1))
                                 End Select
@@ -179,7 +179,7 @@ Partial Module ModMain
                 Description = Parameters(ParameterName).Descript
 
                 ' Bill经常用全部参数，为了界面上好看，默认是全部。
-                If Parameters(ParameterName).DataType = FieldType.String_ AndAlso Description = "" Then
+                If Parameters(ParameterName).DataType = FieldType.String AndAlso Description = "" Then
                     Description = " 全部 "
                 End If
 
@@ -191,7 +191,7 @@ Partial Module ModMain
                 If CDbl(ParameterName) >= 0 AndAlso CDbl(ParameterName) < Parameters.Count Then
                     Code = Parameters(CInt(ParameterName)).Descript
                     ' Bill经常用全部参数，为了界面上好看，默认是全部。
-                    If Parameters(CInt(ParameterName)).DataType = FieldType.String_ AndAlso Code = "" Then
+                    If Parameters(CInt(ParameterName)).DataType = FieldType.String AndAlso Code = "" Then
                         Code = " 全部 "
                     End If
                     Text = Left(Text, I - 1) & Code & Mid(Text, J + 1)

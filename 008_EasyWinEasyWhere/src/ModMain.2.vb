@@ -13,10 +13,10 @@ Partial Module ModMain
     Public HavingStringParameter As String
     Public Parameters As ParameterCollection
     Private b As String
-    Public IEventHandler As EventHandler
-    Public EasyUser As Easy.Win.EasyUser.EasyUser
-    Public MiriBex As Easy.Win.MiriBex.MiriBex
-    Public EasyBase As Easy.Win.EasyBase.EasyBase
+    Public IEventHandler As New EventHandler
+    Public EasyUser As New Easy.Win.EasyUser.EasyUser
+    Public MiriBex As New Easy.Win.MiriBex.MiriBex
+    Public EasyBase As New Easy.Win.EasyBase.EasyBase
 
     Public Function BuildParametersSQLWhere(ByVal QueryID As String, ByVal QueryType As QueryTypeEnum, ByVal Parameters As ParameterCollection, ByVal FilterParaDescFormat As String) As String
         WhereStringParameter = ""
@@ -38,15 +38,15 @@ Partial Module ModMain
 
         For I = 0 To Parameters.Count - 1
             Select Case Parameters(I).DataType
-                Case FieldType.AnsiString, FieldType.UniCodeString
+                Case FieldType.String, FieldType.String
                     If InStr(Parameters(I).Operator, "包括") = 0 Then
                         ParaSplit = "'"
                     Else
                         ParaSplit = ""
                     End If
-                Case FieldType.DateTime
+                Case FieldType.Date
                     ParaSplit = "'"
-                Case FieldType.Int, FieldType.Decimal
+                Case FieldType.Numeric, FieldType.Numeric
                     ParaSplit = ""
                 Case Else
                     ParaSplit = ""

@@ -18,11 +18,11 @@ Partial Module ModMain
             Dim Grid As EasyGrid = CType(Form, FrmGetParameter).Grid
             Dim Index As Integer = Grid.FindRow(ParameterName, 0, "ParaName", , True, True)
             If Index >= 0 Then 'Maybe found the parameter
-                Return Grid(Index, "ReturnValue")
+                Return Grid.Item(Index, "ReturnValue")
             ElseIf Trim(Str(Val(ParameterName))) = ParameterName Then 'Maybe Get Value By OrderIndex
                 ParameterName = Val(ParameterName) - 1
                 If ParameterName >= 0 AndAlso ParameterName < Grid.Rows.Count Then
-                    Return Grid(ParameterName, "ReturnValue")
+                    Return Grid.Item(ParameterName, "ReturnValue")
                 End If
             End If
         ElseIf TypeOf Form Is FrmGetWhere Then
@@ -31,11 +31,11 @@ Partial Module ModMain
             Dim Grid As EasyGrid = CType(Form, FrmGetWhere).TabPageWhere.Tag.Panel1.Tag
             Dim Index As Integer = Grid.FindRow(ParameterName, 0, "ParaName", , True, True)
             If Index >= 0 Then 'Maybe found the parameter
-                Return Grid(Index, "ReturnValue")
+                Return Grid.Item(Index, "ReturnValue")
             ElseIf Trim(Str(Val(ParameterName))) = ParameterName Then  'Maybe Get Value By OrderIndex
                 ParameterName = Val(ParameterName) - 1
                 If ParameterName >= 0 AndAlso ParameterName < Grid.Rows.Count Then
-                    Return Grid(ParameterName, "ReturnValue")
+                    Return Grid.Item(ParameterName, "ReturnValue")
                 End If
             End If
         ElseIf TypeOf Form Is FastFilter Then
@@ -174,14 +174,14 @@ Partial Module ModMain
             If Index >= 0 Then
                 ' None means the cell has no check box, so the value needs no 是/否 text.
                 If Grid.GetCellCheck(Index, "InputValue") = C1.Win.C1FlexGrid.CheckEnum.None Then
-                    Dim SourceString As Object = Trim(Grid(Index, "SourceString"))
+                    Dim SourceString As Object = Trim(Grid.Item(Index, "SourceString"))
                     If SourceString = "" Then
                         Grid.Item(Index, "InputValue", , RaiseItemChanged) = Value
                         ' ReturnValue and DescriptValue always pass True as the event flag.
                         ' Only InputValue follows RaiseItemChanged.
                         Grid.Item(Index, "ReturnValue", , True) = Value
                         Grid.Item(Index, "DescriptValue", , True) = Value
-                    ElseIf LCase(Left(SourceString, 5)) = "list:" Then
+                    ElseIf LCase(Strings.Left(SourceString, 5)) = "list:" Then
                         Grid.Item(Index, "InputValue", , RaiseItemChanged) = Value
                         Grid.Item(Index, "ReturnValue", , True) = Value
                         Grid.Item(Index, "DescriptValue", , True) = Value
@@ -193,7 +193,7 @@ Partial Module ModMain
                         ' below is the only filter applied.
                         Dim SQLWhere As Integer = FindSQLWhere(SourceString)
                         If SQLWhere > 0 Then
-                            SourceString = Left(SourceString, SQLWhere - 1)
+                            SourceString = Strings.Left(SourceString, SQLWhere - 1)
                         End If
                         Mark = EasyFC.GetMark(Grid.Item(Index, "DataType"))
                         Dim ValueText As String

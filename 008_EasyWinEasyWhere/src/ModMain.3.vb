@@ -54,7 +54,7 @@ Partial Module ModMain
     '    FDescriptValue,  - 描述值
 
     Public Sub SaveLocalProjToMainDefault(ByVal QueryID As String, ByVal QueryType As QueryTypeEnum, Optional ByVal AttachFilterID As String = Nothing) '保存本地默认方案到总库的默认方案
-        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
 
         If EasyUser.GetLocalConfigConnection(CnnLocal) Then '获取本地配置文件
             Dim TmpTB As DataTable
@@ -84,7 +84,7 @@ Partial Module ModMain
     End Sub
 
     Public Sub LoadLocalProjFromMainDefault(ByVal QueryID As String, ByVal QueryType As QueryTypeEnum, Optional ByVal AttachFilterID As String = Nothing) '将主库默认方案加载到本地
-        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(CnnLocal) Then '获取本地配置文件
             Dim TmpTB As DataTable
             Dim MainID As String = "w-" & CType(QueryType, String) & "-" & QueryID
@@ -113,7 +113,7 @@ Partial Module ModMain
     End Sub
 
     Public Sub SaveLocalProjToPublic(ByVal QueryID As String, ByVal QueryType As QueryTypeEnum, Optional ByVal AttachFilterID As String = Nothing, Optional ByVal ProjName As String = Nothing) '保存本地方案到总库公共方案
-        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(CnnLocal) Then '获取本地配置文件
             Dim TmpTB As DataTable
             Dim LocalID As String = "w-" & CType(QueryType, String) & "-" & QueryID & IIf(AttachFilterID <> "", "-" & AttachFilterID, "")
@@ -141,7 +141,7 @@ Partial Module ModMain
     End Sub
 
     Public Sub LoadPublicProjToLocal(ByVal QueryID As String, ByVal QueryType As QueryTypeEnum, Optional ByVal AttachFilterID As String = Nothing, Optional ByVal ProjName As String = Nothing) '将主库方案加载为默认方案
-        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(CnnLocal) Then '获取本地配置文件
             Dim TmpTB As DataTable
             Dim LocalID As String = "w-" & CType(QueryType, String) & "-" & QueryID & IIf(AttachFilterID <> "", "-" & AttachFilterID, "")
@@ -171,7 +171,7 @@ Partial Module ModMain
     End Sub
 
     Public Sub LoadPublicProjToToMainDefault(ByVal QueryID As String, ByVal QueryType As QueryTypeEnum, Optional ByVal AttachFilterID As String = Nothing, Optional ByVal ProjName As String = Nothing) '将公共方案加载为默认方案
-        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim CnnLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(CnnLocal) Then '获取本地配置文件
             Dim TmpTB As DataTable
             Dim LocalID As String = "w-" & CType(QueryType, String) & "-" & QueryID & IIf(AttachFilterID <> "", "-" & AttachFilterID, "")

@@ -59,7 +59,7 @@ Partial Friend Module ModMain
                         rParameter.InputValue = GetDefaultValue(CnnMain, rDataRow("FDefaultValue"), CType(rDataRow("FDataType"), FieldType))
                         rParameter.Value = rParameter.InputValue
                         rParameter.Descript = CStr(rParameter.InputValue)
-                    ElseIf UCase(Left(Trim(rDataRow("FSourceString")), 5)) = "LIST:" Then
+                    ElseIf UCase(Strings.Left(Trim(rDataRow("FSourceString")), 5)) = "LIST:" Then
                         ' LIST sources are read as value;text entries separated by |. The
                         ' first entry must split into two ; parts, as counted by
                         ' GetSubStringN, before any text lookup is tried.
@@ -92,7 +92,7 @@ Partial Friend Module ModMain
                         ' as a derived table, because SQL Server rejects ORDER BY there
                         ' without TOP.
                         If InStrRev(UCase(rDataRow("FSourceString")), " ORDER ") <> 0 Then
-                            rSQLString = Left(rDataRow("FSourceString"), InStrRev(UCase(rDataRow("FSourceString")), " ORDER "))
+                            rSQLString = Strings.Left(rDataRow("FSourceString"), InStrRev(UCase(rDataRow("FSourceString")), " ORDER "))
                         Else
                             rSQLString = rDataRow("FSourceString")
                         End If
@@ -100,7 +100,7 @@ Partial Friend Module ModMain
                         ' matched on FSrcField. Any other default resolves to the filter
                         ' value, which is matched on FFilterField. Either way the other field
                         ' and the display text come from the matching source row.
-                        If Left(CStr(rDataRow("FDefaultValue")), 1) = "@" Then
+                        If Strings.Left(CStr(rDataRow("FDefaultValue")), 1) = "@" Then
                             rParameter.Value = GetDefaultValue(CnnMain, rDataRow("FDefaultValue"), CType(rDataRow("FDataType"), FieldType))
                             If InStr(rDataRow("FOperator"), "包括") = 0 Then
                                 rSQLString = "select a.* from (" & rSQLString & ") a Where " & rDataRow("FSrcField") & "='" & Replace(rParameter.Value & "", "'", "''") & "'"
@@ -161,7 +161,7 @@ Partial Friend Module ModMain
                                 & IIf(InStr(rDataRow("FOperator"), "包括") = 0, "", "(") & rParameter.Descript & IIf(InStr(rDataRow("FOperator"), "包括") = 0, "", ")")
                             ' Names starting with @ still appear in the description but never
                             ' produce a SQL condition.
-                            If Left(rParameter.Name, 1) <> "@" Then
+                            If Strings.Left(rParameter.Name, 1) <> "@" Then
                                 Dim rLeftSQLWhereText As String = ""
                                 ' Quotes are added only for data types 1 and 3 with a single
                                 ' value. A 包括 list is inserted unquoted inside parentheses,

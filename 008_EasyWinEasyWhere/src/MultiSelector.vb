@@ -68,7 +68,7 @@ Public Class MultiSelector
                 ' " And " joins the two filters only when both are non-empty. The sender is btnSel
                 ' on a click and this control on F2, so the text passed differs between the two
                 ' paths.
-                Dim dt As DataTable = BaseFunction.BaseSelect(Me.SrcTable, Me.FixedFilter & IIf(Me.FixedFilter <> "" And Me.DynamicFixedFilter <> "", " And ", "") & Me.DynamicFixedFilter, Me.DynamicTempFilter, True, sender.Text, True, EasyBase.RetrieveAtOpenEnum.None)
+                Dim dt As DataTable = BaseFunction.BaseSelect(Me.SrcTable, Me.FixedFilter & IIf(Me.FixedFilter <> "" And Me.DynamicFixedFilter <> "", " And ", "") & Me.DynamicFixedFilter, Me.DynamicTempFilter, True, sender.Text, True, Global.Easy.Win.EasyBase.RetrieveAtOpenEnum.None)
                 ' When no table comes back, the value stays and no event is raised.
                 If Not dt Is Nothing Then
                     Dim strFilter As String

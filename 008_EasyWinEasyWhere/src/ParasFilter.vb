@@ -27,6 +27,8 @@ Public Class ParasFilter
         Dim ActiveRetrieveForValueChanged As Boolean
     End Structure
     Private WithEvents UserEvent As Easy.Win.EasyUser.EventHandler
+    '带 AR 样式的过滤值被用户改变时引发，宿主据此立即重新取数
+    Public Event FilterValueChangedForActiveRetrieve(ByVal sender As Object, ByVal e As System.EventArgs)
     Private m_QueryID As String
     Private m_QueryType As QueryTypeEnum
     Private m_QueryID2 As String
@@ -224,10 +226,10 @@ Public Class ParasFilter
                     End If
                 Case TypeOf FastFilters(i).ValueEditor Is Input.ComboBox
                     Select Case FastFilters(i).DataType
-                        Case EasyFC.FieldType.Int, EasyFC.FieldType.Bit
+                        Case EasyFC.FieldType.Numeric, EasyFC.FieldType.Boolean
                             ' Int and Bit values go through Val, so an empty selection becomes 0.
                             v = Val(FastFilters(i).ValueEditor.SelectedValue)
-                        Case EasyFC.FieldType.DateType
+                        Case EasyFC.FieldType.Date
                             v = FastFilters(i).ValueEditor.SelectedValue
                         Case Else
                             v = FastFilters(i).ValueEditor.SelectedValue
@@ -271,7 +273,7 @@ Public Class ParasFilter
                 Select Case FastFilters(i).DataType
                     ' Only these four types are checked; a blank string or whitespace counts as
                     ' empty. Bit, Text and other types are never required.
-                    Case EasyFC.FieldType.VarChar, EasyFC.FieldType.Char, EasyFC.FieldType.Int, EasyFC.FieldType.DateType
+                    Case EasyFC.FieldType.String, EasyFC.FieldType.String, EasyFC.FieldType.Numeric, EasyFC.FieldType.Date
                         If Trim(CStr(SrcValue)) = "" Then
                             MsgBox(FastFilters(i).Caption & EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt13", "不可空！"), MsgBoxStyle.Information, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                             FastFilters(i).ValueEditor.Focus()
@@ -450,7 +452,7 @@ Public Class ParasFilter
                     ' A Bit filter with a fixed operator hides both labels and rolls the position
                     ' back. The check box shows the caption as its own text instead; see the Bit
                     ' case below.
-                    If dr("FDataType") = EasyFC.FieldType.Bit Then
+                    If dr("FDataType") = EasyFC.FieldType.Boolean Then
                         ParaLeftPos = ParaLeftPos - IL.Width + 2 * rt
                         IL.Width = 0
                         IL.Visible = False
@@ -489,7 +491,7 @@ Public Class ParasFilter
                     End If
                     AddHandler cmbOperater.SelectedIndexChanged, AddressOf cmbOperator_SelectedIndexChanged
                     Select Case dr("FDataType")
-                        Case EasyFC.FieldType.Char
+                        Case EasyFC.FieldType.String
                             If dr("FColumnInfo") = "" Then
                                 cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.=", "等于"), "等于")
                                 cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.>", "大于"), "大于")
@@ -509,7 +511,7 @@ Public Class ParasFilter
                                 cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.In", "包括"), "包括")
                                 cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.NotIn", "不包括"), "不包括")
                             End If
-                        Case EasyFC.FieldType.Int
+                        Case EasyFC.FieldType.Numeric
                             If dr("FColumnInfo") = "" Then
                                 cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.=", "等于"), "等于")
                                 cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.>", "大于"), "大于")
@@ -527,17 +529,17 @@ Public Class ParasFilter
                                 cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.In", "包括"), "包括")
                                 cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.NotIn", "不包括"), "不包括")
                             End If
-                        Case EasyFC.FieldType.DateType
+                        Case EasyFC.FieldType.Date
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.=", "等于"), "等于")
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.>", "大于"), "大于")
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.>=", "大于等于"), "大于等于")
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.<", "小于"), "小于")
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.<=", "小于等于"), "小于等于")
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.<>", "不等于"), "不等于")
-                        Case EasyFC.FieldType.Bit
+                        Case EasyFC.FieldType.Boolean
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.=", "等于"), "等于")
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.<>", "不等于"), "不等于")
-                        Case EasyFC.FieldType.Text
+                        Case EasyFC.FieldType.String
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.Like", "相似"), "相似")
                             cmbOperater.AddItem(EasyUser.GetLanguageText("Report.CustomFilter.Operator.NotLike", "不相似"), "不相似")
                         Case Else
@@ -568,13 +570,13 @@ Public Class ParasFilter
                 ' Date and Bit filters always get a date picker or a check box. Every other type
                 ' is chosen by FSourceString and the Editor style key.
                 Select Case dr("FDataType")
-                    Case EasyFC.FieldType.DateType
+                    Case EasyFC.FieldType.Date
                         ValueEditor = New Easy.Win.Input.EasyDatePicker
                         ValueEditor.Format = dr("FEditMask")
                         ValueEditor.Value(False) = m_Parameters(i).InputValue
                         AddHandler CType(ValueEditor, Easy.Win.Input.EasyDatePicker).ValueChanged, AddressOf Editor_ValueChanged
                         AddHandler CType(ValueEditor, Easy.Win.Input.EasyDatePicker).KeyDown, AddressOf EasyDatePicker1_KeyDown
-                    Case EasyFC.FieldType.Bit
+                    Case EasyFC.FieldType.Boolean
                         ValueEditor = New Easy.Win.Input.EasyCheckBox
                         If dr("FOperatorFixed") Then
                             ValueEditor.Text = dr("FCaption")
@@ -613,10 +615,10 @@ Public Class ParasFilter
                                             .Fill()
                                             .TextBox.ShowModalButton = True
                                         End With
-                                        If dr("FDataType") = EasyFC.FieldType.Int OrElse dr("FDataType") = EasyFC.FieldType.Bit Then
-                                            ValueEditor.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.NumberType
+                                        If dr("FDataType") = EasyFC.FieldType.Numeric OrElse dr("FDataType") = EasyFC.FieldType.Boolean Then
+                                            ValueEditor.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.Numeric
                                         Else
-                                            ValueEditor.DataType = Input.EasyComboBox.FieldTypeEnum.CharType
+                                            ValueEditor.DataType = Input.EasyComboBox.FieldTypeEnum.String
                                         End If
                                         ValueEditor.Value(False) = m_Parameters(i).Value
                                         AddHandler CType(ValueEditor, Input.EasyComboBox).ValueChanged, AddressOf Editor_ValueChanged
@@ -649,10 +651,10 @@ Public Class ParasFilter
                                             End If
                                             ValueEditor.RadioButtons.Add(radio3)
                                         Next
-                                        If dr("FDataType") = EasyFC.FieldType.Int OrElse dr("FDataType") = EasyFC.FieldType.Bit Then
-                                            ValueEditor.DataType = Input.EasyComboBox.FieldTypeEnum.NumberType
+                                        If dr("FDataType") = EasyFC.FieldType.Numeric OrElse dr("FDataType") = EasyFC.FieldType.Boolean Then
+                                            ValueEditor.DataType = Input.EasyComboBox.FieldTypeEnum.Numeric
                                         Else
-                                            ValueEditor.DataType = Input.EasyComboBox.FieldTypeEnum.CharType
+                                            ValueEditor.DataType = Input.EasyComboBox.FieldTypeEnum.String
                                         End If
                                         ValueEditor.Value(False) = m_Parameters(i).Value
                                         AddHandler CType(ValueEditor, Input.EasyRadioButton).ValueChanged, AddressOf Editor_ValueChanged
@@ -826,7 +828,7 @@ Public Class ParasFilter
                 Else
                     Keys = sender.Text
                 End If
-                dt = EasyBase.BaseSelect(SrcTable, FastFilter.FixedFilter & IIf(FastFilter.FixedFilter <> "" And FastFilter.DynamicFixedFilter <> "", " And ", "") & FastFilter.DynamicTempFilter, FastFilter.DynamicTempFilter, False, Keys, True, RetrieveAtOpenEnum.No)
+                dt = EasyBase.BaseSelect(SrcTable, FastFilter.FixedFilter & IIf(FastFilter.FixedFilter <> "" And FastFilter.DynamicFixedFilter <> "", " And ", "") & FastFilter.DynamicTempFilter, FastFilter.DynamicTempFilter, False, Keys, True, RetrieveAtOpenEnum.NoRetrieve)
                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                     sender.Value = dt.Rows(0).Item(sender.ValueField)
                     dt.Dispose()
@@ -1121,10 +1123,10 @@ case0:
                             .ValidationString = "Select a.* from (" & strWhere & ") a Where " & dr("FFilterField") & "='@'"
                             .Format = dr("FDisplayField")
                             .ColumnInfo = dr("FColumnInfo")
-                            If dr("FDataType") = EasyFC.FieldType.Int OrElse dr("FDataType") = EasyFC.FieldType.Bit Then
-                                .DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.NumberType
+                            If dr("FDataType") = EasyFC.FieldType.Numeric OrElse dr("FDataType") = EasyFC.FieldType.Boolean Then
+                                .DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.Numeric
                             Else
-                                .DataType = Input.EasyComboBox.FieldTypeEnum.CharType
+                                .DataType = Input.EasyComboBox.FieldTypeEnum.String
                             End If
                             AddHandler .DoubleClick, AddressOf EasyComboBox1_DoubleClick
                             AddHandler .KeyDown, AddressOf EasyComboBox1_KeyDown
@@ -1171,10 +1173,10 @@ case0:
                             Next
                             dt.Dispose()
                             dt = Nothing
-                            If dr("FDataType") = EasyFC.FieldType.Int OrElse dr("FDataType") = EasyFC.FieldType.Bit Then
-                                EditorFinfo.DataType = Input.EasyRadioButton.FieldTypeEnum.NumberType
+                            If dr("FDataType") = EasyFC.FieldType.Numeric OrElse dr("FDataType") = EasyFC.FieldType.Boolean Then
+                                EditorFinfo.DataType = Input.EasyRadioButton.FieldTypeEnum.Numeric
                             Else
-                                EditorFinfo.DataType = Input.EasyRadioButton.FieldTypeEnum.CharType
+                                EditorFinfo.DataType = Input.EasyRadioButton.FieldTypeEnum.String
                             End If
                             EditorFinfo.Value(False) = m_Parameters(FastFilter.Index).Value
                             AddHandler EditorFinfo.ValueChanged, AddressOf Editor_ValueChanged
@@ -1224,6 +1226,7 @@ case0:
         e._FieldName = FastFilter.ParaName
         e._Value = e2._ParameterValue
         IEventHandler._FilterValueChanged(Me, e)
+        If FastFilter.ActiveRetrieveForValueChanged AndAlso Not SysChanged Then RaiseEvent FilterValueChangedForActiveRetrieve(Me, System.EventArgs.Empty)
         e = Nothing
         e2 = Nothing
     End Sub
@@ -1389,9 +1392,9 @@ case0:
                     ' These two tokens return the system variable at once; the rest of Expr is
                     ' neither substituted nor evaluated.
                     Case Strings.Left(s, 4) = "@本月初"
-                        Return GetSysVariableValue(CnnMain, "@periodstart", True, EasyFC.FieldType.Char)
+                        Return GetSysVariableValue(CnnMain, "@periodstart", True, EasyFC.FieldType.String)
                     Case Strings.Left(s, 4) = "@本月末"
-                        Return GetSysVariableValue(CnnMain, "@periodend", True, EasyFC.FieldType.Char)
+                        Return GetSysVariableValue(CnnMain, "@periodend", True, EasyFC.FieldType.String)
                     Case Else
                         ' Parameter names are compared with the token including its leading "@",
                         ' without regard to case. Int and Bit values are inserted bare. Dates are
@@ -1403,8 +1406,8 @@ case0:
                                 FilterField = FastFilters(j2).DataType
                                 k = GetValue(ParaValue)
                                 Select Case FilterField
-                                    Case EasyFC.FieldType.Int, EasyFC.FieldType.Bit
-                                    Case EasyFC.FieldType.DateType
+                                    Case EasyFC.FieldType.Numeric, EasyFC.FieldType.Boolean
+                                    Case EasyFC.FieldType.Date
                                         If k = "" Then k = EasyUser.GetServerDate
                                         k = "CDate(""" & Format(CDate(k), "yyyy-MM-dd") & """)"
                                     Case Else
@@ -1418,7 +1421,7 @@ case0:
                         ' FastFilters.Length, and only then is the token treated as a system
                         ' variable.
                         If j2 = FastFilters.Length Then
-                            k = GetSysVariableValue(CnnMain, s, True, EasyFC.FieldType.Char)
+                            k = GetSysVariableValue(CnnMain, s, True, EasyFC.FieldType.String)
                             Expr = Strings.Left(Expr, i - 1) & k & Mid(Expr, i + Len(s))
                         End If
                 End Select
@@ -1454,8 +1457,8 @@ case0:
             If Not ParaValue Is Nothing Then
                 k = GetValue(ParaValue)
                 Select Case FilterField
-                    Case EasyFC.FieldType.Int, EasyFC.FieldType.Bit
-                    Case EasyFC.FieldType.DateType
+                    Case EasyFC.FieldType.Numeric, EasyFC.FieldType.Boolean
+                    Case EasyFC.FieldType.Date
                         If k = "" Then k = EasyUser.GetServerDate
                         k = "CDate(""" & Format(CDate(k), "yyyy-MM-dd") & """)"
                     Case Else

@@ -303,7 +303,7 @@ Partial Class FrmGetParameter
         Me.ParasFilter1.Name = "ParasFilter1"
         Me.ParasFilter1.Parameters = Nothing
         Me.ParasFilter1.QueryID = Nothing
-        Me.ParasFilter1.QueryType = Easy.Win.EasyUser.QueryTypeEnum.Report
+        Me.ParasFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Report
         Me.ParasFilter1.Size = New System.Drawing.Size(462, 459)
         Me.ParasFilter1.TabIndex = 3
         '

@@ -11,7 +11,7 @@ Module ModFc
         Dim CheckStep As Int16 = Cnn.GetSingleValue("Select IsNull(FCheckStep,0) from t_OA_Files Where FFileID='" + SQLEncode(FileID) + "'")
 
         Dim UpdateTableName As String
-        If QueryType = QueryTypeEnum.BillQuery Then
+        If QueryType = QueryTypeEnum.BillBase Then
             UpdateTableName = Cnn.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" + SQLEncode(QueryID) + "'")
         Else
             UpdateTableName = Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" + SQLEncode(QueryID) + "'")
@@ -63,7 +63,7 @@ Module ModFc
             FillDataToFile(DocInfoID, ID, UpdateTableName, CheckStep, CheckComment, True, True)
 
             Dim EventArgs As New EventHandler.ExaminePassEventArgs
-            EventArgs.m_QueryType = QueryTypeEnum.BillQuery
+            EventArgs.m_QueryType = QueryTypeEnum.BillBase
             EventArgs.m_QueryID = QueryID
             Dim bf As New BillDataWindow
             bf.LoadTemplate(QueryID)
@@ -94,7 +94,7 @@ Module ModFc
             Dim CurCheckStep As Int16 = Cnn.GetSingleValue("Select IsNull(FCheckStep,0) from t_OA_Files Where FFileID='" & SQLEncode(FileID) & "'")
             Dim FlowStep As Int16 = CurCheckStep + 1
             Dim UpdateTableName As String
-            If QueryType = QueryTypeEnum.BillQuery Then
+            If QueryType = QueryTypeEnum.BillBase Then
                 UpdateTableName = Cnn.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" + SQLEncode(QueryID) + "'")
             Else
                 UpdateTableName = Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" + SQLEncode(QueryID) + "'")
@@ -208,7 +208,7 @@ Module ModFc
         Dim FileID As String = QueryID & "-" & ID
         Dim CheckStep As Int16 = Cnn.GetSingleValue("Select IsNull(FCheckStep,0) from t_OA_Files Where FFileID='" + SQLEncode(FileID) + "'")
         Dim UpdateTableName As String
-        If QueryType = QueryTypeEnum.BillQuery Then
+        If QueryType = QueryTypeEnum.BillBase Then
             UpdateTableName = Cnn.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" + SQLEncode(QueryID) + "'")
         Else
             UpdateTableName = Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" + SQLEncode(QueryID) + "'")
@@ -235,7 +235,7 @@ Module ModFc
         Dim ReturnLeader As String = EasyUser.GetLoginUserRealName(Mid(ToOrgID, InStr(ToOrgID, "U") + 1))
         If Cnn.GetSingleValue("Select count(*) from t_OA_TaskMsg Where FDocPackID='" + SQLEncode(QueryID) + "' And FFlowID='" & ID & "' And FReceiverID='" & SQLEncode(ToOrgID) & "' And FMsgState<>'Finish'") = 0 Then
             Dim BusinessName As String
-            If QueryType = QueryTypeEnum.BillQuery Then
+            If QueryType = QueryTypeEnum.BillBase Then
                 BusinessName = Cnn.GetSingleValue("Select FTemplateName from t_m_form Where FTemplateID='" + SQLEncode(QueryID) + "'")
             Else
                 BusinessName = Cnn.GetSingleValue("Select FName from t_ItemClass Where FItemClassID='" + SQLEncode(QueryID) + "'")
@@ -249,7 +249,7 @@ Module ModFc
         Cnn.Execute("Update t_OA_Files set FTempChkCmt=null Where FFileID='" + SQLEncode(FileID) + "'")
 
         Dim EventArgs As New EventHandler.ExamineSubmitEventArgs
-        EventArgs.m_QueryType = QueryTypeEnum.BillQuery
+        EventArgs.m_QueryType = QueryTypeEnum.BillBase
         EventArgs.m_QueryID = QueryID
         Dim bf As New BillDataWindow
         bf.LoadTemplate(QueryID)
@@ -274,7 +274,7 @@ Module ModFc
             Dim FileID As String = QueryID & "-" & ID
             Dim CheckStep As Int16 = Cnn.GetSingleValue("Select IsNull(FCheckStep,0) from t_OA_Files Where FFileID='" + SQLEncode(FileID) + "'")
             Dim UpdateTableName As String
-            If QueryType = QueryTypeEnum.BillQuery Then
+            If QueryType = QueryTypeEnum.BillBase Then
                 UpdateTableName = Cnn.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" + SQLEncode(QueryID) + "'")
             Else
                 UpdateTableName = Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" + SQLEncode(QueryID) + "'")
@@ -290,7 +290,7 @@ Module ModFc
             Dim Creator As String = Cnn.GetSingleValue("Select FCreatorID from t_OA_Files Where FFileID='" + SQLEncode(FileID) + "'")
             Dim CreatorName As String = Cnn.GetSingleValue("Select FCreatorName from t_OA_Files Where FFileID='" + SQLEncode(FileID) + "'")
             Dim BusinessName As String
-            If QueryType = QueryTypeEnum.BillQuery Then
+            If QueryType = QueryTypeEnum.BillBase Then
                 BusinessName = Cnn.GetSingleValue("Select FTemplateName from t_m_form Where FTemplateID='" + SQLEncode(QueryID) + "'")
             Else
                 BusinessName = Cnn.GetSingleValue("Select FName from t_ItemClass Where FItemClassID='" + SQLEncode(QueryID) + "'")
@@ -328,7 +328,7 @@ Module ModFc
             End If
 
             Dim EventArgs As New EventHandler.ExamineReturnEventArgs
-            EventArgs.m_QueryType = QueryTypeEnum.BillQuery
+            EventArgs.m_QueryType = QueryTypeEnum.BillBase
             EventArgs.m_QueryID = QueryID
             Dim bf As New BillDataWindow
             bf.LoadTemplate(QueryID)

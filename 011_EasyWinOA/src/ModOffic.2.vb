@@ -54,7 +54,7 @@ Partial Module ModOffic
             '删除临时目录下的所有文件
             For Each oldFile As String In My.Computer.FileSystem.GetFiles(tmpPath, FileIO.SearchOption.SearchAllSubDirectories, "*.*")
                 Try
-                    File.Delete(oldFile)
+                    IO.File.Delete(oldFile)
                 Catch ex As Exception
                     MsgBox("覆盖文件错误，信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
                     Exit Sub
@@ -63,7 +63,7 @@ Partial Module ModOffic
 
             ' A GUID name keeps each template copy and picture apart inside the shared folder.
             tmpFile = tmpPath & Guid.NewGuid.ToString & "." & drFile("FFileExtension")
-            File.WriteAllBytes(tmpFile, drFile.Item("FFileContent"))    '将文档内容写入临时文件
+            IO.File.WriteAllBytes(tmpFile, drFile.Item("FFileContent"))    '将文档内容写入临时文件
 
             If ShowSaveAsDialog OrElse FileName = "" Then
                 Dim saveFileDialog1 As New SaveFileDialog
@@ -78,7 +78,7 @@ Partial Module ModOffic
                 saveFileDialog1.FileName = DocInfoName
                 If saveFileDialog1.ShowDialog = DialogResult.OK Then
                     FileName = saveFileDialog1.FileName
-                    If File.Exists(FileName) Then
+                    If IO.File.Exists(FileName) Then
                         Dim Dialog As New frmExportSheet
                         Dialog.lblFileName.Text = saveFileDialog1.FileName
                         If Dialog.ShowDialog = DialogResult.Cancel Then
@@ -90,7 +90,7 @@ Partial Module ModOffic
                         End If
                         Try
                             If Dialog.rdoOverWrite.Checked Then
-                                File.Delete(saveFileDialog1.FileName)
+                                IO.File.Delete(saveFileDialog1.FileName)
                                 ExcelApp = New Excel.Application
                                 ExcelApp.Workbooks.Open(tmpFile)
                                 Sheet = ExcelApp.Sheets(1)
@@ -133,8 +133,8 @@ Partial Module ModOffic
                                 ' plus its file name) and then deleted, so the save can use its
                                 ' path. RestoreOldFile lets later failures move it back.
                                 RestoreOldFile = True
-                                File.Copy(saveFileDialog1.FileName, tmpFile & IO.Path.GetFileName(saveFileDialog1.FileName))
-                                File.Delete(saveFileDialog1.FileName)
+                                IO.File.Copy(saveFileDialog1.FileName, tmpFile & IO.Path.GetFileName(saveFileDialog1.FileName))
+                                IO.File.Delete(saveFileDialog1.FileName)
                             End If
                         Catch ex As Exception
                             ExcelApp = Nothing
@@ -205,7 +205,7 @@ Partial Module ModOffic
                                 If Not Paras Is Nothing AndAlso Paras.IndexOf(drField("FSrcField")) >= 0 Then
                                     theRange.Value = Paras.Item((drField("FSrcField"))).Descript
                                 Else
-                                    theRange.Value = EasyWhere.GetSysVariableValue(drField("FSrcField"), True, 1)
+                                    theRange.Value = EasyWhere.GetSysVariableValue(drField("FSrcField"), True, EasyFC.FieldType.String)
                                 End If
                             Else
                                 theRange.Value = SetCellTextForGrid(theRange.Value, drField, Paras, FilterDesc, Grid, Grid.Row)
@@ -248,7 +248,7 @@ Partial Module ModOffic
                                         ' drawn image is saved if there is one; otherwise the file
                                         ' is downloaded from the server folder taken from
                                         ' DB_TempAttachFilter.
-                                        If Grid.SynLoadImage AndAlso Grid.Cols.Item(drField("FSrcField")).DB_EditorType <> EditorType.ImageEditor Then
+                                        If Grid.SynLoadImage AndAlso Grid.Cols.Item(drField("FSrcField")).DB_EditorType <> EasyGrid.Column.EditorTypeEnum.Standard Then
                                             If Grid.Item(oRow, drField("FSrcField"), 0, True) <> "" Then
                                                 If Not Image1 Is Nothing Then
                                                     tempFile = tmpPath & Guid.NewGuid.ToString & ".jpg"
@@ -270,7 +270,7 @@ Partial Module ModOffic
                                         ' embedded, not linked, so the temporary file can be
                                         ' deleted right away.
                                         Sheet.Shapes.AddPicture(tempFile, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, theRange.Left + 1, theRange.Top + 1, theRange.Width - 2, theRange.Height - 2)
-                                        File.Delete(tempFile)
+                                        IO.File.Delete(tempFile)
                                     End If
                                 Case Else
                                     ' Without a current grid row, ordinary single-value fields are
@@ -285,7 +285,7 @@ Partial Module ModOffic
                                                     If Grid.Cols.IndexOf(drField("FSrcField"), False) >= 0 Then
                                                         theRange.Value = GetFormatedText(Grid.Item(Nothing, drField("FSrcField"), 0, True), drField("FFillExpress"), drField("FDataType"))
                                                     Else
-                                                        theRange.Value = GetFormatedText(EasyWhere.GetSysVariableValue(drField("FSrcField"), True, 1), drField("FFillExpress"), drField("FDataType"))
+                                                        theRange.Value = GetFormatedText(EasyWhere.GetSysVariableValue(drField("FSrcField"), True, EasyFC.FieldType.String), drField("FFillExpress"), drField("FDataType"))
                                                     End If
                                                 Case LCase(drField("FExpression")) = "footer1()"
                                                     theRange.Value = GetFormatedText(Grid.Cols.Item(drField("FSrcField")).Footer1Value, drField("FFillExpress"), drField("FDataType"))
@@ -394,7 +394,7 @@ Partial Module ModOffic
                                 If Not Paras Is Nothing AndAlso Paras.IndexOf(drField("FSrcField")) >= 0 Then
                                     fRange.Value = Paras.Item((drField("FSrcField"))).Descript
                                 Else
-                                    fRange.Value = EasyWhere.GetSysVariableValue(drField("FSrcField"), True, 1)
+                                    fRange.Value = EasyWhere.GetSysVariableValue(drField("FSrcField"), True, EasyFC.FieldType.String)
                                 End If
                             Case Else
                                 Select Case drField("FDataType")
@@ -403,7 +403,7 @@ Partial Module ModOffic
                                         Dim Image1 As Image
                                         tempFile = ""
                                         Image1 = Grid.FlexGrid.GetCellImage(RowNum + Grid.FlexGrid.Rows.Fixed, Grid.Cols.IndexOf(drField("FSrcField"), True) + 1)
-                                        If Grid.SynLoadImage AndAlso Grid.Cols.Item(drField("FSrcField")).DB_EditorType <> EditorType.ImageEditor Then
+                                        If Grid.SynLoadImage AndAlso Grid.Cols.Item(drField("FSrcField")).DB_EditorType <> EasyGrid.Column.EditorTypeEnum.Standard Then
                                             If Grid.Item(RowNum, drField("FSrcField"), 0, True) <> "" Then
                                                 If Not Image1 Is Nothing Then
                                                     tempFile = tmpPath & Guid.NewGuid.ToString & ".jpg"
@@ -421,7 +421,7 @@ Partial Module ModOffic
 
                                         If tempFile <> "" Then
                                             Sheet.Shapes.AddPicture(tempFile, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, fRange.Left + 1, fRange.Top + 1, fRange.Width - 2, fRange.Height - 2)
-                                            File.Delete(tempFile)
+                                            IO.File.Delete(tempFile)
                                         End If
                                     Case Else
                                         ' A cell that already holds template text is filled by
@@ -436,7 +436,7 @@ Partial Module ModOffic
                                                     If Grid.Cols.IndexOf(drField("FSrcField"), False) >= 0 Then
                                                         fRange.Value = GetFormatedText(Grid.Item(RowNum, drField("FSrcField"), 0, True), drField("FFillExpress"), drField("FDataType"))
                                                     Else
-                                                        fRange.Value = GetFormatedText(EasyWhere.GetSysVariableValue(drField("FSrcField"), True, 1), drField("FFillExpress"), drField("FDataType"))
+                                                        fRange.Value = GetFormatedText(EasyWhere.GetSysVariableValue(drField("FSrcField"), True, EasyFC.FieldType.String), drField("FFillExpress"), drField("FDataType"))
                                                     End If
                                                 Case Else
                                                     fRange.Value = GetFormatedText(Grid.GetExpressionValue(SetPara(drField("FExpression"), Paras), RowNum), drField("FFillExpress"), drField("FDataType"))
@@ -472,8 +472,8 @@ Partial Module ModOffic
                     ' saving is skipped.
                     If ExcelApp.Version < "12.0" Then
                         MsgBox("对不起，您的系统没有安装Offic 2007及以上版本，所以无法导出2007格式的文档！", MsgBoxStyle.Information, "提示")
-                        If RestoreOldFile AndAlso File.Exists(tmpFile & IO.Path.GetFileName(FileName)) Then
-                            File.Move(tmpFile & IO.Path.GetFileName(FileName), FileName)
+                        If RestoreOldFile AndAlso IO.File.Exists(tmpFile & IO.Path.GetFileName(FileName)) Then
+                            IO.File.Move(tmpFile & IO.Path.GetFileName(FileName), FileName)
                         End If
                         Exit Try
                     End If
@@ -494,12 +494,12 @@ Partial Module ModOffic
             End If
         Catch ex As Exception
             ' Puts the overwritten file back so a failed export does not lose it.
-            If RestoreOldFile AndAlso File.Exists(tmpFile & IO.Path.GetFileName(FileName)) Then
-                File.Move(tmpFile & IO.Path.GetFileName(FileName), FileName)
+            If RestoreOldFile AndAlso IO.File.Exists(tmpFile & IO.Path.GetFileName(FileName)) Then
+                IO.File.Move(tmpFile & IO.Path.GetFileName(FileName), FileName)
             End If
             ExcelApp.Workbooks.Close()
-            Marshal.ReleaseComObject(Sheet)
-            Marshal.ReleaseComObject(ExcelApp)
+            If System.Runtime.InteropServices.Marshal.IsComObject(Sheet) Then Marshal.ReleaseComObject(Sheet)
+            If System.Runtime.InteropServices.Marshal.IsComObject(ExcelApp) Then Marshal.ReleaseComObject(ExcelApp)
             MsgBox("保存文档失败，原因：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
             Exit Sub
         End Try
@@ -507,8 +507,8 @@ Partial Module ModOffic
         ' Intermediate steps keep Excel and the sheet alive for the next call; only the
         ' single-call and final steps release them.
         If ExportStep = -1 OrElse ExportStep = 2 Then
-            Marshal.ReleaseComObject(Sheet)
-            Marshal.ReleaseComObject(ExcelApp)
+            If System.Runtime.InteropServices.Marshal.IsComObject(Sheet) Then Marshal.ReleaseComObject(Sheet)
+            If System.Runtime.InteropServices.Marshal.IsComObject(ExcelApp) Then Marshal.ReleaseComObject(ExcelApp)
         End If
     End Sub
 #End Region

@@ -71,7 +71,7 @@ Partial Module ModOffic
                                         ' Row below zero means the grid has no current row, so no
                                         ' cell or row expression is read.
                                         If Grid.Row >= 0 Then
-                                            Value = Grid.Item(Nothing, dr.Item("FSrcField"), EasyGrid.BufferNameEnum.CurrentResult, True)
+                                            Value = Grid.Item(Nothing, dr.Item("FSrcField"), EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                         End If
                                     Case Else
                                         If Grid.Row >= 0 Then
@@ -108,7 +108,7 @@ Partial Module ModOffic
                     Else
                         ' The text is split at the first dot, e.g. "[Detail.Qty]" gives grid
                         ' "Detail" and field "Qty".
-                        cGridName = Left(Name, K - 1)
+                        cGridName = Strings.Left(Name, K - 1)
                         Name = Mid(Name, K + 1)
                         If LCase(cGridName) = LCase(dw.UpdateTableName) Then
                             If LCase(dr.Item("FSrcField")) = LCase(Name) Then
@@ -158,7 +158,7 @@ Partial Module ModOffic
                                             If DatasetValue Then
                                                 If dr.Item("FExpression") = "" Then
                                                     If Grid.Cols.IndexOf(Name, False) >= 0 Then
-                                                        Value = Grid.Item(Nothing, Name, EasyGrid.BufferNameEnum.CurrentResult, True)
+                                                        Value = Grid.Item(Nothing, Name, EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                                     Else
                                                         Value = ""
                                                     End If
@@ -168,7 +168,7 @@ Partial Module ModOffic
 
                                                 Caption = GetFormatedText(Value, dr.Item("FFillExpress"), dr.Item("FDataType"))
                                             Else
-                                                Caption = Grid.Item(Nothing, Name, EasyGrid.BufferNameEnum.CurrentResult, True)
+                                                Caption = Grid.Item(Nothing, Name, EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                             End If
                                         End If
                                 End Select
@@ -177,7 +177,7 @@ Partial Module ModOffic
                     End If
                 End If
                 ' With Text "A[x]B", I=2 and J=4, this gives "A" & Caption & "B".
-                Text = Left(Text, I - 1) & Caption & Mid(Text, J + 1)
+                Text = Strings.Left(Text, I - 1) & Caption & Mid(Text, J + 1)
             End If
             ' The search resumes one character past the old "[", so the inserted value is scanned
             ' too. An unclosed "[" is left as it is.

@@ -150,7 +150,7 @@ AddImage:
                         ' The picture sits one point inside the cell or area on every side. It is
                         ' embedded, not linked, so the temporary file can be deleted right after.
                         Sheet.Shapes.AddPicture(s, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, e_range.Left + 1, e_range.Top + 1, e_range.Width - 2, e_range.Height - 2)
-                        File.Delete(s)
+                        IO.File.Delete(s)
                     End If
                 Case Else
                     ' Only empty template cells are filled directly. Cells that already hold text
@@ -216,7 +216,7 @@ AddImage:
                                 End If
                             End If
                         Else
-                            e_range.Value = GetFormatedText(ModMain.EasyWhere.GetSysVariableValue(drg("FSrcField"), True, 1), drg("FFillExpress"), drg("FDataType"))
+                            e_range.Value = GetFormatedText(ModMain.EasyWhere.GetSysVariableValue(drg("FSrcField"), True, EasyFC.FieldType.String), drg("FFillExpress"), drg("FDataType"))
                         End If
                     Else
                         e_range.Value = SetCellTextForDataWindow(e_range.Value, drg, drBill, dw)
@@ -301,7 +301,7 @@ FromRowCell:
 AddRowImage:
                                 If s <> "" Then
                                     Sheet.Shapes.AddPicture(s, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, e_range.Left + 1, e_range.Top + 1, e_range.Width - 2, e_range.Height - 2)
-                                    File.Delete(s)
+                                    IO.File.Delete(s)
                                 End If
                             Case Else
 
@@ -320,7 +320,7 @@ AddRowImage:
                                                     ' A field that is not a grid column is read as a
                                                     ' system variable, so every line gets the same
                                                     ' value.
-                                                    objtemp = ModMain.EasyWhere.GetSysVariableValue(drg("FSrcField"), True, 1)
+                                                    objtemp = ModMain.EasyWhere.GetSysVariableValue(drg("FSrcField"), True, EasyFC.FieldType.String)
                                                 End If
                                             Else
                                                 objtemp = ebgrid.GetExpressionValue(drg("FExpression"), k)

@@ -201,8 +201,8 @@ Partial Module ModOffic
             ExcelApp.Workbooks.Close()
             MsgBox("保存文档失败，原因：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
         End Try
-        Marshal.ReleaseComObject(Sheet)
-        Marshal.ReleaseComObject(ExcelApp)
+        If System.Runtime.InteropServices.Marshal.IsComObject(Sheet) Then Marshal.ReleaseComObject(Sheet)
+        If System.Runtime.InteropServices.Marshal.IsComObject(ExcelApp) Then Marshal.ReleaseComObject(ExcelApp)
     End Sub
 
 #End Region
@@ -228,7 +228,7 @@ Partial Module ModOffic
                     If BasicEditor.ItemExist(TextLeftField) Then
                         FieldText = GetFormatedText(BasicEditor.ItemValue(TextLeftField), dr("FFillExpress"), dr("FDataType"))
                     Else
-                        FieldText = GetFormatedText(EasyWhere.GetSysVariableValue(TextLeftField, True, EasyFC.FieldType.Text), dr("FFillExpress"), dr("FDataType"))
+                        FieldText = GetFormatedText(EasyWhere.GetSysVariableValue(TextLeftField, True, EasyFC.FieldType.String), dr("FFillExpress"), dr("FDataType"))
                     End If
                 Else
                     Dim isSrcField As Boolean
@@ -249,9 +249,9 @@ Partial Module ModOffic
                         End If
                     Else
                         If isSrcField Then
-                            FieldText = GetFormatedText(EasyWhere.GetSysVariableValue(TextLeftField, True, EasyFC.FieldType.Text), dr("FFillExpress"), dr("FDataType"))
+                            FieldText = GetFormatedText(EasyWhere.GetSysVariableValue(TextLeftField, True, EasyFC.FieldType.String), dr("FFillExpress"), dr("FDataType"))
                         Else
-                            FieldText = EasyWhere.GetSysVariableValue(TextLeftField, True, EasyFC.FieldType.Text)
+                            FieldText = EasyWhere.GetSysVariableValue(TextLeftField, True, EasyFC.FieldType.String)
                         End If
                     End If
                 End If

@@ -71,13 +71,13 @@ Partial Module ModOffic
         ' use are skipped silently.
         For Each OldFile As String In My.Computer.FileSystem.GetFiles(TempPath, FileIO.SearchOption.SearchAllSubDirectories, "*.*")
             Try
-                File.Delete(OldFile)
+                IO.File.Delete(OldFile)
             Catch
             End Try
         Next
         Dim TempFileName As String = TempPath & Guid.NewGuid.ToString & "." & FilesRow("FFileExtension")
 
-        File.WriteAllBytes(TempFileName, CType(FilesRow("FFileContent"), Byte()))
+        IO.File.WriteAllBytes(TempFileName, CType(FilesRow("FFileContent"), Byte()))
         If ShowSaveAsDialog OrElse FileName = "" Then
             Dim DialogSaveAs As New SaveFileDialog()
             ' An existing file is handled by the replace-or-add-sheet dialog below, so the
@@ -92,7 +92,7 @@ Partial Module ModOffic
                 FileName = DialogSaveAs.FileName
                 ' Cancel aborts the export, overwrite deletes the target and fills the template's
                 ' first sheet, and any other choice adds a sheet to the existing file.
-                If File.Exists(FileName) Then
+                If IO.File.Exists(FileName) Then
                     Dim SaveDlg As New frmExportSheet
                     SaveDlg.lblFileName.Text = DialogSaveAs.FileName
                     If SaveDlg.ShowDialog = DialogResult.Cancel Then
@@ -104,7 +104,7 @@ Partial Module ModOffic
                     End If
                     Try
                         If SaveDlg.rdoOverWrite.Checked Then
-                            File.Delete(DialogSaveAs.FileName)
+                            IO.File.Delete(DialogSaveAs.FileName)
                             ExcelApp = New Excel.ApplicationClass
                             ExcelApp.Workbooks.Open(TempFileName)
                             Sheet = CType(ExcelApp.Sheets(1), Excel.Worksheet)
@@ -141,8 +141,8 @@ Partial Module ModOffic
                             RestoreOldFile = True
                             ' The existing file is copied aside before deletion so the workbook
                             ' can be saved under the same path.
-                            File.Copy(DialogSaveAs.FileName, TempFileName & Path.GetFileName(DialogSaveAs.FileName))
-                            File.Delete(DialogSaveAs.FileName)
+                            IO.File.Copy(DialogSaveAs.FileName, TempFileName & Path.GetFileName(DialogSaveAs.FileName))
+                            IO.File.Delete(DialogSaveAs.FileName)
                         End If
                     Catch ex As Exception
                         ' On failure the export stops without saving anything.
@@ -192,7 +192,7 @@ A:
                     SrcRange = Sheet.Range(StartRange, EndRange)
                 End If
                 Select Case FieldsRow("FDataType")
-                    Case EasyFC.FieldType.ftImage
+                    Case EasyGrid.Column.FieldTypeEnum.Image
                         ' Reset so that a missing image adds no picture.
                         TempFileName = ""
                         Dim ImageCtrl As EasyImage = CType(DataEditor.ItemValue(CType(FieldsRow("FSrcField"), String)), EasyImage)
@@ -219,7 +219,7 @@ A:
                             ' each side, so a 60 by 20 cell gets a 58 by 18 picture. The temp
                             ' image can then be deleted.
                             Sheet.Shapes.AddPicture(TempFileName, MsoTriState.msoFalse, MsoTriState.msoTrue, CType(SrcRange.Left + 1, Single), CType(SrcRange.Top + 1, Single), CType(SrcRange.Width - 2, Single), CType(SrcRange.Height - 2, Single))
-                            File.Delete(TempFileName)
+                            IO.File.Delete(TempFileName)
                         End If
                     Case Else
                         ' An empty cell receives the formatted field value, while a cell with text
@@ -259,8 +259,8 @@ A:
         End Try
 
         ' The COM references are released so the Excel instance is not held by this process.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(Sheet)
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelApp)
+        If System.Runtime.InteropServices.Marshal.IsComObject(Sheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Sheet)
+        If System.Runtime.InteropServices.Marshal.IsComObject(ExcelApp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelApp)
 
     End Sub
 

@@ -141,8 +141,8 @@ Partial Module ModOffic
             doc.Close()
             MsgBox("保存文档失败，原因：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
         End Try
-        Runtime.InteropServices.Marshal.ReleaseComObject(doc)
-        Runtime.InteropServices.Marshal.ReleaseComObject(WordApp)
+        If System.Runtime.InteropServices.Marshal.IsComObject(doc) Then Runtime.InteropServices.Marshal.ReleaseComObject(doc)
+        If System.Runtime.InteropServices.Marshal.IsComObject(WordApp) Then Runtime.InteropServices.Marshal.ReleaseComObject(WordApp)
     End Sub
 
     ''' <summary>

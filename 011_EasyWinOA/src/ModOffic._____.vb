@@ -43,7 +43,7 @@ Partial Module ModOffic
                     If LCase(dr("FSrcField")) = "@rowno" Then
                         ' An empty [] uses dr's own source. The row number is Row + 1, so row 0
                         ' prints as 1 before formatting.
-                        cellText = GetFormatedText(Row + 1, dr("FFillExpress"), FieldType.整型)
+                        cellText = GetFormatedText(Row + 1, dr("FFillExpress"), FieldType.Numeric)
                     Else
                         If dr("FExpression") = "" Then
                             Dim idx As Integer
@@ -62,7 +62,7 @@ Partial Module ModOffic
                     Dim pos As Integer = InStr(fieldName, ".")
                     If pos = 0 Then
                         If LCase(dr("FSrcField")) = "@rowno" Then
-                            cellText = GetFormatedText(Row + 1, dr("FFillExpress"), FieldType.整型)
+                            cellText = GetFormatedText(Row + 1, dr("FFillExpress"), FieldType.Numeric)
                         Else
                             Dim idx As Integer
                             idx = SrcGrid.Cols.IndexOf(fieldName)
@@ -102,7 +102,7 @@ Partial Module ModOffic
                     Else
                         ' For example, "Order.Amount" gives pos 6, with TableName "Order" and
                         ' fieldName "Amount". Names are compared case-insensitively.
-                        Dim TableName As String = Left(fieldName, pos - 1)
+                        Dim TableName As String = Strings.Left(fieldName, pos - 1)
                         fieldName = Mid(fieldName, pos + 1)
                         If LCase(TableName) = LCase(dw.UpdateTableName) Then
                             '目的表就是数据集的表，则直接取数据集的字段值.
@@ -167,7 +167,7 @@ Partial Module ModOffic
                 End If
                 ' The text after the placeholder shifts by Len(cellText) minus the bracket length,
                 ' which is why endPos is found again on every pass.
-                Text = Left(Text, startPos - 1) & cellText & Mid(Text, endPos + 1)
+                Text = Strings.Left(Text, startPos - 1) & cellText & Mid(Text, endPos + 1)
             End If
             ' The scan resumes just after startPos in the rebuilt text, so any "[" inside an
             ' inserted value is scanned as well.

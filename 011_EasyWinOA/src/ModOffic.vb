@@ -31,9 +31,9 @@ Partial Module ModOffic
         ' DBNull.
         If IsDBNull(Value) Then
             Select Case DataType
-                Case FieldType.Text, FieldType.Memo, FieldType.DateAndTime
+                Case FieldType.String, FieldType.String, FieldType.Date
                     Value = ""
-                Case FieldType.Money, FieldType.Number
+                Case FieldType.Numeric, FieldType.Numeric
                     Value = 0
             End Select
         End If
@@ -60,7 +60,7 @@ Partial Module ModOffic
                     GetFormatedText = ToChineseNumeric("0" & CInt(Val(Value)))
                 End If
             Case Else
-                If DataType = FieldType.Money Then
+                If DataType = FieldType.Numeric Then
                     If Left(Format, 4) = "中文金额" Then
                         ' A format such as "中文金额(0.00)" carries a number pattern starting at the
                         ' sixth character and ending at the first ")"; here that is "0.00".
@@ -91,11 +91,11 @@ Partial Module ModOffic
                             End If
                         End If
                     End If
-                ElseIf DataType = FieldType.Text Then
+                ElseIf DataType = FieldType.String Then
                     If Format = "中文数字" Then
                         GetFormatedText = EasyFC.ToChineseNumeric(Value)
                     End If
-                ElseIf DataType = FieldType.DateAndTime Then
+                ElseIf DataType = FieldType.Date Then
                     If IsDate(Value) Then
                         Dim p As Short, strPart As String
                         Dim ct As C1.Win.C1Input.C1DateEdit
@@ -178,13 +178,13 @@ Partial Module ModOffic
                                 strSQL = Left(strSQL, m - 1) & Parameters(s).Value & Mid(strSQL, i + 1)
                             Else
                                 Select Case Parameters(s).DataType
-                                    Case EasyFC.FieldType.Text, EasyFC.FieldType.DateAndTime
+                                    Case EasyFC.FieldType.String, EasyFC.FieldType.Date
                                         ' Text and date values are quoted with inner quotes
                                         ' doubled, e.g. O'Neil becomes 'O''Neil'.
                                         strSQL = Left(strSQL, m - 1) & "'" & Replace(Parameters(s).Value & "", "'", "''") & "'" & Mid(strSQL, i + 1)
-                                    Case EasyFC.FieldType.Number, EasyFC.FieldType.Money
+                                    Case EasyFC.FieldType.Numeric, EasyFC.FieldType.Numeric
                                         strSQL = Left(strSQL, m - 1) & Parameters(s).Value & Mid(strSQL, i + 1)
-                                    Case EasyFC.FieldType.Memo
+                                    Case EasyFC.FieldType.String
                                         strSQL = Left(strSQL, m - 1) & Parameters(s).Value & Mid(strSQL, i + 1)
                                 End Select
                             End If
@@ -220,7 +220,7 @@ Partial Module ModOffic
     ''' <summary>
     ''' Replaces each [..] in Text; empty brackets stand for the field named in FSrcField.
     ''' </summary>
-    Private Function SetCellTextForGrid(ByVal Text As String, ByVal dr As DataRow, ByVal Paras As Easy.Win.EasyWhere.ParameterCollection, ByVal FilterDesc As String, ByVal SrcGrid As Easy.Win.EasyGrid.EasyGrid, ByVal Row As Integer) As String
+    Private Function SetCellTextForGrid(ByVal Text As String, ByVal dr As DataRow, ByVal Paras As Easy.Win.EasyWhere.ParameterCollection, ByVal FilterDesc As String, ByVal SrcGrid As Easy.Win.EasyGrid, ByVal Row As Integer) As String
         Dim p, q As Integer, s As String, v As String, Match As Boolean
         p = InStr(Text, "[")
         Do While p > 0
@@ -236,14 +236,14 @@ Partial Module ModOffic
                         Case "@rowno"
                             ' The row number is formatted as Money so that numeric patterns in
                             ' FFillExpress apply.
-                            v = GetFormatedText(Row, dr.Item("FFillExpress"), EasyFC.FieldType.Money)
+                            v = GetFormatedText(Row, dr.Item("FFillExpress"), EasyFC.FieldType.Numeric)
                         Case Else
                             If Left(s, 1) = "@" Then
                                 If Paras IsNot Nothing AndAlso Paras.IndexOf(s) >= 0 Then
                                     ' Parameters fill in their Descript, not their Value.
                                     v = Paras.Item(s).Descript
                                 Else
-                                    v = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.Text)
+                                    v = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.String)
                                 End If
                             ElseIf Left(s, 1) = "[" Then
                                 ' FSrcField written as "[name]" refers to a query parameter; its
@@ -259,11 +259,11 @@ Partial Module ModOffic
                                 ' parameter substitution, instead of reading the column directly.
                                 If dr.Item("FExpression") = "" Then
                                     If SrcGrid.Cols.IndexOf(s, False) >= 0 Then
-                                        val = SrcGrid.Item(Row, s, Easy.Win.EasyGrid.EasyGrid.BufferNameEnum.buffNone, True)
+                                        val = SrcGrid.Item(Row, s, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                     Else
                                         ' A name that is not a grid column is read as a system
                                         ' variable.
-                                        val = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.Text)
+                                        val = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.String)
                                     End If
                                 Else
                                     val = (SrcGrid.GetExpressionValue(SetPara(dr.Item("FExpression"), Paras), Row))
@@ -284,7 +284,7 @@ Partial Module ModOffic
                             v = FilterDesc
                         Case "@rowno"
                             If Match Then
-                                v = GetFormatedText(Row, dr.Item("FFillExpress"), EasyFC.FieldType.Money)
+                                v = GetFormatedText(Row, dr.Item("FFillExpress"), EasyFC.FieldType.Numeric)
                             Else
                                 v = Row
                             End If
@@ -293,9 +293,9 @@ Partial Module ModOffic
                                 If Paras IsNot Nothing AndAlso Paras.IndexOf(s) >= 0 Then
                                     v = Paras.Item(s).Descript
                                 ElseIf Match Then
-                                    v = GetFormatedText(ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.Text), dr.Item("FFillExpress"), dr.Item("FDataType"))
+                                    v = GetFormatedText(ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.String), dr.Item("FFillExpress"), dr.Item("FDataType"))
                                 Else
-                                    v = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.Text)
+                                    v = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.String)
                                 End If
                             ElseIf Left(s, 1) = "[" Then
                                 s = Mid(s, 2, Len(s) - 2)
@@ -306,24 +306,24 @@ Partial Module ModOffic
                                 If Match Then
                                     Dim val As Object
                                     If dr.Item("FExpression") = "" Then
-                                        val = SrcGrid.Item(Row, s, Easy.Win.EasyGrid.EasyGrid.BufferNameEnum.buffNone, True)
+                                        val = SrcGrid.Item(Row, s, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                     Else
                                         val = (SrcGrid.GetExpressionValue(SetPara(dr.Item("FExpression"), Paras), Row))
                                     End If
                                     v = GetFormatedText(val, dr.Item("FFillExpress"), dr.Item("FDataType"))
                                 Else
-                                    v = SrcGrid.Item(Row, s, Easy.Win.EasyGrid.EasyGrid.BufferNameEnum.buffNone, True)
+                                    v = SrcGrid.Item(Row, s, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                 End If
                             ElseIf Match Then
                                 Dim val As Object
                                 If dr.Item("FExpression") = "" Then
-                                    val = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.Text)
+                                    val = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.String)
                                 Else
                                     val = (SrcGrid.GetExpressionValue(SetPara(dr.Item("FExpression"), Paras), Row))
                                 End If
                                 v = GetFormatedText(val, dr.Item("FFillExpress"), dr.Item("FDataType"))
                             Else
-                                v = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.Text)
+                                v = ModMain.EasyWhere.GetSysVariableValue(s, True, EasyFC.FieldType.String)
                             End If
                     End Select
                 End If

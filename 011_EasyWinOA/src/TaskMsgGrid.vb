@@ -22,7 +22,7 @@ Public Class TaskMsgGrid
         ' The timer starts only through the RefreshInterval setter, so without a connection there
         ' is no automatic refresh.
         If ModMain.Cnn IsNot Nothing Then
-            ModMain.MiriBex.ContructGrid("OA_TaskMsg", Me.GridTaskMsg, EasyWhere.QueryTypeEnum.BillExport)
+            ModMain.MiriBex.ContructGrid("OA_TaskMsg", Me.GridTaskMsg, Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery)
             ModMain.EasyUser.ReadGridSetting(Me.GridTaskMsg, "EasyOA.GridTaskMsg")
             Me.RefreshInterval = Val(ModMain.EasyUser.ReadLocalValue("TaskRefreshInterval", 60)) * 1000
         End If
@@ -104,7 +104,7 @@ Public Class TaskMsgGrid
                 Proc.Dispose()
                 Proc = Nothing
             ElseIf ProcessType = 2 Then
-                ModMain.MiriBex.ShowBill(Me.GridTaskMsg.Item(Nothing, "FFuncID"), MiriBex.FormShowConstants.ShowDialog, MiriBex.OperateModeEnum.AddNew)
+                ModMain.MiriBex.ShowBill(Me.GridTaskMsg.Item(Nothing, "FFuncID"), Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Add)
             End If
 
 
@@ -133,7 +133,7 @@ Public Class TaskMsgGrid
             If Me.GridTaskMsg.Item(Nothing, "FDocPackID") <> "" Then
                 ' The flag is true only while the modal bill window is open.
                 ModMain.IsBillExaming = True
-                ModMain.MiriBex.ShowBill(Me.GridTaskMsg.Item(Nothing, "FDocPackID"), False, MiriBex.FormShowConstants.ShowDialog, MiriBex.OperateModeEnum.Browse, Val(Me.GridTaskMsg.Item(Nothing, "FFlowID")))
+                ModMain.MiriBex.ShowBill(Me.GridTaskMsg.Item(Nothing, "FDocPackID"), False, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Brow, CInt(Val(Me.GridTaskMsg.Item(Nothing, "FFlowID"))))
                 ModMain.IsBillExaming = False
                 ' A full Retrieve runs after the window closes, so the list reflects what was done
                 ' in the bill.
@@ -143,7 +143,7 @@ Public Class TaskMsgGrid
 
         ElseIf MsgType = "BillReturn" Then
             If Me.GridTaskMsg.Item(Nothing, "FDocPackID") <> "" Then
-                ModMain.MiriBex.ShowBill(Me.GridTaskMsg.Item(Nothing, "FDocPackID"), False, MiriBex.FormShowConstants.ShowDialog, MiriBex.OperateModeEnum.Browse, Val(Me.GridTaskMsg.Item(Nothing, "FFlowID")))
+                ModMain.MiriBex.ShowBill(Me.GridTaskMsg.Item(Nothing, "FDocPackID"), False, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Brow, CInt(Val(Me.GridTaskMsg.Item(Nothing, "FFlowID"))))
                 cmdTaskRefresh_Click(Nothing, Nothing)
             End If
         ElseIf MsgType = "BillCheck" Then
@@ -151,7 +151,7 @@ Public Class TaskMsgGrid
                 'bill check process
                 ModMain.TaskMsgID = Me.GridTaskMsg.Item(Nothing, "FTaskMsgID")
                 ModMain.TaskMsgGrid = Me
-                ModMain.MiriBex.ShowBill(Me.GridTaskMsg.Item(Nothing, "FFuncID"), False, MiriBex.FormShowConstants.ShowDialog, MiriBex.OperateModeEnum.Browse, Val(Me.GridTaskMsg.Item(Nothing, "FFlowID")))
+                ModMain.MiriBex.ShowBill(Me.GridTaskMsg.Item(Nothing, "FFuncID"), False, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Brow, CInt(Val(Me.GridTaskMsg.Item(Nothing, "FFlowID"))))
                 ModMain.TaskMsgID = ""
                 cmdTaskRefresh_Click(Nothing, Nothing)
             End If
@@ -179,15 +179,15 @@ Public Class TaskMsgGrid
                 ' For ERPAlarm rows FDocPackID holds the query type number written by
                 ' AlarmGenerateTask, not a document pack ID.
                 Dim QueryType As Double = Val(Me.GridTaskMsg.Item(Nothing, "FDocPackID"))
-                If QueryType = EasyWhere.QueryTypeEnum.Report Then
-                    ModMain.EasyReport.ShowReport(Me.GridTaskMsg.Item(Nothing, "FFuncID"), EasyReport.FormShowConstants.ShowDialogWindow, EasyReport.RetrieveAfterOpenEnum.RetrieveWithFilter, , , Filter)
-                ElseIf QueryType = EasyWhere.QueryTypeEnum.Bill Then
-                    ModMain.MiriBex.BillList(MiriBex.FormShowConstants.Show, Me.GridTaskMsg.Item(Nothing, "FFuncID"), Filter, Me.GridTaskMsg.Item(Nothing, "FBusinessName"), MiriBex.RetrieveAfterOpenEnum.RetrieveWithFilter)
-                ElseIf QueryType = EasyWhere.QueryTypeEnum.ItemDefined Then
-                    ModMain.EasyBase.BaseManager(ModMain.Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & EasyFC.SQLEncode(Me.GridTaskMsg.Item(Nothing, "FFuncID")) & "'"), Filter, , , EasyBase.FormShowConstants.ShowDialog, EasyBase.RetrieveAtOpenEnum.RetrieveWithFilter)
-                ElseIf QueryType = EasyWhere.QueryTypeEnum.BillExport Then
-                    ModMain.MiriBex.CustomDataList(Me.GridTaskMsg.Item(Nothing, "FFuncID"), Filter, , Me.GridTaskMsg.Item(Nothing, "FBusinessName"), MiriBex.RetrieveAfterOpenEnum.RetrieveWithFilter)
-                ElseIf QueryType = EasyWhere.QueryTypeEnum.NavigatorAdd Then
+                If QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Report Then
+                    ModMain.EasyReport.ShowReport(Me.GridTaskMsg.Item(Nothing, "FFuncID"), Easy.Win.EasyReport.FormShowConstants.vbModal, Easy.Win.EasyReport.RetrieveAfterOpenEnum.RetrieveWithFilter, , , Filter)
+                ElseIf QueryType = Easy.Win.EasyWhere.QueryTypeEnum.BillBase Then
+                    ModMain.MiriBex.BillList(Easy.Win.MiriBex.FormShowConstants.vbModeless, Me.GridTaskMsg.Item(Nothing, "FFuncID"), Filter, Me.GridTaskMsg.Item(Nothing, "FBusinessName"), Easy.Win.MiriBex.RetrieveAfterOpenEnum.NotShowFilterDialog)
+                ElseIf QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Basic Then
+                    ModMain.EasyBase.BaseManager(ModMain.Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & EasyFC.SQLEncode(Me.GridTaskMsg.Item(Nothing, "FFuncID")) & "'"), Filter, , , Easy.Win.EasyBase.FormShowConstants.vbModal, Easy.Win.EasyBase.RetrieveAtOpenEnum.Retrieve)
+                ElseIf QueryType = Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery Then
+                    ModMain.MiriBex.CustomDataList(Me.GridTaskMsg.Item(Nothing, "FFuncID"), Filter, , Me.GridTaskMsg.Item(Nothing, "FBusinessName"), Easy.Win.MiriBex.RetrieveAfterOpenEnum.NotShowFilterDialog)
+                ElseIf QueryType = Easy.Win.EasyWhere.QueryTypeEnum.BillDetail Then
                     'navigator add new bill
                 End If
             End If
@@ -317,7 +317,7 @@ Public Class TaskMsgGrid
             ' BillCheck rows.
             AlarmName = EasyFC.SQLEncode(TR("FName"))
             'clear taskmsg not process pass BillCheck because of match to 0 rows of select sql.
-            If TR("FSendToOATask") = 2 AndAlso (TR("FQueryType") = EasyWhere.QueryTypeEnum.Bill OrElse TR("FQueryType") = EasyWhere.QueryTypeEnum.Report OrElse TR("FQueryType") = EasyWhere.QueryTypeEnum.BillExport) Then
+            If TR("FSendToOATask") = 2 AndAlso (TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.BillBase OrElse TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.Report OrElse TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery) Then
                 strSql = "Update t_OA_TaskMsg set FMsgState='Finish' Where FMsgType='BillCheck' And FDocPackID='" & AlarmName & "' And FReceiverID='G" & _
                                         ModMain.GroupID & "U" & ModMain.UserID & "' And FMsgState<>'Finish'"
                 Cnn.Execute(strSql)
@@ -331,7 +331,7 @@ Public Class TaskMsgGrid
             Dim Sql As String
             Dim Pi As Integer
             Connected = 0
-            If TR("FQueryType") = EasyWhere.QueryTypeEnum.Report Then
+            If TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.Report Then
                 '权限
                 If Not ModMain.EasyUser.CheckEnabledReport(Cnn, TR("FQueryID")) Then Continue For
                 If TR("FSourceString") = "" Then
@@ -350,20 +350,20 @@ Public Class TaskMsgGrid
                 ' which is disposed after use. Only report alarms set it; all others use Cnn.
                 Connected = Cnn.GetSingleValue("Select FSystemID from t_r_main Where FReportID='" & EasyFC.SQLEncode(TR("FQueryID")) & "'")
 
-            ElseIf TR("FQueryType") = EasyWhere.QueryTypeEnum.Bill Then
+            ElseIf TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.BillBase Then
                 If TR("FCheckCommand") <> "" Then
                     If Not ModMain.EasyUser.CheckEnabledBillCommand(Cnn, TR("FQueryID"), TR("FCheckCommand"), False) Then Continue For
                 Else
                     If Not ModMain.EasyUser.CheckEnabledBillView(Cnn, TR("FQueryID")) Then Continue For
                 End If
                 If TR("FSourceString") = "" Then
-                    Sql = ModMain.MiriBex.GetBillBaseSQL(Cnn, TR("FQueryID"))
+                    Sql = ModMain.MiriBex.GetBillBaseSQL(Cnn, TR("FQueryID"), False)
                 Else
                     Sql = ModMain.EasyWhere.SetSysPara(Cnn, TR("FSourceString"))
                 End If
 
 
-            ElseIf TR("FQueryType") = EasyWhere.QueryTypeEnum.ItemDefined Then
+            ElseIf TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.Basic Then
                 If TR("FCheckCommand") <> "" Then
                     Dim intJud As Integer = -1
                     ' Each check command maps to an operation code for the basic-class permission
@@ -382,7 +382,7 @@ Public Class TaskMsgGrid
                     End Select
                     If intJud <> -1 AndAlso Not ModMain.EasyUser.CheckEnabledBasicClass(Cnn, TR("FQueryID"), intJud, False, False) Then Continue For
                 Else
-                    If Not ModMain.EasyUser.CheckEnabledBasicClass(Cnn, TR("FQueryID"), EasyUser.Operate1Enum.Browse, False, False) Then Continue For
+                    If Not ModMain.EasyUser.CheckEnabledBasicClass(Cnn, TR("FQueryID"), Easy.Win.EasyUser.Operate1Enum.View, False, False) Then Continue For
                 End If
                 If TR("FSourceString") = "" Then
                     Sql = ModMain.EasyBase.GetBasicSQL(Cnn, TR("FQueryID"))
@@ -391,7 +391,7 @@ Public Class TaskMsgGrid
                 End If
 
 
-            ElseIf TR("FQueryType") = EasyWhere.QueryTypeEnum.BillExport Then
+            ElseIf TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery Then
                 If TR("FSourceString") = "" Then
                     Sql = ModMain.MiriBex.GetQuerySQL(Cnn, TR("FQueryID"))
                 Else
@@ -522,7 +522,7 @@ SkipAlarmInit:
                         End If
                         Cnn.Execute(Sql)
                     End If
-                ElseIf TR("FQueryType") = EasyWhere.QueryTypeEnum.Bill Then
+                ElseIf TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.BillBase Then
                     ' For bill alarms the template name becomes FBusinessName. Report and export
                     ' alarms store the alarm name there and take FFuncID from the row's FBillType.
                     Dim FormTitle As Object = Cnn.GetSingleValue("Select FTemplateName from t_m_form Where FTemplateID='" & EasyFC.SQLEncode(TR("FQueryID")) & "'")
@@ -543,7 +543,7 @@ SkipAlarmInit:
                     Next
                     Tb1.Dispose()
                     Tb1 = Nothing
-                ElseIf TR("FQueryType") = EasyWhere.QueryTypeEnum.Report OrElse TR("FQueryType") = EasyWhere.QueryTypeEnum.BillExport Then
+                ElseIf TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.Report OrElse TR("FQueryType") = Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery Then
                     Dim Tb1 As DataTable = Conn.GetDataTable(Sql)
                     If Not Tb1.Columns.IndexOf("FBillType") < 0 AndAlso Not Tb1.Columns.IndexOf("FBillID") < 0 Then
                         Dim TR1 As DataRow

@@ -26,7 +26,7 @@ Partial Class frmDocList
         Me.Label5 = New System.Windows.Forms.Label
         Me.Label4 = New System.Windows.Forms.Label
         Me.Label3 = New System.Windows.Forms.Label
-        Me.EasyGrid1 = New Easy.Win.EasyGrid.EasyGrid
+        Me.EasyGrid1 = New Easy.Win.EasyGrid
         Me.lblDocInfoName = New System.Windows.Forms.Label
         Me.Label1 = New System.Windows.Forms.Label
         Me.SuspendLayout()
@@ -162,7 +162,7 @@ Partial Class frmDocList
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents EasyGrid1 As Easy.Win.EasyGrid.EasyGrid
+    Friend WithEvents EasyGrid1 As Easy.Win.EasyGrid
     Friend WithEvents lblDocInfoName As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
 End Class

@@ -148,7 +148,7 @@ Friend Class frmDocList
             '文档复杂，锁定工作区
             frm.GridFiles.Tag = "loading"
             ' The row is added before the insert because its FIndex goes into the SQL.
-            Dim Row2 As Easy.Win.EasyGrid.EasyGrid.RowCollection.Row = frm.GridFiles.Rows.Add
+            Dim Row2 As Easy.Win.EasyGrid.RowCollection.Row = frm.GridFiles.Rows.Add
             Row2.Item("FFileID") = FileID
             Row2.Item("FDocInfoID") = DocInfoID
             ' Any approval step for this document type starts the file as NotExamine, otherwise
@@ -219,7 +219,7 @@ Friend Class frmDocList
 
             Dim RowDocInfo As DataRow = Cnn.GetSingleRow("Select * from t_OA_DocInfo Where FDocInfoID='" & Replace(DocInfoID, "'", "''") & "'")
             Select Case RowDocInfo("FSrcType")
-                Case Easy.Win.EasyWhere.QueryTypeEnum.FlowSheet
+                Case Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                     Dim FormBill As BillDataWindow = Nothing
                     Dim frm2 As Form
                     ' An open bill window with the same template is reused as it stands. Otherwise
@@ -254,7 +254,7 @@ Friend Class frmDocList
                     Else
                         SQL = SQL & " Where "
                     End If
-                Case Easy.Win.EasyWhere.QueryTypeEnum.Where
+                Case Easy.Win.EasyWhere.QueryTypeEnum.CustomFilter
                 Case Else
                     SQL = ""
             End Select

@@ -130,7 +130,7 @@ Partial Friend Class frmDocPackProc
         Next
         tmpTable.Dispose() : tmpTable = Nothing
     End Sub
-    Private Sub BillEvent_AfterSave(ByVal sender As Object, ByVal e As EventHandler.AfterSaveEventArgs)
+    Private Sub BillEvent_AfterSave(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.AfterSaveEventArgs) Handles BillEvent.AfterSave
         ' Only events from the form opened for this node change its icon: the DataWindow's Tag is
         ' the tree node, and that node's Tag must be the form that raised the event.
         If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
@@ -139,7 +139,7 @@ Partial Friend Class frmDocPackProc
             With CType(e.DataWindow.Tag, TreeNode) : .ImageKey = .StateImageKey & "2" : .SelectedImageKey = .ImageKey : End With
         End If
     End Sub
-    Private Sub BillEvent_AfterDelete(ByVal sender As Object, ByVal e As EventHandler.CancelEventArgs)
+    Private Sub BillEvent_AfterDelete(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs) Handles BillEvent.AfterDelete
         If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             '判断数据是否已全部删除
             If Cnn.FieldExists(CType(e.DataWindow, DataWindow).UpdateTableName, "FDocPackID") Then
@@ -151,7 +151,7 @@ Partial Friend Class frmDocPackProc
             End If
         End If
     End Sub
-    Private Sub BillEvent_CommandClick(ByVal sender As Object, ByVal e As MiriBex.EventHandler.CommandClickEventArgs)
+    Private Sub BillEvent_CommandClick(ByVal sender As Object, ByVal e As MiriBex.EventHandler.CommandClickEventArgs) Handles BillEvent.CommandClick
         If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             Select Case e.CommandName
                 Case "cmdOAPackSubmit"

@@ -21,7 +21,7 @@ Partial Class frmDocPackProc
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer
         Me.tvwFiles = New System.Windows.Forms.TreeView
         Me.Label1 = New System.Windows.Forms.Label
-        Me.GridFiles = New Easy.Win.EasyGrid.EasyGrid
+        Me.GridFiles = New Easy.Win.EasyGrid
         Me.C1CommandDock1 = New C1.Win.C1Command.C1CommandDock
         Me.C1ToolBar2 = New C1.Win.C1Command.C1ToolBar
         Me.C1CommandHolder1 = New C1.Win.C1Command.C1CommandHolder

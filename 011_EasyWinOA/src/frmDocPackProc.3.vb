@@ -5,6 +5,7 @@ Imports Easy.Win.MiriBex.EventHandler
 Partial Friend Class frmDocPackProc
     Inherits System.Windows.Forms.Form
 
+#If False Then ' SetWindowPos is declared once, in frmDocPackProc.vb
     Declare Function SetWindowPos Lib "user32" (
     ByVal hwnd As Integer,
     ByVal hWndInsertAfter As Integer,
@@ -13,6 +14,7 @@ Partial Friend Class frmDocPackProc
     ByVal cx As Integer,
     ByVal cy As Integer,
     ByVal wFlags As Integer) As Integer
+#End If
 
     ''' <summary>
     ''' Doubles single quotes so a value can sit inside a quoted SQL literal, e.g. a'b becomes a''b.
@@ -27,7 +29,7 @@ Partial Friend Class frmDocPackProc
     ''' BillEvent_Load. Checks run in order: read-only, addable, required earlier document, then the
     ''' document count. Any failure cancels the add.
     ''' </summary>
-    Private Sub BillEvent_BeforeAddNew(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeAddNewEventArgs)
+    Private Sub BillEvent_BeforeAddNew(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeAddNewEventArgs) Handles BillEvent.BeforeAddNew
         If TypeOf DirectCast(e.DataWindow, Control).Tag Is TreeNode Then
             If DirectCast(e.DataWindow, Control).Tag.Tag Is sender Then
                 If isReadOnly Then
@@ -83,7 +85,7 @@ Partial Friend Class frmDocPackProc
     ''' <summary>
     ''' Stamps the new record with this pack's ID, but only on forms that have a FDocPackID field.
     ''' </summary>
-    Private Sub BillEvent_BeginAddNew(ByVal sender As Object, ByVal e As BeginAddNewEventArgs)
+    Private Sub BillEvent_BeginAddNew(ByVal sender As Object, ByVal e As BeginAddNewEventArgs) Handles BillEvent.BeginAddNew
         If TypeOf DirectCast(e.DataWindow, Control).Tag Is TreeNode Then
             If DirectCast(e.DataWindow, Control).Tag.Tag Is sender Then
                 Dim oField As Object = DirectCast(e.DataWindow, DataWindow).BaseItemEditor("FDocPackID")
@@ -100,7 +102,7 @@ Partial Friend Class frmDocPackProc
     ''' window, and the data window's Tag is the node. The add handlers and MoveForm depend on these
     ''' links, and CurProcNode must be the node whose form is loading.
     ''' </summary>
-    Private Sub BillEvent_Load(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.LoadEventArgs)
+    Private Sub BillEvent_Load(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.LoadEventArgs) Handles BillEvent.Load
         If e.TemplateID = tvwFuncDoc.Tag Then
             CurProcNode.Tag = sender
             sender.Tag = e.DataWindow
@@ -209,11 +211,11 @@ Partial Friend Class frmDocPackProc
         If GridFiles.Rows.Count > 0 Then
             ' Deletion is allowed only while the state is empty, NotExamine or NoNeed. Any other
             ' state means the file is already in or past approval.
-            If GridFiles.Item(Nothing, "FCheckState", EasyGrid.BufferNameEnum.Primary, True) <> "" AndAlso GridFiles.Item(Nothing, "FCheckState", EasyGrid.BufferNameEnum.Primary, True) <> "NotExamine" AndAlso GridFiles.Item(Nothing, "FCheckState", EasyGrid.BufferNameEnum.Primary, True) <> "NoNeed" Then
+            If GridFiles.Item(Nothing, "FCheckState", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "" AndAlso GridFiles.Item(Nothing, "FCheckState", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "NotExamine" AndAlso GridFiles.Item(Nothing, "FCheckState", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "NoNeed" Then
                 MsgBox("当前文书已被处理，您不能删除！", MsgBoxStyle.Information, "提示")
                 Exit Sub
             End If
-            If MsgBox("确定要删除""" & GridFiles.Item(Nothing, "FFileDesc", EasyGrid.BufferNameEnum.Primary, True) & """吗？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
+            If MsgBox("确定要删除""" & GridFiles.Item(Nothing, "FFileDesc", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """吗？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
                 ' Closes any window still showing the file before its data is removed. For a
                 ' process this only requests the close.
                 If Not GridFiles.Rows(GridFiles.Row).Tag Is Nothing Then
@@ -230,14 +232,14 @@ Partial Friend Class frmDocPackProc
                     If OA_DocPack_File_StoreType = FileStoreTypeEnum.File Then
                         ' The server copy is named StorePath/FileID + extension, e.g.
                         ' path/ABC.docx. It is removed inside the transaction, before the row.
-                        EasyFC.DeleteServerFile(Cnn, OA_DocPack_File_StorePath & "/" & GridFiles.Item(Nothing, "FFileID", EasyGrid.BufferNameEnum.Primary, True) & GridFiles.Item(Nothing, "FFileExtension", EasyGrid.BufferNameEnum.Primary, True))
+                        EasyFC.DeleteServerFile(Cnn, OA_DocPack_File_StorePath & "/" & GridFiles.Item(Nothing, "FFileID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & GridFiles.Item(Nothing, "FFileExtension", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                     End If
-                    Cnn.Execute("Delete from t_OA_Files Where FFileID='" & SqlStr(GridFiles.Item(Nothing, "FFileID", EasyGrid.BufferNameEnum.Primary, True)) & "'")
+                    Cnn.Execute("Delete from t_OA_Files Where FFileID='" & SqlStr(GridFiles.Item(Nothing, "FFileID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "'")
                     Cnn.CommitTrans()
                     ' After commit, the matching document list is refreshed. If it is now empty,
                     ' the node gets its StateImageKey icon back.
-                    If GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.Primary, True) <> "" Then
-                        Dim oNodes() As TreeNode = tvwFuncDoc.Nodes.Find(GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.Primary, True), True)
+                    If GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "" Then
+                        Dim oNodes() As TreeNode = tvwFuncDoc.Nodes.Find(GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.PrimaryBuffer, True), True)
                         If oNodes.Length > 0 Then
                             If Not oNodes(0).Tag Is Nothing Then
                                 DirectCast(oNodes(0).Tag, frmDocList).EasyGrid1.RefreshData()
@@ -262,30 +264,30 @@ Partial Friend Class frmDocPackProc
     Private Sub cmdRefer_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdRefer.Click
         If GridFiles.Rows.Count > 0 Then
             ' A file already in approval cannot be resubmitted until it is handled.
-            If GridFiles.Item(Nothing, "FCheckState", EasyGrid.BufferNameEnum.Primary, True) = "Examing" Then
+            If GridFiles.Item(Nothing, "FCheckState", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "Examing" Then
                 MsgBox("当前文书正在被审批，您不能操作！", MsgBoxStyle.Information, "提示")
                 Exit Sub
             End If
             Dim sOpID As String = ""
             Dim FCheckStep As Short = -1
-            If GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.Primary, True) <> "" Then
+            If GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "" Then
                 ' The next step is the stored step plus one, and a null step gives 0. With steps
                 ' 0..2 defined, a stored step of 1 gives 2 and asks for a leader. A stored step of
                 ' 2 gives 3, which is past the max and reports the file as finished.
-                FCheckStep = Cnn.GetSingleValue("Select isnull(FCheckStep,-1)+1 from t_OA_Files Where FFileID='" & SqlStr(GridFiles.Item(Nothing, "FFileID", EasyGrid.BufferNameEnum.Primary, True)) & "'")
-                Dim MaxChkStep As Short = Cnn.GetSingleValue("Select isnull(max(FStep),-1) from t_OA_DocChkStep Where FDocInfoID='" & SqlStr(GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.Primary, True)) & "'")
+                FCheckStep = Cnn.GetSingleValue("Select isnull(FCheckStep,-1)+1 from t_OA_Files Where FFileID='" & SqlStr(GridFiles.Item(Nothing, "FFileID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "'")
+                Dim MaxChkStep As Short = Cnn.GetSingleValue("Select isnull(max(FStep),-1) from t_OA_DocChkStep Where FDocInfoID='" & SqlStr(GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "'")
                 If MaxChkStep = -1 Then
                     MsgBox("当前文书无需审批！", MsgBoxStyle.Information, "提示")
                     GoTo L1
                 ElseIf FCheckStep <= MaxChkStep Then
                     '处理直接领导为当前人时
-                    If Cnn.GetSingleValue("Select FDirectlyLeader from t_OA_DocChkStep Where FDocInfoID='" & SqlStr(GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.Primary, True)) & "' And FStep=" & MaxChkStep) Then
+                    If Cnn.GetSingleValue("Select FDirectlyLeader from t_OA_DocChkStep Where FDocInfoID='" & SqlStr(GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "' And FStep=" & MaxChkStep) Then
                         ' The flag is read from the last defined step, not from FCheckStep. When
                         ' it is set, the step-based leader choice is skipped.
                         GoTo L0
                     End If
                     Dim frm As New frmSelExamineLeader
-                    frm.DocInfoID = GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.Primary, True)
+                    frm.DocInfoID = GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                     frm.ChkStep = FCheckStep
                     If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         ' The chosen operator node's Name is stored as the checker and receiver
@@ -320,7 +322,7 @@ L1:         If sOpID <> "" Then
                 Cnn.BeginTrans()
                 Try
                     Dim sCmd As String
-                    sCmd = "Update t_OA_Files set FCheckState='Examing',FCheckerID='" & SqlStr(sOpID) & "',FCheckStep=" & FCheckStep & " Where FFileID='" & SqlStr(GridFiles.Item(Nothing, "FFileID", EasyGrid.BufferNameEnum.Primary, True)) & "'"
+                    sCmd = "Update t_OA_Files set FCheckState='Examing',FCheckerID='" & SqlStr(sOpID) & "',FCheckStep=" & FCheckStep & " Where FFileID='" & SqlStr(GridFiles.Item(Nothing, "FFileID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "'"
                     Cnn.Execute(sCmd)
                     ' Only one open message per pack, function and receiver. Any state other than
                     ' 'Finish' counts as open, so resubmitting does not duplicate it.

@@ -6,11 +6,13 @@ Imports Easy.Win.DB
 Partial Friend Class frmDocPackProc
     Inherits System.Windows.Forms.Form
 
+#If False Then ' SetWindowPos is declared once, in frmDocPackProc.vb
     Public Declare Function SetWindowPos Lib "user32" (ByVal hwnd As Integer, _
 ByVal hWndInsertAfter As Integer, _
 ByVal x As Integer, ByVal y As Integer, ByVal cx _
 As Integer, ByVal cy As _
 Integer, ByVal wFlags As Integer) As Integer
+#End If
 
     Private Sub cmdAddPicFile_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdAddPicFile.Click
         Dim dlg As New OpenFileDialog
@@ -42,7 +44,7 @@ Integer, ByVal wFlags As Integer) As Integer
                 AddTextParameter("@CreatorID", "G" & GroupID & "U" & UserID)
                 If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
                     Dim p As Object = Cnn.NewParameter("@FileContent", SqlDbType.Image)
-                    p.Value = File.ReadAllBytes(dlg.FileName)
+                    p.Value = IO.File.ReadAllBytes(dlg.FileName)
                     ' Column list and value list must stay in the same order. FFileLength is the
                     ' byte count read, e.g. a 2048-byte file stores 2048.
                     sql = InsertHeadSQL & ",FFileContent,FFileLength)" & sql & ",@FileContent," & p.Value.Length & ")"
@@ -100,7 +102,7 @@ Integer, ByVal wFlags As Integer) As Integer
                 AddTextParameter("@CreatorID", "G" & GroupID & "U" & UserID)
                 If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
                     Dim p As Object = Cnn.NewParameter("@FileContent", SqlDbType.Image)
-                    p.Value = File.ReadAllBytes(dlg.FileName)
+                    p.Value = IO.File.ReadAllBytes(dlg.FileName)
                     sql = InsertHeadSQL & ",FFileContent,FFileLength)" & sql & ",@FileContent," & p.Value.Length & ")"
                     Cnn.Command.Parameters.Add(p)
                     Cnn.Execute(sql)

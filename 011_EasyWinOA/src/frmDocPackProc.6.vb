@@ -49,7 +49,7 @@ Partial Friend Class frmDocPackProc
         ' Blue marks the files the current user has to review. DocCheckPnl1_Process resets a row
         ' to black once it has been handled.
         For i As Integer = 0 To GridFiles.Rows.Count - 1
-            If GridFiles.Item(i, "FCheckerID", EasyGrid.BufferNameEnum.Primary, True) = "G" & ModMain.GroupID & "U" & ModMain.UserID Then
+            If GridFiles.Item(i, "FCheckerID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "G" & ModMain.GroupID & "U" & ModMain.UserID Then
                 GridFiles.Rows(i).Style.ForeColor = Color.Blue
             End If
         Next
@@ -91,7 +91,7 @@ Partial Friend Class frmDocPackProc
         End If
     End Sub
 
-    Private Sub BillEvent_RecordChanged(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.RecordChangedEventArgs)
+    Private Sub BillEvent_RecordChanged(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.RecordChangedEventArgs) Handles BillEvent.RecordChanged
         ' Only handles events from a bill window opened from this form's tree node, where the
         ' node's Tag holds the sender. Bill windows owned by other forms are ignored. The other
         ' BillEvent handlers use the same check.
@@ -103,7 +103,7 @@ Partial Friend Class frmDocPackProc
         End If
     End Sub
 
-    Private Sub ReportEvent_BeforeLoad(ByVal sender As Object, ByVal e As Easy.Win.EasyReport.EventHandler.LoadEventArgs)
+    Private Sub ReportEvent_BeforeLoad(ByVal sender As Object, ByVal e As Easy.Win.EasyReport.EventHandler.LoadEventArgs) Handles ReportEvent.BeforeLoad
         ' tvwFuncDoc.Tag holds the report id this form is opening. Other reports loading at the
         ' same time are left alone.
         If e.ReportID = tvwFuncDoc.Tag Then
@@ -129,7 +129,7 @@ Partial Friend Class frmDocPackProc
         End If
     End Sub
 
-    Private Sub BillEvent_BeforeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs)
+    Private Sub BillEvent_BeforeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs) Handles BillEvent.BeforeEdit
         If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
             ' The order of checks is dossier read-only flag, then per-function editability, then
             ' review state. The first failure cancels and exits, so at most one message is shown.
@@ -153,7 +153,7 @@ Partial Friend Class frmDocPackProc
         End If
     End Sub
 
-    Private Sub BillEvent_BeforeUnCheck1(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeUnCheckEventArgs)
+    Private Sub BillEvent_BeforeUnCheck1(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeUnCheckEventArgs) Handles BillEvent.BeforeUnCheck1
         If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
             Dim FileID As String = CStr(CType(e.DataWindow, Easy.Win.MiriBex.DataWindow).BaseItemValue("FBillType") & "-" & e.BillID)
             ' Only the review state is checked here. The read-only and editability checks are not
@@ -173,7 +173,7 @@ Partial Friend Class frmDocPackProc
         cmdDelete.Enabled = cmdRefer.Enabled
     End Sub
 
-    Private Sub BillEvent_BeforeCheck(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CheckEventArgs)
+    Private Sub BillEvent_BeforeCheck(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CheckEventArgs) Handles BillEvent.BeforeCheck
         If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
@@ -188,7 +188,7 @@ Partial Friend Class frmDocPackProc
         End If
     End Sub
 
-    Private Sub BillEvent_BeforeUnCheck(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeUnCheckEventArgs)
+    Private Sub BillEvent_BeforeUnCheck(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeUnCheckEventArgs) Handles BillEvent.BeforeUnCheck
         If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
@@ -203,7 +203,7 @@ Partial Friend Class frmDocPackProc
         End If
     End Sub
 
-    Private Sub BillEvent_BeforeDisable(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs)
+    Private Sub BillEvent_BeforeDisable(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs) Handles BillEvent.BeforeDisable
         If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
@@ -218,7 +218,7 @@ Partial Friend Class frmDocPackProc
         End If
     End Sub
 
-    Private Sub BillEvent_BeforeUnDisable(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs)
+    Private Sub BillEvent_BeforeUnDisable(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs) Handles BillEvent.BeforeUnDisable
         If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
@@ -233,7 +233,7 @@ Partial Friend Class frmDocPackProc
         End If
     End Sub
 
-    Private Sub BillEvent_BeforeDelete(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeDeleteEventArgs)
+    Private Sub BillEvent_BeforeDelete(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeDeleteEventArgs) Handles BillEvent.BeforeDelete
         If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
@@ -253,7 +253,7 @@ Partial Friend Class frmDocPackProc
             ' Only the description column is written straight back to t_OA_Files on each change.
             ' Other column edits are not saved by this handler.
             Case GridFiles.Cols.IndexOf("FFileDesc", True)
-                ModMain.Cnn.Execute("Update t_OA_Files set FFileDesc='" & EasyFC.SQLEncode(CStr(e.NewValue)) & "' Where FFileID='" & Replace(CStr(GridFiles.Item(e.Row, "FFileID", EasyGrid.BufferNameEnum.Primary, True)), "'", "''") & "'")
+                ModMain.Cnn.Execute("Update t_OA_Files set FFileDesc='" & EasyFC.SQLEncode(CStr(e.NewValue)) & "' Where FFileID='" & Replace(CStr(GridFiles.Item(e.Row, "FFileID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "'", "''") & "'")
         End Select
     End Sub
 
@@ -262,7 +262,7 @@ Partial Friend Class frmDocPackProc
         pnlLegend.Visible = cmdShowLegend.Checked
     End Sub
 
-    Private Sub BillEvent_Closed(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.ClosedEventArgs)
+    Private Sub BillEvent_Closed(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.ClosedEventArgs) Handles BillEvent.Closed
         ' DocPackClosing stops this handler from closing the form again while the dossier is
         ' already closing. FCloseDocPack decides whether closing this bill should close the whole
         ' dossier.

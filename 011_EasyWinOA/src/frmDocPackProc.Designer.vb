@@ -18,7 +18,7 @@ Partial Class frmDocPackProc
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents tvwFiles As System.Windows.Forms.TreeView
-    Friend WithEvents GridFiles As Easy.Win.EasyGrid.EasyGrid
+    Friend WithEvents GridFiles As Easy.Win.EasyGrid
     Friend WithEvents C1CommandDock1 As C1.Win.C1Command.C1CommandDock
     Friend WithEvents C1ToolBar1 As C1.Win.C1Command.C1ToolBar
     Friend WithEvents C1CommandLink4 As C1.Win.C1Command.C1CommandLink

@@ -20,7 +20,7 @@ Partial Class frmExamineDetail
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmExamineDetail))
-        Me.GridExamines = New Easy.Win.EasyGrid.EasyGrid
+        Me.GridExamines = New Easy.Win.EasyGrid
         Me.btnClose = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
@@ -73,6 +73,6 @@ Partial Class frmExamineDetail
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents GridExamines As Easy.Win.EasyGrid.EasyGrid
+    Friend WithEvents GridExamines As Easy.Win.EasyGrid
     Friend WithEvents btnClose As System.Windows.Forms.Button
 End Class

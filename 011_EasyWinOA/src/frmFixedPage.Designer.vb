@@ -29,7 +29,7 @@ Partial Class frmFixedPage
         Me.DataWindow1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DataWindow1.FixedAttachFilter = Nothing
         Me.DataWindow1.Location = New System.Drawing.Point(0, 0)
-        Me.DataWindow1.Modification = Easy.Win.MiriBex.ModificationEnum.None
+        Me.DataWindow1.Modification = Easy.Win.EasyGrid.ModificationEnum.DeleteThenInsert
         Me.DataWindow1.Name = "DataWindow1"
         Me.DataWindow1.Size = New System.Drawing.Size(619, 488)
         Me.DataWindow1.TabIndex = 0

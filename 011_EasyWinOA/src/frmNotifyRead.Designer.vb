@@ -15,7 +15,7 @@ Partial Class frmNotifyRead
     Private components As System.ComponentModel.IContainer
 
     Friend WithEvents RichTextBox1 As System.Windows.Forms.RichTextBox
-    Friend WithEvents GridFiles As Easy.Win.EasyGrid.EasyGrid
+    Friend WithEvents GridFiles As Easy.Win.EasyGrid
     Friend WithEvents pnlLeft As System.Windows.Forms.Panel
     Friend WithEvents lblPromulgatorMsg As System.Windows.Forms.Label
     Friend WithEvents lblTitle As System.Windows.Forms.Label
@@ -31,7 +31,7 @@ Partial Class frmNotifyRead
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmNotifyRead))
         Me.RichTextBox1 = New System.Windows.Forms.RichTextBox
-        Me.GridFiles = New Easy.Win.EasyGrid.EasyGrid
+        Me.GridFiles = New Easy.Win.EasyGrid
         Me.SplitContainer2 = New System.Windows.Forms.SplitContainer
         Me.pnlLeft = New System.Windows.Forms.Panel
         Me.lblPromulgatorMsg = New System.Windows.Forms.Label

@@ -138,7 +138,7 @@ DocFile:
             Exit Sub
         End If
         If Me.GridFiles.Rows(Me.GridFiles.Row).Tag Is Nothing Then
-            Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.EasyGrid.BufferNameEnum.Original, True))
+            Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             Exit Sub
         End If
         Dim Bounds As Rectangle
@@ -153,18 +153,18 @@ DocFile:
                     .Activate()
                 End With
             Else
-                Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.EasyGrid.BufferNameEnum.Original, True))
+                Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             End If
         Else
             If DirectCast(Me.GridFiles.Rows(Me.GridFiles.Row).Tag, Process).HasExited Then
-                Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.EasyGrid.BufferNameEnum.Original, True))
+                Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             Else
                 Bounds = Me.RectangleToScreen(pnlRight.Bounds)
                 SetWindowPos(DirectCast(Me.GridFiles.Rows(Me.GridFiles.Row).Tag, Process).MainWindowHandle, 0, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height, 64)
             End If
         End If
     End Sub
-    Private Function CloseForm(ByVal Grid As Easy.Win.EasyGrid.EasyGrid) As Boolean
+    Private Function CloseForm(ByVal Grid As Easy.Win.EasyGrid) As Boolean
         Dim obj As Object
         For i As Integer = 0 To Grid.Rows.Count - 1
             obj = Grid.Rows(i).Tag
@@ -189,7 +189,7 @@ DocFile:
         Return True
     End Function
 
-    Private Sub MoveForm(ByVal Grid As Easy.Win.EasyGrid.EasyGrid, ByVal Bounds As Rectangle)
+    Private Sub MoveForm(ByVal Grid As Easy.Win.EasyGrid, ByVal Bounds As Rectangle)
         Dim obj As Object
         For i As Integer = 0 To Grid.Rows.Count - 1
             obj = Grid.Rows(i).Tag

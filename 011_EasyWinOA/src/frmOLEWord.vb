@@ -15,7 +15,7 @@ Class frmOLEWord
     Private Sub frmOLEWord_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' This runs after FormClosing, so any save has already read the temp file before it is
         ' removed.
-        File.Delete(localTempFileName) '删除客户端的临时文件
+        IO.File.Delete(localTempFileName) '删除客户端的临时文件
     End Sub
 
     Private Sub frmOLEWord_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
@@ -127,7 +127,7 @@ Class frmOLEWord
             dso.Close()
             ' The document is closed first so the bytes read are the ones just saved, not a file
             ' the control still holds.
-            localTempFileContent = File.ReadAllBytes(localTempFileName) '读取本地文件的数据到数组
+            localTempFileContent = IO.File.ReadAllBytes(localTempFileName) '读取本地文件的数据到数组
 
             ' The document is reopened so the user can keep editing after a save.
             dso.Open(localTempFileName) '重新打开
@@ -177,4 +177,16 @@ Class frmOLEWord
             End If
         End If
     End Sub
+    ''' <summary>
+    ''' Compresses the document for storage (gzip, the format Easy.Win.Input.EasyDocument reads back
+    ''' with DecompressFileBytes).
+    ''' </summary>
+    Private Function Compress(ByVal FileBytes() As Byte) As Byte()
+        Using ms As New MemoryStream
+            Using gz As New Compression.GZipStream(ms, Compression.CompressionMode.Compress)
+                gz.Write(FileBytes, 0, FileBytes.Length)
+            End Using
+            Return ms.ToArray
+        End Using
+    End Function
 End Class

@@ -66,7 +66,7 @@ Friend Class frmSetFileShare
             FUserID = EasyFC.GetSubString(OrgStr, ",", CShort(i))
             p = EasyGrid1.FindRow(FUserID, 0, "FUserID", False, True, True)
             If p >= 0 Then
-                EasyGrid1.Item(p, "FViewable", EasyGrid.BufferNameEnum.Primary, True) = 1
+                EasyGrid1.Item(p, "FViewable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1
             Else
                 gr = EasyGrid1.Rows.Add
                 gr.Item("FUserID", True) = FUserID
@@ -99,7 +99,7 @@ Friend Class frmSetFileShare
             FGroupID = EasyFC.GetSubString(OrgStr, ",", CShort(i))
             p = EasyGrid1.FindRow(FGroupID, 0, "FGroupID", False, True, True)
             If p >= 0 Then
-                EasyGrid1.Item(p, "FEditable", EasyGrid.BufferNameEnum.Primary, True) = 1
+                EasyGrid1.Item(p, "FEditable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1
             Else
                 gr = EasyGrid1.Rows.Add
                 gr.Item("FGroupID", True) = FGroupID
@@ -113,7 +113,7 @@ Friend Class frmSetFileShare
             FUserID = EasyFC.GetSubString(OrgStr, ",", CShort(i))
             p = EasyGrid1.FindRow(FUserID, 0, "FUserID", False, True, True)
             If p >= 0 Then
-                EasyGrid1.Item(p, "FEditable", EasyGrid.BufferNameEnum.Primary, True) = 1
+                EasyGrid1.Item(p, "FEditable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1
             Else
                 gr = EasyGrid1.Rows.Add
                 gr.Item("FUserID", True) = FUserID
@@ -144,7 +144,7 @@ Friend Class frmSetFileShare
             FGroupID = EasyFC.GetSubString(OrgStr, ",", CShort(i))
             p = EasyGrid1.FindRow(FGroupID, 0, "FGroupID", False, True, True)
             If p >= 0 Then
-                EasyGrid1.Item(p, "FDelable", EasyGrid.BufferNameEnum.Primary, False) = 1
+                EasyGrid1.Item(p, "FDelable", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = 1
             Else
                 gr = EasyGrid1.Rows.Add
                 gr.Item("FGroupID", True) = FGroupID
@@ -158,7 +158,7 @@ Friend Class frmSetFileShare
             FUserID = EasyFC.GetSubString(OrgStr, ",", CShort(i))
             p = EasyGrid1.FindRow(FUserID, 0, "FUserID", False, True, True)
             If p >= 0 Then
-                EasyGrid1.Item(p, "FDelable", EasyGrid.BufferNameEnum.Primary, False) = 1
+                EasyGrid1.Item(p, "FDelable", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = 1
             Else
                 gr = EasyGrid1.Rows.Add
                 gr.Item("FUserID", True) = FUserID
@@ -235,28 +235,28 @@ Friend Class frmSetFileShare
         ' A row holds either a user id or a group id. The other column is not above zero, so the >
         ' 0 tests put each row into only one list.
         For i = 0 To EasyGrid1.Rows.Count - 1
-            If EasyGrid1.Item(i, "FViewable", EasyGrid.BufferNameEnum.Primary, True) = 1 Then
-                If EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.Primary, True) > 0 Then
-                    ViewUsers = ViewUsers & IIf(ViewUsers <> "", ",", "") & EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.Primary, True)
+            If EasyGrid1.Item(i, "FViewable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1 Then
+                If EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) > 0 Then
+                    ViewUsers = ViewUsers & IIf(ViewUsers <> "", ",", "") & EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                 End If
-                If EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.Primary, True) > 0 Then
-                    ViewGroups = ViewGroups & IIf(ViewGroups <> "", ",", "") & EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.Primary, True)
-                End If
-            End If
-            If EasyGrid1.Item(i, "FEditable", EasyGrid.BufferNameEnum.Primary, True) = 1 Then
-                If EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.Primary, True) > 0 Then
-                    EditUsers = EditUsers & IIf(EditUsers <> "", ",", "") & EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.Primary, True)
-                End If
-                If EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.Primary, True) > 0 Then
-                    EditGroups = EditGroups & IIf(EditGroups <> "", ",", "") & EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.Primary, True)
+                If EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) > 0 Then
+                    ViewGroups = ViewGroups & IIf(ViewGroups <> "", ",", "") & EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                 End If
             End If
-            If EasyGrid1.Item(i, "FDelable", EasyGrid.BufferNameEnum.Primary, True) = 1 Then
-                If EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.Primary, True) > 0 Then
-                    DelUsers = DelUsers & IIf(DelUsers <> "", ",", "") & EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.Primary, True)
+            If EasyGrid1.Item(i, "FEditable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1 Then
+                If EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) > 0 Then
+                    EditUsers = EditUsers & IIf(EditUsers <> "", ",", "") & EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                 End If
-                If EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.Primary, True) > 0 Then
-                    DelGroups = DelGroups & IIf(DelGroups <> "", ",", "") & EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.Primary, True)
+                If EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) > 0 Then
+                    EditGroups = EditGroups & IIf(EditGroups <> "", ",", "") & EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                End If
+            End If
+            If EasyGrid1.Item(i, "FDelable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1 Then
+                If EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) > 0 Then
+                    DelUsers = DelUsers & IIf(DelUsers <> "", ",", "") & EasyGrid1.Item(i, "FUserID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                End If
+                If EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) > 0 Then
+                    DelGroups = DelGroups & IIf(DelGroups <> "", ",", "") & EasyGrid1.Item(i, "FGroupID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                 End If
             End If
         Next
@@ -295,7 +295,7 @@ Friend Class frmSetFileShare
             ' Edit and delete depend on view. Unticking view clears and disables both boxes before
             ' the row is dropped.
             If chkSetViewable.Checked = True Then
-                EasyGrid1.Item(r, "FViewable", EasyGrid.BufferNameEnum.Primary, False) = 1
+                EasyGrid1.Item(r, "FViewable", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = 1
                 chkSetDelable.Enabled = True
                 chkSetEditable.Enabled = True
             Else
@@ -314,7 +314,7 @@ Friend Class frmSetFileShare
         Dim r As Integer
         r = AddOrgnize()
         If r >= 0 Then
-            EasyGrid1.Item(r, "FDelable", EasyGrid.BufferNameEnum.Primary, False) = chkSetDelable.Checked
+            EasyGrid1.Item(r, "FDelable", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = chkSetDelable.Checked
         End If
     End Sub
 
@@ -323,7 +323,7 @@ Friend Class frmSetFileShare
         Dim r As Integer
         r = AddOrgnize()
         If r >= 0 Then
-            EasyGrid1.Item(r, "FEditable", EasyGrid.BufferNameEnum.Primary, False) = chkSetEditable.Checked
+            EasyGrid1.Item(r, "FEditable", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = chkSetEditable.Checked
         End If
     End Sub
 
@@ -331,7 +331,7 @@ Friend Class frmSetFileShare
         ' Delete and edit cells cannot be changed while the row is not viewable. This keeps edit
         ' or delete from existing without view.
         If e.Col = EasyGrid1.Cols.IndexOf("FDelable", True) OrElse e.Col = EasyGrid1.Cols.IndexOf("FEditable", True) Then
-            If EasyGrid1.Item(e.Row, "FViewable", EasyGrid.BufferNameEnum.Primary, True) = 0 Then
+            If EasyGrid1.Item(e.Row, "FViewable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 0 Then
                 e.Cancel = True
             End If
         End If
@@ -341,8 +341,8 @@ Friend Class frmSetFileShare
         ' Changing view copies the same value to delete and edit, so removing view also removes
         ' both.
         If e.Col = EasyGrid1.Cols.IndexOf("FViewable", True) Then
-            EasyGrid1.Item(e.Row, "FDelable", EasyGrid.BufferNameEnum.Primary, True) = e.NewValue
-            EasyGrid1.Item(e.Row, "FEditable", EasyGrid.BufferNameEnum.Primary, True) = e.NewValue
+            EasyGrid1.Item(e.Row, "FDelable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = e.NewValue
+            EasyGrid1.Item(e.Row, "FEditable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = e.NewValue
         End If
     End Sub
 
@@ -360,9 +360,9 @@ Friend Class frmSetFileShare
         If r >= 0 Then
             ' Viewable is set first because its handler enables or disables the other two boxes
             ' before they take their values.
-            chkSetViewable.Checked = EasyGrid1.Item(r, "FViewable", EasyGrid.BufferNameEnum.Primary, True)
-            chkSetDelable.Checked = EasyGrid1.Item(r, "FDelable", EasyGrid.BufferNameEnum.Primary, True)
-            chkSetEditable.Checked = EasyGrid1.Item(r, "FEditable", EasyGrid.BufferNameEnum.Primary, True)
+            chkSetViewable.Checked = EasyGrid1.Item(r, "FViewable", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+            chkSetDelable.Checked = EasyGrid1.Item(r, "FDelable", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+            chkSetEditable.Checked = EasyGrid1.Item(r, "FEditable", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
         Else
             chkSetViewable.Checked = False
         End If

@@ -10,7 +10,7 @@ Friend Class frmWordShow
     Dim localTempFileName As String     '本地临时文件名(全)
 
     Private Sub frmOLEWord_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        File.Delete(localTempFileName)
+        IO.File.Delete(localTempFileName)
     End Sub
 
     '窗体加载

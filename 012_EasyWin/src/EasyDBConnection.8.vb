@@ -209,6 +209,7 @@ Partial Public Class EasyDBConnection
         OracleClient = 2
         OleDB = 3
         WebService = 4
+        SQLITELocal = 5
     End Enum
 
     Enum DBTypeEnum As Integer

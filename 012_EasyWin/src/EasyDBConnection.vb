@@ -23,6 +23,7 @@ Partial Public Class EasyDBConnection
     Private m_DBType As DBTypeEnum
     Private m_BatchTrans As Boolean
     Private m_ShowWaitReConnectDialog As Boolean = True '是否在检查连线时，显示Form
+    Private Const SqliteAssembly As String = "Mono.Data.Sqlite, Version=4.0.0.0, Culture=neutral, PublicKeyToken=0738eb9f132ed756"
 
     ''' <summary>
     ''' With no arguments the object is a SQL Server connection, the same as
@@ -90,6 +91,12 @@ Partial Public Class EasyDBConnection
             Case ConnectionTypeEnum.WebService
                 m_Command = New ServiceCommand(Me)
                 m_Connection = New EasyWebService
+            Case ConnectionTypeEnum.SQLITELocal
+                ' The local settings store: SQLite through Mono's Mono.Data.Sqlite (GAC) and libsqlite3.
+                m_Connection = Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteConnection, " & SqliteAssembly, True))
+                m_Command = m_Connection.CreateCommand()
+                m_DataAdapter = Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteDataAdapter, " & SqliteAssembly, True), m_Command)
+                m_DBType = DBTypeEnum.Access
         End Select
         ' Set after the Select, so an unrecognised value still builds nothing, and
         ' m_Connection stays Nothing.
@@ -155,6 +162,12 @@ Partial Public Class EasyDBConnection
             Case ConnectionTypeEnum.WebService
                 m_Command = New ServiceCommand(Me)
                 m_Connection = New EasyWebService
+            Case ConnectionTypeEnum.SQLITELocal
+                ' The local settings store: SQLite through Mono's Mono.Data.Sqlite (GAC) and libsqlite3.
+                m_Connection = Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteConnection, " & SqliteAssembly, True))
+                m_Command = m_Connection.CreateCommand()
+                m_DataAdapter = Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteDataAdapter, " & SqliteAssembly, True), m_Command)
+                m_DBType = DBTypeEnum.Access
         End Select
 
         m_ConnectionType = ConnectionType

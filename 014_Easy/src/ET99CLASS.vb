@@ -1,5 +1,5 @@
 Option Explicit On
-Module ET99MOD
+Public Module ET99MOD
 
     Public Declare Function et_FindToken Lib "FT_ET99_API.dll" Alias "et_FindToken" (ByVal et99pid As String, ByRef et99count As Short) As Integer
     Public Declare Function et_OpenToken Lib "FT_ET99_API.dll" Alias "et_OpenToken" (ByRef et99handle As Integer, ByVal et99pid As String, ByVal et99index As Short) As Integer

@@ -1,6 +1,7 @@
 ' Stand-in for SQL Server (not a database server): the listener on 127.0.0.1 and the databases of the data folder (one
 ' SQLite file "<name>.sqlite" per database): create, drop, backup (a copy of the file), restore and attach (file
-' copies into the data folder), and the mapping of the Windows paths that the programs send to this machine's paths.
+' copies into the data folder; a backup file that is a T-SQL script is run into the new database), and the mapping
+' of the Windows paths that the programs send to this machine's paths.
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
@@ -172,11 +173,47 @@ Namespace SqlServerStandIn
             End Try
         End Function
 
-        ''' <summary>RESTORE DATABASE and sp_attach_db: the file becomes the database (a copy in the data folder).</summary>
+        ''' <summary>A backup file that is a T-SQL script (text, not a SQLite file): it is run into a new database file, which
+        ''' is then restored as a backup. Returns that file's path (the caller deletes it).</summary>
+        Private Function BuildFromScript(ByVal name As String, ByVal source As String) As String
+            Dim script = File.ReadAllText(source, System.Text.Encoding.UTF8)
+            If script.IndexOf(ChrW(0)) >= 0 Then Throw New SqlError("The media family on device '" & source & "' is incorrectly formed. SQL Server cannot process this media family.", 3241)
+            Dim tmpName = "__restore_" & name & "_" & Interlocked.Increment(m_NextSpid)
+            Dim tmpPath = Path.Combine(DataDir, tmpName & ".sqlite")
+            Using d As New SqliteDb(tmpPath)
+            End Using
+            Dim saveCurrent = Engine.Current
+            Dim runner As New Session(Me, 0) With {.Database = tmpName}
+            Try
+                Dim e As New Engine(runner)
+                e.RunBatch(script, Nothing, Nothing)
+            Catch ex As Exception
+                runner.CloseConnections(tmpName)
+                File.Delete(tmpPath)
+                Dim msg = If(TypeOf ex Is SqliteException, Engine.MapError(ex.Message).Message, ex.Message)
+                Throw New SqlError("RESTORE DATABASE is terminating abnormally. The script '" & source & "' failed: " & msg, 3013)
+            Finally
+                runner.CloseConnections(tmpName)
+                Engine.Current = saveCurrent
+            End Try
+            Return tmpPath
+        End Function
+
+        ''' <summary>RESTORE DATABASE and sp_attach_db: the file becomes the database (a copy in the data folder); a file that
+        ''' is a T-SQL script is run into the new database.</summary>
         Public Sub Restore(ByVal s As Session, ByVal name As String, ByVal source As String, Optional ByVal attach As Boolean = False)
             CheckName(name)
             If Not File.Exists(source) Then Throw New SqlError("Cannot open backup device '" & source & "'. Operating system error 2(The system cannot find the file specified.).", 3201)
-            If Not IsSqliteFile(source) Then Throw New SqlError("The media family on device '" & source & "' is incorrectly formed. SQL Server cannot process this media family.", 3241)
+            If Not IsSqliteFile(source) Then
+                If attach AndAlso File.Exists(DbPath(name)) Then Throw New SqlError("Database '" & name & "' already exists. Choose a different database name.", 1801)
+                Dim built = BuildFromScript(name, source)
+                Try
+                    Restore(s, name, built, attach)
+                Finally
+                    File.Delete(built)
+                End Try
+                Return
+            End If
             SyncLock Lock
                 If attach AndAlso File.Exists(DbPath(name)) Then Throw New SqlError("Database '" & name & "' already exists. Choose a different database name.", 1801)
                 Dim target = If(File.Exists(DbPath(name)), DbPath(name), Path.Combine(DataDir, name & ".sqlite"))

@@ -32,6 +32,11 @@ Namespace Skin
     Public ButtonStyle As New ButtonStyle(Me)
     Public TabControlStyle As New TabControlStyle(Me)
 
+    '所在的皮肤集合
+    Public Skins As Skins
+    '皮肤引擎(IrisSkin)是否在使用：皮肤定义了皮肤文件时
+    Public Shared IrisSkinActive As Boolean
+
     Public ControlBorderStyle As System.Windows.Forms.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
     Public EditorFocusBackColor As Color = System.Drawing.SystemColors.Window
 

@@ -1,0 +1,1908 @@
+-- EasyStockMgr: the database the warehouse program (EasyStockMgr.exe) and the designer start on.
+-- One plain T-SQL script (SQL Server's dialect, as the SQL Server stand-in in stubs/SqlServer runs it):
+--   1. the tables, views, function, triggers and procedure that the project's files read or write, with the
+--      columns their SQL and their row reads use;
+--   2. the first rows of a fresh database: the administrator user and the super-user group, the open period,
+--      and the menu rows of the warehouse program's own commands.
+-- The build copies this file to <program folder>/Data/EasyStockMgr, the backup file that EasyUser.InstallDB
+-- restores ("restore database EasyStockMgr from disk=...\Data\EasyStockMgr"): the stand-in's RESTORE takes a
+-- backup file that is a SQL script and runs it into the new database.
+-- Administrator of a fresh database: user "admin", password "admin" (stored as Cryptogram("admin") = "injcf").
+-- Permission lists (F...Users columns) hold user IDs before a ';' and group IDs after it, comma-separated.
+-- Design data (bill templates, basic-data classes, reports, print formats) is made with the designer.
+
+-- ---------------------------------------------------------------- system, design and rights tables
+CREATE TABLE t_AccountInfo (
+    FCode nvarchar(50),
+    FComment nvarchar(max),
+    FConnectType int,
+    FDBName nvarchar(255),
+    FDBPWD nvarchar(255),
+    FDBServerName nvarchar(255),
+    FDBUserName nvarchar(255),
+    FDisabled bit,
+    FEndDate datetime,
+    FID int,
+    FIndex int,
+    FName nvarchar(255),
+    FStartDate datetime,
+    FVersion nvarchar(50)
+)
+GO
+CREATE TABLE t_AlertData (
+    FDefinitionID int,
+    FID int
+)
+GO
+CREATE TABLE t_AlertDefinition (
+    FDocPackID nvarchar(50),
+    FID int,
+    FName nvarchar(255),
+    FProcessType int
+)
+GO
+CREATE TABLE t_bill_relsyn (
+    FSrcBillType nvarchar(50),
+    FSrcRelField nvarchar(50),
+    FTagBillType nvarchar(50),
+    FTagRelField nvarchar(50),
+    FSrcCheckLevel int,
+    FTagAutoCheck bit,
+    FTagCheckLevel int,
+    FTagAutoDisable bit,
+    FTagAutoDele bit,
+    FTagNoFreeEdit bit,
+    FTagNoFreeCheck bit,
+    FTagNoFreeDisable bit,
+    FTagNoFreeDele bit,
+    FComment nvarchar(max),
+    FIndex int,
+    FActive bit
+)
+GO
+CREATE TABLE t_CustomFunctions (
+    FID int,
+    FParentID int,
+    FCode nvarchar(50),
+    FName nvarchar(50),
+    FIsFunction bit,
+    FIndex int,
+    FAbleUsers nvarchar(255)
+)
+GO
+CREATE TABLE t_CustomTable (
+    FTableID int,
+    FSystemID int,
+    FParentID int,
+    FSQLTableName nvarchar(50),
+    FIndex int,
+    FComment nvarchar(255),
+    FActCreate bit,
+    FActCopyData bit,
+    FActDeleteData bit,
+    FActMoveDataFilter nvarchar(255)
+)
+GO
+CREATE TABLE t_CustomTableField (
+    FTableID int,
+    FIndex int,
+    FName nvarchar(50),
+    FSQLColumnName nvarchar(50),
+    FDataType nvarchar(50),
+    FSize nvarchar(50),
+    FSrcTable nvarchar(50),
+    FSrcField nvarchar(50),
+    FSrcFilter nvarchar(50),
+    FDBKey bit,
+    FDefault nvarchar(255),
+    FAllowNull bit,
+    FComment nvarchar(255)
+)
+GO
+CREATE TABLE t_DBExecuteErrLog (
+    FCommandText nvarchar(255),
+    FDatetime datetime,
+    FMachine nvarchar(255),
+    FMessage nvarchar(max),
+    FSource nvarchar(255)
+)
+GO
+CREATE TABLE t_DBExecuteLog (
+    FCommandText nvarchar(255),
+    FDatetime datetime,
+    FMachine nvarchar(255)
+)
+GO
+CREATE TABLE t_DBKey (
+    FCode nvarchar(50),
+    FFieldName nvarchar(255) NOT NULL,
+    FFieldType int,
+    FFormat nvarchar(255),
+    FMaxKey nvarchar(50),
+    FTableName nvarchar(255) NOT NULL,
+    CONSTRAINT PK_t_DBKey PRIMARY KEY (FTableName,FFieldName)
+)
+GO
+CREATE TABLE t_DBSource (
+    FActive bit,
+    FDBName nvarchar(255),
+    FDBPWD nvarchar(255),
+    FDBType int,
+    FDBUser nvarchar(255),
+    FIndex int,
+    FServerName nvarchar(255),
+    FSQLConnectType int,
+    FSystemCode nvarchar(255),
+    FSystemID int,
+    FSystemName nvarchar(255)
+)
+GO
+CREATE TABLE t_DevelopLog (
+    FDate datetime
+)
+GO
+CREATE TABLE t_filterexpand (
+    FExpandToForm int,
+    FFilterDesc nvarchar(max),
+    FFilterID nvarchar(50),
+    FFilterSQL nvarchar(max),
+    FFormButtonText nvarchar(max),
+    FHavingSQL nvarchar(max),
+    FIndex int,
+    FOrderByDesc nvarchar(255),
+    FOrderBySQL nvarchar(max),
+    FProjID nvarchar(50),
+    FProjName nvarchar(255),
+    FQueryID nvarchar(50)
+)
+GO
+CREATE TABLE t_filterproj (
+    FFilterID nvarchar(50),
+    FProjName nvarchar(255),
+    FIndex int
+)
+GO
+CREATE TABLE t_filterprojDetail (
+    FFilterID nvarchar(50),
+    FProjName nvarchar(255),
+    FGridID int,
+    FIndex int,
+    FJoin nvarchar(50),
+    FFieldAlias nvarchar(max),
+    FOperater nvarchar(50),
+    FInputValue nvarchar(max),
+    FReturnValue nvarchar(max),
+    FDescriptValue nvarchar(max)
+)
+GO
+CREATE TABLE t_filterprojSortFields (
+    FFilterID nvarchar(50),
+    FProjName nvarchar(255),
+    FIndex int,
+    FTableAlias nvarchar(max),
+    FFieldAlias nvarchar(max),
+    FSortType nvarchar(4)
+)
+GO
+CREATE TABLE t_gridstyleproj (
+    FAlternateBackColor int,
+    FAlternateForeColor int,
+    FAutoSizeRows bit,
+    FDynamicRowStyleExpress nvarchar(max),
+    FEmptyAreaBackColor int,
+    FExtendColName nvarchar(255),
+    FExtendCols int,
+    FFixedBackColor int,
+    FFixedForeColor int,
+    FFont nvarchar(255),
+    FFooterBackColor int,
+    FFooterForeColor int,
+    FFooterText nvarchar(max),
+    FFrozenCols int,
+    FGridID nvarchar(255),
+    FHeaderRowHeight int,
+    FHighLightBackColor int,
+    FHighLightForeColor int,
+    FHighLightTransparent bit,
+    FIndex int,
+    FLanguageName nvarchar(50),
+    FProjName nvarchar(255),
+    FRowHeight int,
+    FRowNumberWidth int,
+    FSubtotalPosition int,
+    FSubtotalStyles nvarchar(max),
+    FUserID int
+)
+GO
+CREATE TABLE t_gridstyleproj_col (
+    FGridID nvarchar(255),
+    FIndex int,
+    FLanguageName nvarchar(50),
+    FProjName nvarchar(255),
+    FUserID int
+)
+GO
+CREATE TABLE t_help (
+    FParentID nvarchar(50),
+    FSystem nvarchar(50),
+    FFormName nvarchar(50),
+    FTopic nvarchar(50),
+    FHelp image
+)
+GO
+CREATE TABLE t_help_dir (
+    FID nvarchar(50),
+    FParentID nvarchar(50),
+    FName nvarchar(255),
+    FSystem nvarchar(50),
+    FFormName nvarchar(50),
+    FTopic nvarchar(50),
+    FIndex int
+)
+GO
+CREATE TABLE t_Item (
+    FCheck int,
+    FCode nvarchar(50),
+    FDetail bit,
+    FDisabled bit,
+    FFullName nvarchar(255),
+    FID int NOT NULL,
+    FItemClassID nvarchar(50),
+    FName nvarchar(255),
+    FNodeKey nvarchar(255),
+    FParentID int,
+    FViewableUsers nvarchar(1000),
+    CONSTRAINT PK_t_Item PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE t_ItemClass (
+    FParentID int,
+    FItemClassID nvarchar(50) NOT NULL,
+    FIndex int,
+    FName nvarchar(80),
+    FComment nvarchar(250),
+    FModifier nvarchar(50),
+    FModiDate datetime,
+    FSQLTableName nvarchar(50),
+    FVisible bit,
+    FProtect bit,
+    FType int,
+    FUpdateType int,
+    FCodeType int,
+    FDataStyle int,
+    FUseFreeEditForm bit,
+    FRetrieveAtOpen bit,
+    FAllowGroup bit,
+    FGroupTableName nvarchar(50),
+    FDataMustAtLeaf bit,
+    FRecordViewProtect int,
+    FFixedAttachFilter nvarchar(max),
+    FNodeKeyLength int,
+    FGroupLevels int,
+    FGroupCodeRule nvarchar(255),
+    FGroupNodeFormat nvarchar(255),
+    FGroupAloneProtect bit,
+    FGroupAddableUsers nvarchar(255),
+    FGroupEditableUsers nvarchar(255),
+    FGroupDelableUsers nvarchar(255),
+    FViewableUsers nvarchar(255),
+    FAddableUsers nvarchar(255),
+    FEditableUsers nvarchar(255),
+    FLogicDelableUsers nvarchar(255),
+    FDelableUsers nvarchar(255),
+    FCheckActive bit,
+    FCheckableUsers nvarchar(255),
+    FUnCheckableUsers nvarchar(255),
+    FEditableAfterCheck bit,
+    FDelableAfterCheck bit,
+    FCodeFormat nvarchar(255),
+    CONSTRAINT PK_t_ItemClass PRIMARY KEY (FItemClassID)
+)
+GO
+CREATE TABLE t_ItemCommand (
+    FItemClassID nvarchar(50),
+    FForm int,
+    FIndex int,
+    FCommandName nvarchar(max),
+    FCommandText nvarchar(255),
+    FCommandClass int,
+    FCommandDefined nvarchar(max),
+    FShortCut int,
+    FUsed bit,
+    FIcon image,
+    FInMenuBar int,
+    FMenuText nvarchar(255),
+    FMenuIndex int,
+    FMenuDelimiter bit,
+    FButtonText nvarchar(255),
+    FButtonIndex int,
+    FButtonIndexName nvarchar(255),
+    FButtonDelimiter bit,
+    FToolTipText nvarchar(255),
+    FContextMenuText nvarchar(255),
+    FContextMenuIndex int,
+    FContextMenuIndexName nvarchar(255),
+    FContextMenuDelimiter bit,
+    FEnabledExpress nvarchar(255),
+    FDisabledPrompt nvarchar(max),
+    FVisibleExpress nvarchar(255),
+    FBatchProcessable bit,
+    FProtect bit,
+    FDoableUsers nvarchar(255),
+    FFunctionID nvarchar(255)
+)
+GO
+CREATE TABLE t_ItemGroup (
+    FCode nvarchar(50),
+    FDisplayField nvarchar(255),
+    FFilterField nvarchar(max),
+    FFullName nvarchar(255),
+    FID int,
+    FItemClassID nvarchar(50),
+    FName nvarchar(255),
+    FNodeKey nvarchar(255),
+    FParentID int,
+    FSourceStringSelect nvarchar(max),
+    FSQLColumnName nvarchar(255),
+    FSrcField nvarchar(255),
+    FSrcTable nvarchar(255),
+    FViewableUsers nvarchar(1000)
+)
+GO
+CREATE TABLE t_ItemPropDesc (
+    FItemClassID nvarchar(50),
+    FIndex int,
+    FName nvarchar(255),
+    FComment nvarchar(255),
+    FSQLColumnName nvarchar(50),
+    FDataType nvarchar(50),
+    FSize nvarchar(50),
+    FDefault nvarchar(255),
+    FDefaultValue nvarchar(255),
+    FEditMask nvarchar(50),
+    FFormat nvarchar(255),
+    FSrcTable nvarchar(255),
+    FSrcField nvarchar(255),
+    FSrcFilter nvarchar(50),
+    FDisplayField nvarchar(255),
+    FFilterField nvarchar(50),
+    FPageName nvarchar(50),
+    FPropType int,
+    FFilter bit,
+    FVisible bit,
+    FVisibleExpress nvarchar(max),
+    FEditable bit,
+    FEditableExpress nvarchar(max),
+    FAllowBatchModi bit,
+    FIsCopy bit,
+    FUnique bit,
+    FAllowNull bit,
+    FMustInput bit,
+    FExpress nvarchar(255),
+    FValidExpress nvarchar(255),
+    FValidMessage nvarchar(255),
+    FDynFixedAttachFilter nvarchar(255),
+    FDynTempAttachFilter nvarchar(255),
+    FProtect bit,
+    FRelDataProtectMap bit,
+    FEditorType int,
+    FAutoPostBack bit,
+    FImageStoreType int,
+    FImageServerStorePath nvarchar(255),
+    FColumnInfo nvarchar(max),
+    FViewableUsers nvarchar(255),
+    FEditableUsers nvarchar(255)
+)
+GO
+CREATE TABLE t_LanguageData (
+    FKey nvarchar(max),
+    FLanguageName nvarchar(50),
+    FText nvarchar(max),
+    FClass int
+)
+GO
+CREATE TABLE t_LanguageObject (
+    FDetail int,
+    FIndex int,
+    FKey nvarchar(255),
+    FName nvarchar(255),
+    FObjectName nvarchar(255),
+    FObjectType nvarchar(50),
+    FParent nvarchar(255)
+)
+GO
+CREATE TABLE t_LanguageType (
+    FIndex int,
+    FIsDefault bit,
+    FLanguageName nvarchar(50),
+    FVisible bit
+)
+GO
+CREATE TABLE t_LockData (
+    FComputerName nvarchar(255),
+    FDataKey nvarchar(255),
+    FDescript nvarchar(255),
+    FLockTime datetime,
+    FTableName nvarchar(255),
+    FUserName nvarchar(50)
+)
+GO
+CREATE TABLE t_m_chkexpand (
+    FAutoCheckComment nvarchar(max),
+    FAutoCheckNext bit,
+    FAutoCheckNextCondition nvarchar(max),
+    FAutoFinalCheck bit,
+    FCheckCommentSupport bit,
+    FChkCmtBasicTable nvarchar(255),
+    FCommandPrompt nvarchar(255),
+    FLevel int,
+    FOKCommandText nvarchar(max),
+    FReturnCommandText nvarchar(max),
+    FReturnSupport bit,
+    FReturnToLevel int,
+    FTemplateID nvarchar(50)
+)
+GO
+CREATE TABLE t_m_Command (
+    FBatchProcessable bit,
+    FButtonDelimiter bit,
+    FButtonIndex int,
+    FButtonText nvarchar(255),
+    FCommandClass int,
+    FCommandDefined nvarchar(max),
+    FCommandName nvarchar(255),
+    FCommandText nvarchar(255),
+    FDisabledPrompt nvarchar(max),
+    FDoableUsers nvarchar(1000),
+    FEnabledExpress nvarchar(max),
+    FIcon image,
+    FIndex int,
+    FInMenuBar int,
+    FMenuDelimiter bit,
+    FMenuIndex int,
+    FMenuText nvarchar(255),
+    FProtect bit,
+    FShortCut int,
+    FStateCommandName nvarchar(255),
+    FTemplateID nvarchar(50),
+    FToolTipText nvarchar(255),
+    FType int,
+    FUsed bit,
+    FVisibleExpress nvarchar(max)
+)
+GO
+CREATE TABLE t_m_ctl_base (
+    FAnchor int,
+    FAttachFilter nvarchar(max),
+    FBackColor int,
+    FBorderStyle int,
+    FColumnInfo nvarchar(max),
+    FComboAutoRowsHeight int,
+    FComboStyle int,
+    FCtlClass nvarchar(50),
+    FDataType int,
+    FDBKey bit,
+    FDefaultValue nvarchar(255),
+    FDescript nvarchar(255),
+    FDisplayField nvarchar(255),
+    FDynFixedAttachFilter nvarchar(max),
+    FDynTempAttachFilter nvarchar(max),
+    FEditable int,
+    FEditableExpress nvarchar(max),
+    FEditableUsers nvarchar(1000),
+    FEditMask nvarchar(255),
+    FEditorType int,
+    FEnabled int,
+    FExpression nvarchar(max),
+    FFieldName nvarchar(255),
+    FFilter bit,
+    FFilterAttachFilter nvarchar(max),
+    FFilterField nvarchar(max),
+    FFilterIndex int,
+    FFilterTempAttachFilter nvarchar(max),
+    FFont nvarchar(255),
+    FForeColor int,
+    FFormat nvarchar(255),
+    FHeight int,
+    FIsCopy bit,
+    FLabelAlign int,
+    FLabelFont nvarchar(255),
+    FLabelForeColor int,
+    FLabelText nvarchar(255),
+    FLeft int,
+    FMultiLine bit,
+    FMustInput bit,
+    FMustInputExpress nvarchar(max),
+    FName nvarchar(255),
+    FOpenDropDownStyle int,
+    FParent nvarchar(255),
+    FPrint bit,
+    FProtect bit,
+    FRelationField nvarchar(255),
+    FSelActiveByField nvarchar(255),
+    FShowLabel bit,
+    FSourceString nvarchar(max),
+    FSrcField nvarchar(255),
+    FSrcTable nvarchar(255),
+    FTabIndex int,
+    FTempAttachFilter nvarchar(max),
+    FTemplateID nvarchar(50),
+    FTextAlign int,
+    FTextField nvarchar(255),
+    FTop int,
+    FUpdate int,
+    FUserValidationString nvarchar(max),
+    FValidationMessage nvarchar(255),
+    FValidationString nvarchar(max),
+    FValue1 nvarchar(255),
+    FValue2 nvarchar(255),
+    FViewableUsers nvarchar(1000),
+    FVisible int,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_m_ctl_button (
+    FAnchor int,
+    FCommandName nvarchar(255),
+    FDescript nvarchar(255),
+    FDoableUsers nvarchar(1000),
+    FEnabled int,
+    FEnabledExpress nvarchar(max),
+    FFlatStyle int,
+    FFont nvarchar(255),
+    FForeColor int,
+    FHeight int,
+    FImage image,
+    FLeft int,
+    FName nvarchar(255),
+    FParent nvarchar(255),
+    FProtect bit,
+    FStateCommandName nvarchar(255),
+    FTabIndex int,
+    FTag nvarchar(max),
+    FTemplateID nvarchar(50),
+    FText nvarchar(max),
+    FTextImageRelation int,
+    FToolTipText nvarchar(255),
+    FTop int,
+    FVisible int,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_m_ctl_grid (
+    FActiveColBeginNew bit,
+    FAllowEdit bit,
+    FAllowEmpty bit,
+    FAllowUpdate int,
+    FAnchor int,
+    FAutoSizeRows bit,
+    FBorderStyle int,
+    FDescript nvarchar(255),
+    FEditableExpress nvarchar(max),
+    FEditableUsers nvarchar(1000),
+    FEditDefaultRows int,
+    FFilter bit,
+    FFilterField nvarchar(max),
+    FFilterIndex int,
+    FFont nvarchar(255),
+    FGridID int,
+    FHeight int,
+    FHideZero bit,
+    FIsCopy bit,
+    FKeyActionEnter int,
+    FLeft int,
+    FMustInputExpress nvarchar(max),
+    FName nvarchar(255),
+    FParent nvarchar(255),
+    FProtect bit,
+    FRelField nvarchar(255),
+    FRowHeight int,
+    FRowNumberColWidth int,
+    FSelActiveBy nvarchar(255),
+    FSelectionMode int,
+    FSelSourceString nvarchar(max),
+    FSelSrcAttachFilter nvarchar(max),
+    FSelSrcTempAttachFilter nvarchar(max),
+    FShowCaption bit,
+    FShowFooter bit,
+    FShowRowNumber bit,
+    FSourceFilter nvarchar(max),
+    FSourceString nvarchar(max),
+    FTabIndex int,
+    FTemplateID nvarchar(50),
+    FTop int,
+    FUpdateTableName nvarchar(255),
+    FViewableUsers nvarchar(1000),
+    FVisible int,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_m_ctl_gridcol (
+    FAllowEdit bit,
+    FAttachFilter nvarchar(max),
+    FAutoReloadData bit,
+    FBackColor int,
+    FCaption nvarchar(255),
+    FColumnInfo nvarchar(max),
+    FComboAutoRowsHeight int,
+    FComboStyle int,
+    FDataType int,
+    FDBKey bit,
+    FDefaultValue nvarchar(255),
+    FDescript nvarchar(255),
+    FDisplayField nvarchar(255),
+    FDynFixedAttachFilter nvarchar(max),
+    FDynTempAttachFilter nvarchar(max),
+    FEditableExpress nvarchar(max),
+    FEditableUsers nvarchar(1000),
+    FEditMask nvarchar(255),
+    FEditorType int,
+    FExpression nvarchar(max),
+    FFieldName nvarchar(255),
+    FFieldType int,
+    FFilter bit,
+    FFilterAttachFilter nvarchar(max),
+    FFilterField nvarchar(max),
+    FFilterIndex int,
+    FFilterTempAttachFilter nvarchar(max),
+    FFooter1 nvarchar(255),
+    FFooter2 nvarchar(255),
+    FFooterMerging bit,
+    FFooterText nvarchar(max),
+    FForeColor int,
+    FFormat nvarchar(255),
+    FGridID int,
+    FHideZero bit,
+    FIndex int,
+    FIsCopy bit,
+    FMustInput bit,
+    FMustInputExpress nvarchar(max),
+    FName nvarchar(255),
+    FOpenDropDownStyle int,
+    FParent nvarchar(255),
+    FPrint bit,
+    FProtect bit,
+    FRelationField nvarchar(255),
+    FRowNumberCaption nvarchar(255),
+    FrozenCols int,
+    FSelActiveByField nvarchar(255),
+    FSourceString nvarchar(max),
+    FSrcField nvarchar(255),
+    FSrcTable nvarchar(255),
+    FTempAttachFilter nvarchar(max),
+    FTemplateID nvarchar(50),
+    FTextAlign int,
+    FUnique bit,
+    FUpdate int,
+    FUserValidationString nvarchar(max),
+    FValidationExpression nvarchar(max),
+    FValidationMessage nvarchar(255),
+    FViewableUsers nvarchar(1000),
+    FVisible int,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_m_ctl_image (
+    FAnchor int,
+    FBorderStyle int,
+    FDescript nvarchar(255),
+    FEditable int,
+    FEditableExpress nvarchar(max),
+    FEditableUsers nvarchar(1000),
+    FFieldName nvarchar(255),
+    FFileNameStoreField nvarchar(255),
+    FFileNameStoreType int,
+    FHeight int,
+    FImage image,
+    FImageUrl nvarchar(255),
+    FIsCopy bit,
+    FLeft int,
+    FMaxSize int,
+    FMustInput bit,
+    FMustInputExpress nvarchar(max),
+    FName nvarchar(255),
+    FNavigateUrl nvarchar(255),
+    FParent nvarchar(255),
+    FPrint bit,
+    FProtect bit,
+    FRelationField nvarchar(255),
+    FSelActiveByField nvarchar(255),
+    FServerStorePath nvarchar(255),
+    FSizeMode int,
+    FSrcField nvarchar(255),
+    FSrcTable nvarchar(255),
+    FStoreType int,
+    FTemplateID nvarchar(50),
+    FTop int,
+    FUpdate int,
+    FViewableUsers nvarchar(1000),
+    FVisible int,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_m_ctl_label (
+    FAnchor int,
+    FBackColor int,
+    FBorderStyle int,
+    FFont nvarchar(255),
+    FForeColor int,
+    FHeight int,
+    FLeft int,
+    FName nvarchar(255),
+    FNavigateUrl nvarchar(255),
+    FParent nvarchar(255),
+    FPrint bit,
+    FTemplateID nvarchar(50),
+    FText nvarchar(max),
+    FTextAlign int,
+    FTop int,
+    FVisible int,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_m_ctl_line (
+    FAnchor int,
+    FBorderColor int,
+    FBorderStyle int,
+    FBorderWidth int,
+    FDashStyle int,
+    FHeight int,
+    FLeft int,
+    FLineStyle int,
+    FName nvarchar(255),
+    FParent nvarchar(255),
+    FPrint bit,
+    FTemplateID nvarchar(50),
+    FTop int,
+    FVisible int,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_m_ctl_tabControl (
+    FAnchor int,
+    FBackColor int,
+    FCtlClass nvarchar(50),
+    FFont nvarchar(255),
+    FForeColor int,
+    FHeight int,
+    FLeft int,
+    FName nvarchar(255),
+    FScaleControlStyle int,
+    FTabIndex int,
+    FTabPages nvarchar(max),
+    FTemplateID nvarchar(50),
+    FTop int,
+    FVisible int,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_m_DBField (
+    FIndex int,
+    FName nvarchar(255),
+    FSQLColumnName nvarchar(255),
+    FSrcFilter nvarchar(max),
+    FSrcTable nvarchar(255),
+    FTableID int
+)
+GO
+CREATE TABLE t_m_DBTable (
+    FGroupID int,
+    FIndex int,
+    FName nvarchar(255),
+    FOrder int,
+    FSQLTableName nvarchar(50),
+    FTableID int
+)
+GO
+CREATE TABLE t_m_def_base (
+    FClass int,
+    FDefaultValue nvarchar(255),
+    FFieldName nvarchar(255),
+    FTemplateID nvarchar(50),
+    FUserID int
+)
+GO
+CREATE TABLE t_m_def_gridcol (
+    FDefaultValue nvarchar(255),
+    FFieldName nvarchar(255),
+    FGridID int,
+    FTemplateID nvarchar(50),
+    FUserID int
+)
+GO
+CREATE TABLE t_m_form (
+    FActiveEditorBeginNew bit,
+    FBackColor int,
+    FClass int,
+    FClosedChkLevel int,
+    FCodeFormat nvarchar(255),
+    FComment nvarchar(max),
+    FEditableAfterCheck1 bit,
+    FEditableAfterCheck2 bit,
+    FEditableAfterCheck3 bit,
+    FEditableAfterCheck4 bit,
+    FEditableAfterDisabled bit,
+    FFinalCheckLevel int,
+    FFixedAttachFilter nvarchar(max),
+    FFixedWindow bit,
+    FHeight int,
+    FIndex int,
+    FListDefOrderBy nvarchar(255),
+    FListRetrieveAfterOpen bit,
+    FMaxKey nvarchar(50),
+    FModel int,
+    FModiDate datetime,
+    FModification int,
+    FMultiData int,
+    FPageDirection int,
+    FPageHeight int,
+    FPageName nvarchar(255),
+    FPageWidth int,
+    FParentID int,
+    FProtect bit,
+    FScaleControlStyle int,
+    FSourceString nvarchar(max),
+    FTempAttachFilter nvarchar(max),
+    FTemplateID nvarchar(50) NOT NULL,
+    FTemplateName nvarchar(255),
+    FUpdateTableName nvarchar(255),
+    FUserSourceString nvarchar(max),
+    FViewableUsers nvarchar(1000),
+    FVisible int,
+    FWidth int,
+    CONSTRAINT PK_t_m_form PRIMARY KEY (FTemplateID)
+)
+GO
+CREATE TABLE t_m_Rel_BillSet (
+    FTemplateID nvarchar(50),
+    FRelTemplateID nvarchar(50),
+    FRelFieldName nvarchar(50),
+    FGridID int,
+    FText nvarchar(255),
+    FDispGridID int,
+    FOrder int,
+    FComment nvarchar(255),
+    FClass nvarchar(50),
+    FRemoveComFilter bit,
+    FFilter nvarchar(255),
+    FType int,
+    FVisible bit
+)
+GO
+CREATE TABLE t_menu_nvg_layer (
+    FParentID int,
+    FLayerID nvarchar(50) NOT NULL,
+    FLayerName nvarchar(255),
+    FIndex int,
+    FActiveNodeID nvarchar(255),
+    FShowCorrelative bit,
+    FComment nvarchar(max),
+    FModifier nvarchar(50),
+    FModiDate datetime,
+    CONSTRAINT PK_t_menu_nvg_layer PRIMARY KEY (FLayerID)
+)
+GO
+CREATE TABLE t_menu_nvg_layer_correlative (
+    FLayerID nvarchar(50),
+    FIndex int,
+    FActiveCommandID nvarchar(255),
+    FCommandText nvarchar(255)
+)
+GO
+CREATE TABLE t_menu_nvg_layer_ctl (
+    FLayerID nvarchar(50),
+    FCtlClass nvarchar(50),
+    FTop int,
+    FLeft int,
+    FWidth int,
+    FHeight int,
+    FText nvarchar(max),
+    FImage image,
+    FActiveImage image,
+    FImageUrl nvarchar(255),
+    FNavigateUrl nvarchar(255),
+    FActiveCommandID nvarchar(255),
+    FFont nvarchar(255),
+    FForeColor int,
+    FBackColor int,
+    FTextAlign int,
+    FBorderStyle int,
+    FSizeMode int,
+    FLineStyle int,
+    FDashStyle int,
+    FBorderColor int,
+    FBorderWidth int,
+    FName nvarchar(50),
+    FAnchor int,
+    FTag nvarchar(max),
+    FParent nvarchar(255)
+)
+GO
+CREATE TABLE t_menu_tvw_group (
+    FClass nvarchar(50),
+    FID int NOT NULL,
+    FCode nvarchar(50),
+    FName nvarchar(255),
+    FParentID int,
+    FNodeKey nvarchar(255),
+    CONSTRAINT PK_t_menu_tvw_group PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE t_menu_tvw_udf_command (
+    FCommandName nvarchar(50) NOT NULL,
+    FCommandText nvarchar(255),
+    FNavigateUrl nvarchar(max),
+    FParentID int,
+    FIndex int,
+    FUsed bit,
+    FIcon image,
+    CONSTRAINT PK_t_menu_tvw_udf_command PRIMARY KEY (FCommandName)
+)
+GO
+CREATE TABLE t_menu_tvw_user_command (
+    FClass nvarchar(50),
+    FCommandID nvarchar(255),
+    FCommandType nvarchar(50),
+    FIndex int,
+    FParentID int,
+    FUserID int
+)
+GO
+CREATE TABLE t_menu_tvw_user_group (
+    FClass nvarchar(50),
+    FCode nvarchar(50),
+    FID int,
+    FName nvarchar(255),
+    FNodeKey nvarchar(255),
+    FParentID int,
+    FUserID int
+)
+GO
+CREATE TABLE t_Message (
+    FLinks nvarchar(max),
+    FMessageText nvarchar(max),
+    FRead bit,
+    FReceUserID int,
+    FSendTime datetime,
+    FSendUserID int,
+    FUserID int
+)
+GO
+CREATE TABLE t_OA_CommonChkCmt (
+    FClass int,
+    FContent nvarchar(max),
+    FOwnerUserID int
+)
+GO
+CREATE TABLE t_OA_DocChkStep (
+    FDocInfoID nvarchar(38),
+    FStep int,
+    FStepName nvarchar(50),
+    FMustProc bit,
+    FOptional bit,
+    FIntoDoc bit,
+    FMultiProc bit,
+    FMustProcConditionSQL nvarchar(max),
+    FMustProcConditionDesc nvarchar(max),
+    FProcPeoples int,
+    FDirectlyLeader bit,
+    FChkStateIntoField nvarchar(50),
+    FChkNameIntoField nvarchar(50),
+    FChkCmtIntoField nvarchar(50),
+    FChkTimeIntoField nvarchar(50),
+    FChkIDIntoField nvarchar(50)
+)
+GO
+CREATE TABLE t_OA_DocChkStepOrg (
+    FDocInfoID nvarchar(38),
+    FStep int,
+    FOrgnizeID nvarchar(50),
+    FOrgnizeType nvarchar(10),
+    FIndex int
+)
+GO
+CREATE TABLE t_OA_DocInfo (
+    FDocInfoID nvarchar(38),
+    FDocInfoName nvarchar(255),
+    FParentID nvarchar(38),
+    FFullName nvarchar(max),
+    FNodeKey nvarchar(255),
+    FNodeType nvarchar(50),
+    FSrcType int,
+    FSrcID nvarchar(50),
+    FFinalIntoDoc bit,
+    FFinalStateIntoField nvarchar(255),
+    FFinalCheckerIntoField nvarchar(255),
+    FFinalCheckerIDIntoField nvarchar(255),
+    FFinalCheckDateIntoField nvarchar(255),
+    FFinalCheckCommentIntoField nvarchar(255),
+    FFilterFieldName nvarchar(255),
+    FFilterFieldType int,
+    FAttachFilter nvarchar(max),
+    FIndex int,
+    FType int,
+    FFileID nvarchar(50)
+)
+GO
+CREATE TABLE t_OA_DocPacks (
+    FCreateTime datetime,
+    FCreatorID nvarchar(50),
+    FCreatorName nvarchar(255),
+    FCurOwnerID nvarchar(50),
+    FCurOwnerName nvarchar(255),
+    FDocPackID nvarchar(50),
+    FDocPackName nvarchar(255)
+)
+GO
+CREATE TABLE t_OA_FileExamines (
+    FCheckComment nvarchar(max),
+    FCheckerID nvarchar(50),
+    FCheckerName nvarchar(255),
+    FCheckResult bit,
+    FCheckStep bit,
+    FCheckTime datetime,
+    FDocInfoID nvarchar(50),
+    FFileID nvarchar(50),
+    FFinal bit
+)
+GO
+CREATE TABLE t_OA_Files (
+    FDocPackID nvarchar(50),
+    FDocInfoID nvarchar(50),
+    FFileID nvarchar(255),
+    FFileName nvarchar(max),
+    FFileDesc nvarchar(max),
+    FFileContent image,
+    FFileExtension nvarchar(50),
+    FFileType nvarchar(50),
+    FFileLength int,
+    FCheckState nvarchar(50),
+    FCheckerID nvarchar(50),
+    FCheckStep int,
+    FIntoFolder bit,
+    FCreateTime datetime,
+    FCreatorName nvarchar(50),
+    FCreatorID nvarchar(50),
+    FTempChkCmt nvarchar(max),
+    FParentID nvarchar(50),
+    FNodeType int,
+    FIndex int,
+    FViewableUsers nvarchar(max),
+    FEditableUsers nvarchar(max),
+    FDelableUsers nvarchar(max)
+)
+GO
+CREATE TABLE t_OA_Files_Fields (
+    FFileID nvarchar(50),
+    FFieldName nvarchar(50),
+    FSrcDataSet nvarchar(50),
+    FSrcDataSetDesc nvarchar(50),
+    FSrcField nvarchar(50),
+    FSrcFieldDesc nvarchar(250),
+    FExpression nvarchar(max),
+    FFillExpress nvarchar(max),
+    FMultiLine bit,
+    FStopField bit,
+    FScript nvarchar(max),
+    FDataType int,
+    FStatusText nvarchar(250),
+    FGrid int,
+    FIndex int
+)
+GO
+CREATE TABLE t_OA_Func (
+    FFuncID nvarchar(38),
+    FFuncName nvarchar(255),
+    FParentID nvarchar(38),
+    FFullName nvarchar(max),
+    FNodeType nvarchar(50),
+    FFuncType int,
+    FIndex int,
+    FType int
+)
+GO
+CREATE TABLE t_OA_FuncDocs (
+    FFuncID nvarchar(38),
+    FDocInfoID nvarchar(38),
+    FMustProc bit,
+    FMustHaveDoc nvarchar(38),
+    FMaxDocs int,
+    FProcLimitDays int,
+    FShareLevel int,
+    FInitOpen bit,
+    FCloseDocPack bit,
+    FIndex int,
+    FCtrlByOwner int,
+    FEditable bit,
+    FDelable bit,
+    FAddable bit
+)
+GO
+CREATE TABLE t_OA_Notify (
+    FContent nvarchar(max),
+    FEndDate datetime,
+    FKind nvarchar(50),
+    FNotifyID nvarchar(50),
+    FPromulgate bit,
+    FPromulgateDate datetime,
+    FPromulgator nvarchar(50),
+    FStartDate datetime,
+    FState int,
+    FTitle nvarchar(255)
+)
+GO
+CREATE TABLE t_OA_OnlineUser (
+    FLoginDate datetime,
+    FLoginMachine nvarchar(255),
+    FUserID int
+)
+GO
+CREATE TABLE t_OA_TaskMsg (
+    FBusinessName nvarchar(50),
+    FContent nvarchar(max),
+    FDocPackID nvarchar(50),
+    FFinishTime datetime,
+    FFlowID nvarchar(50),
+    FFuncID nvarchar(50),
+    FMsgState int,
+    FMsgType int,
+    FReceiverID nvarchar(50),
+    FReceiverName nvarchar(50),
+    FReceiveTime datetime,
+    FSenderID nvarchar(50),
+    FSenderName nvarchar(50),
+    FSendTime datetime,
+    FTaskMsgID nvarchar(50)
+)
+GO
+CREATE TABLE t_OA_Urge (
+    FReplyDate datetime,
+    FReplyOpi nvarchar(255),
+    FReplyUserID nvarchar(50),
+    FReplyUserName nvarchar(255),
+    FSenderID nvarchar(50),
+    FSenderName nvarchar(255),
+    FUrgeCTime datetime,
+    FUrgeDate datetime,
+    FUrgeID nvarchar(50),
+    FUrgeMTime datetime,
+    FUrgeOpi nvarchar(255),
+    FUrgeTask nvarchar(255)
+)
+GO
+CREATE TABLE t_OperateLog (
+    FComputerName nvarchar(255),
+    FDate datetime,
+    FDescript nvarchar(255),
+    FUserID int
+)
+GO
+CREATE TABLE t_pnt_ctl_base (
+    FClass int,
+    FFormatID nvarchar(50),
+    FParentID int
+)
+GO
+CREATE TABLE t_pnt_ctl_grid (
+    FClass int,
+    FFormatID nvarchar(50),
+    FGridID int,
+    FParentID int,
+    FPrintRows bit
+)
+GO
+CREATE TABLE t_pnt_ctl_gridcol (
+    FClass int,
+    FFormatID nvarchar(50),
+    FParentID int
+)
+GO
+CREATE TABLE t_pnt_ctl_image (
+    FClass int,
+    FFormatID nvarchar(50),
+    FParentID int
+)
+GO
+CREATE TABLE t_pnt_ctl_label (
+    FClass int,
+    FFormatID nvarchar(50),
+    FParentID int
+)
+GO
+CREATE TABLE t_pnt_ctl_line (
+    FClass int,
+    FFormatID nvarchar(50),
+    FParentID int
+)
+GO
+CREATE TABLE t_pnt_form (
+    FClass int,
+    FComment nvarchar(max),
+    FDefault bit,
+    FFixPrint nvarchar(255),
+    FFormatID nvarchar(50),
+    FFormatName nvarchar(255),
+    FIndex int,
+    FMarginBottom nvarchar(255),
+    FMarginLeft int,
+    FMarginRight nvarchar(255),
+    FMarginTop int,
+    FPageCount int,
+    FPageDirection int,
+    FPageFooterAlign int,
+    FPageFooterFont nvarchar(255),
+    FPageFooterText nvarchar(max),
+    FPageHeaderAlign int,
+    FPageHeaderFont nvarchar(255),
+    FPageHeaderText nvarchar(max),
+    FPageHeight int,
+    FPageName nvarchar(255),
+    FPageWidth int,
+    FParentID int,
+    FUserSourceString nvarchar(max),
+    FVisible bit,
+    FXmlDetailTableName nvarchar(255),
+    FXMLDocument nvarchar(max),
+    FXmlReportName nvarchar(255)
+)
+GO
+CREATE TABLE t_private_para (
+    FKey nvarchar(255),
+    FUserID int,
+    FValue nvarchar(max)
+)
+GO
+CREATE TABLE t_query_command (
+    FQueryID nvarchar(50),
+    FFormClass int,
+    FIndex int,
+    FCommandName nvarchar(255),
+    FCommandText nvarchar(255),
+    FCommandClass int,
+    FCommandDefined nvarchar(max),
+    FShortCut int,
+    FUsed bit,
+    FIcon image,
+    FInMenuBar int,
+    FMenuText nvarchar(255),
+    FMenuIndex int,
+    FMenuDelimiter bit,
+    FButtonText nvarchar(255),
+    FButtonIndex int,
+    FButtonDelimiter bit,
+    FToolTipText nvarchar(255),
+    FContextMenuText nvarchar(255),
+    FContextMenuIndex int,
+    FContextMenuDelimiter bit,
+    FEnabledExpress nvarchar(255),
+    FDisabledPrompt nvarchar(max),
+    FBatchProcessable bit,
+    FFunctionID nvarchar(255)
+)
+GO
+CREATE TABLE t_r_alarm (
+    FIndex int,
+    FGroup nvarchar(50),
+    FName nvarchar(255),
+    FText nvarchar(max),
+    FVisible bit,
+    FVisibleUsers nvarchar(max),
+    FQueryType smallint,
+    FQueryID nvarchar(50),
+    FCheckCommand nvarchar(255),
+    FSourceString nvarchar(max),
+    FAttachFilter nvarchar(max),
+    FInVariable nvarchar(50),
+    FInVariableDescript nvarchar(255),
+    FInVariableDefault float,
+    FNotifyPrompt bit,
+    FSpeechPrompt bit,
+    FSendToOATask smallint,
+    FRowStyle nvarchar(max),
+    FComment nvarchar(max)
+)
+GO
+CREATE TABLE t_r_command (
+    FButtonDelimiter bit,
+    FButtonIndex int,
+    FButtonText nvarchar(255),
+    FCommandClass int,
+    FCommandName nvarchar(255),
+    FCommandText nvarchar(255),
+    FContextMenuDelimiter bit,
+    FContextMenuIndex int,
+    FContextMenuText nvarchar(255),
+    FDisabledPrompt nvarchar(max),
+    FEnabledExpress nvarchar(max),
+    FIcon image,
+    FIndex int,
+    FInMenuBar int,
+    FMenuDelimiter bit,
+    FMenuIndex int,
+    FMenuText nvarchar(255),
+    FReportID nvarchar(50),
+    FToolTipText nvarchar(255),
+    FUsed bit
+)
+GO
+CREATE TABLE t_r_main (
+    FChartColsCaption nvarchar(255),
+    FChartColsName nvarchar(255),
+    FChartDataBindType int,
+    FChartTitle nvarchar(255),
+    FChartTypeDefault nvarchar(255),
+    FChartView3D nvarchar(255),
+    FChartXText nvarchar(max),
+    FChartYText nvarchar(max),
+    FComment nvarchar(max),
+    FFilterBasicDisplayFields nvarchar(max),
+    FFilterBasicTableName nvarchar(max),
+    FFilterQueryID nvarchar(max),
+    FFilterSQLDefault nvarchar(max),
+    FIndex int,
+    FParentID int,
+    FProtect bit,
+    FReportID nvarchar(50) NOT NULL,
+    FReportName nvarchar(255),
+    FReportStyle int,
+    FReportTitle nvarchar(255),
+    FRetrieveAtSelectedBasicNode bit,
+    FSourceString nvarchar(max),
+    FSPScript nvarchar(max),
+    FSubtotalFields nvarchar(255),
+    FSystemID int,
+    FViewableUsers nvarchar(1000),
+    FVisible int,
+    CONSTRAINT PK_t_r_main PRIMARY KEY (FReportID)
+)
+GO
+CREATE TABLE t_r_relreports (
+    FActiveCondition nvarchar(max),
+    FButtonText nvarchar(255),
+    FCommandIcon image,
+    FDblClickActive bit,
+    FIndex int,
+    FMenuText nvarchar(255),
+    FRelReportID nvarchar(50),
+    FReportID nvarchar(50),
+    FToFilterDesc nvarchar(max),
+    FToFilterSQL nvarchar(max),
+    FToParas nvarchar(max)
+)
+GO
+CREATE TABLE t_r_sp_colset (
+    FFieldName nvarchar(255),
+    FIndex int,
+    FProtect bit,
+    FReportID nvarchar(50),
+    FText nvarchar(max),
+    FViewableUsers nvarchar(1000),
+    FVisible bit,
+    FVisibleExpress nvarchar(max)
+)
+GO
+CREATE TABLE t_r_sql_para (
+    FComment nvarchar(max),
+    FIndex int,
+    FModiDate datetime,
+    FParaDescFormat nvarchar(255),
+    FParentID int,
+    FQueryID nvarchar(50),
+    FQueryName nvarchar(255),
+    FQueryType int
+)
+GO
+CREATE TABLE t_r_sql_para_field (
+    FCaption nvarchar(255),
+    FColumnInfo nvarchar(max),
+    FComment nvarchar(max),
+    FDataType int,
+    FDefaultValue nvarchar(255),
+    FDisplayField nvarchar(255),
+    FDynFixedAttachFilter nvarchar(max),
+    FDynTempAttachFilter nvarchar(max),
+    FEditMask nvarchar(255),
+    FFilterField nvarchar(max),
+    FIndex int,
+    FMustInput bit,
+    FOperator nvarchar(50),
+    FOperatorFixed nvarchar(255),
+    FParaName nvarchar(255),
+    FQueryID nvarchar(50),
+    FQueryType int,
+    FSourceString nvarchar(max),
+    FSrcField nvarchar(255),
+    FSrcTable nvarchar(255),
+    FStyle int,
+    FVisible bit
+)
+GO
+CREATE TABLE t_r_sql_query (
+    FComment nvarchar(max),
+    FIndex int,
+    FModiDate datetime,
+    FParentID int,
+    FQueryID nvarchar(50),
+    FQueryName nvarchar(255),
+    FQueryType int
+)
+GO
+CREATE TABLE t_r_sql_query_field (
+    FCaption nvarchar(255),
+    FColumnInfo nvarchar(max),
+    FDataType int,
+    FDisplayField nvarchar(255),
+    FEditMask nvarchar(255),
+    FFieldAlias nvarchar(255),
+    FFieldName nvarchar(255),
+    FFilter bit,
+    FFilterField nvarchar(max),
+    FGroup nvarchar(50),
+    FIndex int,
+    FOutPut bit,
+    FProtect bit,
+    FQueryID nvarchar(50),
+    FQueryType int,
+    FSort nvarchar(10),
+    FSourceString nvarchar(max),
+    FSrcEditorType int,
+    FSrcField nvarchar(255),
+    FSrcTable nvarchar(255),
+    FTableAlias nvarchar(255),
+    FViewableUsers nvarchar(1000),
+    FVisible bit,
+    FVisibleExpress nvarchar(max),
+    FWhereRule nvarchar(max)
+)
+GO
+CREATE TABLE t_r_sql_query_relation (
+    FFieldName1 nvarchar(255),
+    FFieldName2 nvarchar(255),
+    FIndex int,
+    FQueryID nvarchar(50),
+    FQueryType int,
+    FRelation nvarchar(255),
+    FTableAlias1 nvarchar(255),
+    FTableAlias2 nvarchar(255)
+)
+GO
+CREATE TABLE t_r_sql_query_table (
+    FIndex int,
+    FQueryID nvarchar(50),
+    FQueryType int,
+    FTableAlias nvarchar(255),
+    FTableName nvarchar(255)
+)
+GO
+CREATE TABLE t_r_syspara (
+    FKey nvarchar(255) NOT NULL,
+    FName nvarchar(255),
+    FValue nvarchar(max),
+    FVisible bit,
+    CONSTRAINT PK_t_r_syspara PRIMARY KEY (FKey)
+)
+GO
+CREATE TABLE t_r_ud_fc (
+    FFunctionName nvarchar(255),
+    FParas nvarchar(255),
+    FSQLFNName nvarchar(255),
+    FDescript nvarchar(max),
+    FIndex int,
+    FFNScript nvarchar(max)
+)
+GO
+CREATE TABLE t_r_ud_grid_cell (
+    FColIndex int,
+    FColSrc_ValueField nvarchar(255),
+    FExpress nvarchar(max),
+    FReportID nvarchar(50),
+    FRowIndex int,
+    FSourceString nvarchar(max),
+    FStyle int,
+    FText nvarchar(max)
+)
+GO
+CREATE TABLE t_r_ud_grid_cellstyle (
+    FReportID nvarchar(50)
+)
+GO
+CREATE TABLE t_r_ud_grid_col (
+    FBackColor int,
+    FCaption nvarchar(255),
+    FDynamicCaptionField nvarchar(255),
+    FDynamicSourceString nvarchar(max),
+    FDynamicTextField nvarchar(255),
+    FDynamicValueField nvarchar(255),
+    FExpress nvarchar(max),
+    FFieldName nvarchar(255),
+    FFieldType int,
+    FForeColor int,
+    FIndex int,
+    FName nvarchar(255),
+    FProtect bit,
+    FReportID nvarchar(50),
+    FSourceString nvarchar(max),
+    FViewableUsers nvarchar(1000),
+    FVisible bit,
+    FVisibleExpress nvarchar(max),
+    FWidth int
+)
+GO
+CREATE TABLE t_r_ud_grid_row (
+    FDynamicSourceString nvarchar(max),
+    FHeight int,
+    FIndex int,
+    FReportID nvarchar(50),
+    FSourceString nvarchar(max),
+    FStyle int
+)
+GO
+CREATE TABLE t_script (
+    FClass int,
+    FEventName nvarchar(255),
+    FIndex int,
+    FScript nvarchar(max)
+)
+GO
+CREATE TABLE t_script_hlp (
+    FClass int,
+    FEventName nvarchar(255),
+    FEventPara nvarchar(max),
+    FIndex int
+)
+GO
+CREATE TABLE t_script_obj (
+    FClass int,
+    FEventName nvarchar(255),
+    FEventPara nvarchar(max),
+    FObjectName nvarchar(255),
+    FParentID nvarchar(255),
+    FScript nvarchar(max)
+)
+GO
+CREATE TABLE t_skindetail (
+    FProjName nvarchar(50),
+    FTopic nvarchar(50),
+    FKey nvarchar(50),
+    FIntValue1 int,
+    FIntValue2 int,
+    FIntValue3 int,
+    FIntValue4 int,
+    FIntValue5 int,
+    FIntValue6 int,
+    FIntValue7 int,
+    FIntValue8 int,
+    FIntValue9 int,
+    FImageValue1 image,
+    FImageValue2 image,
+    FImageValue3 image,
+    FImageValue4 image,
+    FImageValue5 image,
+    FImageValue6 image,
+    FImageValue7 image,
+    FImageValue8 image,
+    FImageValue9 image
+)
+GO
+CREATE TABLE t_skinproj (
+    FProjName nvarchar(50),
+    FIsDefault bit,
+    FVisible bit,
+    FIndex int
+)
+GO
+CREATE TABLE t_SubMessage (
+    FCode nvarchar(50),
+    FDisabled bit,
+    FDisplayField nvarchar(255),
+    FFilterField nvarchar(max),
+    FID int,
+    FName nvarchar(255),
+    FSourceStringSelect nvarchar(max),
+    FSrcField nvarchar(255),
+    FTypeID nvarchar(50)
+)
+GO
+CREATE TABLE t_SubMesType (
+    FParentID int,
+    FTypeID nvarchar(50) NOT NULL,
+    FIndex int,
+    FName nvarchar(30),
+    FNumFormat nvarchar(50),
+    FVisible bit,
+    FProtect bit,
+    FInput int,
+    FComment nvarchar(255),
+    FModifier nvarchar(50),
+    FModiDate datetime,
+    FViewableUsers nvarchar(255),
+    FAddableUsers nvarchar(255),
+    FEditableUsers nvarchar(255),
+    FLogicDelableUsers nvarchar(255),
+    FDelableUsers nvarchar(255),
+    CONSTRAINT PK_t_SubMesType PRIMARY KEY (FTypeID)
+)
+GO
+CREATE TABLE t_User (
+    FComment nvarchar(max),
+    FDisabled bit,
+    FEmpID int,
+    FID int NOT NULL,
+    FLeaderID nvarchar(50),
+    FPwd nvarchar(50),
+    FUserName nvarchar(50),
+    CONSTRAINT PK_t_User PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE t_UserEntrust (
+    FComment nvarchar(max),
+    FEndDate datetime,
+    FEntrustUserID int,
+    FSetDate datetime,
+    FStartDate datetime,
+    FUserID int
+)
+GO
+CREATE TABLE t_UserGroup (
+    FComment nvarchar(max),
+    FDefUserID int,
+    FFullName nvarchar(255),
+    FGroupName nvarchar(50),
+    FID int NOT NULL,
+    FIndex int,
+    FLeaderID nvarchar(50),
+    FParentID int,
+    CONSTRAINT PK_t_UserGroup PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE t_UserGroupRelation (
+    FIndex int,
+    FUserGroupID int,
+    FUserID int
+)
+GO
+CREATE TABLE t_view_mapping (
+    FViewName nvarchar(255),
+    FTableName nvarchar(255),
+    FFilter nvarchar(max),
+    FIndex int,
+    FViewScript nvarchar(max)
+)
+GO
+-- ---------------------------------------------------------------- the rights filter
+-- 1 when the user may: a member of the super-user group (2), or his ID is in the list's users (before ';'), or one
+-- of his groups or its parent group is in the list's groups (after ';'); else 0. As EasyUser's CheckEnabled.
+CREATE FUNCTION dbo.OperateAllow (@Users nvarchar(4000), @UserID int)
+RETURNS int
+AS
+BEGIN
+    DECLARE @u nvarchar(4000), @g nvarchar(4000), @p int
+    IF EXISTS (SELECT 1 FROM t_UserGroupRelation WHERE FUserGroupID=2 AND FUserID=@UserID) RETURN 1
+    SET @Users = replace(isnull(@Users,''),' ','')
+    SET @p = charindex(';',@Users)
+    IF @p = 0
+        SELECT @u = @Users, @g = ''
+    ELSE
+        SELECT @u = left(@Users,@p-1), @g = substring(@Users,@p+1,4000)
+    IF charindex(','+cast(@UserID as nvarchar(20))+',', ','+@u+',') > 0 RETURN 1
+    IF EXISTS (SELECT 1 FROM t_UserGroupRelation r LEFT OUTER JOIN t_UserGroup g ON r.FUserGroupID=g.FID WHERE r.FUserID=@UserID
+               AND (charindex(','+cast(r.FUserGroupID as nvarchar(20))+',', ','+@g+',') > 0
+                    OR charindex(','+cast(isnull(g.FParentID,0) as nvarchar(20))+',', ','+@g+',') > 0)) RETURN 1
+    RETURN 0
+END
+GO
+-- ---------------------------------------------------------------- the warehouse program's own tables
+-- Basic data (classes 02 employees, 04 goods, 05 suppliers, 06 clients; storages, departments).
+CREATE TABLE t_Employee (
+    FID int NOT NULL,
+    FParentID int,
+    FCode nvarchar(50),
+    FName nvarchar(255),
+    FName_Spell nvarchar(255),
+    FDisabled bit,
+    CONSTRAINT PK_t_Employee PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE Base_Materiel (
+    FID int NOT NULL,
+    FParentID int,
+    FCode nvarchar(50),
+    FName nvarchar(255),
+    FName_Spell nvarchar(255),
+    FDisabled bit,
+    CONSTRAINT PK_Base_Materiel PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE Base_Provider (
+    FID int NOT NULL,
+    FParentID int,
+    FCode nvarchar(50),
+    FName nvarchar(255),
+    FShortName nvarchar(255),
+    FName_Spell nvarchar(255),
+    FDisabled bit,
+    CONSTRAINT PK_Base_Provider PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE Base_Client (
+    FID int NOT NULL,
+    FParentID int,
+    FCode nvarchar(50),
+    FName nvarchar(255),
+    FShortName nvarchar(255),
+    FName_Spell nvarchar(255),
+    FDisabled bit,
+    CONSTRAINT PK_Base_Client PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE Base_Storage (
+    FID int NOT NULL,
+    FParentID int,
+    FCode nvarchar(50),
+    FName nvarchar(255),
+    FDisabled bit,
+    CONSTRAINT PK_Base_Storage PRIMARY KEY (FID)
+)
+GO
+CREATE TABLE Base_Dept (
+    FID int NOT NULL,
+    FParentID int,
+    FCode nvarchar(50),
+    FName nvarchar(255),
+    FDisabled bit,
+    CONSTRAINT PK_Base_Dept PRIMARY KEY (FID)
+)
+GO
+-- Periods: the open period is the row with FYear=0 and FPeriod='000000'; a closed month has its year and month.
+CREATE TABLE Period (
+    FYear int NOT NULL,
+    FMonth int NOT NULL,
+    FPeriod nvarchar(6),
+    FStartDate datetime,
+    CONSTRAINT PK_Period PRIMARY KEY (FYear,FMonth)
+)
+GO
+-- Stock per storage and goods; its dated copy (a row per day of change) gives the book stock at a date.
+CREATE TABLE Materiel_Stock (
+    FStorageID int NOT NULL,
+    FMaterielID int NOT NULL,
+    FInitNumber decimal(18,4) DEFAULT 0,
+    FInitMoney decimal(18,4) DEFAULT 0,
+    FStockNumber decimal(18,4) DEFAULT 0,
+    FStockMoney decimal(18,4) DEFAULT 0,
+    CONSTRAINT PK_Materiel_Stock PRIMARY KEY (FStorageID,FMaterielID)
+)
+GO
+CREATE TABLE Materiel_Stock_Check (
+    FStorageID int NOT NULL,
+    FMaterielID int NOT NULL,
+    FDate datetime NOT NULL,
+    FStockNumber decimal(18,4),
+    FStockMoney decimal(18,4),
+    CONSTRAINT PK_Materiel_Stock_Check PRIMARY KEY (FStorageID,FMaterielID,FDate)
+)
+GO
+-- Bills the program's own code writes or reads (the others come with their templates).
+CREATE TABLE Bill_StorageCheck_Base (
+    FBillID int NOT NULL,
+    FBillNo nvarchar(50),
+    FBillType nvarchar(50),
+    FDate datetime,
+    FStorageID int,
+    FMaker nvarchar(50),
+    FMakeDate datetime,
+    FDisabled bit DEFAULT 0,
+    FCheck1 int DEFAULT 0,
+    FLossBillID int DEFAULT 0,
+    CONSTRAINT PK_Bill_StorageCheck_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_StorageCheckInput_Base (
+    FBillID int NOT NULL,
+    FBillNo nvarchar(50),
+    FBillType nvarchar(50),
+    FDate datetime,
+    FStorageID int,
+    FDisabled bit DEFAULT 0,
+    FCheck1 int DEFAULT 0,
+    CONSTRAINT PK_Bill_StorageCheckInput_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_StorageCheckInput_Detail (
+    FBillID int NOT NULL,
+    FOrder int NOT NULL,
+    FMaterielID int,
+    FNumber decimal(18,4),
+    FMoney decimal(18,4),
+    CONSTRAINT PK_Bill_StorageCheckInput_Detail PRIMARY KEY (FBillID,FOrder)
+)
+GO
+CREATE TABLE Bill_Loss_Base (
+    FBillID int NOT NULL,
+    FBillNo nvarchar(50),
+    FBillType nvarchar(50),
+    FDate datetime,
+    FStorageID int,
+    FMaker nvarchar(50),
+    FMakeDate datetime,
+    FDisabled bit DEFAULT 0,
+    FCheck1 int DEFAULT 0,
+    FChecker1 nvarchar(50),
+    FCheckDate1 datetime,
+    FRemark nvarchar(255),
+    CONSTRAINT PK_Bill_Loss_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_Loss_Detail (
+    FBillID int NOT NULL,
+    FOrder int NOT NULL,
+    FMaterielID int,
+    FNumber decimal(18,4),
+    FPrice decimal(18,4),
+    FMoney decimal(18,4),
+    CONSTRAINT PK_Bill_Loss_Detail PRIMARY KEY (FBillID,FOrder)
+)
+GO
+-- Each insert into and change of Materiel_Stock is kept as the day's row of Materiel_Stock_Check (the book stock
+-- that a stock count reads). The carry-over to a new account year (ModMain.UserEvent_OnAfterCreateAccountDB)
+-- disables both while it rewrites the balances.
+CREATE TRIGGER t_I_SynAddOnMaterielStock ON Materiel_Stock AFTER INSERT
+AS
+    DELETE FROM Materiel_Stock_Check WHERE EXISTS (SELECT 1 FROM inserted i WHERE i.FStorageID=Materiel_Stock_Check.FStorageID
+        AND i.FMaterielID=Materiel_Stock_Check.FMaterielID) AND FDate=convert(datetime,convert(varchar(10),getdate(),120))
+    INSERT INTO Materiel_Stock_Check (FStorageID,FMaterielID,FDate,FStockNumber,FStockMoney)
+        SELECT FStorageID,FMaterielID,convert(datetime,convert(varchar(10),getdate(),120)),FStockNumber,FStockMoney FROM inserted
+GO
+CREATE TRIGGER t_I_SynEditOnMaterielStock ON Materiel_Stock AFTER UPDATE
+AS
+    DELETE FROM Materiel_Stock_Check WHERE EXISTS (SELECT 1 FROM inserted i WHERE i.FStorageID=Materiel_Stock_Check.FStorageID
+        AND i.FMaterielID=Materiel_Stock_Check.FMaterielID) AND FDate=convert(datetime,convert(varchar(10),getdate(),120))
+    INSERT INTO Materiel_Stock_Check (FStorageID,FMaterielID,FDate,FStockNumber,FStockMoney)
+        SELECT FStorageID,FMaterielID,convert(datetime,convert(varchar(10),getdate(),120)),FStockNumber,FStockMoney FROM inserted
+GO
+-- Stock of one storage (@StockID) per goods (@ID, 0 for all): before @startDate (Before_*) and at @endDate (Less_*),
+-- from the dated stock rows; goods without a dated row before the date count their opening balance. @NodeKey (a goods
+-- group) is '' from the only caller and selects all goods.
+CREATE PROCEDURE GET_Materiel_InOut
+    @ID int,
+    @NodeKey nvarchar(255),
+    @StockID int,
+    @startDate datetime,
+    @endDate datetime
+AS
+    SELECT s.FMaterielID,
+        cast(isnull((SELECT TOP 1 c.FStockNumber FROM Materiel_Stock_Check c WHERE c.FStorageID=s.FStorageID AND c.FMaterielID=s.FMaterielID
+                AND c.FDate<@startDate ORDER BY c.FDate DESC), isnull(s.FInitNumber,0)) as decimal(18,4)) AS Before_Number,
+        cast(isnull((SELECT TOP 1 c.FStockMoney FROM Materiel_Stock_Check c WHERE c.FStorageID=s.FStorageID AND c.FMaterielID=s.FMaterielID
+                AND c.FDate<@startDate ORDER BY c.FDate DESC), isnull(s.FInitMoney,0)) as decimal(18,4)) AS Before_Money,
+        cast(isnull((SELECT TOP 1 c.FStockNumber FROM Materiel_Stock_Check c WHERE c.FStorageID=s.FStorageID AND c.FMaterielID=s.FMaterielID
+                AND c.FDate<=@endDate ORDER BY c.FDate DESC), isnull(s.FStockNumber,0)) as decimal(18,4)) AS Less_Number,
+        cast(isnull((SELECT TOP 1 c.FStockMoney FROM Materiel_Stock_Check c WHERE c.FStorageID=s.FStorageID AND c.FMaterielID=s.FMaterielID
+                AND c.FDate<=@endDate ORDER BY c.FDate DESC), isnull(s.FStockMoney,0)) as decimal(18,4)) AS Less_Money
+    FROM Materiel_Stock s
+    WHERE s.FStorageID=@StockID AND (@ID=0 OR s.FMaterielID=@ID)
+    ORDER BY s.FMaterielID
+GO
+-- ---------------------------------------------------------------- first rows
+-- The super-user group (2) and the administrator (user 2, "admin", password "admin").
+INSERT INTO t_UserGroup (FID,FGroupName,FFullName,FParentID,FIndex,FComment) VALUES (2,N'超级用户组',N'超级用户组',0,2,N'系统管理员')
+INSERT INTO t_User (FID,FUserName,FPwd,FDisabled,FComment) VALUES (2,N'admin',N'injcf',0,N'系统管理员')
+INSERT INTO t_UserGroupRelation (FUserGroupID,FUserID,FIndex) VALUES (2,2,1)
+-- The open period.
+INSERT INTO Period (FYear,FMonth,FPeriod,FStartDate) VALUES (0,0,'000000','2000-01-01')
+-- The warehouse program's own commands (ModMain.MenuEvent_CommandClick), under the main menu's "辅助模块".
+INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('SysInitialize',N'系统初始化','',0,1,1)
+INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('MatInitMgr',N'期初数据录入','',0,2,1)
+INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('SetPeriod',N'期间设置','',0,3,1)
+INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('MonthEnd',N'月末结账','',0,4,1)
+INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('CreateAccountDB',N'年度结转','',0,5,1)
+INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('cmdSavePointStock',N'下发盘点数据','',0,6,1)
+GO
