@@ -274,6 +274,9 @@ Partial Public Class EasyDBConnection
             Case ConnectionTypeEnum.WebService
                 param = New Parameter(parameterName, dbType)
 
+            Case ConnectionTypeEnum.SQLITELocal
+                param = Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteParameter, " & SqliteAssembly, True), parameterName)
+
 
         End Select
         ' For an unknown connection type no parameter exists. The value is skipped and Nothing
@@ -303,6 +306,9 @@ Partial Public Class EasyDBConnection
 
             Case ConnectionTypeEnum.WebService
                 Return New Parameter(parameterName, dbType)
+
+            Case ConnectionTypeEnum.SQLITELocal
+                Return Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteParameter, " & SqliteAssembly, True), parameterName)
 
         End Select
 
