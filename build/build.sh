@@ -10,11 +10,11 @@ STRICT=(
   014_Easy/src/Easy.vbproj
   stubs/*/*.vbproj
   009_EasyWin/src/EasyWin.vbproj
+  007_EasyWinEasyUser/src/EasyWinEasyUser.vbproj
   tests/Tests.vbproj
 )
 # Projects that do not compile yet: only their error counts are printed.
 PENDING=(
-  007_EasyWinEasyUser/src/EasyWinEasyUser.vbproj
   011_EasyWinOA/src/EasyWinOA.vbproj
   015_EasyWinMainMenu/src/EasyWinMainMenu.vbproj
   001_part/src/part.vbproj

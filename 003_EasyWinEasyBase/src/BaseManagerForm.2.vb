@@ -42,7 +42,7 @@ Partial Public Class BaseManagerForm
         If UnDoAudit Then
             ' Only the current row is re-read, by its FID, so the grid shows the new approval
             ' state without a full reload.
-            Grid.RetrieveRow(Grid.Row, Grid.UpdateTableName & ".FID", Grid(Grid.Row, "FID"))
+            Grid.RetrieveRow(Grid.Row, Grid.UpdateTableName & ".FID", Grid.Item(Grid.Row, "FID"))
             SetEditMenu()
         End If
     End Sub
@@ -54,13 +54,13 @@ Partial Public Class BaseManagerForm
         ' SelectedNode must not be Nothing here.
         ClassID = Mid(EasyFC.GetSubString(CStr(TreeView1.SelectedNode.Tag), "|", 1), 3)
 
-        If Not EasyUser.CheckEnabledBasicClass(ClassID) Then
+        If Not EasyUser.CheckEnabledBasicClass(ClassID, Easy.Win.EasyUser.Operate1Enum.View) Then
             Exit Sub
         End If
 
         ' The previous parameters are passed in. When GetWhere returns False, the current filter
         ' is kept unchanged.
-        If EasyWhere.GetWhere(ClassID, QueryTypeEnum.BasicItems, FilterParameters) Then
+        If EasyWhere.GetWhere(ClassID, Easy.Win.EasyWhere.QueryTypeEnum.Basic, FilterParameters) Then
             AttachFilterSQL = EasyWhere.WhereString
             AttachFilterDesc = EasyWhere.WhereDepiction
             AttachOrderBy = EasyWhere.OrderByString

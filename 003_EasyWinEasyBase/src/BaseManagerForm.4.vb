@@ -124,24 +124,24 @@ EX:
 										Grid.Cols(i).FieldName = dt.Rows(i)("FSQLColumnName")
 										Select Case dt.Rows(i)("FDataType")
 											Case "整数", "实数", "货币"
-												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Double '2 : 数值型数据
-												Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.RightCenter
+												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Numeric '2 : 数值型数据
+												Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Right
 											Case "日期"
-												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.DateTime
+												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Date]
 											Case "逻辑"
-												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Bool
-												Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+												Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Center
 											Case "颜色"
 												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Color
 											Case "图像"
 												Grid.Cols(i).DB_EditorType = 1
 												Grid.Cols(i).DB_TempAttachFilter = dt.Rows(i)("FImageServerStorePath")
 												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Image
-												Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.GeneralTop
+												Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Left
 											Case "文档"
 												Grid.Cols(i).DB_EditorType = 1
 												Grid.Cols(i).DB_TempAttachFilter = dt.Rows(i)("FImageServerStorePath")
-												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.File
+												Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Document
 										End Select
 									Else
 										' Example: column FUnitID with source field FID and
@@ -217,13 +217,13 @@ EX:
 
 									Select Case dt.Rows(i)("FDataType")
 										Case "整数", "实数", "货币"
-											Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Double '2 : 数值型数据
-											Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.RightCenter
+											Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Numeric '2 : 数值型数据
+											Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Right
 										Case "日期"
-											Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.DateTime
+											Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Date]
 										Case "逻辑"
-											Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Bool
-											Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+											Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+											Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Center
 										Case "颜色"
 											Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Color
 									End Select
@@ -451,7 +451,7 @@ EX:
 						' This branch always has a parent node, so the node text is always shown,
 						' followed by the attached description when one exists.
 						Me.lblRight.Tag = "[" & IIf(AttachFilterDesc = "" OrElse Not (e.Node.Parent Is Nothing), e.Node.Text & IIf(Not AttachFilterDesc = "", " 并且 " & AttachFilterDesc, ""), AttachFilterDesc) & "]" & EasyUser.GetLanguageText("Basic.frmBase.String1", "的内容——共计： ")
-						If EasyUser.CheckEnabledBasicClass(EID, Easy.Win.EasyUser.Operate1Enum.读取资料, False, True, 0) Then
+						If EasyUser.CheckEnabledBasicClass(EID, Easy.Win.EasyUser.Operate1Enum.View, False, True, 0) Then
 							Grid.Retrieve()
 						Else
 							' Without read rights the grid is emptied and the label is written
@@ -517,8 +517,8 @@ EX:
 								With .Cols.Add()
 									.Caption = EasyUser.GetLanguageText("t_SubMessage.FDisabled", "禁用")
 									.FieldName = "FDisabled"
-									.FieldType = EasyGrid.Column.FieldTypeEnum.Bool
-									.TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+									.FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+									.TextAlign = EasyGrid.Column.AlignEnum.Center
 									.Visible = False
 								End With
 
@@ -532,7 +532,7 @@ EX:
 
 							Me.lblRight.Tag = "[" & e.Node.Text & "]" & EasyUser.GetLanguageText("Basic.frmBase.String1", "的内容——共计： ")
 
-							If EasyUser.CheckEnabledAssistantClass(Mid(e.Node.Tag, 2), Easy.Win.EasyUser.Operate1Enum.读取资料, True, 0) Then
+							If EasyUser.CheckEnabledAssistantClass(Mid(e.Node.Tag, 2), Easy.Win.EasyUser.Operate1Enum.View, True, 0) Then
 								.Retrieve()
 								If CnnMain.GetSingleValue("Select FInput from t_SubMesType Where FTypeID='" & Mid(e.Node.Tag, 2) & "'") >= 2 Then '是多行输入的内码照顾列宽
 									' Rows are sized only for multi-line types, after retrieval,

@@ -28,7 +28,7 @@ Partial Public Class BaseManagerForm
         ' A B tag looks like "B<digit><id>|...". The ID starts at character 3, and a second
         ' character of 2 disables New.
         If Strings.Left(TreeView1.SelectedNode.Tag, 1) = "B" Then '详细资料
-            ClassID = Mid(EasyFC.GetSubString(CStr(TreeView1.SelectedNode.Tag), "|"), 3)
+            ClassID = Mid(EasyFC.GetSubString(CStr(TreeView1.SelectedNode.Tag), "|", 1), 3)
             ' Approve and unapprove are offered only for classes with FCheckActive set. An FCheck
             ' value other than 0 or 1 disables both.
             If CBool(CnnMain.GetSingleValue("Select FCheckActive from t_ItemClass Where FItemClassID='" & Replace(ClassID, "'", "''") & "'")) Then
@@ -51,8 +51,8 @@ Partial Public Class BaseManagerForm
                 ClassName = CnnMain.GetSingleValue("Select IsNull(l.FText,a.FName) from t_ItemClass a left outer join t_LanguageData l on l.FKey='t_ItemClass.'+a.FSQLTableName And l.FLanguageName='" & Replace(EasyUser.Language, "'", "''") & "' And l.FClass=1 Where a.FItemClassID='" & Replace(ClassID, "'", "''") & "'")
             End If
             If Grid.Row >= 0 Then
-                DataID = Grid.Item(FieldName:="FID")
-                DataName = Grid.Item(FieldName:="FName")
+                DataID = Grid.Item(Col:="FID")
+                DataName = Grid.Item(Col:="FName")
             Else
                 DataID = 0
                 DataName = ""
@@ -75,8 +75,8 @@ Partial Public Class BaseManagerForm
             End If
             SetContextMenuCaption("辅助资料")
             If Grid.Row >= 0 Then
-                DataID = Grid.Item(FieldName:="FID")
-                DataName = Grid.Item(FieldName:="FName")
+                DataID = Grid.Item(Col:="FID")
+                DataName = Grid.Item(Col:="FName")
             Else
                 DataID = 0
                 DataName = ""
@@ -171,11 +171,11 @@ Partial Public Class BaseManagerForm
         ' row. If GetNode finds nothing, the selection is set to Nothing.
         Select Case True
             Case Strings.Left(TreeView1.SelectedNode.Tag, 1) = "B", Strings.Left(TreeView1.SelectedNode.Tag, 2) = "GB"
-                Dim ItemClassID As String = Grid.Item(FieldName:="FItemClassID")
+                Dim ItemClassID As String = Grid.Item(Col:="FItemClassID")
                 Dim NodeKey As String = CnnMain.GetSingleValue("Select p.FNodeKey from t_ItemClass a Inner Join t_menu_tvw_group p on a.FParentID=p.FID And p.FClass='Basic' Where a.FItemClassID='" & Replace(ItemClassID, "'", "''") & "'")
                 TreeView1.SelectedNode = GetNode(TreeView1.SelectedNode, "B", ItemClassID, NodeKey)
             Case Strings.Left(TreeView1.SelectedNode.Tag, 1) = "A", Strings.Left(TreeView1.SelectedNode.Tag, 2) = "GA"
-                Dim TypeID As String = Grid.Item(FieldName:="FTypeID")
+                Dim TypeID As String = Grid.Item(Col:="FTypeID")
                 Dim NodeKey As String = CnnMain.GetSingleValue("Select p.FNodeKey from t_SubMesType a Inner Join t_menu_tvw_group p on a.FParentID=p.FID And p.FClass='Ass' Where a.FTypeID='" & Replace(TypeID, "'", "''") & "'")
                 TreeView1.SelectedNode = GetNode(TreeView1.SelectedNode, "A", TypeID, NodeKey)
         End Select

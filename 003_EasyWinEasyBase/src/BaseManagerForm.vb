@@ -299,7 +299,7 @@ Partial Public Class BaseManagerForm
             ' When disabled items are listed, the row stays, is reloaded and is shown in red.
             ' Otherwise it is removed from view.
             If ShowDisabled Then
-                Grid.RetrieveRow(Grid.Row, Grid.UpdateTableName & ".FID", Grid.Item(Grid.Row, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                Grid.RetrieveRow(Grid.Row, Grid.UpdateTableName & ".FID", Grid.Item(Grid.Row, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                 Grid.Rows(Grid.Row).Style.ForeColor = Color.Red
                 ' The highlight colour is changed as well, so the selected row also shows the
                 ' disabled state.
@@ -337,7 +337,7 @@ Partial Public Class BaseManagerForm
         If bDisabled Then
             ' The row is reloaded by its primary FID from the primary buffer, so the grid reflects
             ' the saved state.
-            Grid.RetrieveRow(Grid.Row, Grid.UpdateTableName & ".FID", Grid.Item(Grid.Row, "FID", EasyGrid.BufferNameEnum.Primary, True))
+            Grid.RetrieveRow(Grid.Row, Grid.UpdateTableName & ".FID", Grid.Item(Grid.Row, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             Grid.Rows(Grid.Row).Style.ForeColor = Color.Black
             Grid.Styles.Highlight.ForeColor = Color.Black
             SetEditMenu()
@@ -366,7 +366,7 @@ Partial Public Class BaseManagerForm
         End If
 
         If bChecked Then
-            Grid.RetrieveRow(Grid.Row, Grid.UpdateTableName & ".FID", Grid.Item(Grid.Row, "FID", EasyGrid.BufferNameEnum.Primary, True))
+            Grid.RetrieveRow(Grid.Row, Grid.UpdateTableName & ".FID", Grid.Item(Grid.Row, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             SetEditMenu()
         End If
 

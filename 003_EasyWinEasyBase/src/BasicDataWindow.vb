@@ -59,7 +59,7 @@ Partial Public Class BasicDataWindow
 
         Row = CnnMain.GetSingleRow("Select FDataStyle,FCodeType,FNodeKeyLength,FGroupCodeRule,FRecordViewProtect,FCheckActive,FEditableAfterCheck,FEditableUsers,FUpdateType from t_ItemClass Where FItemClassID='" + m_ItemClassID + "'")
         If Not Row Is Nothing Then
-            Modification = CType(Row.Item("FUpdateType"), MiriBex.ModificationEnum)
+            Modification = CType(Row.Item("FUpdateType"), Easy.Win.EasyGrid.ModificationEnum)
             DataStyle = CType(Row.Item("FDataStyle"), Integer)
             NodeKeyLength = CType(Row.Item("FNodeKeyLength"), Integer)
             RecordViewProtect = CType(Row.Item("FRecordViewProtect"), Short)
@@ -113,21 +113,21 @@ Partial Public Class BasicDataWindow
 
             If DataStyle = 0 Then '扁平
                 If Row("FCodeType") = 0 Then ParentNodeCode = ""
-                If OperateMode = MiriBex.OperateModeEnum.Append Then
-                    e.NewID = CType(EasyUser.GetDBKey("t_Item", "FID", Easy.Win.EasyUser.DBKeyDataType.DT_Numeral, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.DBKey_Add, "", "", "", "此代码已使用！"), Integer)
-                    e.Code = EasyUser.GetDBKey(UpdateTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.DT_Code, e.Code, "", ParentNodeCode, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.DBKey_Add, "", "", "", "此代码已使用！")
+                If OperateMode = Easy.Win.MiriBex.OperateModeEnum.Add Then
+                    e.NewID = CType(EasyUser.GetDBKey("t_Item", "FID", Easy.Win.EasyUser.DBKeyDataType.Numeric, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！"), Integer)
+                    e.Code = EasyUser.GetDBKey(UpdateTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.[String], e.Code, "", ParentNodeCode, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！")
                 Else
-                    e.Code = EasyUser.GetDBKey(UpdateTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.DT_Code, e.Code, "", ParentNodeCode, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.DBKey_Add, "", "FID<>" + CType(BaseItemValue("FID"), String), "", "此代码已使用！")
+                    e.Code = EasyUser.GetDBKey(UpdateTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.[String], e.Code, "", ParentNodeCode, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FID<>" + CType(BaseItemValue("FID"), String), "", "此代码已使用！")
                 End If
             Else '树形
                 GroupCodeRule = GetSubString(CType(Row("FGroupCodeRule"), String), ">", CType(Len(ParentNodeKey) / NodeKeyLength + 1, Short))
                 If Trim(GroupCodeRule) = "" Then GroupCodeRule = "##"
 
-                If OperateMode = MiriBex.OperateModeEnum.Append Then
-                    e.NewID = CType(EasyUser.GetDBKey("t_Item", "FID", Easy.Win.EasyUser.DBKeyDataType.DT_Numeral, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.DBKey_Add, "", "", "", "此代码已使用！"), Integer)
-                    e.Code = EasyUser.GetDBKey(UpdateTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.DT_Code, e.Code, GroupCodeRule, ParentNodeCode, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.DBKey_Add, "", "", "", "此代码已使用！")
+                If OperateMode = Easy.Win.MiriBex.OperateModeEnum.Add Then
+                    e.NewID = CType(EasyUser.GetDBKey("t_Item", "FID", Easy.Win.EasyUser.DBKeyDataType.Numeric, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！"), Integer)
+                    e.Code = EasyUser.GetDBKey(UpdateTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.[String], e.Code, GroupCodeRule, ParentNodeCode, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！")
                 Else
-                    e.Code = EasyUser.GetDBKey(UpdateTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.DT_Code, e.Code, GroupCodeRule, ParentNodeCode, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.DBKey_Add, "", "FID<>" + CType(BaseItemValue("FID"), String), "", "此代码已使用！")
+                    e.Code = EasyUser.GetDBKey(UpdateTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.[String], e.Code, GroupCodeRule, ParentNodeCode, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FID<>" + CType(BaseItemValue("FID"), String), "", "此代码已使用！")
                 End If
             End If
         End If
@@ -191,7 +191,7 @@ Partial Public Class BasicDataWindow
 
     Private Sub BasicDataWindow_BeforeAddNew(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.BeforeAddNewEventArgs) Handles Me.BeforeAddNew
         Dim Parm As EventHandler.BasicBeforeAddEventArgs
-        If Not EasyUser.CheckEnabledBasicClass(TemplateID, Easy.Win.EasyUser.Operate1Enum.Insert, False, True, 0) Then Exit Sub
+        If Not EasyUser.CheckEnabledBasicClass(TemplateID, Easy.Win.EasyUser.Operate1Enum.Add, False, True, 0) Then Exit Sub
         Parm = New EventHandler.BasicBeforeAddEventArgs
         Parm.ItemClassID = Me.TemplateID
         Parm.ParentID = ParentID
@@ -229,7 +229,7 @@ Partial Public Class BasicDataWindow
         Editor2 = BaseItemEditor("FName")
         ParentID = CType(ParentIDEditor.Value, Integer)
         Try
-            If e.AddOrEdit = MiriBex.AddOrEditEnum.Edit AndAlso Modification = MiriBex.ModificationEnum.Insert Then '先删除数据库中的记录，再尝试新增（解决可能密钥队列中已删除记录想恢复问题）
+            If e.AddOrEdit = Easy.Win.MiriBex.AddOrEditEnum.Edit AndAlso Modification = EasyGrid.ModificationEnum.DeleteThenInsert Then '先删除数据库中的记录，再尝试新增（解决可能密钥队列中已删除记录想恢复问题）
                 If RecordViewProtect = 2 Then
                     UserIDs = CType(CnnMain.GetSingleValue("Select isnull(FViewableUsers,'') from t_Item Where FID=" + CStr(e.DataID)), String)
                 End If
@@ -238,14 +238,14 @@ Partial Public Class BasicDataWindow
                 UserIDs = CStr(UserID)
             End If
 
-            If (e.AddOrEdit = MiriBex.AddOrEditEnum.Append) Or (Modification = MiriBex.ModificationEnum.Insert) Then
+            If (e.AddOrEdit = Easy.Win.MiriBex.AddOrEditEnum.Add) Or (Modification = EasyGrid.ModificationEnum.DeleteThenInsert) Then
                 Editor3 = BaseItemEditor("FCheck")
                 If Not Editor3 Is Nothing Then
                     CheckStatus = CType(Editor3.Value, Short)
                 End If
 
                 If DataStyle = 1 Then '树形
-                    If e.AddOrEdit = MiriBex.AddOrEditEnum.Append Then
+                    If e.AddOrEdit = Easy.Win.MiriBex.AddOrEditEnum.Add Then
                         If RecordViewProtect = 2 Then
                             If ParentID > 0 Then
                                 UserIDs = CType(CnnMain.GetSingleValue("Select IsNull(FViewableUsers,'') from " + UpdateTableName + " Where FID=" + CStr(ParentID)), String)
@@ -262,10 +262,10 @@ Partial Public Class BasicDataWindow
             Dim NodeKey As String, FullName As String
             If DataStyle = 1 Then
                 FullName = CType(CnnMain.GetSingleValue("Select FFullName from " + UpdateTableName + " Where FID=" + CStr(ParentID)), String)
-                NodeKey = EasyUser.GetDBKey(UpdateTableName, "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.DT_Code, "自动", StrDup(NodeKeyLength, "#"), ParentNodeKey, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.DBKey_Add, "", "", StrDup(NodeKeyLength, "0"), "此代码已使用！")
+                NodeKey = EasyUser.GetDBKey(UpdateTableName, "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.[String], "自动", StrDup(NodeKeyLength, "#"), ParentNodeKey, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", StrDup(NodeKeyLength, "0"), "此代码已使用！")
                 CnnMain.Execute("Update t_Item Set FFullName='" + SQLEncode(CType(FullName & IIf(ParentID > 0, "\", "") & BaseItemValue("FName"), String)) + "',FNodeKey='" + NodeKey + "' Where FID=" + CStr(e.DataID))
                 CnnMain.Execute("Update " + UpdateTableName + " Set FFullName='" + SQLEncode(CType(FullName & IIf(ParentID > 0, "\", "") & BaseItemValue("FName"), String)) + "',FNodeKey='" + NodeKey + "' Where FID=" + CStr(e.DataID))
-                If Me.OperateMode = MiriBex.OperateModeEnum.Edit Then
+                If Me.OperateMode = Easy.Win.MiriBex.OperateModeEnum.Edit Then
                     If Not ParentIDEditor Is Nothing AndAlso ParentID <> ParentIDEditor.OriginalValue Then
                         If Not UpdateNodeKey(UpdateTableName, CType(e.DataID, Long), ParentNodeKey, NodeKeyLength) Then
                             If CnnMain.TransBegined Then CnnMain.RollbackTrans()
@@ -324,7 +324,7 @@ Partial Public Class BasicDataWindow
                     Exit Sub
                 End Try
 
-                If e.AddOrEdit = MiriBex.AddOrEditEnum.Edit Then
+                If e.AddOrEdit = Easy.Win.MiriBex.AddOrEditEnum.Edit Then
                     If CnnMain.GetSingleValue("select count(*) from " + UpdateTableName + " Where FNodeKey like '" + NodeKey + "%' And FNodeKey='" + ParentNodeKey + "'") > 0 Then
                         MsgBox(EasyUser.GetLanguageText("Basic.FrmBasicClassNodeEdit.Prompt4", "不能将自身或下级组设为上级组！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                         e.Cancel = True
@@ -387,7 +387,7 @@ Partial Public Class BasicDataWindow
 
         Unique = True
         If SubSql = "" Then Exit Function
-        If OperateMode = MiriBex.OperateModeEnum.Append Then
+        If OperateMode = Easy.Win.MiriBex.OperateModeEnum.Add Then
             CheckSql = "select Count(*) As Exist from " + UpdateTableName + " Where " + SubSql
         Else
             CheckSql = "select count(*) As Exist from " + UpdateTableName + " Where " + SubSql + " And FID<> " + CType(CurDataID, String)

@@ -126,7 +126,7 @@ Partial Public Class BasicItemEditorForm
     Private Sub cmdCheck_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdCheck.Click
         ' Approval needs a saved record with no pending changes. Adding a new record, or having
         ' Save still enabled, both lead to the save-first prompt.
-        If EditMode <> OperateModeEnum.AddNew AndAlso Not cmdSave.Enabled Then
+        If EditMode <> OperateModeEnum.Add AndAlso Not cmdSave.Enabled Then
             If MsgBox(EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt10", "确定审批当前") & ClassName & "？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                 ' The approval state is re-read from the table rather than taken from the grid. If
                 ' another user has already approved the record, the user gets the "already
@@ -194,11 +194,11 @@ Partial Public Class BasicItemEditorForm
     End Sub
 
     Private Sub cmdUnCheck_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdUnCheck.Click
-        If EditMode <> OperateModeEnum.AddNew AndAlso Not cmdSave.Enabled Then
+        If EditMode <> OperateModeEnum.Add AndAlso Not cmdSave.Enabled Then
             If MsgBox(EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt14", "确定反审批当前") & ClassName & "？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                 If CnnMain.GetSingleValue("Select isnull(FCheck,0) from " & SQLTableName & " Where FID=" & ItemID) = True Then
                     '反审批数据锁检查
-                    If EditMode = OperateModeEnum.Browse AndAlso EasyUser.IsDataLocked(SQLTableName, ItemID, True, Nothing, Nothing, Nothing) Then Exit Sub
+                    If EditMode = OperateModeEnum.Brow AndAlso EasyUser.IsDataLocked(SQLTableName, ItemID, True, Nothing, Nothing, Nothing) Then Exit Sub
                     If BasicItemUnCheck(ItemClassID, ItemID) Then
                         MsgBox(EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt11", "当前") & ClassName & EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt15", "反审批成功！"), MsgBoxStyle.Information, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                         cmdCheck.Visible = True
@@ -266,9 +266,9 @@ Partial Public Class BasicItemEditorForm
         ' Preview uses the same permission as printing.
         If CheckPrintEnabled() Then
             Dim strFormatCode As String
-            strFormatCode = EasyPrint.PrintFormatSel(EasyPrint.PrintTemplateClassEnum.BasicItem, ItemClassID, Nothing, Nothing, False)
+            strFormatCode = EasyPrint.PrintFormatSel(Easy.Win.EasyPrint.PrintTemplateClassEnum.BasicItem, ItemClassID, Nothing, Nothing, False)
             ' An empty format code means no format was chosen, so nothing is shown.
-            If strFormatCode <> "" Then PrintBasicItem(ItemClassID, ItemID, strFormatCode, EasyPrint.ExportTypeEnum.Show, True, "")
+            If strFormatCode <> "" Then PrintBasicItem(ItemClassID, ItemID, strFormatCode, Easy.Win.EasyPrint.ExportTypeEnum.Preview, True, "")
         End If
     End Sub
 
@@ -282,8 +282,8 @@ Partial Public Class BasicItemEditorForm
         End If
         If CheckPrintEnabled() Then
             Dim strFormatCode As String
-            strFormatCode = EasyPrint.PrintFormatSel(EasyPrint.PrintTemplateClassEnum.BasicItem, ItemClassID, Nothing, Nothing, False)
-            If strFormatCode <> "" Then PrintBasicItem(ItemClassID, ItemID, strFormatCode, EasyPrint.ExportTypeEnum.Print, True, "")
+            strFormatCode = EasyPrint.PrintFormatSel(Easy.Win.EasyPrint.PrintTemplateClassEnum.BasicItem, ItemClassID, Nothing, Nothing, False)
+            If strFormatCode <> "" Then PrintBasicItem(ItemClassID, ItemID, strFormatCode, Easy.Win.EasyPrint.ExportTypeEnum.Print, True, "")
         End If
     End Sub
 
@@ -302,7 +302,7 @@ Partial Public Class BasicItemEditorForm
         frmObj.Grid = RecLocateGrid
         If frmObj.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim strFormatCode As String
-            strFormatCode = EasyPrint.PrintFormatSel(EasyPrint.PrintTemplateClassEnum.BasicItem, ItemClassID, Nothing, Nothing, False)
+            strFormatCode = EasyPrint.PrintFormatSel(Easy.Win.EasyPrint.PrintTemplateClassEnum.BasicItem, ItemClassID, Nothing, Nothing, False)
             If strFormatCode <> "" Then
                 Dim I As Integer
                 ' The dialog's values are 1-based row numbers. Subtracting 1 turns them into grid
@@ -311,7 +311,7 @@ Partial Public Class BasicItemEditorForm
                 For I = CInt(frmObj.NumericUpDown1.Value - 1) To CInt(frmObj.NumericUpDown2.Value - 1)
                     ' Rows are printed one after another using the single format chosen before the
                     ' loop.
-                    PrintBasicItem(ItemClassID, RecLocateGrid.Item(I, "FID"), strFormatCode, EasyPrint.ExportTypeEnum.Print, False, "")
+                    PrintBasicItem(ItemClassID, RecLocateGrid.Item(I, "FID"), strFormatCode, Easy.Win.EasyPrint.ExportTypeEnum.Print, False, "")
                 Next
             End If
         End If

@@ -133,7 +133,7 @@ Partial Public Class BasicItemEditorForm
         If sender.DB_UserFileNameStoreField <> "" Then
             SetItemValue(Me, sender.DB_UserFileNameStoreField, sender.UserFileName)
         End If
-        Grd.ItemState(Grd.Row, "Value") = EasyGrid.ModifiedStateEnum.UserModified
+        Grd.ItemState(Grd.Row, "Value") = EasyGrid.ModifiedStateEnum.DataModified
         cmdSave.Enabled = True
         Grd = Nothing
     End Sub
@@ -152,7 +152,7 @@ Partial Public Class BasicItemEditorForm
         End If
         ' NewValue is taken as an ARGB integer.
         Style.BackColor = System.Drawing.Color.FromArgb(CType(e.NewValue, Integer))
-        Grd.ItemState(Grd.Row, "Value") = EasyGrid.ModifiedStateEnum.UserModified
+        Grd.ItemState(Grd.Row, "Value") = EasyGrid.ModifiedStateEnum.DataModified
         Grd = Nothing
         cmdSave.Enabled = True
     End Sub
@@ -173,7 +173,7 @@ Partial Public Class BasicItemEditorForm
             If FID > 0 Then
                 ' In modify mode the lock on the record being left is released before another
                 ' record is read.
-                If EditMode = Win.MiriBex.OperateModeEnum.Modify AndAlso ItemID > 0 Then
+                If EditMode = Win.MiriBex.OperateModeEnum.Edit AndAlso ItemID > 0 Then
                     ModMain.EasyUser.UnLockData(SQLTableName, ItemID)
                 End If
                 ReadData(FID)
@@ -226,7 +226,7 @@ Partial Public Class BasicItemEditorForm
                     ' Ctl is late-bound, so DropDownArrow is set on both combo boxes and date
                     ' pickers.
                     If TypeOf Ctl Is EasyComboBox Or TypeOf Ctl Is EasyDatePicker Then
-                        Ctl.DropDownArrow = IIf(chkShowDropDownArrow.Checked, EasyComboBox.DropDownArrowEnum.泛白单位, EasyComboBox.DropDownArrowEnum.不现实下拉箭头)
+                        Ctl.DropDownArrow = IIf(chkShowDropDownArrow.Checked, EasyComboBox.DropDownArrowEnum.Default, EasyComboBox.DropDownArrowEnum.None)
                     End If
                 Next
                 Grd = Nothing
@@ -256,9 +256,9 @@ Partial Public Class BasicItemEditorForm
                 For J = 0 To Grd.Rows.Count - 1
                     Ctl = Grd.Cell(J, "Value").Tag
                     If TypeOf Ctl Is EasyComboBox Then
-                        Ctl.OpenDropDownStyle = IIf(chkAutoDropDownAtFocus.Checked, EasyComboBox.OpenDropDownStyleEnum.自由箭头和寻找, EasyComboBox.OpenDropDownStyleEnum.只有自由箭头)
+                        Ctl.OpenDropDownStyle = IIf(chkAutoDropDownAtFocus.Checked, EasyComboBox.OpenDropDownStyleEnum.Default, EasyComboBox.OpenDropDownStyleEnum.NeverAutoDropDown)
                     ElseIf TypeOf Ctl Is EasyDatePicker Then
-                        Ctl.OpenDropDownStyle = IIf(chkAutoDropDownAtFocus.Checked, EasyDatePicker.OpenDropDownStyleEnum.点击时自动弹出选择框, EasyDatePicker.OpenDropDownStyleEnum.不自动弹出选择框)
+                        Ctl.OpenDropDownStyle = IIf(chkAutoDropDownAtFocus.Checked, EasyDatePicker.OpenDropDownStyleEnum.Default, EasyDatePicker.OpenDropDownStyleEnum.NeverAutoDropDown)
                     End If
                 Next
                 Grd = Nothing

@@ -184,7 +184,7 @@ Partial Public Class BasicItemEditorForm
 
         ' Editable is forced false in view mode and on any account other than CnnMain, and checked
         ' against class rights in Edit mode. Add mode on CnnMain leaves it as already set.
-        If EditMode <> OperateModeEnum.None Then
+        If EditMode <> OperateModeEnum.Brow Then
             If CnnAccount Is CnnMain Then
                 If EditMode = OperateModeEnum.Edit Then
                     Editable = EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.Edit, False, False, 0)
@@ -283,8 +283,8 @@ Partial Public Class BasicItemEditorForm
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "Name"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
-                oC1Column.TextAlign = EasyGrid.Column.AlignEnum.LeftCenter
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
+                oC1Column.TextAlign = EasyGrid.Column.AlignEnum.Left
                 If intFirstColWidth > 0 Then
                     oC1Column.Width = intFirstColWidth
                 End If
@@ -293,87 +293,87 @@ Partial Public Class BasicItemEditorForm
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "Value"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Text
-                oC1Column.TextAlign = EasyGrid.Column.AlignEnum.LeftCenter
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
+                oC1Column.TextAlign = EasyGrid.Column.AlignEnum.Left
                 ' This is computed before Dock = Fill, so it uses the grid's initial width.
                 oC1Column.Width = oEasyGrid.Width - oEasyGrid.Cols("Name").Width
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "SQLColumnName"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "DataType"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "SrcTable"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "SrcField"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "FilterField"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "DisplayField"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "MustInput"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Logic
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "DefaultValue"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "Unique"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Logic
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "Editable"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Logic
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "Protect"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Logic
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "Express"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
                 oC1Column = .Cols.Add
                 oC1Column.FieldName = "ValidExpress"
-                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.Char
+                oC1Column.FieldType = EasyGrid.Column.FieldTypeEnum.[String]
                 oC1Column.Visible = False
                 oC1Column = Nothing
 
@@ -584,7 +584,7 @@ Partial Public Class BasicItemEditorForm
                                         ' formats keep the picker's own style.
                                         .OpenDropDownStyle = IIf(OpenDropDownStyle = EasyComboBox.OpenDropDownStyleEnum.Default,
                                             EasyDatePicker.OpenDropDownStyleEnum.NeverAutoDropDown,
-                                            EasyDatePicker.OpenDropDownStyleEnum.AutoDropDownWithMouseFocus)
+                                            EasyDatePicker.OpenDropDownStyleEnum.Default)
                                     End If
                                     .DropDownArrow = DropDownArrow
                                 End With
@@ -660,7 +660,7 @@ Partial Public Class BasicItemEditorForm
                                         oGrid.Cell(j, "DisplayField").Tag = "|" & oEasyComboBox.TextField & "|" & oDataRow("FFormat")
                                     End If
                                     oEasyComboBox.SourceString = "List:" & oDataRow("FColumnInfo")
-                                    oEasyComboBox.DataType = EasyComboBox.FieldTypeEnum.OneLevelCode
+                                    oEasyComboBox.DataType = EasyComboBox.FieldTypeEnum.[String]
                                     PropPage.TabPages(i).Controls.Add(oEasyComboBox)
 
                                     AddHandler oEasyComboBox.ValueChanged, AddressOf EasyComboBox_ValueChanged
@@ -780,7 +780,7 @@ Partial Public Class BasicItemEditorForm
                         ' list one-level codes; memo rows also become multi-line.
                         If LCase(Trim(oDataRow("FSrcField"))) = "fname" Then
                             oEasyComboBox.Validation = False
-                            oEasyComboBox.DataType = EasyComboBox.FieldTypeEnum.OneLevelCode
+                            oEasyComboBox.DataType = EasyComboBox.FieldTypeEnum.[String]
                             If oDataRow("FDataType") = "备注" Then
                                 oEasyComboBox.MultiLine = True
                                 oEasyComboBox.Height = CommentMinHeight

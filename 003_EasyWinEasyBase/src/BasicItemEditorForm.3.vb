@@ -45,7 +45,7 @@ Partial Public Class BasicItemEditorForm
             End If
         End If
         '如果是修改,解锁数据
-        If Me.EditMode = OperateModeEnum.Modify AndAlso ItemID > 0 Then
+        If Me.EditMode = OperateModeEnum.Edit AndAlso ItemID > 0 Then
             EasyUser.UnLockData(SQLTableName, Me.ItemID)
         End If
         Dim I, J As Integer, strSQL As String, R As DataRow, C1 As EasyGrid
@@ -59,17 +59,17 @@ Partial Public Class BasicItemEditorForm
                 C1.AllowEditing = True
                 ' FDisabled, FCheck, FCode and FParentID are set here and skipped by the row loop
                 ' below, so the loop cannot overwrite them.
-                C1.Item(C1.FindRow("FDisabled"), "Value") = 0 '设置缺省值为假可以修改
-                If CheckActive AndAlso C1.FindRow("FCheck") >= 0 Then
-                    C1.Item(C1.FindRow("FCheck"), "Value") = 0 '设置缺省值为未审核
+                C1.Item(C1.FindRow("FDisabled", 0, "SQLColumnName", False, True, False), "Value") = 0 '设置缺省值为假可以修改
+                If CheckActive AndAlso C1.FindRow("FCheck", 0, "SQLColumnName", False, True, False) >= 0 Then
+                    C1.Item(C1.FindRow("FCheck", 0, "SQLColumnName", False, True, False), "Value") = 0 '设置缺省值为未审核
                 End If
-                If C1.Item(C1.FindRow("FCode"), "DefaultValue") = "自动" Then
-                    C1.Item(C1.FindRow("FCode"), "Value") = EasyUser.GetLanguageText("Bill.Component.DataWindow.AutoCode", "自动")
+                If C1.Item(C1.FindRow("FCode", 0, "SQLColumnName", False, True, False), "DefaultValue") = "自动" Then
+                    C1.Item(C1.FindRow("FCode", 0, "SQLColumnName", False, True, False), "Value") = EasyUser.GetLanguageText("Bill.Component.DataWindow.AutoCode", "自动")
                 End If
                 ' Only a fresh record gets its parent from ParentID; a copy keeps the copied
                 ' parent.
                 If CopyData = False AndAlso Me.ItemID = 0 Then
-                    J = C1.FindRow("FParentID")
+                    J = C1.FindRow("FParentID", 0, "SQLColumnName", False, True, False)
                     ' The SrcTable cell tag holds a query that already has a condition, so the key
                     ' test is appended with " And ". The second "|" part of a tag is a column
                     ' name.
@@ -206,7 +206,7 @@ Partial Public Class BasicItemEditorForm
         End If
         Me.TabPage1.Text = EasyUser.GetLanguageText("Basic.BasicItemEditorForm.String2", "项目属性")
         ' EditMode changes only after the unlock check above, which needs the old Modify mode.
-        Me.EditMode = OperateModeEnum.InputNew
+        Me.EditMode = OperateModeEnum.Add
         '执行开始新增事件
         Dim S1 As New EventHandler.BasicBeginAddEventArgs
         Dim DataEditor As BasicDataEditor = New BasicDataEditor(Me)

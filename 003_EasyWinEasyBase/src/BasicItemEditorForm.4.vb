@@ -147,9 +147,9 @@ Partial Public Class BasicItemEditorForm
                                     ' the raw column value.
                                     Select Case MyDP.Format
                                         Case "ShortTime"
-                                            MyGrid.Item(CurrentRow, "Value") = Format(dr.Item(MyGrid.Item(CurrentRow, "SQLColumnName")), "HH:mm")
+                                            MyGrid.Item(CurrentRow, "Value") = Strings.Format(dr.Item(MyGrid.Item(CurrentRow, "SQLColumnName")), "HH:mm")
                                         Case "LongTime"
-                                            MyGrid.Item(CurrentRow, "Value") = Format(dr.Item(MyGrid.Item(CurrentRow, "SQLColumnName")), "HH:mm:ss")
+                                            MyGrid.Item(CurrentRow, "Value") = Strings.Format(dr.Item(MyGrid.Item(CurrentRow, "SQLColumnName")), "HH:mm:ss")
                                         Case Else
                                             MyGrid.Item(CurrentRow, "Value") = dr.Item(MyGrid.Item(CurrentRow, "SQLColumnName"))
                                     End Select
@@ -245,7 +245,7 @@ Partial Public Class BasicItemEditorForm
                         End If
 
                         '定位到无修改状态
-                        MyGrid.ItemState(CurrentRow, "Value") = EasyGrid.ModifiedStateEnum.ItemModified_None
+                        MyGrid.ItemState(CurrentRow, "Value") = EasyGrid.ModifiedStateEnum.NotModified
                         ' Memo rows, and text rows whose DataType cell tag is 500 or more, are
                         ' auto-sized but kept at least CommentMinHeight tall.
                         If MyGrid.Item(CurrentRow, "DataType") = "备注" _
@@ -356,7 +356,7 @@ Partial Public Class BasicItemEditorForm
             ' stbHelp.Tag is set above only when the form starts editable; otherwise its previous
             ' value is shown.
             Me.Text = Me.ClassName + IIf(Me.stbHelp.Tag <> "", "—", "") & Me.stbHelp.Tag
-            Me.EditMode = OperateModeEnum.View
+            Me.EditMode = OperateModeEnum.Brow
         End If
 
         DataEditor = Nothing

@@ -17,26 +17,26 @@ Partial Public Class BasicItemEditorForm
         If TypeOf PropPage.SelectedTab.Tag Is EasyGrid Then
             GridX = PropPage.SelectedTab.Tag
             GridX.FinishEditing()
-            If GridX.Item(GridX.Row, "SrcTable", EasyGrid.BufferNameEnum.Current, True) <> "" Then
-                GridX.Item(GridX.Row, "Value", EasyGrid.BufferNameEnum.Current, False) = GridX.Item(GridX.Row, "DisplayField", EasyGrid.BufferNameEnum.Current, True)
+            If GridX.Item(GridX.Row, "SrcTable", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "" Then
+                GridX.Item(GridX.Row, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = GridX.Item(GridX.Row, "DisplayField", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
             End If
         Else
             GridX = PropPage.TabPages(0).Tag
         End If
-        If EditMode = OperateModeEnum.Modify Then
+        If EditMode = OperateModeEnum.Edit Then
             For GridRow = 0 To PropPage.TabPages.Count - 1
                 If TypeOf PropPage.TabPages(GridRow).Tag Is EasyGrid Then
                     With CType(PropPage.TabPages(GridRow).Tag, EasyGrid)
                         For intRowIndex = 0 To .Rows.Count - 1
-                            If LCase(Trim(.Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True))) = "fmodifydate" Then
+                            If LCase(Trim(.Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True))) = "fmodifydate" Then
                                 Dim aryTemp As String = EasyFC.IsNull(CnnMain.GetSingleValue("Select FModifyDate from " & Me.SQLTableName & " where FID=" & Me.ItemID), "", "", False).ToString
-                                If .Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True) = Nothing Then
+                                If .Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = Nothing Then
                                     If aryTemp <> "" Then
                                         MsgBox("当前数据与服务器数据版本不同，请刷新数据后重新修改！", MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                         Exit Function
                                     End If
                                 Else
-                                    If CDate(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True)) <> CDate(aryTemp) Then
+                                    If CDate(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) <> CDate(aryTemp) Then
                                         MsgBox("当前数据与服务器数据版本不同，请刷新数据后重新修改！", MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                         Exit Function
                                     End If
@@ -57,7 +57,7 @@ Partial Public Class BasicItemEditorForm
         EventArg._ItemID = ItemID
         EventArg._ParentID = ParentID
         EventArg._EditMode = EditMode
-        EasyBase.IEventHandler._BasicBeforeSave(Me, EventArg)
+        IEventHandler._BasicBeforeSave(Me, EventArg)
         DataEditorForm = Nothing
         If EventArg.Cancel = True Then
             If CnnMain.TransBegined Then CnnMain.RollbackTrans()
@@ -70,14 +70,14 @@ Partial Public Class BasicItemEditorForm
 
         Dim strNodeKey As String, strSrcFilterText As String, strParentNodeKey As String, strOldCode As String, strName As String, strParentFullName As String, strTemp As String
         intParentIDRowIndex = GridX.FindRow("FParentID", 0, "SQLColumnName", False, True, True)
-        ParentID = Val(GridX.Item(intParentIDRowIndex, "SrcField", EasyGrid.BufferNameEnum.Current, True))
+        ParentID = Val(GridX.Item(intParentIDRowIndex, "SrcField", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
         If (Me.DataStyle = 1) Then
-            strSrcFilterText = GridX.Item(intParentIDRowIndex, "FilterField", EasyGrid.BufferNameEnum.Current, True)
+            strSrcFilterText = GridX.Item(intParentIDRowIndex, "FilterField", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
             strParentNodeKey = CnnMain.GetSingleValue("Select FNodeKey From " & Me.SQLTableName & " Where FID=" & ParentID)
-            If GridX.ItemState(intParentIDRowIndex, "Value", EasyGrid.BufferNameEnum.Current) = EasyGrid.ModifiedStateEnum.Modified Then
-                If strSrcFilterText <> GridX.ItemOriginal(intParentIDRowIndex, "FilterField", EasyGrid.BufferNameEnum.Current) AndAlso strSrcFilterText <> "" Then
-                    strNodeKey = GridX.Item(GridX.FindRow("FNodeKey", 0, "SQLColumnName", False, True, True), "Value", EasyGrid.BufferNameEnum.Current, True)
-                    If EditMode = OperateModeEnum.Modify Then
+            If GridX.ItemState(intParentIDRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.DataModified Then
+                If strSrcFilterText <> GridX.ItemOriginal(intParentIDRowIndex, "FilterField", EasyGrid.BufferNameEnum.PrimaryBuffer) AndAlso strSrcFilterText <> "" Then
+                    strNodeKey = GridX.Item(GridX.FindRow("FNodeKey", 0, "SQLColumnName", False, True, True), "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                    If EditMode = OperateModeEnum.Edit Then
                         If CnnMain.GetSingleValue("select count(*) from " & Me.SQLTableName & " Where FNodeKey like '" & strNodeKey & "%' And FNodeKey='" & strParentNodeKey & "'") > 0 Then
                             If CnnMain.TransBegined Then CnnMain.RollbackTrans()
                             MsgBox(EasyUser.GetLanguageText("Basic.FrmBasicClassNodeEdit.Prompt4", "不能将自身或下级组设为上级组！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
@@ -98,14 +98,14 @@ Partial Public Class BasicItemEditorForm
         intRow = GridX.FindRow("FCode", 0, "SQLColumnName", False, True, True)
         If (Me.DataStyle = 0) Then
             If (Me.CodeType = 0) Then
-                strCode = EasyUser.GetDBKey(SQLTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.String, IIf(Trim(GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)) = "", "自动", GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)), Format, "", False, True, EditMode, IIf(Trim(GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.Current)) <> "", GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.Current), GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)), "", "", "此代码已使用！")
+                strCode = EasyUser.GetDBKey(SQLTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.String, IIf(Trim(GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "", "自动", GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), Format, "", False, True, EditMode, IIf(Trim(GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer)) <> "", GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer), GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "", "", "此代码已使用！")
             Else
-                strCode = EasyUser.GetDBKey(SQLTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.String, IIf(Trim(GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)) = "", "自动", GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)), GridX.Item(intParentIDRowIndex, "FilterField", EasyGrid.BufferNameEnum.Current, True) & Format, "", False, False, EditMode, IIf(Trim(GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.Current)) <> "", GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.Current), GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)), "", "", "此代码已使用！")
+                strCode = EasyUser.GetDBKey(SQLTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.String, IIf(Trim(GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "", "自动", GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), GridX.Item(intParentIDRowIndex, "FilterField", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & Format, "", False, False, EditMode, IIf(Trim(GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer)) <> "", GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer), GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "", "", "此代码已使用！")
             End If
         Else
             strTemp = EasyFC.GetSubString(Format, ">", (Len(strParentNodeKey) / NodeKeyLength) + 1)
             If Trim(strTemp) = "" Then strTemp = "##"
-            strCode = EasyUser.GetDBKey(SQLTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.String, IIf(Trim(GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)) = "", "自动", GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)), strTemp, strSrcFilterText, False, False, EditMode, IIf(Trim(GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.Current)) <> "", GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.Current), GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True)), "", "", "此代码已使用！")
+            strCode = EasyUser.GetDBKey(SQLTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.String, IIf(Trim(GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "", "自动", GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), strTemp, strSrcFilterText, False, False, EditMode, IIf(Trim(GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer)) <> "", GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer), GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "", "", "此代码已使用！")
             If EditMode = OperateModeEnum.Add Then
                 strNodeKey = EasyUser.GetDBKey(SQLTableName, "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.String, "自动", StrDup(NodeKeyLength, "#"), strParentNodeKey, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", StrDup(NodeKeyLength, "0"), "此代码已使用！")
             End If
@@ -114,24 +114,24 @@ Partial Public Class BasicItemEditorForm
         If strCode = "" Then
             If CnnMain.TransBegined Then CnnMain.RollbackTrans()
             If Not RowItemIDGrid Is Nothing Then
-                RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
             End If
             Exit Function
         Else
-            GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True) = strCode
+            GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strCode
         End If
         CnnMain.Command.Parameters.Clear()
         For GridRow = 0 To PropPage.TabPages.Count - 1
             If TypeOf PropPage.TabPages(GridRow).Tag Is EasyGrid Then
                 With CType(PropPage.TabPages(GridRow).Tag, EasyGrid)
                     For intRowIndex = 0 To .Rows.Count - 1
-                        strName = LCase(Trim(.Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True)))
+                        strName = LCase(Trim(.Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         Select Case strName
                             Case "fmodifydate"
-                                strOldCode = .Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True)
-                                .Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True) = Strings.Format(EasyUser.GetServerDate, "yyyy-MM-dd HH:mm:ss")
+                                strOldCode = .Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                                .Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = Strings.Format(EasyUser.GetServerDate, "yyyy-MM-dd HH:mm:ss")
                             Case "fmodifiedby"
-                                .Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True) = EasyUser.GetLoginUserRealName
+                                .Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = EasyUser.GetLoginUserRealName
                         End Select
                         If CBool(GridRow = 0) Or (GridRow > 0 AndAlso _
                                 strName <> "fparentid" AndAlso strName <> "fid" AndAlso strName <> "fcode" AndAlso strName <> "fname" AndAlso _
@@ -140,49 +140,49 @@ Partial Public Class BasicItemEditorForm
                                 (Not CheckActive Or CBool(CheckActive AndAlso strName <> "fcheck"))) Then
                             If (strName <> "fid") And (strName <> "fcode") And (CBool(Me.DataStyle = 0) Or (CBool(Me.DataStyle = 1) AndAlso strName <> "fnodekey") And strName <> "ffullname") Then
                                 Dim strModifiedContent As String
-                                If Trim(.Item(intRowIndex, "SrcTable", EasyGrid.BufferNameEnum.Current, True)) = "" AndAlso .Cell(intRowIndex, "SrcField").Tag = "" Then
-                                    Select Case .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.Current, True)
+                                If Trim(.Item(intRowIndex, "SrcTable", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "" AndAlso .Cell(intRowIndex, "SrcField").Tag = "" Then
+                                    Select Case .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                         Case "日期"
-                                            strModifiedContent = IIf(Trim(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True)) <> "-  -", Trim(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True)), "")
+                                            strModifiedContent = IIf(Trim(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) <> "-  -", Trim(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "")
                                         Case "逻辑"
-                                            strModifiedContent = IIf(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True) = 1, 1, 0)
+                                            strModifiedContent = IIf(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1, 1, 0)
                                         Case "文本", "备注"
-                                            strModifiedContent = EasyFC.SQLEncode(Trim(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True)))
+                                            strModifiedContent = EasyFC.SQLEncode(Trim(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                                         Case "颜色"
-                                            strModifiedContent = Val(.Item(intRowIndex, "SrcField", EasyGrid.BufferNameEnum.Current, True))
+                                            strModifiedContent = Val(.Item(intRowIndex, "SrcField", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                         Case Else
-                                            strModifiedContent = EasyFC.SQLEncode(Trim(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current, True)))
+                                            strModifiedContent = EasyFC.SQLEncode(Trim(.Item(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                                     End Select
                                 Else
-                                    strModifiedContent = EasyFC.SQLEncode(Trim(.Item(intRowIndex, "SrcField", EasyGrid.BufferNameEnum.Current, True)))
-                                    If .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.Current, True) = "整数" AndAlso strModifiedContent = "0" Then strModifiedContent = ""
+                                    strModifiedContent = EasyFC.SQLEncode(Trim(.Item(intRowIndex, "SrcField", EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
+                                    If .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "整数" AndAlso strModifiedContent = "0" Then strModifiedContent = ""
                                 End If
-                                If .Item(intRowIndex, "MustInput", EasyGrid.BufferNameEnum.Current, True) = 1 AndAlso strModifiedContent = "" Then
+                                If .Item(intRowIndex, "MustInput", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1 AndAlso strModifiedContent = "" Then
                                     If CnnMain.TransBegined Then CnnMain.RollbackTrans()
-                                    MsgBox(.Item(intRowIndex, "Name", EasyGrid.BufferNameEnum.Current, True) & EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt4", "不可空！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                                    MsgBox(.Item(intRowIndex, "Name", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt4", "不可空！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                     .SetCellFocus(intRowIndex, "Value")
-                                    If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.Current, True) = "自动" Then
-                                        GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True) = "自动"
+                                    If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动" Then
+                                        GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动"
                                     End If
                                     If Not RowItemIDGrid Is Nothing Then
-                                        RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                                        RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
                                     End If
                                     Exit Function
                                 End If
                                 If EditMode = OperateModeEnum.Add Or UpdateType = 0 Then
-                                    Select Case .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.Current, True)
+                                    Select Case .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                         Case "日期"
                                             If strModifiedContent <> "" Then
-                                                strNames = strNames & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True)
+                                                strNames = strNames & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                                 strValues = strValues & ",'" & Strings.Format(CDate(strModifiedContent), "yyyy-MM-dd HH:mm:ss") & "'"
                                             End If
                                         Case "文档"
-                                            strNames = strNames & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True)
+                                            strNames = strNames & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                             Dim objDocument As Easy.Win.Input.EasyDocument = .Cell(intRowIndex, "Value").Tag
                                             Dim ParaX As Object, strValue As String
                                             If objDocument.DB_StoreType = 0 Then
-                                                strValues = strValues & ",@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True)
-                                                ParaX = CnnAccount.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True), SqlDbType.Image)
+                                                strValues = strValues & ",@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                                                ParaX = CnnAccount.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True), SqlDbType.Image)
                                                 If objDocument.Value(True) Is Nothing Then
                                                     ParaX.Value = DBNull.Value
                                                 Else
@@ -204,25 +204,25 @@ Partial Public Class BasicItemEditorForm
                                                 objDocument.StoreFileName = strValue
                                             End If
                                         Case Else
-                                            strDataMark = GetDataMark(.Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.Current, True))
+                                            strDataMark = GetDataMark(.Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                             If strDataMark = "" Then strModifiedContent = Val(strModifiedContent)
-                                            strNames = strNames & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True)
+                                            strNames = strNames & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                             strValues = strValues & "," & strDataMark & strModifiedContent & strDataMark
                                     End Select
-                                ElseIf .ItemState(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current) = EasyGrid.ModifiedStateEnum.Modified Then
-                                    Select Case .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.Current, True)
+                                ElseIf .ItemState(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.DataModified Then
+                                    Select Case .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                         Case "日期"
                                             If strModifiedContent <> "" Then
-                                                strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True) & "='" & EasyFC.SQLEncode(strModifiedContent) & "'"
+                                                strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "='" & EasyFC.SQLEncode(strModifiedContent) & "'"
                                             Else
-                                                strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True) & "=null"
+                                                strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "=null"
                                             End If
                                         Case "文档"
                                             Dim objDocument As Easy.Win.Input.EasyDocument = .Cell(intRowIndex, "Value").Tag
                                             Dim ParaX As Object, strValue As String
                                             If objDocument.DB_StoreType = 0 Then
-                                                strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True) & "=@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True)
-                                                ParaX = CnnAccount.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True), SqlDbType.Image)
+                                                strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "=@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                                                ParaX = CnnAccount.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True), SqlDbType.Image)
                                                 If objDocument.Value(True) Is Nothing Then
                                                     ParaX.Value = DBNull.Value
                                                 Else
@@ -240,13 +240,13 @@ Partial Public Class BasicItemEditorForm
                                                 Else
                                                     strValue = ""
                                                 End If
-                                                strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True) & "='" & EasyFC.SQLEncode(strValue) & "'"
+                                                strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "='" & EasyFC.SQLEncode(strValue) & "'"
                                                 objDocument.StoreFileName = strValue
                                             End If
                                         Case Else
-                                            strDataMark = GetDataMark(.Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.Current, True))
+                                            strDataMark = GetDataMark(.Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                             If strDataMark = "" Then strModifiedContent = Val(strModifiedContent)
-                                            strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.Current, True) & "=" & strDataMark & strModifiedContent & strDataMark
+                                            strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "=" & strDataMark & strModifiedContent & strDataMark
                                     End Select
                                 End If
                             End If
@@ -287,11 +287,11 @@ Partial Public Class BasicItemEditorForm
             End If
         Next
         If Me.Unique = False Then
-            If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.Current, True) = "自动" Then
-                GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True) = "自动"
+            If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动" Then
+                GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动"
             End If
             If Not RowItemIDGrid Is Nothing Then
-                RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
             End If
             Exit Function
         Else
@@ -299,11 +299,11 @@ Partial Public Class BasicItemEditorForm
                 If DataMustAtLeaf AndAlso (LCase(Me.GroupTableName) = "t_itemgroup" Or CnnMain.GetSingleValue("Select FDataStyle from t_ItemClass Where FSQLTableName='" & GroupTableName & "'") = 1) Then
                     If CnnMain.GetSingleValue("Select count(*) from " & Me.GroupTableName & " Where FParentID=" & Me.ParentID) > 0 Then
                         If CnnMain.TransBegined Then CnnMain.RollbackTrans()
-                        If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.Current, True) = "自动" Then
-                            GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True) = "自动"
+                        If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动" Then
+                            GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动"
                         End If
                         If Not RowItemIDGrid Is Nothing Then
-                            RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                            RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
                         End If
                         MsgBox(EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt5", "指定上级组不是最末子节点，不能保存！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                         Exit Function
@@ -311,9 +311,9 @@ Partial Public Class BasicItemEditorForm
                         If Me.GroupLevels > 0 Then
                             If CnnMain.GetSingleValue("Select len(FNodeKey)/" & Me.NodeKeyLength & " from " & Me.GroupTableName & " Where FID=" & Me.ParentID) <> Me.GroupLevels Then
                                 If CnnMain.TransBegined Then CnnMain.RollbackTrans()
-                                GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True) = GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.Current, True)
+                                GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                 If Not RowItemIDGrid Is Nothing Then
-                                    RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                                    RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
                                 End If
                                 MsgBox(EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt6", "数据必须属于第") & GroupLevels & EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt7", "级组别上！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                 Exit Function
@@ -327,9 +327,9 @@ Partial Public Class BasicItemEditorForm
             End If
             Dim intRow2 As Integer
             intRow2 = GridX.FindRow("FName", 0, "SQLColumnName", False, True, True)
-            strName = GridX.Item(intRow2, "Value", EasyGrid.BufferNameEnum.Current, True)
+            strName = GridX.Item(intRow2, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
             If EditMode = OperateModeEnum.Add Then
-                ItemID = Val(EasyUser.GetDBKey("t_Item", "FID", Easy.Win.EasyUser.DBKeyDataType.Number, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！"))
+                ItemID = Val(EasyUser.GetDBKey("t_Item", "FID", Easy.Win.EasyUser.DBKeyDataType.Numeric, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！"))
                 If ItemID = 0 Then
                     If CnnMain.TransBegined Then CnnMain.RollbackTrans()
                     Exit Function
@@ -337,7 +337,7 @@ Partial Public Class BasicItemEditorForm
             End If
             Try
                 Dim strWriteThisField As String
-                If EditMode = OperateModeEnum.Modify AndAlso UpdateType = 0 Then
+                If EditMode = OperateModeEnum.Edit AndAlso UpdateType = 0 Then
                     If RecordViewProtect = 2 Then strWriteThisField = CnnMain.GetSingleValue("Select isnull(FViewableUsers,'') from " & Me.SQLTableName & " Where FID=" & Me.ItemID)
                     CnnMain.Execute("Delete from t_Item Where FID=" & Me.ItemID)
                     CnnMain.Execute("Delete from " & Me.SQLTableName & " Where FID=" & Me.ItemID)
@@ -346,8 +346,8 @@ Partial Public Class BasicItemEditorForm
                 End If
                 If EditMode = OperateModeEnum.Add Or UpdateType = 0 Then
                     Dim boolDisabled As Short, boolChecked As Short
-                    boolDisabled = GridX.Item(GridX.FindRow("FDisabled", 0, "SQLColumnName", False, True, True), "Value", EasyGrid.BufferNameEnum.Current, True)
-                    If Me.CheckActive = True Then boolChecked = GridX.Item(GridX.FindRow("FCheck", 0, "SQLColumnName", False, True, True), "Value", EasyGrid.BufferNameEnum.Current, True)
+                    boolDisabled = GridX.Item(GridX.FindRow("FDisabled", 0, "SQLColumnName", False, True, True), "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                    If Me.CheckActive = True Then boolChecked = GridX.Item(GridX.FindRow("FCheck", 0, "SQLColumnName", False, True, True), "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                     If Me.DataStyle = 0 Then
                         CnnMain.Execute("Insert into t_Item(FItemClassID,FParentID,FID,FCode,FName,FFullName,FDetail,FDisabled" & IIf(Me.CheckActive = True, ",FCheck", "") & IIf(RecordViewProtect = 2, ",FViewableUsers", "") & ")" & "Values('" & ItemClassID & "'," & ParentID & "," & ItemID & ",'" & EasyFC.SQLEncode(strCode) & "','" & EasyFC.SQLEncode(strName) & "','" & EasyFC.SQLEncode(strName) & "',1," & boolDisabled & IIf(Me.CheckActive = True, "," & boolChecked, "") & IIf(RecordViewProtect = 2, ",'" & strWriteThisField & "'", "") & ")")
                         CnnMain.Execute("Insert into " & Me.SQLTableName & "(FID,FCode" & strNames & IIf(RecordViewProtect = 2, ",FViewableUsers", "") & ")" & "Values(" & ItemID & ",'" & EasyFC.SQLEncode(strCode) & "'" & strValues & IIf(RecordViewProtect = 2, ",'" & strWriteThisField & "'", "") & ")")
@@ -365,23 +365,23 @@ Partial Public Class BasicItemEditorForm
                         CnnMain.Execute("Update " & SQLTableName & " Set FCode='" & EasyFC.SQLEncode(strCode) & "'" & strSetKeyWord & " Where FID=" & ItemID)
                     End If
                 End If
-                If DataStyle = 1 And EditMode = OperateModeEnum.Modify Then
-                    If GridX.ItemState(intParentIDRowIndex, "Value", EasyGrid.BufferNameEnum.Current) = EasyGrid.ModifiedStateEnum.Modified AndAlso UpdateNodeKey(SQLTableName, ItemID, strParentNodeKey, NodeKeyLength) = False Then
+                If DataStyle = 1 And EditMode = OperateModeEnum.Edit Then
+                    If GridX.ItemState(intParentIDRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.DataModified AndAlso UpdateNodeKey(SQLTableName, ItemID, strParentNodeKey, NodeKeyLength) = False Then
                         If CnnMain.TransBegined Then CnnMain.RollbackTrans()
-                        GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True) = GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.Current, True)
+                        GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                         If Not RowItemIDGrid Is Nothing Then
-                            RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                            RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
                         End If
                         Exit Function
                     Else
-                        If GridX.ItemState(intParentIDRowIndex, "Value", EasyGrid.BufferNameEnum.Current) = EasyGrid.ModifiedStateEnum.Modified Or GridX.ItemState(intRow2, "Value", EasyGrid.BufferNameEnum.Current) = EasyGrid.ModifiedStateEnum.Modified Then
+                        If GridX.ItemState(intParentIDRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.DataModified Or GridX.ItemState(intRow2, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.DataModified Then
                             If UpdateFullName(SQLTableName, ItemID, strParentFullName & IIf(ParentID > 0, "\", "") & strName) = False Then
                                 CnnMain.RollbackTrans()
-                                If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.Current, True) = "自动" Then
-                                    GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.Current, True) = "自动"
+                                If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动" Then
+                                    GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动"
                                 End If
                                 If Not RowItemIDGrid Is Nothing Then
-                                    RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                                    RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
                                 End If
                                 Exit Function
                             End If
@@ -395,14 +395,14 @@ Partial Public Class BasicItemEditorForm
                 AfterSaveArg._ItemID = ItemID
                 AfterSaveArg._ParentID = ParentID
                 AfterSaveArg._EditMode = EditMode
-                EasyBase.IEventHandler._BasicAfterSave(Me, AfterSaveArg)
+                IEventHandler._BasicAfterSave(Me, AfterSaveArg)
                 AfterSaveEditor = Nothing
                 If AfterSaveArg.Cancel = False Then
                     For GridRow = 0 To PropPage.TabPages.Count - 1
                         If TypeOf PropPage.TabPages(GridRow).Tag Is EasyGrid Then
                             With CType(PropPage.TabPages(GridRow).Tag, EasyGrid)
                                 For intRowIndex = 0 To .Rows.Count - 1
-                                    If .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.Current, True) = "文档" Then
+                                    If .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "文档" Then
                                         Dim objDocument As Easy.Win.Input.EasyDocument = .Cell(intRowIndex, "Value").Tag
                                         If objDocument.DB_StoreType = 1 Then
                                             If objDocument.StoreFileName <> "" Then
@@ -446,7 +446,7 @@ Partial Public Class BasicItemEditorForm
                     If CnnMain.TransBegined = True Then
                         CnnMain.CommitTrans()
                     End If
-                    GridX.Item(GridX.FindRow("FID", 0, "SQLColumnName", False, True, True), "Value", EasyGrid.BufferNameEnum.Current, True) = ItemID
+                    GridX.Item(GridX.FindRow("FID", 0, "SQLColumnName", False, True, True), "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = ItemID
                     TabPage1.Tag = strName & EasyUser.GetLanguageText("Basic.BasicItemEditorForm.String1", "的属性")
                     TabPage1.Text = TabPage1.Tag
                     If EditMode = OperateModeEnum.Add Then
@@ -454,7 +454,7 @@ Partial Public Class BasicItemEditorForm
                         If Not Me.RecLocateGrid Is Nothing Then
                             Me.RecLocateGrid.RetrieveRow(Me.RecLocateGrid.Rows.Insert, SQLTableName & ".FID", ItemID)
                         End If
-                        EditMode = OperateModeEnum.Modify
+                        EditMode = OperateModeEnum.Edit
                     Else
                         EasyUser.WriteOperateLog("修改" & ClassName & "：" & strName & "，内码：" & ItemID, 0)
                         If Not Me.RecLocateGrid Is Nothing Then Me.RecLocateGrid.RetrieveRow(Me.RecLocateGrid.Row, SQLTableName & ".FID", ItemID)
@@ -467,7 +467,7 @@ Partial Public Class BasicItemEditorForm
                             With CType(PropPage.TabPages(GridRow).Tag, EasyGrid)
                                 .AllowEditing = Me.Editable
                                 For intRowIndex = 0 To .Rows.Count - 1
-                                    .ItemState(intRowIndex, "Value", EasyGrid.BufferNameEnum.Current) = EasyGrid.ModifiedStateEnum.UnModified
+                                    .ItemState(intRowIndex, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.NotModified
                                 Next
                             End With
                         End If
@@ -477,7 +477,7 @@ Partial Public Class BasicItemEditorForm
                         CnnMain.RollbackTrans()
                     End If
                     If Not RowItemIDGrid Is Nothing Then
-                        RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                        RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
                     End If
                 End If
                 AfterSaveArg = Nothing
@@ -485,7 +485,7 @@ Partial Public Class BasicItemEditorForm
             Catch ex As Exception
                 If CnnMain.TransBegined Then CnnMain.RollbackTrans()
                 If Not RowItemIDGrid Is Nothing Then
-                    RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.Current, True) = strOldCode
+                    RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = strOldCode
                 End If
                 MsgBox("保存记录失败，信息：" & ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             Finally

@@ -93,7 +93,7 @@ Partial Public Class BasicItemEditorForm
         ' without a query.
         If strSource = "" Then Exit Function
 
-        If EditMode = OperateModeEnum.AddNewMode Then
+        If EditMode = OperateModeEnum.Add Then
             strSource = "select Count(*) As Exist from " & SQLTableName & " Where " & strSource
         Else
             ' When editing, the record's own row is excluded so saving it unchanged is not
@@ -188,7 +188,7 @@ Partial Public Class BasicItemEditorForm
         ' CnnMain.
         If CnnAccount IsNot CnnMain Then MsgBox(EasyUser.GetLanguageText("HisAccountPrompt", "当前帐套是历史帐套，不能修改数据！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) : Exit Sub
 
-        If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.AddOperate, False, True, 0) Then Exit Sub
+        If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.Add, False, True, 0) Then Exit Sub
         If TypeOf PropPage.SelectedTab.Tag Is EasyGrid Then CType(PropPage.SelectedTab.Tag, EasyGrid).FinishEditing()
         ' Unsaved changes must be saved or discarded first; declining the prompt cancels the add.
         If cmdSave.Enabled Then If Not AskSaveData() Then Exit Sub
@@ -207,7 +207,7 @@ Partial Public Class BasicItemEditorForm
     Private Sub cmdNewCopy_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdNewCopy.Click
         If CnnAccount IsNot CnnMain Then MsgBox(EasyUser.GetLanguageText("HisAccountPrompt", "当前帐套是历史帐套，不能修改数据！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) : Exit Sub
 
-        If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.AddOperate, False, True, 0) Then Exit Sub
+        If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.Add, False, True, 0) Then Exit Sub
         If TypeOf PropPage.SelectedTab.Tag Is EasyGrid Then CType(PropPage.SelectedTab.Tag, EasyGrid).FinishEditing()
         If cmdSave.Enabled Then If Not AskSaveData() Then Exit Sub
 

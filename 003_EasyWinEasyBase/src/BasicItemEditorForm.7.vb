@@ -30,9 +30,9 @@ Partial Public Class BasicItemEditorForm
                                 ColDef = PropPage.TabPages.Item(FieldCount).Tag
                                 Dim i As Integer
                                 For i = 0 To ColDef.Rows.Count - 1
-                                    If LCase(ColDef.Item(i, "SQLColumnName", EasyGrid.BufferNameEnum.Current)) = LCase(ItemName) Then
+                                    If LCase(ColDef.Item(i, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer)) = LCase(ItemName) Then
                                         fFound = True
-                                        DataType = ColDef.Item(i, "DataType", EasyGrid.BufferNameEnum.Current)
+                                        DataType = ColDef.Item(i, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer)
                                         Exit For
                                     End If
                                 Next
@@ -92,9 +92,9 @@ Partial Public Class BasicItemEditorForm
                         If TypeOf PropPage.TabPages.Item(K).Tag Is EasyGrid Then
                             ColDef = PropPage.TabPages.Item(K).Tag
                             For J = 0 To ColDef.Rows.Count - 1
-                                If LCase(ColDef.Item(J, "SQLColumnName", EasyGrid.BufferNameEnum.Current)) = LCase(ItemName) Then
+                                If LCase(ColDef.Item(J, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer)) = LCase(ItemName) Then
                                     fIsFound = True
-                                    DataType = ColDef.Item(J, "DataType", EasyGrid.BufferNameEnum.Current)
+                                    DataType = ColDef.Item(J, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer)
                                     Exit For
                                 End If
                             Next

@@ -56,7 +56,7 @@ Partial Public Class BasicItemEditorForm
                     ' SrcField tag is set to the stored FilterField key before the display text is
                     ' loaded.
                     If Not Editor.Validation Then Editor.Field(EasyFC.GetSubString(Grid.Cell(Grid.Row, "SrcField").Tag, "|", 2)) = Grid.Item(Grid.Row, "FilterField")
-                    Editor.Text(False) = Grid.Item(Grid.Row, "FilterField")
+                    Editor.Text = Grid.Item(Grid.Row, "FilterField")
                     Grid.Item(Grid.Row, "Value", , False) = Editor.Text
                 ElseIf Not TypeOf (Editor) Is EasyDocument Then
                     Editor.Text = Grid.Item(Grid.Row, "Value")

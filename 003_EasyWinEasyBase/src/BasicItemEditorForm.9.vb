@@ -19,8 +19,8 @@ Partial Public Class BasicItemEditorForm
         ' is split on "|", and part 2 names the source field.
         If LCase(Strings.Left(sender.SourceString, 5)) <> "list:" Then
             MyGrid = PropPage.SelectedTab.Tag
-            MyGrid(MyGrid.Row, "SrcField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "SrcField").Tag, "|", 2))
-            MyGrid(MyGrid.Row, "FilterField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "FilterField").Tag, "|", 2))
+            MyGrid.Item(MyGrid.Row, "SrcField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "SrcField").Tag, "|", 2))
+            MyGrid.Item(MyGrid.Row, "FilterField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "FilterField").Tag, "|", 2))
 
             MyDisplayField = EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "DisplayField").Tag, "|", 3)
             If MyDisplayField = "" Then
@@ -42,9 +42,9 @@ Partial Public Class BasicItemEditorForm
             MyGrid = Nothing
         ElseIf sender.Cols.Count > 1 Then
             MyGrid = PropPage.SelectedTab.Tag
-            MyGrid(MyGrid.Row, "SrcField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "SrcField").Tag, "|", 2))
-            MyGrid(MyGrid.Row, "FilterField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "FilterField").Tag, "|", 2))
-            MyGrid(MyGrid.Row, "DisplayField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "DisplayField").Tag, "|", 2))
+            MyGrid.Item(MyGrid.Row, "SrcField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "SrcField").Tag, "|", 2))
+            MyGrid.Item(MyGrid.Row, "FilterField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "FilterField").Tag, "|", 2))
+            MyGrid.Item(MyGrid.Row, "DisplayField") = sender.Field(EasyFC.GetSubString(MyGrid.Cell(MyGrid.Row, "DisplayField").Tag, "|", 2))
             MyGrid.Item(MyGrid.Row, "Value") = MyGrid.Item(MyGrid.Row, "DisplayField")
             MyGrid = Nothing
         End If
@@ -66,10 +66,10 @@ Partial Public Class BasicItemEditorForm
 
         ' Item groups are chosen with NodeKeySelect against this form's own table, not the row's
         ' SrcTable.
-        If LCase(CType(PropPage.SelectedTab.Tag, EasyGrid)(, "SrcTable", 0)) = "t_itemgroup" Then
+        If LCase(CType(PropPage.SelectedTab.Tag, EasyGrid).Item(, "SrcTable", 0)) = "t_itemgroup" Then
             dt = NodeKeySelect(SQLTableName, DataMustAtLeaf, True, False)
         Else
-            If LCase(CType(PropPage.SelectedTab.Tag, EasyGrid)(, "SrcTable", 0)) = "t_submessage" Then
+            If LCase(CType(PropPage.SelectedTab.Tag, EasyGrid).Item(, "SrcTable", 0)) = "t_submessage" Then
                 ' Quotes are doubled before the value goes into the SQL string. When the type is
                 ' not visible, no selector is shown.
                 If Not CnnMain.GetSingleValue("Select FVisible from t_SubMesType Where FTypeID='" + Replace(GetFilterValueFromSQLWhere(sender.DB_AttachFilter, "FTypeID"), "'", "''") + "'") Then
@@ -77,12 +77,12 @@ Partial Public Class BasicItemEditorForm
                 End If
             Else
                 ' When the item class is not visible, no selector is shown.
-                If Not CnnMain.GetSingleValue("Select FVisible from t_ItemClass Where FSQLTableName='" & Replace(CType(PropPage.SelectedTab.Tag, EasyGrid)(, "SrcTable", 0) & "", "'", "''") & "'") Then
+                If Not CnnMain.GetSingleValue("Select FVisible from t_ItemClass Where FSQLTableName='" & Replace(CType(PropPage.SelectedTab.Tag, EasyGrid).Item(, "SrcTable", 0) & "", "'", "''") & "'") Then
                     Exit Sub
                 End If
             End If
 
-            dt = BaseSelect(CType(PropPage.SelectedTab.Tag, EasyGrid)(, "SrcTable", 0), sender.DB_FilterAttachFilter, sender.DB_FilterTempAttachFilter, False, sender.Text, True, FormShowConstants.Modal, Nothing, RetrieveAtOpenEnum.No, Nothing, Nothing, FormBorderStyle.Sizable, True, True, Nothing, True)
+            dt = BaseSelect(CType(PropPage.SelectedTab.Tag, EasyGrid).Item(, "SrcTable", 0), sender.DB_FilterAttachFilter, sender.DB_FilterTempAttachFilter, False, sender.Text, True, FormShowConstants.vbModal, Nothing, RetrieveAtOpenEnum.NoRetrieve, Nothing, Nothing, FormBorderStyle.Sizable, True, True, Nothing, True)
         End If
         ' Only the first returned row is used. A Nothing or empty result leaves the value
         ' unchanged.
@@ -170,7 +170,7 @@ Partial Public Class BasicItemEditorForm
         If NewItemID > 0 Then
             ' The lock on the record being left is released before the next one is read. This
             ' happens only in Modify mode for a saved record, since ItemID 0 is a new one.
-            If EditMode = OperateModeEnum.Modify AndAlso ItemID > 0 Then
+            If EditMode = OperateModeEnum.Edit AndAlso ItemID > 0 Then
                 EasyUser.UnLockData(SQLTableName, ItemID)
             End If
             ' The locating grid scrolls only when ReadData succeeds.
@@ -184,7 +184,7 @@ Partial Public Class BasicItemEditorForm
 
         NewItemID = GetItemID("Prior")
         If NewItemID > 0 Then
-            If EditMode = OperateModeEnum.Modify AndAlso ItemID > 0 Then
+            If EditMode = OperateModeEnum.Edit AndAlso ItemID > 0 Then
                 EasyUser.UnLockData(SQLTableName, ItemID)
             End If
             If ReadData(NewItemID) Then If Not RecLocateGrid Is Nothing Then RecLocateGrid.ScrollToRow(_NewRow)
@@ -196,7 +196,7 @@ Partial Public Class BasicItemEditorForm
 
         NewItemID = GetItemID("Next")
         If NewItemID > 0 Then
-            If EditMode = OperateModeEnum.Modify AndAlso ItemID > 0 Then
+            If EditMode = OperateModeEnum.Edit AndAlso ItemID > 0 Then
                 EasyUser.UnLockData(SQLTableName, ItemID)
             End If
             If ReadData(NewItemID) Then If Not RecLocateGrid Is Nothing Then RecLocateGrid.ScrollToRow(_NewRow)
@@ -208,7 +208,7 @@ Partial Public Class BasicItemEditorForm
 
         NewItemID = GetItemID("End")
         If NewItemID > 0 Then
-            If EditMode = OperateModeEnum.Modify AndAlso ItemID > 0 Then
+            If EditMode = OperateModeEnum.Edit AndAlso ItemID > 0 Then
                 EasyUser.UnLockData(SQLTableName, ItemID)
             End If
             If ReadData(NewItemID) Then If Not RecLocateGrid Is Nothing Then RecLocateGrid.ScrollToRow(_NewRow)

@@ -496,7 +496,7 @@ Partial Public Class BasicItemEditorFreeForm
         Me.DataWindow1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DataWindow1.FixedAttachFilter = Nothing
         Me.DataWindow1.Location = New System.Drawing.Point(0, 41)
-        Me.DataWindow1.Modification = CType(0, Easy.Win.MiriBex.ModificationEnum)
+        Me.DataWindow1.Modification = CType(0, Easy.Win.EasyGrid.ModificationEnum)
         Me.DataWindow1.Name = "DataWindow1"
         Me.DataWindow1.Size = New System.Drawing.Size(918, 528)
         Me.DataWindow1.TabIndex = 0

@@ -382,7 +382,7 @@ Partial Public Class BasicItemEditorFreeForm
             .ToolTipText = EasyUser.GetLanguageText("Basic.frmBasicItemEditFreeForm.ToolBar.cmdNew.ToolTipText", "新增(Ctrl+A)")
         End With
         Me.Text = DataWindow1.TemplateName & "—" & EasyUser.GetLanguageText("Basic.frmBasicItemEditFreeForm.StringFolder.String1", "新增")
-        DataWindow1.SetOperateMode(OperateModeEnum.View)
+        DataWindow1.SetOperateMode(OperateModeEnum.Brow)
         If DataWindow1.AddNew() Then
             If DataWindow1.Grids.Count > 0 Then
                 cmdAddRow.Enabled = True
@@ -408,7 +408,7 @@ Partial Public Class BasicItemEditorFreeForm
             For Each Grid In DataWindow1.Grids
                 ' Drop the blank Insert row added for editing so the copy does not carry an empty
                 ' line. It is added back below only if the grid ends up empty.
-                If Grid.Rows.Count > 0 AndAlso Grid.DB_EditDefaultRows >= 0 AndAlso Grid.ItemState(Grid.Rows.Count - 1) = EasyGrid.ModifiedStateEnum.Insert Then
+                If Grid.Rows.Count > 0 AndAlso Grid.DB_EditDefaultRows >= 0 AndAlso Grid.ItemState(Grid.Rows.Count - 1) = EasyGrid.ModifiedStateEnum.NewModified Then
                     Grid.Rows.Delete(Grid.Rows.Count - 1)
                 End If
             Next
@@ -418,7 +418,7 @@ Partial Public Class BasicItemEditorFreeForm
                 .ToolTipText = EasyUser.GetLanguageText("Basic.frmBasicItemEditFreeForm.ToolBar.cmdNewCopy.ToolTipText", "复制新增(Ctrl+A)")
             End With
             Me.Text = DataWindow1.TemplateName & "—" & EasyUser.GetLanguageText("Basic.frmBasicItemEditFreeForm.StringFolder.String1", "新增")
-            DataWindow1.SetOperateMode(OperateModeEnum.View)
+            DataWindow1.SetOperateMode(OperateModeEnum.Brow)
             If DataWindow1.AddNew(True) Then
                 ' .Count here is DataWindow1.Grids.Count from the outer With, because the inner
                 ' With cmdAdd has already ended.
@@ -482,7 +482,7 @@ Partial Public Class BasicItemEditorFreeForm
             EasyUser.UnLockData(DataWindow1.UpdateTableName, DataWindow1.CurDataID)
         End If
         DataWindow1.SetReadOnly(True)
-        DataWindow1.SetOperateMode(OperateModeEnum.View)
+        DataWindow1.SetOperateMode(OperateModeEnum.Brow)
         DataWindow1.MoveToRecord(GetItemID("Top"))
         If Not RecLocateGrid Is Nothing Then
             ' Keeps the list grid's selection on the record now shown.
@@ -508,7 +508,7 @@ Partial Public Class BasicItemEditorFreeForm
         ' At either end GetItemID returns 0 after its message, and the current record stays shown.
         If ItemID > 0 Then
             DataWindow1.SetReadOnly(True)
-            DataWindow1.SetOperateMode(OperateModeEnum.View)
+            DataWindow1.SetOperateMode(OperateModeEnum.Brow)
             DataWindow1.MoveToRecord(ItemID)
         End If
         If Not RecLocateGrid Is Nothing Then
@@ -533,7 +533,7 @@ Partial Public Class BasicItemEditorFreeForm
         Dim ItemID As Integer = GetItemID("Next")
         If ItemID > 0 Then
             DataWindow1.SetReadOnly(True)
-            DataWindow1.SetOperateMode(OperateModeEnum.View)
+            DataWindow1.SetOperateMode(OperateModeEnum.Brow)
             DataWindow1.MoveToRecord(ItemID)
         End If
         If Not RecLocateGrid Is Nothing Then
@@ -555,7 +555,7 @@ Partial Public Class BasicItemEditorFreeForm
             EasyUser.UnLockData(DataWindow1.UpdateTableName, DataWindow1.CurDataID)
         End If
         DataWindow1.SetReadOnly(True)
-        DataWindow1.SetOperateMode(OperateModeEnum.View)
+        DataWindow1.SetOperateMode(OperateModeEnum.Brow)
         DataWindow1.MoveToRecord(GetItemID("End"))
         If Not RecLocateGrid Is Nothing Then
             RecLocateGrid.ScrollToRow(_NewRow)
@@ -624,7 +624,7 @@ Partial Public Class BasicItemEditorFreeForm
                 Case "End"
                     _NewRow = RecLocateGrid.Rows.Count - 1
             End Select
-            ItemID = RecLocateGrid(_NewRow, "FID")
+            ItemID = RecLocateGrid.Item(_NewRow, "FID")
         End If
         Return ItemID
     End Function
@@ -761,7 +761,7 @@ Partial Public Class BasicItemEditorFreeForm
                 Next
             End If
         Else
-            DataWindow1.SetOperateMode(OperateModeEnum.View)
+            DataWindow1.SetOperateMode(OperateModeEnum.Brow)
             cmdAddRow.Enabled = False
             cmdDeleteRow.Enabled = False
             cmdInsertRow.Enabled = False
@@ -895,7 +895,7 @@ Partial Public Class BasicItemEditorFreeForm
                 Dim Grid As EasyGrid
                 Dim GridName As String
                 For Each P In InitParas
-                    If P.ParaType = Easy.Win.EasyWhere.InitParaType.BaseItemValue Then
+                    If P.ParaType = Easy.Win.EasyWhere.InitParaType.BaseField Then
                         DataWindow1.BaseItemValue(P.FieldName) = P.Value
                     Else
                         ' FieldName "grid.Lines" and "Lines" both name grid Lines, and the prefix
@@ -954,7 +954,7 @@ Partial Public Class BasicItemEditorFreeForm
 
     Private Sub cmdPreview_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdPreview.Click
         ' A new unsaved record has nothing to print.
-        If DataWindow1.OperateMode = OperateModeEnum.AddNew Then
+        If DataWindow1.OperateMode = OperateModeEnum.Add Then
             MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemEditFreeForm.StringFolder.Prompt2", "请先保存数据！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             Exit Sub
         End If
@@ -973,7 +973,7 @@ Partial Public Class BasicItemEditorFreeForm
     End Sub
 
     Private Sub cmdPrint_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdPrint.Click
-        If DataWindow1.OperateMode = OperateModeEnum.AddNew Then
+        If DataWindow1.OperateMode = OperateModeEnum.Add Then
             MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemEditFreeForm.StringFolder.Prompt2", "请先保存数据！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             Exit Sub
         End If
@@ -989,7 +989,7 @@ Partial Public Class BasicItemEditorFreeForm
     End Sub
 
     Private Sub cmdBatchPrint_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdBatchPrint.Click
-        If DataWindow1.OperateMode = OperateModeEnum.AddNew Then
+        If DataWindow1.OperateMode = OperateModeEnum.Add Then
             MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemEditFreeForm.StringFolder.Prompt2", "请先保存数据！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             Exit Sub
         End If
@@ -1123,7 +1123,7 @@ Partial Public Class BasicItemEditorFreeForm
                 cmdSave.Enabled = False
             End If
         End If
-        If EasyWhere.GetWhere(Me.DataWindow1.TemplateID, Easy.Win.EasyWhere.QueryTypeEnum.Locate, FilterParameters) Then
+        If EasyWhere.GetWhere(Me.DataWindow1.TemplateID, Easy.Win.EasyWhere.QueryTypeEnum.Basic, FilterParameters) Then
             ' The first matching FID is shown. The conditions are kept in FilterParameters and
             ' passed back to GetWhere on the next Locate.
             Dim ItemID As Integer = CnnMain.GetSingleValue("Select top 1 FID from " & DataWindow1.UpdateTableName & IIf(EasyWhere.WhereString = "", "", " Where " & EasyWhere.WhereString))
@@ -1134,7 +1134,7 @@ Partial Public Class BasicItemEditorFreeForm
                 End If
                 stbState.Text = EasyUser.GetLanguageText("Basic.frmBasicItemEditFreeForm.StatusBar.stbState3", "正在读取数据") & "..."
                 DataWindow1.SetReadOnly(True)
-                DataWindow1.SetOperateMode(OperateModeEnum.View)
+                DataWindow1.SetOperateMode(OperateModeEnum.Brow)
                 DataWindow1.MoveToRecord(ItemID)
                 If Not RecLocateGrid Is Nothing Then
                     ' The list scrolls only if the found record is in it.

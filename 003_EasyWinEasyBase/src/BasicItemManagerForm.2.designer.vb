@@ -667,7 +667,7 @@ Partial Class BasicItemManagerForm
         Me.FastFilter1.Name = "FastFilter1"
         Me.FastFilter1.Parameters = Nothing
         Me.FastFilter1.QueryID = Nothing
-        Me.FastFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.eInPutProperty
+        Me.FastFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Basic
         Me.FastFilter1.Size = New System.Drawing.Size(821, 21)
         Me.FastFilter1.TabIndex = 0
         '

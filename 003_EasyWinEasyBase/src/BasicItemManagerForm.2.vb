@@ -51,7 +51,7 @@ Partial Public Class BasicItemManagerForm
             Dim dRow As DataRow = ModMain.CnnMain.GetSingleRow("Select FFilterSQL,FFilterDesc,FOrderBySQL from t_filterexpand where FProjID='" & EasyFC.SQLEncode(FilterProjID) & "'")
             If Not dRow Is Nothing Then
                 If Not FilterParameters Is Nothing Then
-                    AttachFilterDesc = ModMain.EasyWhere.SetParametersForProj(Win.EasyWhere.QueryTypeEnum.ByExpand, ItemClassID, "", FilterProjID, FilterParameters, FastFilter1.FilterParaDescFormat, AttachFilterSQL, "")
+                    AttachFilterDesc = ModMain.EasyWhere.SetParametersForProj(Win.EasyWhere.QueryTypeEnum.Basic, ItemClassID, "", FilterProjID, FilterParameters, FastFilter1.FilterParaDescFormat, AttachFilterSQL, "")
                     ' After the project's values are applied, the fast filter's custom where,
                     ' order-by and having strings are reset to empty.
                     FastFilter1.SetValues()
@@ -407,7 +407,7 @@ Partial Public Class BasicItemManagerForm
         If UnDoDefault(sender.Name) Then Exit Sub
         ' Edit acts on the current row, so an empty grid does nothing.
         If Grid.Rows.Count > 0 Then
-            BasicItemEdit(ItemClassID, Grid(Nothing, "FID"), Grid, False)
+            BasicItemEdit(ItemClassID, Grid.Item(Nothing, "FID"), Grid, False)
         End If
     End Sub
 End Class

@@ -41,7 +41,7 @@ Partial Public Class BasicItemManagerForm
 		ElseIf n > 1 Then
 			' Class-level permission is checked once, before confirming the batch. The single-row
 			' branch makes no such call here.
-			If Not EasyUser.CheckEnabledBasicClass(ItemClassID, EasyUser.Operate1Enum.Delete) Then Exit Sub
+			If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Easy.Win.EasyUser.Operate1Enum.Delete) Then Exit Sub
             If MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemManager.Prompt1", "确定删除选定的") & ItemClassName & "？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                 BatchProcessing = True
                 CancelBatchProcess = False
@@ -126,7 +126,7 @@ Partial Public Class BasicItemManagerForm
 				SetEditMenu()
 			End If
 		ElseIf n > 1 Then	'禁用多行
-			If Not EasyUser.CheckEnabledBasicClass(ItemClassID, EasyUser.Operate1Enum.Disable) Then Exit Sub
+			If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Easy.Win.EasyUser.Operate1Enum.LogicDelete) Then Exit Sub
             If MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemManager.Prompt4", "确定禁用选定的") & ItemClassName & "？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                 BatchProcessing = True
                 CancelBatchProcess = False
@@ -209,7 +209,7 @@ Partial Public Class BasicItemManagerForm
 		ElseIf n > 1 Then
 			' Re-enabling several rows is gated by the Disable permission, the same one used for
 			' disabling.
-			If Not EasyUser.CheckEnabledBasicClass(ItemClassID, EasyUser.Operate1Enum.Disable) Then Exit Sub
+			If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Easy.Win.EasyUser.Operate1Enum.LogicDelete) Then Exit Sub
             If MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemManager.Prompt6", "确定启用选定的") & ItemClassName & "？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                 BatchProcessing = True
                 CancelBatchProcess = False
@@ -278,7 +278,7 @@ Partial Public Class BasicItemManagerForm
 			End If
         '审批多行
 		ElseIf n > 1 Then
-			If Not EasyUser.CheckEnabledBasicClass(ItemClassID, EasyUser.Operate1Enum.Check) Then Exit Sub
+			If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Easy.Win.EasyUser.Operate1Enum.Check) Then Exit Sub
             If MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemManager.Prompt8", "确定审批选定的") & ItemClassName & "？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                 BatchProcessing = True
                 CancelBatchProcess = False

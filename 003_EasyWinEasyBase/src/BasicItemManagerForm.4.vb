@@ -29,21 +29,21 @@ Partial Public Class BasicItemManagerForm
         ' With no selected row outside Row mode, neither branch runs.
         If K = 1 Or Grid.SelectionMode = C1.Win.C1FlexGrid.SelectionModeEnum.Row Then
             If MsgBox(EasyUser.GetLanguageText("Basic.frmBase.Prompt6", "确定反审批") & """" & _
-                Grid.Item(FieldName:="FName") & """？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, _
+                Grid.Item(Col:="FName") & """？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, _
                 EasyUser.GetLanguageText("MsgBoxTitle", "提示")) <> MsgBoxResult.Yes Then
                 Exit Sub
             End If
-            If BasicItemUnCheck(ItemClassID, Grid.Item(FieldName:="FID")) Then
+            If BasicItemUnCheck(ItemClassID, Grid.Item(Col:="FID")) Then
                 ' Reloads the row by its FID so the grid shows the item's new approval state.
                 Grid.RetrieveRow( _
                     Grid.Row, _
                     Grid.UpdateTableName & ".FID", _
-                    Grid.Item(FieldName:="FID"))
+                    Grid.Item(Col:="FID"))
                 Me.SetEditMenu()
             End If
         ElseIf K > 1 Then
             ' Only the batch path checks the CheckDelete permission before asking.
-            If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.CheckDelete) Then Exit Sub
+            If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.Delete) Then Exit Sub
             If MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemManager.Prompt10", "确定反审批选定的") & ItemClassName & "？", _
                 MsgBoxStyle.Question Or MsgBoxStyle.YesNo, _
                 EasyUser.GetLanguageText("MsgBoxTitle", "提示")) <> MsgBoxResult.Yes Then
@@ -65,11 +65,11 @@ Partial Public Class BasicItemManagerForm
                         First = True
                         BatchProcessFirst = True
                     End If
-                    If BasicItemUnCheck(ItemClassID, Grid.Item(i, FieldName:="FID")) Then
+                    If BasicItemUnCheck(ItemClassID, Grid.Item(i, Col:="FID")) Then
                         Grid.RetrieveRow( _
                             i, _
                             Grid.UpdateTableName & ".FID", _
-                            Grid.Item(i, FieldName:="FID"))
+                            Grid.Item(i, Col:="FID"))
                         K += 1
                     ElseIf CancelBatchProcess Then
                         Exit For
@@ -104,7 +104,7 @@ Partial Public Class BasicItemManagerForm
                     dr = ReturnDt.NewRow
                     For i = 0 To Grid.Cols.Count - 1
                         Select Case Grid.Cols.Item(i).FieldType
-                            Case Column.FieldTypeEnum.DateTime
+                            Case Column.FieldTypeEnum.[Date]
                                 ' Values that are not dates are stored as DBNull rather than
                                 ' copied.
                                 If IsDate(Grid.Item(j, i)) Then
@@ -113,7 +113,7 @@ Partial Public Class BasicItemManagerForm
                                     dr.Item(Grid.Cols.Item(i).FieldName) = DBNull.Value
                                 End If
                             Case Column.FieldTypeEnum.Image
-                                If Grid.Cols(i).DB_EditorType = Column.EditorTypeEnum.Picture Then
+                                If Grid.Cols(i).DB_EditorType = Column.EditorTypeEnum.Standard Then
                                     ImageTemp = Grid.Item(j, i)
                                     ' An empty picture skips the column, leaving that field at its
                                     ' default in the new row.
@@ -141,15 +141,15 @@ Partial Public Class BasicItemManagerForm
             dr = ReturnDt.NewRow
             For i = 0 To Grid.Cols.Count - 1
                 Select Case Grid.Cols.Item(i).FieldType
-                    Case Column.FieldTypeEnum.DateTime
-                        If IsDate(Grid.Item(FieldName:=i)) Then
-                            dr.Item(Grid.Cols.Item(i).FieldName) = Grid.Item(FieldName:=i)
+                    Case Column.FieldTypeEnum.[Date]
+                        If IsDate(Grid.Item(Col:=i)) Then
+                            dr.Item(Grid.Cols.Item(i).FieldName) = Grid.Item(Col:=i)
                         Else
                             dr.Item(Grid.Cols.Item(i).FieldName) = DBNull.Value
                         End If
                     Case Column.FieldTypeEnum.Image
-                        If Grid.Cols(i).DB_EditorType = Column.EditorTypeEnum.Picture Then
-                            ImageTemp = Grid.Item(FieldName:=i)
+                        If Grid.Cols(i).DB_EditorType = Column.EditorTypeEnum.Standard Then
+                            ImageTemp = Grid.Item(Col:=i)
                             If ImageTemp Is Nothing Then
                                 Continue For
                             End If
@@ -159,10 +159,10 @@ Partial Public Class BasicItemManagerForm
                             bPic = stream.GetBuffer()
                             dr.Item(Grid.Cols.Item(i).FieldName) = bPic
                         Else
-                            dr.Item(Grid.Cols.Item(i).FieldName) = Grid.Item(FieldName:=i)
+                            dr.Item(Grid.Cols.Item(i).FieldName) = Grid.Item(Col:=i)
                         End If
                     Case Else
-                        dr.Item(Grid.Cols.Item(i).FieldName) = Grid.Item(FieldName:=i)
+                        dr.Item(Grid.Cols.Item(i).FieldName) = Grid.Item(Col:=i)
                 End Select
             Next
             ReturnDt.Rows.Add(dr)

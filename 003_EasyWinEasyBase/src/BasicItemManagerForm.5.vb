@@ -81,29 +81,29 @@ Partial Public Class BasicItemManagerForm
                         Grid.Cols(i).FieldName = ds.Rows(i)("FSQLColumnName")
                         Select Case ds.Rows(i)("FDataType")
                             Case "整数", "实数", "货币"
-                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldNumeric
-                                Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.AlignRightCenter
+                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
+                                Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Right
 
                             Case "日期"
-                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldDate
+                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Date]
 
                             Case "逻辑"
-                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldBoolean
-                                Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.AlignCenterCenter
+                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+                                Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Center
 
                             Case "颜色"
-                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldColor
+                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Color
 
                             Case "图像"
                                 Grid.Cols(i).DB_EditorType = 1
                                 Grid.Cols(i).DB_TempAttachFilter = ds.Rows(i)("FImageServerStorePath")
-                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldImage
-                                Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.AlignGeneralTop
+                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Image
+                                Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Left
 
                             Case "文档"
                                 Grid.Cols(i).DB_EditorType = 1
                                 Grid.Cols(i).DB_TempAttachFilter = ds.Rows(i)("FImageServerStorePath")
-                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldDoc
+                                Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Document
                         End Select
                     Else
                         sqlstr = sqlstr & TableName & "." & ds.Rows(i)("FSQLColumnName") & ","
@@ -207,18 +207,18 @@ Partial Public Class BasicItemManagerForm
                     Grid.Cols(i).FieldName = ds.Rows(i)("FSQLColumnName")
                     Select Case ds.Rows(i)("FDataType")
                         Case "整数", "实数", "货币"
-                            Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldNumeric
-                            Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.AlignRightCenter
+                            Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
+                            Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Right
 
                         Case "日期"
-                            Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldDate
+                            Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Date]
 
                         Case "逻辑"
-                            Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldBoolean
-                            Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.AlignCenterCenter
+                            Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+                            Grid.Cols(i).TextAlign = EasyGrid.Column.AlignEnum.Center
 
                         Case "颜色"
-                            Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.FieldColor
+                            Grid.Cols(i).FieldType = EasyGrid.Column.FieldTypeEnum.Color
                     End Select
                 End If
                 Grid.Cols(i).Caption = ds.Rows(i)("FName")

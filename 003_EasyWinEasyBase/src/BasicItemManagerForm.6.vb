@@ -33,7 +33,7 @@ Partial Public Class BasicItemManagerForm
         EasyWhere.FilterExpandSupport = Me.Manager
         EasyWhere.FilterExpandToMyReportsAllow = True
         EasyWhere.FilterProjName = FilterProjID
-        If EasyWhere.GetWhere(Me.ItemClassID, QueryTypeEnum.FilterExpand, Me.FilterParameters, Nothing, False, Nothing) = False Then
+        If EasyWhere.GetWhere(Me.ItemClassID, Easy.Win.EasyWhere.QueryTypeEnum.Basic, Me.FilterParameters, Nothing, False, Nothing) = False Then
             Exit Sub
         End If
         Me.AttachFilterSQL = EasyWhere.WhereString
@@ -213,7 +213,7 @@ Partial Public Class BasicItemManagerForm
 
     Private Sub cmdImport_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdImport.Click
         If IEventHandler._BasicManagerFormCommandClick(Me.ItemClassID, Me.Grid, "cmdImport") Then Exit Sub
-        If EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Operate1Enum.Import, False, True, 0) = False Then Exit Sub
+        If EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Operate1Enum.Add, False, True, 0) = False Then Exit Sub
         Dim F As New frmDataImport
         F.ItemClassID = Me.ItemClassID
         ' Only a confirmed import reloads the grid; a cancelled one leaves it as it was.
@@ -296,7 +296,7 @@ Partial Public Class BasicItemManagerForm
             If DR IsNot Nothing Then
                 Me.AttachFilterSQL = ""  '附加过滤SQL
                 Me.AttachFilterDesc = ""  '附加过滤描述
-                Me.AttachFilterDesc = ModMain.EasyWhere.SetParametersForProj(QueryTypeEnum.FilterExpand, Me.ItemClassID, "", Me.FilterProjID, Me.FilterParameters, Me.FastFilter1.FilterParaDescFormat, Me.AttachFilterSQL, "")
+                Me.AttachFilterDesc = ModMain.EasyWhere.SetParametersForProj(Easy.Win.EasyWhere.QueryTypeEnum.Basic, Me.ItemClassID, "", Me.FilterProjID, Me.FilterParameters, Me.FastFilter1.FilterParaDescFormat, Me.AttachFilterSQL, "")
                 If Me.AttachFilterSQL <> "" Then
                     Me.AttachFilterSQL = "(" & Me.AttachFilterSQL & ")"
                 End If
@@ -327,7 +327,7 @@ Partial Public Class BasicItemManagerForm
     End Sub
 
     Private Sub cmdBatchModi_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdBatchModi.Click
-        If EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Operate1Enum.Modify, False, True, 0) = False Then Exit Sub
+        If EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Operate1Enum.Edit, False, True, 0) = False Then Exit Sub
         Dim F As New frmBasicItemBatchModi
         F.ItemClassID = Me.ItemClassID
         F.Grid = Me.Grid

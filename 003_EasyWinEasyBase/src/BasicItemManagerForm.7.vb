@@ -14,14 +14,14 @@ Partial Public Class BasicItemManagerForm
 
     Private Sub WhereEvent_FilterExpandSetChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyWhere.EventHandler.FilterExpandSetChangedEventArgs) Handles WhereEvent.FilterExpandSetChanged
         ' React only to changes for this form's item class object list.
-        If e.QueryType = QueryTypeEnum.ObjectList AndAlso e.QueryID = ItemClassID Then
+        If e.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Basic AndAlso e.QueryID = ItemClassID Then
             Me.cmdFilterExpandMenu.CommandLinks.Clear()
             For i As Integer = 0 To Me.C1ToolBar1.CommandLinks.Count - 1
                 ' The upper bound is fixed when the loop starts, so the count check stops indexing
                 ' past the end once links have been removed. Stepping i back re-reads the index
                 ' the next link shifted into. Links can have no command, hence the Nothing check.
                 ' 13 is the length of "FilterExpand:".
-                If i < Me.C1ToolBar1.CommandLinks.Count() AndAlso Not Me.C1ToolBar1.CommandLinks(i).Command Is Nothing AndAlso Left(Me.C1ToolBar1.CommandLinks(i).Command.Category, 13) = "FilterExpand:" Then
+                If i < Me.C1ToolBar1.CommandLinks.Count() AndAlso Not Me.C1ToolBar1.CommandLinks(i).Command Is Nothing AndAlso Strings.Left(Me.C1ToolBar1.CommandLinks(i).Command.Category, 13) = "FilterExpand:" Then
                     Me.C1ToolBar1.CommandLinks.RemoveAt(i)
                     i = i - 1
                 End If
@@ -29,7 +29,7 @@ Partial Public Class BasicItemManagerForm
             For i As Integer = 0 To Me.C1CommandHolder1.Commands.Count - 1
                 ' Same removal pattern as the toolbar links. The links are removed before the
                 ' commands they point to, then the menu is rebuilt from the new settings.
-                If i < Me.C1CommandHolder1.Commands.Count() AndAlso Left(Me.C1CommandHolder1.Commands(i).Category, 13) = "FilterExpand:" Then
+                If i < Me.C1CommandHolder1.Commands.Count() AndAlso Strings.Left(Me.C1CommandHolder1.Commands(i).Category, 13) = "FilterExpand:" Then
                     Me.C1CommandHolder1.Commands.RemoveAt(i)
                     i = i - 1
                 End If
@@ -51,7 +51,7 @@ Partial Public Class BasicItemManagerForm
     Private Sub C1ContextMenu1_CommandStateQuery(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.CommandStateQueryEventArgs) Handles C1ContextMenu1.CommandStateQuery
         If TreeView1.SelectedNode Is Nothing Then Exit Sub
         For Each cmd As C1.Win.C1Command.C1Command In Me.C1CommandHolder1.Commands
-            If Left(cmd.Category, 7) = "Design:" Then
+            If Strings.Left(cmd.Category, 7) = "Design:" Then
                 ' The second tab-separated field of a "Design:" category holds a grid expression.
                 ' When it is empty, visibility is left as it is.
                 Dim StrSub As String = EasyFC.GetSubString(cmd.Category, vbTab, 2)

@@ -266,7 +266,7 @@ Public Class EventHandler
         Friend _ItemClassID As String
         Friend _ItemID As Integer
         Friend _FieldName As String
-        Friend _EditMode As MiriBex.OperateModeEnum
+        Friend _EditMode As Easy.Win.MiriBex.OperateModeEnum
         Friend _NewValue As Object
         Public ReadOnly Property DataEditor() As BasicDataEditor
             Get
@@ -288,7 +288,7 @@ Public Class EventHandler
                 Return _FieldName
             End Get
         End Property
-        Public ReadOnly Property EditMode() As MiriBex.OperateModeEnum
+        Public ReadOnly Property EditMode() As Easy.Win.MiriBex.OperateModeEnum
             Get
                 Return _EditMode
             End Get
@@ -396,7 +396,7 @@ Public Class EventHandler
         Friend _ItemClassID As String
         Friend _ItemID As Integer
         Friend _FieldName As String
-        Friend _EditMode As MiriBex.OperateModeEnum
+        Friend _EditMode As Easy.Win.MiriBex.OperateModeEnum
         Public Cancel As Boolean
         Public ReadOnly Property DataEditor() As BasicDataEditor
             Get
@@ -418,7 +418,7 @@ Public Class EventHandler
                 Return _FieldName
             End Get
         End Property
-        Public ReadOnly Property EditMode() As MiriBex.OperateModeEnum
+        Public ReadOnly Property EditMode() As Easy.Win.MiriBex.OperateModeEnum
             Get
                 Return _EditMode
             End Get
@@ -451,7 +451,7 @@ Public Class EventHandler
         Friend _ItemClassID As String
         Friend _ItemID As Integer
         Friend _ParentID As Integer
-        Friend _EditMode As MiriBex.OperateModeEnum
+        Friend _EditMode As Easy.Win.MiriBex.OperateModeEnum
         Public Cancel As Boolean
         Public ReadOnly Property DataEditor() As BasicDataEditor
             Get
@@ -473,7 +473,7 @@ Public Class EventHandler
                 Return _ParentID
             End Get
         End Property
-        Public ReadOnly Property EditMode() As MiriBex.OperateModeEnum
+        Public ReadOnly Property EditMode() As Easy.Win.MiriBex.OperateModeEnum
             Get
                 Return _EditMode
             End Get
@@ -1287,6 +1287,8 @@ Public Class EventHandler
     Public Event BasicAfterDelete(ByVal sender As Object, ByVal e As BasicDeleteEventArgs)
     Public Event BasicBeforeUnDelete(ByVal sender As Object, ByVal e As BasicUnDeleteEventArgs)
     Public Event BasicAfterUnDelete(ByVal sender As Object, ByVal e As BasicUnDeleteEventArgs)
+    Public Event BasicBeforeCheck(ByVal sender As Object, ByVal e As BasicCheckEventArgs)
+    Public Event BasicAfterCheck(ByVal sender As Object, ByVal e As BasicCheckEventArgs)
     Public Event BasicBeforeUnCheck(ByVal sender As Object, ByVal e As BasicCheckEventArgs)
     Public Event BasicAfterUnCheck(ByVal sender As Object, ByVal e As BasicCheckEventArgs)
     Public Event BasicBeforeSaveGoupNode(ByVal sender As Object, ByVal e As BasicSaveGroupNodeEventArgs)
@@ -1384,6 +1386,12 @@ Public Class EventHandler
     End Sub
     Friend Sub _BasicAfterUnDelete(ByVal e As BasicUnDeleteEventArgs)
         RaiseEvent BasicAfterUnDelete(Me, e)
+    End Sub
+    Friend Sub _BasicBeforeCheck(ByVal e As BasicCheckEventArgs)
+        RaiseEvent BasicBeforeCheck(Me, e)
+    End Sub
+    Friend Sub _BasicAfterCheck(ByVal e As BasicCheckEventArgs)
+        RaiseEvent BasicAfterCheck(Me, e)
     End Sub
     Friend Sub _BasicBeforeUnCheck(ByVal e As BasicCheckEventArgs)
         RaiseEvent BasicBeforeUnCheck(Me, e)

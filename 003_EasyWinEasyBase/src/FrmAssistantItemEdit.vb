@@ -83,7 +83,7 @@ Public Class FrmAssistantItemEdit
         End If
         If EditMode = DBKeyAddOrEdit.Add Then  '新增代码
             '生成编码
-            FItemID = Val(EasyUser.GetDBKey("t_submessage", "FID", DBKeyDataType.Int, EasyUser.GetLanguageText("Bill.Component.DataWindow.AutoCode", "自动"), "", "", False, True, DBKeyAddOrEdit.Add, "", "", 1, "此代码已使用！"))
+            FItemID = Val(EasyUser.GetDBKey("t_submessage", "FID", DBKeyDataType.Numeric, EasyUser.GetLanguageText("Bill.Component.DataWindow.AutoCode", "自动"), "", "", False, True, DBKeyAddOrEdit.Add, "", "", 1, "此代码已使用！"))
             If FItemID = 0 Then Exit Sub
         End If
         '******************************************保存之前***********************************************

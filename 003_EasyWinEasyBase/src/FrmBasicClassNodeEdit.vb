@@ -101,7 +101,7 @@ Partial Public Class FrmBasicClassNodeEdit
         End If
         Me.txtParentCode.Connection = ModMain.CnnAccount
         Me.txtParentCode.SourceString = "Select * from t_ItemGroup Where FItemClassID='" + EasyFC.SQLEncode(Me.FClassID) + "' Order by FCode"
-        Me.txtParentCode.Text(True) = FParentCode
+        Me.txtParentCode.Text = FParentCode
         Me.txtCode.SelectAll()
         ' Saved as the baseline for detecting parent and name changes on save.
         Me.FOldParentCode = Me.FParentCode
@@ -125,9 +125,9 @@ Partial Public Class FrmBasicClassNodeEdit
         Dim dr As DataRow
         ' Parent lookup and checks run only when the parent code changed (case-insensitive). An
         ' unchanged parent keeps the ID and node key loaded at startup.
-        If LCase(Me.FOldParentCode) <> LCase(Trim(Me.txtParentCode.Text(True))) Then
-            If Trim(Me.txtParentCode.Text(True)) <> "" Then
-                dr = ModMain.CnnMain.GetSingleRow("Select FID,FNodeKey From t_ItemGroup Where FItemClassID='" + EasyFC.SQLEncode(Me.FClassID) + "' And FCode='" + EasyFC.SQLEncode(Trim(Me.txtParentCode.Text(True))) + "'")
+        If LCase(Me.FOldParentCode) <> LCase(Trim(Me.txtParentCode.Text)) Then
+            If Trim(Me.txtParentCode.Text) <> "" Then
+                dr = ModMain.CnnMain.GetSingleRow("Select FID,FNodeKey From t_ItemGroup Where FItemClassID='" + EasyFC.SQLEncode(Me.FClassID) + "' And FCode='" + EasyFC.SQLEncode(Trim(Me.txtParentCode.Text)) + "'")
                 If dr Is Nothing Then
                     MsgBox(ModMain.EasyUser.GetLanguageText("Basic.FrmBasicClassNodeEdit.Prompt3", "指定上级组不存在，请仔细检查！"), MsgBoxStyle.Exclamation, ModMain.EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                     Me.txtParentCode.Focus()
@@ -153,7 +153,7 @@ Partial Public Class FrmBasicClassNodeEdit
                         End If
                     End If
                     Me.FParentID = CInt(dr.Item("FID"))
-                    Me.FParentCode = Trim(Me.txtParentCode.Text(True))
+                    Me.FParentCode = Trim(Me.txtParentCode.Text)
                     Me.FParentNodeKey = Trim(CStr(dr.Item("FNodeKey")))
                 End If
             Else
@@ -175,20 +175,20 @@ Partial Public Class FrmBasicClassNodeEdit
             End If
         End If
         If Me.EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.Add Then
-            dbkey = ModMain.EasyUser.GetDBKey("t_itemgroup", "FCode", Easy.Win.EasyUser.DBKeyDataType.ftString, Me.txtCode.Text, nodekey_lvl, CStr(IIf(Me.CodeWithParent, Me.FParentCode, "")), False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FItemClassID='" + EasyFC.SQLEncode(FClassID) + "'", "", "此代码已使用！")
+            dbkey = ModMain.EasyUser.GetDBKey("t_itemgroup", "FCode", Easy.Win.EasyUser.DBKeyDataType.[String], Me.txtCode.Text, nodekey_lvl, CStr(IIf(Me.CodeWithParent, Me.FParentCode, "")), False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FItemClassID='" + EasyFC.SQLEncode(FClassID) + "'", "", "此代码已使用！")
             ' A node key is generated only on add: the parent key plus one NodeKeyLength-wide
             ' segment. For example, length 3 gives mask "###" with start "000". On edit, the key
             ' is rebuilt by UpdateNodeKey instead.
-            nodekey = ModMain.EasyUser.GetDBKey("t_itemgroup", "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.ftString, "自动", StrDup(CInt(Me.NodeKeyLength), "#"), Me.FParentNodeKey, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FItemClassID='" + EasyFC.SQLEncode(FClassID) + "'", StrDup(CInt(Me.NodeKeyLength), "0"), "此代码已使用！")
+            nodekey = ModMain.EasyUser.GetDBKey("t_itemgroup", "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.[String], "自动", StrDup(CInt(Me.NodeKeyLength), "#"), Me.FParentNodeKey, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FItemClassID='" + EasyFC.SQLEncode(FClassID) + "'", StrDup(CInt(Me.NodeKeyLength), "0"), "此代码已使用！")
         Else
-            dbkey = ModMain.EasyUser.GetDBKey("t_itemgroup", "FCode", Easy.Win.EasyUser.DBKeyDataType.ftString, Me.txtCode.Text, nodekey_lvl, CStr(IIf(Me.CodeWithParent, Me.FParentCode, "")), False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, "", "FID<>" & Me.FItemID & " And FItemClassID='" + EasyFC.SQLEncode(FClassID) + "'", "", "此代码已使用！")
+            dbkey = ModMain.EasyUser.GetDBKey("t_itemgroup", "FCode", Easy.Win.EasyUser.DBKeyDataType.[String], Me.txtCode.Text, nodekey_lvl, CStr(IIf(Me.CodeWithParent, Me.FParentCode, "")), False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, "", "FID<>" & Me.FItemID & " And FItemClassID='" + EasyFC.SQLEncode(FClassID) + "'", "", "此代码已使用！")
         End If
         ' An empty code from GetDBKey stops the save before anything is written.
         If dbkey = "" Then Me.txtCode.Focus() : Exit Sub
         If Me.EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.Add Then
             ' The group ID is allocated from t_item, and the same FID is used for both the t_Item
             ' row and the t_ItemGroup row. A zero result aborts the save.
-            Me.FItemID = CInt(Val(ModMain.EasyUser.GetDBKey("t_item", "FID", Easy.Win.EasyUser.DBKeyDataType.ftInteger, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！")))
+            Me.FItemID = CInt(Val(ModMain.EasyUser.GetDBKey("t_item", "FID", Easy.Win.EasyUser.DBKeyDataType.Numeric, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！")))
             If Me.FItemID = 0 Then Exit Sub
         End If
         args = New EventHandler.BasicSaveGroupNodeEventArgs
@@ -230,7 +230,7 @@ Partial Public Class FrmBasicClassNodeEdit
                 ModMain.CnnMain.Execute("Update t_ItemGroup set FParentID=" & Me.FParentID & ",FCode='" & EasyFC.SQLEncode(dbkey) & "',FName='" & EasyFC.SQLEncode(Me.txtName.Text) & "' where FID=" & Me.FItemID)
                 ' After a parent change, this group's node key, and those under it, must be
                 ' rebased on the new parent key. A failure undoes the row updates above.
-                If Me.FOldParentCode <> Trim(Me.txtParentCode.Text(True)) Then
+                If Me.FOldParentCode <> Trim(Me.txtParentCode.Text) Then
                     If Not ModBase.UpdateNodeKey("t_ItemGroup", Me.FItemID, Me.FParentNodeKey, Me.NodeKeyLength) Then
                         ModMain.CnnMain.RollbackTrans()
                         Exit Sub
@@ -238,7 +238,7 @@ Partial Public Class FrmBasicClassNodeEdit
                 End If
                 ' Full names embed the parent path, so they are recomputed when either the parent
                 ' or the name changes.
-                If Me.FOldParentCode <> Trim(Me.txtParentCode.Text(True)) Or Me.FOldName <> Trim(Me.txtName.Text) Then
+                If Me.FOldParentCode <> Trim(Me.txtParentCode.Text) Or Me.FOldName <> Trim(Me.txtName.Text) Then
                     If Not ModBase.UpdateFullName("t_ItemGroup", Me.FItemID, str_parent_fullname & IIf(Me.FParentID > 0, "\", "") & Me.txtName.Text) Then
                         ModMain.CnnMain.RollbackTrans()
                         Exit Sub

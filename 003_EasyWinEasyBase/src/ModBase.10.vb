@@ -138,7 +138,7 @@ EndOfLoop:
             RecordProtectJoinPart = RecordProtectJoinPart & IIf(RecordProtectJoinPart = "", " Where ", " And ") & "dbo.OperateAllow(" & OrgTableName & ".FViewableUsers," & ModMain.UserID & ")=1"
         End If
         ' Every column added above ends with a comma, so the last character is cut off.
-        GetBasicSQL = Left(SelPart, Len(SelPart) - 1) & " " & JoinPart & RecordProtectJoinPart
+        GetBasicSQL = Strings.Left(SelPart, Len(SelPart) - 1) & " " & JoinPart & RecordProtectJoinPart
     End Function
 
     ''' <summary>
@@ -149,8 +149,8 @@ EndOfLoop:
     Public Function GetDefaultValue(ByVal [DefaultValue] As String) As Object
         ' An "@sql:" prefix runs a query. Any other "@" value is resolved as a system variable.
         ' Anything else is returned unchanged.
-        If Left([DefaultValue], 1) = "@" Then 'sql语句或直接放值
-            If LCase(Left([DefaultValue], 5)) = "@sql:" Then 'sql语句处理
+        If Strings.Left([DefaultValue], 1) = "@" Then 'sql语句或直接放值
+            If LCase(Strings.Left([DefaultValue], 5)) = "@sql:" Then 'sql语句处理
                 Dim tmpSQL As String
                 tmpSQL = Mid(Trim([DefaultValue]), 6)
                 ' Query text shorter than 15 characters is not run, and Nothing is returned.
@@ -164,7 +164,7 @@ EndOfLoop:
                     End Try
                 End If
             Else '界面上选择的值处理，直接返回
-                Return EasyWhere.GetSysVariableValue([DefaultValue], True, EasyFC.FieldType.Text)
+                Return EasyWhere.GetSysVariableValue([DefaultValue], True, EasyFC.FieldType.[String])
             End If
         Else
             Return [DefaultValue]

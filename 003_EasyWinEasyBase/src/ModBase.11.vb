@@ -9,7 +9,7 @@ Imports System.Data.SqlClient
 Partial Module ModBase
 
 #Region " Print Base Items "
-    Public Sub PrintBasicItem(ByVal ItemClassID As String, ByVal ItemID As Integer, ByVal FormatID As String, ByVal ExportType As EasyPrint.ExportTypeEnum, Optional ByVal ShowSaveAsDialog As Boolean = True, Optional ByVal FileName As String = "")
+    Public Sub PrintBasicItem(ByVal ItemClassID As String, ByVal ItemID As Integer, ByVal FormatID As String, ByVal ExportType As Easy.Win.EasyPrint.ExportTypeEnum, Optional ByVal ShowSaveAsDialog As Boolean = True, Optional ByVal FileName As String = "")
         Dim SQLStr As String
         Dim RecData As DataRow
         Dim UseSourceString As String
@@ -22,7 +22,7 @@ Partial Module ModBase
             If .GetSingleValue("Select FXmlDocument from t_pnt_form Where FClass=2 And FParentID='" & EasyFC.SQLEncode(ItemClassID) & "' And FFormatID='" & EasyFC.SQLEncode(FormatID) & "'") = "" Then
                 ' Only the first character is checked. A null flag reads as '0', so it falls
                 ' to the data window branch.
-                If Left(CType(CnnMain.GetSingleValue("Select IsNull(FUserSourceString,'0') from t_pnt_form Where FClass=2 And FParentID='" & EasyFC.SQLEncode(ItemClassID) & "' And FFormatID='" & EasyFC.SQLEncode(FormatID) & "'"), String), 1) = "1" Then
+                If Strings.Left(CType(CnnMain.GetSingleValue("Select IsNull(FUserSourceString,'0') from t_pnt_form Where FClass=2 And FParentID='" & EasyFC.SQLEncode(ItemClassID) & "' And FFormatID='" & EasyFC.SQLEncode(FormatID) & "'"), String), 1) = "1" Then
                     'Old Version,Use SourceString
                     UseSourceString = GetBasicSQL(ItemClassID, True, False, False) & " Where " & CnnMain.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & EasyFC.SQLEncode(ItemClassID) & "'") & ".FID=" & ItemID
                     RecData = CnnAccount.GetSingleRow(UseSourceString)
@@ -50,11 +50,11 @@ Partial Module ModBase
                     e = Nothing
 
                     Select Case ExportType
-                        Case EasyPrint.ExportTypeEnum.Preview
+                        Case Easy.Win.EasyPrint.ExportTypeEnum.Preview
                             EasyPrint.Preview(PrintTemplateClassEnum.ExportFormat, ItemClassID, FormatID, "", PrintDataWindow)
-                        Case EasyPrint.ExportTypeEnum.Print
+                        Case Easy.Win.EasyPrint.ExportTypeEnum.Print
                             EasyPrint.Print(PrintTemplateClassEnum.ExportFormat, ItemClassID, FormatID, "", PrintDataWindow, ShowSaveAsDialog)
-                        Case EasyPrint.ExportTypeEnum.Export2PDF
+                        Case Easy.Win.EasyPrint.ExportTypeEnum.PDF
                             EasyPrint.ExportToPDF(PrintTemplateClassEnum.ExportFormat, ItemClassID, FormatID, PrintDataWindow, ShowSaveAsDialog, FileName)
                     End Select
 
@@ -75,9 +75,9 @@ Partial Module ModBase
                 SQLStr = SQLStr & " Where " & CnnMain.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemCLassID='" & EasyFC.SQLEncode(ItemClassID) & "'") & ".FID=" & ItemID
                 TblData = CnnAccount.GetDataTable(SQLStr)
                 Select Case ExportType
-                    Case EasyPrint.ExportTypeEnum.Preview
+                    Case Easy.Win.EasyPrint.ExportTypeEnum.Preview
                         EasyPrint.Preview(PrintTemplateClassEnum.ExportFormat, ItemClassID, FormatID, TblData, "", "")
-                    Case EasyPrint.ExportTypeEnum.Print
+                    Case Easy.Win.EasyPrint.ExportTypeEnum.Print
                         EasyPrint.Print(PrintTemplateClassEnum.ExportFormat, ItemClassID, FormatID, TblData, CStr(ShowSaveAsDialog), "", True, True)
                 End Select
                 TblData.Dispose()
@@ -95,7 +95,7 @@ Partial Module ModBase
             End If
         End If
 
-        PrintBasicItem(ItemClassID, ItemID, FormatID, EasyPrint.ExportTypeEnum.Export2PDF, ShowSaveAsDialog, FileName)
+        PrintBasicItem(ItemClassID, ItemID, FormatID, Easy.Win.EasyPrint.ExportTypeEnum.PDF, ShowSaveAsDialog, FileName)
     End Sub
 #End Region
 
@@ -105,7 +105,7 @@ Partial Module ModBase
         Dim TblData As New DataTable
         Dim RecNo As Integer
 
-        NewNodeKey = CType(EasyUser.GetDBKey(SQLTableName, "FNodeKey", EasyUser.DBKeyDataType.StringType, "自动", StrDup(NodeKeyLength, "#"), NewParentNodeKey, False, False, EasyUser.DBKeyAddOrEdit.OnAdd, "", "", StrDup(NodeKeyLength, "0"), "此代码已使用！"), String)
+        NewNodeKey = CType(EasyUser.GetDBKey(SQLTableName, "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.[String], "自动", StrDup(NodeKeyLength, "#"), NewParentNodeKey, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", StrDup(NodeKeyLength, "0"), "此代码已使用！"), String)
         ' With no new key nothing has been written yet, and the result is False.
         If NewNodeKey = "" Then
             Exit Function

@@ -156,7 +156,7 @@ Partial Module ModBase
                 ReplaceStr = ""
                 If FieldName <> "" Then
                     ReplaceStr = DataEditor(FieldName)
-                    DynFilter = Left(DynFilter, Pos1 - 1) + ReplaceStr + Mid(DynFilter, Pos2 + 1)
+                    DynFilter = Strings.Left(DynFilter, Pos1 - 1) + ReplaceStr + Mid(DynFilter, Pos2 + 1)
                 End If
                 ' Searching resumes after the inserted value, so any "[" inside a field value is
                 ' not treated as a placeholder.

@@ -50,7 +50,7 @@ Partial Module ModBase
                                     If strInitFieldValues <> "" Then
                                         strInitFieldValues = EasyWhere.SetSysPara(SetRelReportInitFilter(strInitFieldValues, Grid))
                                     End If
-                                    MiriBex.ShowBill(strTemplateID, Easy.Win.MiriBex.FormShowConstants.OpenDialog, IIf(GetSubString(strCommand, Chr(9), 8) = "1", Easy.Win.MiriBex.OperateModeEnum.EditMode, Easy.Win.MiriBex.OperateModeEnum.BrowseMode), lngInstanceID, , strWhere, strInitFieldValues)
+                                    MiriBex.ShowBill(strTemplateID, Easy.Win.MiriBex.FormShowConstants.vbModal, IIf(GetSubString(strCommand, Chr(9), 8) = "1", Easy.Win.MiriBex.OperateModeEnum.Edit, Easy.Win.MiriBex.OperateModeEnum.Brow), lngInstanceID, , strWhere, strInitFieldValues)
                                 Else
                                     MsgBox("没有关联信息！", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "提示")
                                 End If
@@ -114,7 +114,7 @@ Partial Module ModBase
                                     Next
                                     CType(vntControlValue, DataTable).Rows.Add(vntNewRow)
                                 End If
-                                t = InitParaType.ArrayValue
+                                t = InitParaType.Grid
                             Else
                                 '单行情况
                                 If Grid.Rows.Count > 0 Then
@@ -124,7 +124,7 @@ Partial Module ModBase
                                     Exit Sub
                                 End If
 
-                                t = InitParaType.SingleValue
+                                t = InitParaType.BaseField
                             End If
                             Dim objInitPara As New InitPara(GetSubString(strCommand, Chr(9), intCheckFieldIndex + 2), vntControlValue, t)
 
@@ -159,12 +159,12 @@ Partial Module ModBase
                             lngInstanceID = CnnAccount.GetSingleValue("Select top 1 FBillID from " & strTableName & IIf(strWhere <> "", " Where " & strWhere, ""))
                             If lngInstanceID > 0 Then
                                 '如果单据已经存在则以浏览方式打开
-                                MiriBex.ShowBill(strTemplateID, Easy.Win.MiriBex.FormShowConstants.OpenDialog, Easy.Win.MiriBex.OperateModeEnum.BrowseMode, lngInstanceID, , strInitFieldValues, strValueList)
+                                MiriBex.ShowBill(strTemplateID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Brow, lngInstanceID, , strInitFieldValues, strValueList)
                             Else
-                                MiriBex.ShowBill(strTemplateID, Easy.Win.MiriBex.FormShowConstants.OpenDialog, Easy.Win.MiriBex.OperateModeEnum.AddMode, 0, , strInitFieldValues, strValueList, objInitParas)
+                                MiriBex.ShowBill(strTemplateID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Add, 0, , strInitFieldValues, strValueList, objInitParas)
                             End If
                         Else
-                            MiriBex.ShowBill(strTemplateID, Easy.Win.MiriBex.FormShowConstants.OpenDialog, Easy.Win.MiriBex.OperateModeEnum.AddMode, 0, , strInitFieldValues, strValueList, objInitParas)
+                            MiriBex.ShowBill(strTemplateID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Add, 0, , strInitFieldValues, strValueList, objInitParas)
                         End If
 
                         If GetSubString(strCommand, Chr(9), intCheckFieldPairCount * 2 + 4) = "1" Then
@@ -484,7 +484,7 @@ Partial Module ModBase
                         Else
                             '操作窗体
                             objParameters = New ParameterCollection
-                            EasyWhere.SetInitParameter(strReportID, ParameterTypeEnum.Operate, objParameters)
+                            EasyWhere.SetInitParameter(strReportID, ParameterTypeEnum.Report, objParameters)
 
                             strQueryID = strReportID
                             intType = 0
@@ -510,8 +510,8 @@ Partial Module ModBase
                                                 If InStr(vntValue, " ") > 0 OrElse InStr(vntValue, ",") > 0 Then
                                                     '有时间部分
                                                     vntValue = Format(CDate(vntValue), "yyyy-MM-dd HH:mm:ss")
-                                                    If Right(vntValue, 8) = "00:00:00" Then
-                                                        vntValue = Left(vntValue, 10)
+                                                    If Strings.Right(vntValue, 8) = "00:00:00" Then
+                                                        vntValue = Strings.Left(vntValue, 10)
                                                     End If
                                                 End If
                                         End Select
@@ -520,7 +520,7 @@ Partial Module ModBase
                                             objPara.Value = vntValue
                                             objPara.Descript = vntValue
                                         Else
-                                            If UCase(Left(Trim(drPara.Item("FSourceString")), 5)) = "LIST:" Then
+                                            If UCase(Strings.Left(Trim(drPara.Item("FSourceString")), 5)) = "LIST:" Then
                                                 If GetSubStringN(GetSubString(Mid(Trim(drPara.Item("FSourceString")), 6), "|", 1), ";") = 2 Then
                                                     '静态数据
                                                     objPara.InputValue = vntValue
@@ -547,7 +547,7 @@ Partial Module ModBase
 
                                                 strSQL = drPara.Item("FSourceString")
                                                 If InStrRev(UCase(drPara.Item("FSourceString")), " ORDER ") <> 0 Then
-                                                    strSQL = Left(drPara.Item("FSourceString"), InStrRev(UCase(drPara.Item("FSourceString")), " ORDER "))
+                                                    strSQL = Strings.Left(drPara.Item("FSourceString"), InStrRev(UCase(drPara.Item("FSourceString")), " ORDER "))
                                                 End If
 
                                                 objPara.InputValue = vntValue
@@ -599,7 +599,7 @@ Partial Module ModBase
                                                 End If
                                             End If
                                         End If
-                                        If Left(strQueryParaName, 1) <> "@" AndAlso objPara.Value <> "" Then
+                                        If Strings.Left(strQueryParaName, 1) <> "@" AndAlso objPara.Value <> "" Then
                                             '取得查询
                                             Dim strMark As String
 
@@ -625,9 +625,9 @@ Partial Module ModBase
                     If strReportSQL <> "" Then strReportSQL = SetRelReportInitFilter(strReportSQL, Grid)
 
                     If strParaValues <> "" Then
-                        EasyReport.ShowReport(strReportID, Easy.Win.EasyReport.FormShowConstants.OpenDialog, Easy.Win.EasyReport.RetrieveAfterOpenEnum.RetrieveBill, , , strFilter, strReportSQL, objParameters)
+                        EasyReport.ShowReport(strReportID, Easy.Win.EasyReport.FormShowConstants.vbModal, Easy.Win.EasyReport.RetrieveAfterOpenEnum.RetrieveBill, , , strFilter, strReportSQL, objParameters)
                     Else
-                        EasyReport.ShowReport(strReportID, Easy.Win.EasyReport.FormShowConstants.OpenDialog)
+                        EasyReport.ShowReport(strReportID, Easy.Win.EasyReport.FormShowConstants.vbModal)
                     End If
                 Case 11
                     '单据列表和流水
@@ -644,7 +644,7 @@ Partial Module ModBase
                     If strItemTypeWhere <> "" Then
                         strItemTypeWhere = EasyWhere.SetSysPara(SetRelReportInitFilter(strItemTypeWhere, Grid))
                     End If
-                    MiriBex.BillList(GetSubString(strCommand, Chr(9), 1), strItemTypeWhere, strWhere, Easy.Win.MiriBex.RetrieveAfterOpenEnum.RetrieveBill)
+                    MiriBex.BillList(GetSubString(strCommand, Chr(9), 1), strItemTypeWhere, strWhere, Easy.Win.MiriBex.RetrieveAfterOpenEnum.NotShowFilterDialog)
 
                     If GetSubString(strCommand, Chr(9), 4) = "1" Then
                         '刷新
@@ -673,7 +673,7 @@ Partial Module ModBase
                         strWhere = EasyWhere.SetSysPara(SetRelReportInitFilter(strWhere, Grid))
                     End If
 
-                    MiriBex.CustomDataList(GetSubString(strCommand, Chr(9), 1), strItemTypeWhere, strWhere, strBillTypeWhere, Easy.Win.MiriBex.RetrieveAfterOpenEnum.RetrieveBill)
+                    MiriBex.CustomDataList(GetSubString(strCommand, Chr(9), 1), strItemTypeWhere, strWhere, strBillTypeWhere, Easy.Win.MiriBex.RetrieveAfterOpenEnum.NotShowFilterDialog)
 
                     If GetSubString(strCommand, Chr(9), 5) = "1" Then
                         '刷新

@@ -70,9 +70,9 @@ Partial Friend Module ModBase
                                 MsgBox("要支持表格则必须使用自定义界面！标准界面无法解释[" & sFieldName & "]！", MsgBoxStyle.Exclamation, "提示")
                                 Exit Sub
                             End If
-                            Grid = BasicDataEditor.BasicDataWindow.Grid(Left(sFieldName, i - 1))
+                            Grid = BasicDataEditor.BasicDataWindow.Grid(Strings.Left(sFieldName, i - 1))
                             If Grid Is Nothing Then
-                                MsgBox("无效的表格[" & Left(sFieldName, i - 1) & "]！", MsgBoxStyle.Exclamation, "提示")
+                                MsgBox("无效的表格[" & Strings.Left(sFieldName, i - 1) & "]！", MsgBoxStyle.Exclamation, "提示")
                                 Exit Sub
                             Else
                                 St = Grid.Item(Nothing, Mid(sFieldName, i + 1))
@@ -91,9 +91,9 @@ Partial Friend Module ModBase
                                 MsgBox("要支持表格则必须使用自定义界面！标准界面无法解释[" & KeyValue & "]！", MsgBoxStyle.Exclamation, "提示")
                                 Exit Sub
                             End If
-                            Grid = BasicDataEditor.BasicDataWindow.Grid(Left(KeyValue, i - 1))
+                            Grid = BasicDataEditor.BasicDataWindow.Grid(Strings.Left(KeyValue, i - 1))
                             If Grid Is Nothing Then
-                                MsgBox("无效的表格[" & Left(KeyValue, i - 1) & "]！", MsgBoxStyle.Exclamation, "提示")
+                                MsgBox("无效的表格[" & Strings.Left(KeyValue, i - 1) & "]！", MsgBoxStyle.Exclamation, "提示")
                                 Exit Sub
                             Else
                                 KeyField = Grid.Item(Nothing, Mid(KeyValue, i + 1))
@@ -108,7 +108,7 @@ Partial Friend Module ModBase
                             If InitParaStr2 <> "" Then
                                 InitParaStr2 = EasyWhere.SetSysPara(SetRelReportInitFilter(InitParaStr2, BasicDataEditor))
                             End If
-                            MiriBex.ShowBill(St, Easy.Win.MiriBex.FormShowConstants.vbModal, IIf(EasyFC.GetSubString(DefinedText, vbTab, 8) = "1", Easy.Win.MiriBex.OperateModeEnum.oeView, Easy.Win.MiriBex.OperateModeEnum.oeEdit), KeyField, Nothing, InitParaStr, InitParaStr2, Nothing)
+                            MiriBex.ShowBill(St, Easy.Win.MiriBex.FormShowConstants.vbModal, IIf(EasyFC.GetSubString(DefinedText, vbTab, 8) = "1", Easy.Win.MiriBex.OperateModeEnum.Brow, Easy.Win.MiriBex.OperateModeEnum.Edit), KeyField, Nothing, InitParaStr, InitParaStr2, Nothing)
 
                             If EasyFC.GetSubString(DefinedText, vbTab, 7) = "1" Then
                                 BasicDataEditor.Save()
@@ -130,15 +130,15 @@ Partial Friend Module ModBase
                     End If
                     For N = 1 To iParaField * 2 Step 2
                         sKey = EasyFC.GetSubString(DefinedText, vbTab, N + 3)
-                        If LCase(Left(sKey, 7)) = "select " Then
+                        If LCase(Strings.Left(sKey, 7)) = "select " Then
                             PZ = CnnAccount.GetDataTable(SetRelReportInitFilter(EasyWhere.SetSysPara(sKey), BasicDataEditor))
-                            ParaType = Easy.Win.EasyWhere.InitParaType.iptSet
+                            ParaType = Easy.Win.EasyWhere.InitParaType.Grid
                         Else
                             PK = InStr(sKey, ".")
                             If PK = 0 Then
                                 PZ = BasicDataEditor.Item(sKey)
                             Else
-                                Grid1 = BasicDataEditor.BasicDataWindow.Grid(Left(sKey, PK - 1))
+                                Grid1 = BasicDataEditor.BasicDataWindow.Grid(Strings.Left(sKey, PK - 1))
                                 If Not Grid1 Is Nothing Then
                                     If Grid1.Rows.Count > 0 Then
                                         PZ = Grid1.Item(Nothing, Mid(sKey, PK + 1))
@@ -150,7 +150,7 @@ Partial Friend Module ModBase
                                     MsgBox("无效的表格名称！", MsgBoxStyle.Exclamation, "提示")
                                 End If
                             End If
-                            ParaType = Easy.Win.EasyWhere.InitParaType.iptValue
+                            ParaType = Easy.Win.EasyWhere.InitParaType.BaseField
                         End If
 
                         InitPara = New Easy.Win.EasyWhere.InitPara(EasyFC.GetSubString(DefinedText, vbTab, N + 2), PZ, ParaType)
@@ -177,12 +177,12 @@ Partial Friend Module ModBase
                     If UsePara Then
                         BillID = CnnAccount.GetSingleValue("Select top 1 FBillID from " & UpdateTableName & IIf(sFieldListName <> "", " Where " & sFieldListName, ""))
                         If BillID > 0 Then
-                            MiriBex.ShowBill(FormID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.oeEdit, BillID, Nothing, TableName, InitParaStr2, Nothing)
+                            MiriBex.ShowBill(FormID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Edit, BillID, Nothing, TableName, InitParaStr2, Nothing)
                         Else
-                            MiriBex.ShowBill(FormID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.oeAdd, 0, Nothing, TableName, InitParaStr2, InitParas)
+                            MiriBex.ShowBill(FormID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Add, 0, Nothing, TableName, InitParaStr2, InitParas)
                         End If
                     Else
-                        MiriBex.ShowBill(FormID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.oeAdd, 0, Nothing, TableName, InitParaStr2, InitParas)
+                        MiriBex.ShowBill(FormID, Easy.Win.MiriBex.FormShowConstants.vbModal, Easy.Win.MiriBex.OperateModeEnum.Add, 0, Nothing, TableName, InitParaStr2, InitParas)
                     End If
 
                     If EasyFC.GetSubString(DefinedText, vbTab, iParaField * 2 + 4) = "1" Then
@@ -205,9 +205,9 @@ Partial Friend Module ModBase
                                 MsgBox("要支持表格则必须使用自定义界面！标准界面无法解释[" & St & "]！", MsgBoxStyle.Exclamation, "提示")
                                 Exit Sub
                             End If
-                            Grid = BasicDataEditor.BasicDataWindow.Grid(Left(St, i - 1))
+                            Grid = BasicDataEditor.BasicDataWindow.Grid(Strings.Left(St, i - 1))
                             If Grid Is Nothing Then
-                                MsgBox("无效的表格[" & Left(St, i - 1) & "]！", MsgBoxStyle.Exclamation, "提示")
+                                MsgBox("无效的表格[" & Strings.Left(St, i - 1) & "]！", MsgBoxStyle.Exclamation, "提示")
                                 Exit Sub
                             Else
                                 ItemClassID = Grid.Item(Nothing, Mid(St, i + 1))
@@ -226,9 +226,9 @@ Partial Friend Module ModBase
                                 MsgBox("要支持表格则必须使用自定义界面！标准界面无法解释[" & KeyValue & "]！", MsgBoxStyle.Exclamation, "提示")
                                 Exit Sub
                             End If
-                            Grid = BasicDataEditor.BasicDataWindow.Grid(Left(KeyValue, i - 1))
+                            Grid = BasicDataEditor.BasicDataWindow.Grid(Strings.Left(KeyValue, i - 1))
                             If Grid Is Nothing Then
-                                MsgBox("无效的表格[" & Left(KeyValue, i - 1) & "]！", MsgBoxStyle.Exclamation, "提示")
+                                MsgBox("无效的表格[" & Strings.Left(KeyValue, i - 1) & "]！", MsgBoxStyle.Exclamation, "提示")
                                 Exit Sub
                             Else
                                 KeyField = Grid.Item(Nothing, Mid(KeyValue, i + 1))
@@ -372,13 +372,13 @@ Partial Friend Module ModBase
                         Exit Sub
                     End If
                     If ItemTablename <> "" Then
-                        GridTableName = Left(ItemTablename, PK - 1)
+                        GridTableName = Strings.Left(ItemTablename, PK - 1)
                     ElseIf UpdateTableName <> "" Then
-                        GridTableName = Left(UpdateTableName, PK - 1)
+                        GridTableName = Strings.Left(UpdateTableName, PK - 1)
                     ElseIf TableName <> "" Then
-                        GridTableName = Left(TableName, PK - 1)
+                        GridTableName = Strings.Left(TableName, PK - 1)
                     ElseIf FieldName <> "" Then
-                        GridTableName = Left(FieldName, PK - 1)
+                        GridTableName = Strings.Left(FieldName, PK - 1)
                     End If
                     Grid = BasicDataEditor.BasicDataWindow.Grid(GridTableName)
                     If ConstValue <> "" Then
@@ -501,13 +501,13 @@ Partial Friend Module ModBase
                         Exit Sub
                     End If
                     If ItemTablename <> "" Then
-                        St = Left(ItemTablename, PK - 1)
+                        St = Strings.Left(ItemTablename, PK - 1)
                     ElseIf UpdateTableName <> "" Then
-                        St = Left(UpdateTableName, PK - 1)
+                        St = Strings.Left(UpdateTableName, PK - 1)
                     ElseIf TableName <> "" Then
-                        St = Left(TableName, PK - 1)
+                        St = Strings.Left(TableName, PK - 1)
                     ElseIf FieldName <> "" Then
-                        St = Left(FieldName, PK - 1)
+                        St = Strings.Left(FieldName, PK - 1)
                     End If
                     If ItemTablename <> "" Then
                         sFieldListName = Mid(ItemTablename, PK + 1) & "=0"
@@ -576,11 +576,11 @@ Partial Friend Module ModBase
                                     Dim dr As DataRow = CnnMain.GetSingleRow("Select FOperator,FSourceString,FFilterField,FSrcField,FDisplayField from t_r_sql_para_field Where FQueryID='" & EasyFC.SQLEncode(FromID & "") & "' And FQueryType=" & RepType & " And FParaName='" & EasyFC.SQLEncode(sParaName & "") & "'")
                                     If Not dr Is Nothing Then
                                         Select Case PS.DataType
-                                            Case EasyFC.FieldType.DBDateTime
+                                            Case EasyFC.FieldType.[Date]
                                                 If InStr(sParaValue, " ") > 0 OrElse InStr(sParaValue, ",") > 0 Then
                                                     sParaValue = Format(CDate(sParaValue), "yyyy-MM-dd HH:mm:ss")
-                                                    If Right(sParaValue, 8) = "00:00:00" Then
-                                                        sParaValue = Left(sParaValue, 10)
+                                                    If Strings.Right(sParaValue, 8) = "00:00:00" Then
+                                                        sParaValue = Strings.Left(sParaValue, 10)
                                                     End If
                                                 End If
                                         End Select
@@ -588,7 +588,7 @@ Partial Friend Module ModBase
                                             PS.InputValue = sParaValue
                                             PS.Value = sParaValue
                                             PS.Descript = sParaValue
-                                        ElseIf UCase(Left(Trim(dr("FSourceString")), 5)) = "LIST:" Then
+                                        ElseIf UCase(Strings.Left(Trim(dr("FSourceString")), 5)) = "LIST:" Then
                                             If EasyFC.GetSubStringN(EasyFC.GetSubString(Mid(Trim(dr("FSourceString")), 6), "|", 1), ";") = 2 Then
                                                 PS.InputValue = sParaValue
                                                 PS.Value = PS.InputValue
@@ -608,7 +608,7 @@ Partial Friend Module ModBase
                                             End If
                                         Else
                                             If InStrRev(UCase(dr("FSourceString")), " ORDER ") <> 0 Then
-                                                sSQL = Left(dr("FSourceString"), InStrRev(UCase(dr("FSourceString")), " ORDER "))
+                                                sSQL = Strings.Left(dr("FSourceString"), InStrRev(UCase(dr("FSourceString")), " ORDER "))
                                             Else
                                                 sSQL = dr("FSourceString")
                                             End If
@@ -650,7 +650,7 @@ Partial Friend Module ModBase
                                             End If
                                         End If
 
-                                        If Left(sParaName, 1) <> "@" Then
+                                        If Strings.Left(sParaName, 1) <> "@" Then
                                             If CStr(PS.Value) <> "" Then
                                                 Dim sType As String = EasyFC.GetMark(PS.DataType)
                                                 sInitParaStr2 = sInitParaStr2 & IIf(sInitParaStr2 <> "", " And ", "") & sParaName & GetOperater(PS.Operator) & sType & PS.Value & sType
@@ -685,7 +685,7 @@ Partial Friend Module ModBase
                 If InitParaStr <> "" Then
                     InitParaStr = EasyWhere.SetSysPara(SetRelReportInitFilter(InitParaStr, BasicDataEditor))
                 End If
-                MiriBex.BillList(EasyFC.GetSubString(DefinedText, vbTab, 1), InitParaStr, St, Easy.Win.MiriBex.RetrieveAfterOpenEnum.roMainDetail)
+                MiriBex.BillList(EasyFC.GetSubString(DefinedText, vbTab, 1), InitParaStr, St, Easy.Win.MiriBex.RetrieveAfterOpenEnum.NotShowFilterDialog)
                 If EasyFC.GetSubString(DefinedText, vbTab, 4) = "1" Then
                     BasicDataEditor.Save()
                     BasicDataEditor.RefreshData()
@@ -701,14 +701,14 @@ Partial Friend Module ModBase
                 If InitParaStr <> "" Then
                     InitParaStr = EasyWhere.SetSysPara(SetRelReportInitFilter(InitParaStr, BasicDataEditor))
                 End If
-                MiriBex.CustomDataList(EasyFC.GetSubString(DefinedText, vbTab, 1), InitParaStr2, InitParaStr, St, Easy.Win.MiriBex.RetrieveAfterOpenEnum.roMainDetail)
+                MiriBex.CustomDataList(EasyFC.GetSubString(DefinedText, vbTab, 1), InitParaStr2, InitParaStr, St, Easy.Win.MiriBex.RetrieveAfterOpenEnum.NotShowFilterDialog)
                 If EasyFC.GetSubString(DefinedText, vbTab, 5) = "1" Then
                     BasicDataEditor.Save()
                     BasicDataEditor.RefreshData()
                 End If
             Case 16
                 If Command Is Nothing OrElse Command.UserData Is Nothing OrElse Command.UserData.IsDisposed Then
-                    QueryType = IIf(EasyFC.GetSubString(DefinedText, vbTab, 1) = "0", Easy.Win.EasyWhere.QueryTypeEnum.qtRelationDown, Easy.Win.EasyWhere.QueryTypeEnum.qtRelationUp)
+                    QueryType = IIf(EasyFC.GetSubString(DefinedText, vbTab, 1) = "0", CType(4, Easy.Win.EasyWhere.QueryTypeEnum), CType(3, Easy.Win.EasyWhere.QueryTypeEnum))
                     RelItemClassID = EasyFC.GetSubString(DefinedText, vbTab, 2)
                     If RelItemClassID = "" Then RelItemClassID = ItemClassID
                     FieldName = EasyFC.GetSubString(DefinedText, vbTab, 3)

@@ -69,7 +69,7 @@ Partial Module ModBase
                     ' A row out of range leaves the placeholder text unchanged.
                     If strRow >= 0 And strRow < c2.Rows.Count Then
                         If c2.Cols.IndexOf(strGrid, True) >= 0 Then
-                            strCol = c2(strRow, strGrid)
+                            strCol = c2.Item(strRow, strGrid)
                             strCol = Replace(strCol, "'", "''")
                             strSQL = Left(strSQL, i - 1) & strCol & Mid(strSQL, m + 2)
                         Else
@@ -262,7 +262,7 @@ Partial Module ModBase
                 Case TypeOf (cl) Is EasyTextBox, TypeOf cl Is EasyCheckBox, TypeOf cl Is EasyRadioButton
                     If cl.DB_FieldName <> "" Then
                         If Grid.Cols.IndexOf(cl.DB_FieldName, False) >= 0 Then
-                            cl.Value = Grid(row, cl.DB_FieldName)
+                            cl.Value = Grid.Item(row, cl.DB_FieldName)
                         End If
                     End If
                 Case TypeOf (cl) Is EasyImage
@@ -275,7 +275,7 @@ Partial Module ModBase
                 Case TypeOf (cl) Is BarCode, TypeOf (cl) Is BarCode2
                     If cl.DB_FieldName <> "" Then
                         If Grid.Cols.IndexOf(cl.DB_FieldName, False) >= 0 Then
-                            cl.Text = Grid(row, cl.DB_FieldName)
+                            cl.Text = Grid.Item(row, cl.DB_FieldName)
                         End If
                     End If
             End Select
@@ -290,7 +290,7 @@ Partial Module ModBase
         Dim i As Integer
         For i = 0 To Grid.Cols.Count - 1
             If row.Table.Columns.IndexOf(Grid.Cols(i).FieldName & "." & l) >= 0 Then
-                row(Grid.Cols(i).FieldName & "." & l) = Grid(r, i)
+                row(Grid.Cols(i).FieldName & "." & l) = Grid.Item(r, i)
             End If
         Next
     End Sub

@@ -133,7 +133,7 @@ Partial Module ModBase
 
         If CheckPower Then
             ' Checks the disable right or the delete right, depending on LogicDelete.
-            If Not EasyUser.CheckEnabledBasicClass(ItemClassID, IIf(LogicDelete, Operate1Enum.Disable, Operate1Enum.Delete), False, True, 0) Then Return False
+            If Not EasyUser.CheckEnabledBasicClass(ItemClassID, IIf(LogicDelete, Operate1Enum.LogicDelete, Operate1Enum.Delete), False, True, 0) Then Return False
         End If
 
         Try

@@ -413,7 +413,7 @@ Partial Module ModBase
                                         ' A cell is empty when its value is DBNull, its displayed
                                         ' text is blank, or, for File and later field types, its
                                         ' value is Nothing.
-                                        If IsDBNull(Obj.Item(k, j)) OrElse Trim(Obj.ItemDisplay(k, j)) = "" OrElse (Obj.Cols(j).FieldType >= EasyGrid.Column.FieldTypeEnum.File AndAlso Obj.Item(k, j) Is Nothing) Then
+                                        If IsDBNull(Obj.Item(k, j)) OrElse Trim(Obj.ItemDisplay(k, j)) = "" OrElse (Obj.Cols(j).FieldType >= EasyGrid.Column.FieldTypeEnum.Document AndAlso Obj.Item(k, j) Is Nothing) Then
                                             If Not ShowPrompt Then
                                                 ' Rows are numbered from 1 in messages, so k = 0
                                                 ' reads as row 1.
@@ -447,7 +447,7 @@ Partial Module ModBase
                                                         ' text after the first colon, evaluated for row k,
                                                         ' is True. Rows where it is False may stay empty.
                                                         ExpressionText = Mid(Obj.Cols(j).DB_MustInputExpress, InStr(Obj.Cols(j).DB_MustInputExpress, ":") + 1)
-                                                        If dw.ExecuteExpression(Obj, k, ExpressionText) Then
+                                                        If Obj.GetExpressionValue(ExpressionText, k) Then
                                                             If Not ShowPrompt Then
                                                                 PromptMsg = IIf(Obj.DB_Descript <> "", "[" & Obj.DB_Descript & "]", "") & "第" & k + 1 & "行[" & Caption & "]不可空！"
                                                                 Exit Function

@@ -119,7 +119,7 @@ Partial Module ModBase
                 End If
                 ' Prompt is False here. A failed row is skipped unless CancelBatchProcess is set,
                 ' which stops the whole loop.
-                If AssistantItemUnDelete(Grid(i, "FID"), False) Then
+                If AssistantItemUnDelete(Grid.Item(i, "FID"), False) Then
                     iReturn = iReturn + 1
                 ElseIf CancelBatchProcess Then
                     Exit For
@@ -182,14 +182,14 @@ Partial Module ModBase
                 If TypeOf EditForm.PropPage.TabPages(iPage).Tag Is EasyGrid Then
                     _Grid = EditForm.PropPage.TabPages(iPage).Tag
                     For i = 0 To _Grid.Rows.Count - 1
-                        If LCase(Trim(_Grid(i, "SQLColumnName"))) = LCase(Trim(FieldName)) Then
+                        If LCase(Trim(_Grid.Item(i, "SQLColumnName"))) = LCase(Trim(FieldName)) Then
                             Dim TmpValue
-                            If Trim(_Grid(i, "SrcTable")) = "" Then
-                                TmpValue = _Grid(i, "Value")
+                            If Trim(_Grid.Item(i, "SrcTable")) = "" Then
+                                TmpValue = _Grid.Item(i, "Value")
                             Else
-                                TmpValue = _Grid(i, "SrcField")
+                                TmpValue = _Grid.Item(i, "SrcField")
                             End If
-                            Select Case _Grid(i, "DataType")
+                            Select Case _Grid.Item(i, "DataType")
                                 Case "整数", "实数", "货币"
                                     ' Val turns "12abc" into 12 and non-numeric text into 0.
                                     Return Val(TmpValue)

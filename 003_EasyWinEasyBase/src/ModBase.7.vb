@@ -272,7 +272,7 @@ lbl_Next:
         tmpStr = Trim(tmpStr)
 
         ' A leading quote removes both the first and the last character, so 'x' becomes x.
-        If Left(tmpStr, 1) = "'" Then
+        If Strings.Left(tmpStr, 1) = "'" Then
             tmpStr = Mid(tmpStr, 2, Len(tmpStr) - 2)
         End If
 

@@ -38,7 +38,7 @@ Partial Module ModBase
                     ' Hidden types are refused unless manager mode is pending or the caller passed
                     ' CheckVisible=False.
                     If Not Manager AndAlso CheckVisible AndAlso Not CnnMain.GetSingleValue("Select FVisible from t_SubMesType Where FTypeID='" & Replace(TypeID, "'", "''") & "'") Then Exit Select
-                    If Not EasyUser.CheckEnabledAssistantClass(TypeID) Then Exit Select
+                    If Not EasyUser.CheckEnabledAssistantClass(TypeID, Easy.Win.EasyUser.Operate1Enum.View) Then Exit Select
                     FrmAssistantManager = New FrmAssistantItemManager
                     With FrmAssistantManager
                         .Manager = Manager
@@ -112,7 +112,7 @@ Partial Module ModBase
                 TypeID = GetFilterValueFromSQLWhere(FixedAttachFilter, "FItemClassID")
                 If TypeID <> "" Then
                     If Not Manager AndAlso CheckVisible AndAlso Not CnnMain.GetSingleValue("Select FVisible from t_ItemClass Where FItemClassID='" & Replace(TypeID, "'", "''") & "'") Then Exit Select
-                    If Not EasyUser.CheckEnabledBasicClass(TypeID) Then Exit Select
+                    If Not EasyUser.CheckEnabledBasicClass(TypeID, Easy.Win.EasyUser.Operate1Enum.View) Then Exit Select
 
                     Dim SqlStr As String
                     If EasyUser.IsDefaultLanguage Then
@@ -183,7 +183,7 @@ Partial Module ModBase
                     Dr = CnnMain.GetSingleRow(SQLString)
                     If Not Dr Is Nothing Then
                         ' The permission check uses the class ID as stored in t_ItemClass.
-                        If Not EasyUser.CheckEnabledBasicClass(Dr("FItemClassID")) Then Exit Select
+                        If Not EasyUser.CheckEnabledBasicClass(Dr("FItemClassID"), Easy.Win.EasyUser.Operate1Enum.View) Then Exit Select
                         ' FDataStyle 0 opens the flat item manager. Any other style goes through
                         ' the node tree selection.
                         If Dr("FDataStyle") = 0 Then

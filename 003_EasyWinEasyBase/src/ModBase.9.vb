@@ -106,16 +106,16 @@ Partial Module ModBase
         ' class. A failed check returns Nothing.
         If dr("FDataStyle") = 0 Then
             If LCase(Trim(CStr(dr("FGroupTableName")))) = "t_itemgroup" Then
-                If EasyUser.CheckEnabledBasicClass(CStr(dr("FItemClassID")), Operate1Enum.Query, True) = False Then
+                If EasyUser.CheckEnabledBasicClass(CStr(dr("FItemClassID")), Operate1Enum.View, True) = False Then
                     Exit Function
                 End If
             Else
-                If EasyUser.CheckEnabledBasicClass(CStr(CnnMain.GetSingleValue("Select FItemClassID From t_ItemClass Where FSQLTableName = '" & Replace(Trim(CStr(dr("FGroupTableName"))), "'", "''") & "'")), Operate1Enum.Query) = False Then
+                If EasyUser.CheckEnabledBasicClass(CStr(CnnMain.GetSingleValue("Select FItemClassID From t_ItemClass Where FSQLTableName = '" & Replace(Trim(CStr(dr("FGroupTableName"))), "'", "''") & "'")), Operate1Enum.View) = False Then
                     Exit Function
                 End If
             End If
         Else
-            If EasyUser.CheckEnabledBasicClass(CStr(CnnMain.GetSingleValue("Select FItemClassID From t_ItemClass Where FSQLTableName = '" & Replace(TableName, "'", "''") & "'")), Operate1Enum.Query) = False Then
+            If EasyUser.CheckEnabledBasicClass(CStr(CnnMain.GetSingleValue("Select FItemClassID From t_ItemClass Where FSQLTableName = '" & Replace(TableName, "'", "''") & "'")), Operate1Enum.View) = False Then
                 Exit Function
             End If
         End If

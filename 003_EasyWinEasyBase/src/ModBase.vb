@@ -22,7 +22,7 @@ Partial Module ModBase
         '检查是否有权限增加基础资料
         If CheckPower Then
             ' Passing CheckPower as False skips the permission check entirely.
-            If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Win.EasyUser.Operate1Enum.新增, False, True, 0) Then Exit Function
+            If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Win.EasyUser.Operate1Enum.Add, False, True, 0) Then Exit Function
         End If
 
         ' Later code reads this row by position (0 FSQLTableName, 1 FGroupTableName, 2
@@ -83,7 +83,7 @@ Partial Module ModBase
             With dlgEdit
                 .ItemClassID = ItemClassID
                 .ParentID = ParentID
-                .EditMode = OperateModeEnum.新增
+                .EditMode = OperateModeEnum.Add
                 .RecLocateGrid = RecLocateGrid
                 ' A tree-style class opened without a grid has no record list to move through, so
                 ' the navigation buttons are hidden.
@@ -164,7 +164,7 @@ Partial Module ModBase
             With dlgEdit
                 .ItemClassID = ItemClassID
                 .ItemID = ItemID
-                .EditMode = OperateModeEnum.修改
+                .EditMode = OperateModeEnum.Edit
                 .RecLocateGrid = RecLocateGrid
                 ' SingleRecord hides navigation and locate whatever the data style is.
                 If (drItemClass(0) = 1 And RecLocateGrid Is Nothing) Or SingleRecord Then
@@ -231,7 +231,7 @@ Partial Module ModBase
     Public Function BasicItemShow(ByVal ItemClassID As String, ByVal ItemID As Integer, Optional ByVal TemplateID As String = Nothing, Optional ByVal AllowShowDetail As Boolean = True, _
     Optional ByVal FormModal As FormShowConstants = FormShowConstants.vbModal, Optional ByVal Owner As Form = Nothing, Optional ByVal FormBound As Object = Nothing, Optional ByVal FormBorderStyle As FormBorderStyle = FormBorderStyle.Sizable) As Form
         '检查是否有权限查看基础资料
-        If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Win.EasyUser.Operate1Enum.查看, False, True, 0) Then Exit Function
+        If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Win.EasyUser.Operate1Enum.View, False, True, 0) Then Exit Function
 
         ' VB compares Nothing as equal to "", so the default TemplateID takes the class-form
         ' branch.
@@ -243,7 +243,7 @@ Partial Module ModBase
                 With dlgEdit
                     .ItemClassID = ItemClassID
                     .ItemID = ItemID
-                    .EditMode = OperateModeEnum.查看
+                    .EditMode = OperateModeEnum.Brow
                     .cmdAdd.Visible = False
                     .cmdSave.Visible = False
                     .cmdMoveTop.Visible = False

@@ -53,7 +53,7 @@ Partial Public Class frmBasicItemPublicSel
                     With .Cols.Add
                         .Caption = "内码" ' "内码"
                         .FieldName = "FID"
-                        .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Integer
+                        .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric
                         .Visible = False
                         .Visible2 = False
                     End With
@@ -72,8 +72,8 @@ Partial Public Class frmBasicItemPublicSel
                     With .Cols.Add
                         .Caption = "禁用" ' "禁用"
                         .FieldName = "FDisabled"
-                        .FieldType = EasyGrid.Column.FieldTypeEnum.Logical
-                        .TextAlign = EasyGrid.Column.AlignEnum.HCenterAlign
+                        .FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+                        .TextAlign = EasyGrid.Column.AlignEnum.Center
                     End With
                     .UpdateTableName = "t_Item"
                     ShowDisabledPubSimple = IIf(Val(ModMain.EasyUser.ReadLocalValue("EasyBase-ShowDisabledPubSimple", 1)) = 1, True, False)
@@ -167,7 +167,7 @@ Partial Public Class frmBasicItemPublicSel
                         With .Cols.Add
                             .Caption = "内码" ' "内码"
                             .FieldName = "FID"
-                            .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Integer
+                            .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric
                             .Visible = False
                             .Visible2 = False
                         End With
@@ -186,8 +186,8 @@ Partial Public Class frmBasicItemPublicSel
                         With .Cols.Add
                             .Caption = ModMain.EasyUser.GetLanguageText("Basic.frmBasicItemPublicSel.Grid.FDisabled", "禁用") ' "禁用"
                             .FieldName = "FDisabled"
-                            .FieldType = EasyGrid.Column.FieldTypeEnum.Logical
-                            .TextAlign = EasyGrid.Column.AlignEnum.HCenterAlign
+                            .FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+                            .TextAlign = EasyGrid.Column.AlignEnum.Center
                         End With
                     End With
                     If ShowNodeDataFullPathPubSimple Or ShowNodeDataFullPath Then
@@ -235,18 +235,18 @@ Lab1:
                                     .Cols(FieldCounter).FieldName = myDataTable1.Rows(FieldCounter)("FSQLColumnName")
                                     varObj = myDataTable1.Rows(FieldCounter)("FDataType")
                                     If varObj = "整数" OrElse varObj = "实数" OrElse varObj = "货币" Then
-                                        .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.Integer
-                                        .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.RightAlign
+                                        .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
+                                        .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.Right
                                     ElseIf varObj = "日期" Then
-                                        .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.TimeDate
+                                        .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.[Date]
                                     ElseIf varObj = "逻辑" Then
-                                        .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.Logical
-                                        .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.HCenterAlign
+                                        .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+                                        .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.Center
                                     ElseIf varObj = "图像" Then
                                         .Cols(FieldCounter).DB_EditorType = 1
                                         .Cols(FieldCounter).DB_TempAttachFilter = myDataTable1.Rows(FieldCounter)("FImageServerStorePath")
                                         .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.Image
-                                        .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.VCenterAlign
+                                        .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.Left
                                     ElseIf varObj = "文档" Then
                                         .Cols(FieldCounter).DB_EditorType = 1
                                         .Cols(FieldCounter).DB_TempAttachFilter = myDataTable1.Rows(FieldCounter)("FImageServerStorePath")
@@ -307,13 +307,13 @@ Lab1:
                                 .Cols(FieldCounter).FieldName = myDataTable1.Rows(FieldCounter)("FSQLColumnName")
                                 varObj2 = myDataTable1.Rows(FieldCounter)("FDataType")
                                 If varObj2 = "整数" OrElse varObj2 = "实数" OrElse varObj2 = "货币" Then
-                                    .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.Integer
-                                    .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.RightAlign
+                                    .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
+                                    .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.Right
                                 ElseIf varObj2 = "日期" Then
-                                    .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.TimeDate
+                                    .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.[Date]
                                 ElseIf varObj2 = "逻辑" Then
-                                    .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.Logical
-                                    .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.HCenterAlign
+                                    .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+                                    .Cols(FieldCounter).TextAlign = EasyGrid.Column.AlignEnum.Center
                                 ElseIf varObj2 = "颜色" Then
                                     .Cols(FieldCounter).FieldType = EasyGrid.Column.FieldTypeEnum.Color
                                 End If

@@ -179,7 +179,7 @@ Partial Public Class frmBasicItemPublicSel
 		ElseIf iSelectCount > 1 Then
 			' Permission is checked once, against the current row's class, before the
 			' confirmation. A refusal therefore ends the batch without asking the user anything.
-			If Not EasyUser.CheckEnabledBasicClass(Grid.Item(, "FItemClassID"), Operate1Enum.Modify, False, True, 0) Then Exit Sub
+			If Not EasyUser.CheckEnabledBasicClass(Grid.Item(, "FItemClassID"), Operate1Enum.Edit, False, True, 0) Then Exit Sub
 			If MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemPublicSel.Folder.Prompt1", "确定删除选定的数据？"), MsgBoxStyle.Question + MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
 				BatchProcessing = True
 				' CancelBatchProcess is cleared so a cancel left over from an earlier batch cannot
@@ -266,7 +266,7 @@ Partial Public Class frmBasicItemPublicSel
 				End If
 			End If
 		ElseIf iSelectCount > 1 Then
-			If Not EasyUser.CheckEnabledBasicClass(Grid.Item(, "FItemClassID"), Operate1Enum.Disable, False, True, 0) Then Exit Sub
+			If Not EasyUser.CheckEnabledBasicClass(Grid.Item(, "FItemClassID"), Operate1Enum.LogicDelete, False, True, 0) Then Exit Sub
 			If MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemPublicSel.Folder.Prompt2", "确定禁用选定的数据？"), MsgBoxStyle.Question + MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
 				BatchProcessing = True
 				CancelBatchProcess = False
@@ -338,7 +338,7 @@ Partial Public Class frmBasicItemPublicSel
 				End If
 			End If
 		ElseIf iSelectCount > 1 Then
-			If Not EasyUser.CheckEnabledBasicClass(Grid.Item(, "FItemClassID"), Operate1Enum.Disable, False, True, 0) Then Exit Sub
+			If Not EasyUser.CheckEnabledBasicClass(Grid.Item(, "FItemClassID"), Operate1Enum.LogicDelete, False, True, 0) Then Exit Sub
 			If MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemPublicSel.Folder.Prompt3", "确定启用选定的数据？"), MsgBoxStyle.Question + MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
 				BatchProcessing = True
 				CancelBatchProcess = False

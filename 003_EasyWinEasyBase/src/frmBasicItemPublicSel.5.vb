@@ -149,7 +149,7 @@ Partial Public Class frmBasicItemPublicSel
                     drRow = ReturnDt.NewRow
                     For I = 0 To Grid.Cols.Count - 1
                         Select Case Grid.Cols(I).FieldType
-                            Case Column.FieldTypeEnum.DateTime
+                            Case Column.FieldTypeEnum.[Date]
                                 ' Values that are not dates are stored as DBNull, so the DateTime
                                 ' column never gets a string.
                                 If IsDate(Grid.Item(J, I)) Then
@@ -157,7 +157,7 @@ Partial Public Class frmBasicItemPublicSel
                                 Else
                                     drRow.Item(Grid.Cols(I).FieldName) = DBNull.Value
                                 End If
-                            Case Column.FieldTypeEnum.Photo
+                            Case Column.FieldTypeEnum.Image
                                 ' With DB_EditorType 0 the cell holds an Image, which is
                                 ' re-encoded as JPEG bytes. Other editor types copy the cell value
                                 ' unchanged.
@@ -192,13 +192,13 @@ Partial Public Class frmBasicItemPublicSel
             drRow = ReturnDt.NewRow
             For I = 0 To Grid.Cols.Count - 1
                 Select Case Grid.Cols(I).FieldType
-                    Case Column.FieldTypeEnum.DateTime
+                    Case Column.FieldTypeEnum.[Date]
                         If IsDate(Grid.Item(, I)) Then
                             drRow.Item(Grid.Cols(I).FieldName) = Grid.Item(, I)
                         Else
                             drRow.Item(Grid.Cols(I).FieldName) = DBNull.Value
                         End If
-                    Case Column.FieldTypeEnum.Photo
+                    Case Column.FieldTypeEnum.Image
                         If Grid.Cols(I).DB_EditorType = 0 Then
                             img = CType(Grid.Item(, I), Image)
                             If img Is Nothing Then
@@ -314,9 +314,9 @@ Partial Public Class frmBasicItemPublicSel
         ' This local ItemClassID shadows the form field, so search uses the class of the selected
         ' tree node.
         Dim ItemClassID As String = TreeView1.SelectedItemClassID
-        If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.Search, False, True, 0) Then Return
+        If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Operate1Enum.View, False, True, 0) Then Return
 
-        If EasyWhere.GetWhere(ItemClassID, QueryTypeEnum.Filter, FilterParameters, Nothing, False, Nothing) Then
+        If EasyWhere.GetWhere(ItemClassID, Easy.Win.EasyWhere.QueryTypeEnum.Basic, FilterParameters, Nothing, False, Nothing) Then
 
             AttachFilterSQL = EasyWhere.WhereString
             AttachFilterDesc = EasyWhere.WhereDepiction
@@ -385,7 +385,7 @@ Partial Public Class frmBasicItemPublicSel
         ' Commands whose Category starts with "User:" are extension commands. The text after the
         ' 5-character prefix is the extension ID, and its permission is checked only when it is
         ' not empty.
-        If Left(e.Command.Category, 5) = "User:" Then
+        If Strings.Left(e.Command.Category, 5) = "User:" Then
             Dim ExtendXmlID As String = Mid(e.Command.Category, 6)
             If ExtendXmlID <> "" Then If Not EasyUser.CheckEnabledExtend(ExtendXmlID, True, 0) Then Return
             Dim CommandClickArgs As New EventHandler.BasicManagerFormCommandClickEventArgs

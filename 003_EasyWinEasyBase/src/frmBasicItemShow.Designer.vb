@@ -184,7 +184,7 @@ Partial Class frmBasicItemShow
         Me.DataWindow1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DataWindow1.FixedAttachFilter = Nothing
         Me.DataWindow1.Location = New System.Drawing.Point(0, 24)
-        Me.DataWindow1.Modification = Easy.Win.MiriBex.ModificationEnum.Ready
+        Me.DataWindow1.Modification = Easy.Win.EasyGrid.ModificationEnum.Update
         Me.DataWindow1.Name = "DataWindow1"
         Me.DataWindow1.Size = New System.Drawing.Size(604, 361)
         Me.DataWindow1.TabIndex = 2

@@ -12,8 +12,8 @@ Public Class frmDataImportAss
 
         ' Overwrite needs modify permission and clearing needs delete permission on this assistant
         ' class.
-        chkOverWrite.Enabled = EasyUser.CheckEnabledAssistantClass(TypeID, Easy.Win.EasyUser.Operate1Enum.ModifyRow, False, 0)
-        rdoClear.Enabled = EasyUser.CheckEnabledAssistantClass(TypeID, Easy.Win.EasyUser.Operate1Enum.DeleteRow, False, 0)
+        chkOverWrite.Enabled = EasyUser.CheckEnabledAssistantClass(TypeID, Easy.Win.EasyUser.Operate1Enum.Edit, False, 0)
+        rdoClear.Enabled = EasyUser.CheckEnabledAssistantClass(TypeID, Easy.Win.EasyUser.Operate1Enum.Delete, False, 0)
 
         '更新窗体标题
         Me.Text = EasyUser.GetLanguageText("Basic.frmDataImport.StringFolder.String1", "数据导入") & "-[" & CnnMain.GetSingleValue("Select FName from t_SubMesType Where FTypeID='" & TypeID & "'") & "]"
@@ -33,7 +33,7 @@ Public Class frmDataImportAss
             cmbSheet.Items.Clear()
 
             For i = 0 To book.SheetsCount - 1
-                cmbSheet.Items.Add(book(i))
+                cmbSheet.Items.Add(book.SheetName(i))
 
             Next
 
@@ -186,11 +186,11 @@ Public Class frmDataImportAss
                                     CnnMain.Execute("Update t_SubMessage set FName='" & SQLEncode(Trim(xlsBook.CellText(cmbSheet.SelectedIndex, i, iColName))) & "' Where FTypeID='" & TypeID & "' And FCode='" & SQLEncode(Trim(xlsBook.CellText(cmbSheet.SelectedIndex, i, iColSubType))) & "'")
                                     iUpdateRow = iUpdateRow + 1
                                 Else
-                                    FID = Val(EasyUser.GetDBKey("t_submessage", "FID", Easy.Win.EasyUser.DBKeyDataType.Number_, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", 1, "此代码已使用！"))
+                                    FID = Val(EasyUser.GetDBKey("t_submessage", "FID", Easy.Win.EasyUser.DBKeyDataType.Numeric, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", 1, "此代码已使用！"))
                                     If iColSubType >= 0 Then
                                         FSubType = Trim(xlsBook.CellText(cmbSheet.SelectedIndex, i, iColSubType))
                                     Else
-                                        FSubType = EasyUser.GetDBKey("t_submessage", "FCode", Easy.Win.EasyUser.DBKeyDataType.String_, "自动", FNumFormat, "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FTypeID='" & TypeID & "'", "", "此代码已使用！")
+                                        FSubType = EasyUser.GetDBKey("t_submessage", "FCode", Easy.Win.EasyUser.DBKeyDataType.[String], "自动", FNumFormat, "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FTypeID='" & TypeID & "'", "", "此代码已使用！")
                                     End If
 
                                     SQL = "Insert Into t_SubMessage(FID,FTypeID,FCode,FName,FDisabled)" & "Values(" & FID & ",'" & TypeID & "','" & SQLEncode(FSubType) & "','" & SQLEncode(Trim(xlsBook.CellText(cmbSheet.SelectedIndex, i, iColName))) & "',0)"

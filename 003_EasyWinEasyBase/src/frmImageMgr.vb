@@ -116,7 +116,7 @@ Public Class frmImageMgr
                 ms = Nothing
                 ' Tag is replaced only for path storage. For other storage types it keeps the
                 ' earlier value.
-                If Me._ActivePictureBox.DB_StoreType = EasyDBColumns.StoreType.StoreFilePath Then
+                If Me._ActivePictureBox.DB_StoreType = Easy.Win.Input.EasyImage.StoreTypeEnum.MultiField Then
                     '保存图片路径
                     Me.PictureBox1.Tag = .FileName
                 End If
@@ -1044,7 +1044,7 @@ Public Class frmImageMgr
         Me.PictureBox1.Image = imgTemp
         ' In path storage the Tag gets a fixed name, since pasted and captured images have no
         ' source file.
-        If Me._ActivePictureBox.DB_StoreType = EasyDBColumns.StoreType.StoreFilePath Then
+        If Me._ActivePictureBox.DB_StoreType = Easy.Win.Input.EasyImage.StoreTypeEnum.MultiField Then
             '保存图片路径
             Me.PictureBox1.Tag = "ClipBoard.jpg"
         End If
@@ -1057,7 +1057,7 @@ Public Class frmImageMgr
         If x.ShowDialog = Windows.Forms.DialogResult.OK Then
             Me.PictureBox1.Image = x.Image
             Me.ImageData = x.ImageData
-            If Me._ActivePictureBox.DB_StoreType = EasyDBColumns.StoreType.StoreFilePath Then
+            If Me._ActivePictureBox.DB_StoreType = Easy.Win.Input.EasyImage.StoreTypeEnum.MultiField Then
                 '保存图片路径
                 Me.PictureBox1.Tag = "Camera.jpg"
             End If

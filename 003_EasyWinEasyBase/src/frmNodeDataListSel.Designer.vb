@@ -520,7 +520,7 @@ Partial Class frmNodeDataListSel
         Me.FastFilter1.Name = "FastFilter1"
         Me.FastFilter1.Parameters = Nothing
         Me.FastFilter1.QueryID = Nothing
-        Me.FastFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.SelectList
+        Me.FastFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Basic
         Me.FastFilter1.Size = New System.Drawing.Size(668, 21)
         Me.FastFilter1.TabIndex = 24
         '

@@ -134,7 +134,7 @@ Public Class frmNodeDataListSel
 
             With Grid.Cols.Add
                 .FieldName = "FID"
-                .FieldType = EasyGrid.Column.FieldTypeEnum.Number
+                .FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
                 .Visible = False
                 .Visible2 = False
 
@@ -143,7 +143,7 @@ Public Class frmNodeDataListSel
 
             With Grid.Cols.Add
                 .FieldName = "FParentID"
-                .FieldType = EasyGrid.Column.FieldTypeEnum.Number
+                .FieldType = EasyGrid.Column.FieldTypeEnum.Numeric
                 .Visible = False
                 .Visible2 = False
                 .Caption = "上级组"
@@ -201,10 +201,10 @@ Public Class frmNodeDataListSel
 
                         dataType = dt.Rows(i).Item("FDataType")
                         If dataType = "整数" Or dataType = "实数" Or dataType = "货币" Then
-                            Grid.Cols.Item(i).TextAlign = EasyGrid.Column.AlignEnum.GeneralRight
+                            Grid.Cols.Item(i).TextAlign = EasyGrid.Column.AlignEnum.Right
                         ElseIf dataType = "逻辑" Then
-                            Grid.Cols.Item(i).FieldType = EasyGrid.Column.FieldTypeEnum.Checked
-                            Grid.Cols.Item(i).TextAlign = EasyGrid.Column.AlignEnum.GeneralCenter
+                            Grid.Cols.Item(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+                            Grid.Cols.Item(i).TextAlign = EasyGrid.Column.AlignEnum.Left
                         End If
                     Else
                         ' A reference column joins its source table under the alias
@@ -260,10 +260,10 @@ Public Class frmNodeDataListSel
 
                     dataType = dt.Rows(i).Item("FDataType")
                     If dataType = "整数" Or dataType = "实数" Or dataType = "货币" Then
-                        Grid.Cols.Item(i).TextAlign = EasyGrid.Column.AlignEnum.GeneralRight
+                        Grid.Cols.Item(i).TextAlign = EasyGrid.Column.AlignEnum.Right
                     ElseIf dataType = "逻辑" Then
-                        Grid.Cols.Item(i).FieldType = EasyGrid.Column.FieldTypeEnum.Checked
-                        Grid.Cols.Item(i).TextAlign = EasyGrid.Column.AlignEnum.GeneralCenter
+                        Grid.Cols.Item(i).FieldType = EasyGrid.Column.FieldTypeEnum.[Boolean]
+                        Grid.Cols.Item(i).TextAlign = EasyGrid.Column.AlignEnum.Left
                     End If
                 End If
 
@@ -337,12 +337,12 @@ Public Class frmNodeDataListSel
                     ' FID is not above zero are skipped, and a comma is added only before an id
                     ' that is kept. If nothing qualifies, the form stays open and ReturnDt is left
                     ' as it was.
-                    If nodeString <> "" And Val(Grid.Item(i, "Fid", EasyGrid.BufferNameEnum.Primary, True)) > 0 Then
+                    If nodeString <> "" And Val(Grid.Item(i, "Fid", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) > 0 Then
                         nodeString = nodeString & ","
                     End If
 
-                    If Val(Grid.Item(i, "Fid", EasyGrid.BufferNameEnum.Primary, True)) > 0 Then
-                        nodeString = nodeString & Trim(Grid.Item(i, "Fid", EasyGrid.BufferNameEnum.Primary, True))
+                    If Val(Grid.Item(i, "Fid", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) > 0 Then
+                        nodeString = nodeString & Trim(Grid.Item(i, "Fid", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                     End If
                 End If
             Next i
@@ -469,7 +469,7 @@ Public Class frmNodeDataListSel
         If ActiveName = "" Then
             ' A new record is added with the current row's FID as its reference. The grid is
             ' refreshed only when the result is above zero.
-            If ModBase.BasicNodeAdd(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.Primary, True)) > 0 Then
+            If ModBase.BasicNodeAdd(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) > 0 Then
                 RefreshData()
             End If
         Else
@@ -484,7 +484,7 @@ Public Class frmNodeDataListSel
         If ActiveName = "" Then
             ' Edit needs a current row. A false result from the editor leaves the grid as it is.
             If Grid.Row >= 0 Then
-                If ModBase.BasicNodeEdit(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.Primary, True)) Then
+                If ModBase.BasicNodeEdit(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) Then
                     RefreshData()
                 End If
             End If
@@ -518,11 +518,11 @@ Public Class frmNodeDataListSel
             ' With exactly one selected row, the action uses the grid's current row, not a row
             ' found by scanning the selection.
             If reCount = 1 Then
-                If MsgBox("确定删除""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.Primary, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
+                If MsgBox("确定删除""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                     If LCase(Me.TableName) = "t_itemgroup" Then
-                        reOK = ModBase.BasicNodeDelete(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.Primary, True), True)
+                        reOK = ModBase.BasicNodeDelete(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True), True)
                     Else
-                        reOK = ModBase.BasicItemDelete(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.Primary, True), False, True, True)
+                        reOK = ModBase.BasicItemDelete(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True), False, True, True)
                     End If
                     If reOK Then
                         RefreshData()
@@ -531,7 +531,7 @@ Public Class frmNodeDataListSel
             ElseIf reCount > 1 Then
                 ' The batch path checks the right once, up front, before any record is touched.
                 ' Each record call is then made in batch mode.
-                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.Basic_Delete, LCase(Me.TableName) = "t_itemgroup", True, 0) Then
+                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.Delete, LCase(Me.TableName) = "t_itemgroup", True, 0) Then
                     Exit Sub
                 End If
 
@@ -553,9 +553,9 @@ Public Class frmNodeDataListSel
                             End If
 
                             If LCase(Me.TableName) = "t_itemgroup" Then
-                                reOK = ModBase.BasicNodeDelete(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True), False)
+                                reOK = ModBase.BasicNodeDelete(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True), False)
                             Else
-                                reOK = ModBase.BasicItemDelete(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True), False, False, True)
+                                reOK = ModBase.BasicItemDelete(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True), False, False, True)
                             End If
 
                             If reOK Then
@@ -612,12 +612,12 @@ Public Class frmNodeDataListSel
             Next
 
             If reCount = 1 Then
-                If MsgBox("确定禁用""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.Primary, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
-                    If ModBase.BasicItemDelete(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.Primary, True), True, True, True) Then
+                If MsgBox("确定禁用""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
+                    If ModBase.BasicItemDelete(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True), True, True, True) Then
                         ' After disabling, the row is either reloaded and shown in red or removed,
                         ' depending on whether disabled records are shown.
                         If Me.ShowDisabled Then
-                            Me.Grid.RetrieveRow(Me.Grid.Row, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(Me.Grid.Row, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                            Me.Grid.RetrieveRow(Me.Grid.Row, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(Me.Grid.Row, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                             Me.Grid.Rows(Me.Grid.Row).Style.ForeColor = Color.Red
                         Else
                             Me.Grid.Rows.Delete()
@@ -625,7 +625,7 @@ Public Class frmNodeDataListSel
                     End If
                 End If
             ElseIf reCount > 1 Then
-                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.Basic_Disable, False, True, 0) Then
+                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.LogicDelete, False, True, 0) Then
                     Exit Sub
                 End If
 
@@ -646,9 +646,9 @@ Public Class frmNodeDataListSel
                                 first = True
                                 ModBase.BatchProcessFirst = True
                             End If
-                            If ModBase.BasicItemDelete(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True), True, False, True) Then
+                            If ModBase.BasicItemDelete(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True), True, False, True) Then
                                 If Me.ShowDisabled Then
-                                    Me.Grid.RetrieveRow(i, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                                    Me.Grid.RetrieveRow(i, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                     Me.Grid.Rows(i).Style.ForeColor = Color.Red
                                 Else
                                     Me.Grid.Rows.Delete(i)
@@ -697,14 +697,14 @@ Public Class frmNodeDataListSel
             Next
 
             If reCount = 1 Then
-                If MsgBox("确定启用""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.Primary, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
-                    If ModBase.BasicItemUnDelete(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.Primary, True)) Then
-                        Me.Grid.RetrieveRow(Me.Grid.Row, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(Me.Grid.Row, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                If MsgBox("确定启用""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
+                    If ModBase.BasicItemUnDelete(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) Then
+                        Me.Grid.RetrieveRow(Me.Grid.Row, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(Me.Grid.Row, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                         Me.Grid.Rows(Me.Grid.Row).Style.ForeColor = Color.Black
                     End If
                 End If
             ElseIf reCount > 1 Then
-                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.Basic_Disable, False, True, 0) Then
+                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.LogicDelete, False, True, 0) Then
                     Exit Sub
                 End If
 
@@ -720,8 +720,8 @@ Public Class frmNodeDataListSel
                                 first = True
                                 ModBase.BatchProcessFirst = True
                             End If
-                            If ModBase.BasicItemUnDelete(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True)) Then
-                                Me.Grid.RetrieveRow(i, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                            If ModBase.BasicItemUnDelete(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) Then
+                                Me.Grid.RetrieveRow(i, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                 Me.Grid.Rows(i).Style.ForeColor = Color.Black
                                 reCount = reCount + 1
                             ElseIf ModBase.CancelBatchProcess Then
@@ -765,14 +765,14 @@ Public Class frmNodeDataListSel
             Next
 
             If reCount = 1 Then
-                If MsgBox("确定审批""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.Primary, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
-                    reOK = ModBase.BasicItemCheck(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                If MsgBox("确定审批""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
+                    reOK = ModBase.BasicItemCheck(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                     If reOK Then
-                        Me.Grid.RetrieveRow(Me.Grid.Row, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(Me.Grid.Row, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                        Me.Grid.RetrieveRow(Me.Grid.Row, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(Me.Grid.Row, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                     End If
                 End If
             ElseIf reCount > 1 Then
-                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.Basic_Check, False, True, 0) Then
+                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.Check, False, True, 0) Then
                     Exit Sub
                 End If
 
@@ -789,9 +789,9 @@ Public Class frmNodeDataListSel
                                 ModBase.BatchProcessFirst = True
                             End If
 
-                            reOK = ModBase.BasicItemCheck(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True), False)
+                            reOK = ModBase.BasicItemCheck(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True), False)
                             If reOK Then
-                                Me.Grid.RetrieveRow(i, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                                Me.Grid.RetrieveRow(i, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                 reCount = reCount + 1
                             ElseIf ModBase.CancelBatchProcess Then
                                 Exit For
@@ -834,14 +834,14 @@ Public Class frmNodeDataListSel
             Next
 
             If reCount = 1 Then
-                If MsgBox("确定反审批""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.Primary, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
-                    reOK = ModBase.BasicItemUnCheck(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                If MsgBox("确定反审批""" & Grid.Item(, "FName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
+                    reOK = ModBase.BasicItemUnCheck(Me.ItemClassID, Grid.Item(, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                     If reOK Then
-                        Me.Grid.RetrieveRow(Me.Grid.Row, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(Me.Grid.Row, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                        Me.Grid.RetrieveRow(Me.Grid.Row, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(Me.Grid.Row, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                     End If
                 End If
             ElseIf reCount > 1 Then
-                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.Basic_UnCheck, False, True, 0) Then
+                If Not EasyUser.CheckEnabledBasicClass(Me.ItemClassID, Easy.Win.EasyUser.Operate1Enum.UnCheck, False, True, 0) Then
                     Exit Sub
                 End If
 
@@ -857,9 +857,9 @@ Public Class frmNodeDataListSel
                                 first = True
                                 ModBase.BatchProcessFirst = True
                             End If
-                            reOK = ModBase.BasicItemUnCheck(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                            reOK = ModBase.BasicItemUnCheck(Me.ItemClassID, Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                             If reOK Then
-                                Me.Grid.RetrieveRow(i, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(i, "FID", EasyGrid.BufferNameEnum.Primary, True))
+                                Me.Grid.RetrieveRow(i, Me.Grid.UpdateTableName & ".FID", Me.Grid.Item(i, "FID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                 reCount = reCount + 1
                             ElseIf ModBase.CancelBatchProcess Then
                                 Exit For
@@ -1136,7 +1136,7 @@ Public Class frmNodeDataListSel
 
 
     Private Sub cmdSearch_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdSearch.Click
-        If ModMain.EasyWhere.GetWhere(Me.ItemClassID, Easy.Win.EasyWhere.QueryTypeEnum.SelectList, Me.FilterParameters, Nothing, False, Nothing) Then
+        If ModMain.EasyWhere.GetWhere(Me.ItemClassID, Easy.Win.EasyWhere.QueryTypeEnum.Basic, Me.FilterParameters, Nothing, False, Nothing) Then
             Dim firstWhere As Boolean, position As Integer
 
             stbState.Text = "正在查询数据..."
@@ -1215,7 +1215,7 @@ Public Class frmNodeDataListSel
                 For i = 0 To Grid.Rows.Count - 1
                     ' Disabled rows are painted red only when disabled records are shown. Group
                     ' tables are not checked.
-                    If Grid.Item(i, "FDisabled", EasyGrid.BufferNameEnum.Primary, True) = 1 Then
+                    If Grid.Item(i, "FDisabled", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1 Then
                         Grid.Rows(i).Style.ForeColor = Color.Red
                     End If
                 Next

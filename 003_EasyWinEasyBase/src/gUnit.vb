@@ -41,3 +41,14 @@ Friend Class gCollection
         End Get
     End Property
 End Class
+
+''' <summary>
+''' The kind of a shape drawn on a picture in frmImageMgr; the numbers are those of its DrawType.
+''' </summary>
+Friend Enum gType As Short
+    Rectangle = 1
+    Ellipse = 2
+    StringDraw = 3
+    Line = 4
+    xPATH = 5
+End Enum

@@ -283,7 +283,7 @@ Partial Module ModBillList
 
                 ' The value is converted to EasyBase's own enum before the call.
                 BaseManagerModal = Modal
-                EasyBase.BaseManager(QueryID, FixedAttachFilterWhere, "", "", BaseManagerModal, 0)
+                EasyBase.BaseManager(QueryID, FixedAttachFilterWhere, "", "", FormModal:=BaseManagerModal)
             Case 4
                 BillList(Modal, Owner, QueryID, FixedAttachFilterWhere, FormText, RetrieveAfterOpen, Nothing, Nothing, FormBorderStyle.Sizable, True, True, True)
             Case 5

@@ -140,7 +140,7 @@ L0:
         ' With no connection given, a local configuration connection is opened. If that fails, the
         ' method returns and leaves the document settings unchanged.
         If IsNothing(Cnn) Then
-            Dim Cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SqlClient)
+            Dim Cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             ret = EasyUser.GetLocalConfigConnection(Cnn1)
             If Not ret Then
                 Cnn1 = Nothing
@@ -203,7 +203,7 @@ Optional ByVal ProjName As String = "默认方案", Optional ByRef PaperName As 
         Dim ret As Boolean
         Dim Dr As DataRow
         If IsNothing(Cnn) Then
-            Dim Cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SqlClient)
+            Dim Cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             ret = EasyUser.GetLocalConfigConnection(Cnn1)
             If Not ret Then
                 Cnn1 = Nothing

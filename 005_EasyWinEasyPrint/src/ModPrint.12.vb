@@ -131,7 +131,7 @@ Partial Friend Module ModPrint
 		End Try
 		dr = Nothing
 
-		Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
+		Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
 		' Without a local config connection only the template settings from the database apply.
 		If EasyUser.GetLocalConfigConnection(cnn) Then
 			ReadProjSetting(doc, cnn, "默认方案", "", "")
@@ -286,7 +286,7 @@ Partial Friend Module ModPrint
 			End Try
 			dr = Nothing
 
-			cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
+			cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
 			If EasyUser.GetLocalConfigConnection(cnn) Then
 				ReadProjSetting(doc, cnn, "默认方案", "", "")
 				ReadPrintOption(cnn, "默认方案")

@@ -169,7 +169,7 @@ Partial Module ModPrint
         If Not C1Report Is Nothing Then
             PrintForm = New frmPreview
             PrintForm.C1PrintPreview1.Document = C1Report.Document
-            Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
+            Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             ' The saved 默认方案 settings are read only when a local config connection is available.
             ' Otherwise the report prints with the settings it already has.
             If EasyUser.GetLocalConfigConnection(Cnn) = True Then
@@ -244,7 +244,7 @@ Partial Module ModPrint
             Else
                 C1Report.Document.PrinterSettings.Copies = CShort(PrintCopies)
             End If
-            Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
+            Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             If EasyUser.GetLocalConfigConnection(Cnn) = True Then
                 ModPrint.ReadProjSetting(ModPrint.doc, Cnn, "默认方案", "", "")
             End If

@@ -89,7 +89,7 @@ Partial Module ModPrint
         AttachPrintID = ""
 
         '读取打印设置
-        DBConn = New EasyDBConnection
+        DBConn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(DBConn) Then
             ReadProjSetting(C1Report.Document, DBConn, , , "")
             ReadPrintOption(DBConn)

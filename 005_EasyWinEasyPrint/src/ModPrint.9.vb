@@ -329,7 +329,7 @@ Partial Module ModPrint
     End Sub
 
     Public Function SaveDefaultProj()
-        Dim dbsort As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConfig)
+        Dim dbsort As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(dbsort) Then
             ' The layout of C1Report is saved when it exists, otherwise the one of doc, always
             ' under the same scheme name.

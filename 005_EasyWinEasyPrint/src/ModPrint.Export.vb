@@ -142,7 +142,7 @@ Partial Friend Module ModPrint
         End Try
         dr = Nothing
 
-        Dim cnn As New EasyDBConnection
+        Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(cnn) Then
             ReadProjSetting(doc, cnn, "默认方案", "", "")
             ReadPrintOption(cnn, "默认方案")

@@ -98,7 +98,7 @@ Partial Friend Module ModPrint
         doc = New C1PrintDocument()
         PrintInfo = New PrintInfo(NotSelectPrinters)
 
-        Dim cnn As New EasyDBConnection
+        Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(cnn) Then
             ReadProjSetting(doc, cnn, "默认方案", "", "")
             ReadPrintOption(cnn, "默认方案")

@@ -167,7 +167,7 @@ Friend Class frmPreview
                 ' Children of the first root are read from the local config connection, and
                 ' children of the second from CnnMain. Any other node loads nothing.
                 If frm.TreeView1.SelectedNode.Parent Is frm.TreeView1.Nodes(0) Then
-                    Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConfig)
+                    Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
                     ' If the local config connection cannot be opened, nothing is read and the
                     ' document is not regenerated.
                     If EasyUser.GetLocalConfigConnection(cnn) = True Then

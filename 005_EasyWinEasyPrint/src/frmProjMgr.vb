@@ -33,7 +33,7 @@ Friend Class frmProjMgr
         TvNode = Me.TreeView1.Nodes(0).Nodes.Add("默认方案")
         TvNode.ImageIndex = 5
         TvNode.SelectedImageIndex = 5
-        CNNLocal = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConfig)
+        CNNLocal = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
 
         If ModMain.EasyUser.GetLocalConfigConnection(CNNLocal) Then
             Dim dt As DataTable
@@ -92,7 +92,7 @@ Friend Class frmProjMgr
         If ProjName = "" Then Exit Sub
 
         If ProjType = 0 Then '私有方案
-            Dim CNNLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConfig)
+            Dim CNNLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             If ModMain.EasyUser.GetLocalConfigConnection(CNNLocal) Then
 
                 ' False means this name already exists for the PrintID; on overwrite the old
@@ -134,7 +134,7 @@ Friend Class frmProjMgr
             ' The default scheme is never overwritten through Save.
             If Me.TreeView1.SelectedNode.Text = "默认方案" Then Exit Sub
             If MsgBox(ModMain.EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt17", "确定保存当前方案内容？"), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, ModMain.EasyUser.GetLanguageText("MsgBoxTitle", "提示")) <> MsgBoxResult.Yes Then Exit Sub
-            Dim CNNLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConfig)
+            Dim CNNLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             If ModMain.EasyUser.GetLocalConfigConnection(CNNLocal) Then
                 ModPrint.SaveProj(Me.C1Prev, CNNLocal, Me.TreeView1.SelectedNode.Text)
             End If
@@ -158,7 +158,7 @@ Friend Class frmProjMgr
         If Me.TreeView1.SelectedNode.Text = "默认方案" Then
             MsgBox(ModMain.EasyUser.GetLanguageText("Print.frmProjMgr.Prompt2", "不能删除默认方案！"), MsgBoxStyle.Exclamation, ModMain.EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
         ElseIf Me.TreeView1.SelectedNode.Parent Is Me.TreeView1.Nodes(0) Then
-            Dim CNNLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConfig)
+            Dim CNNLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             If ModMain.EasyUser.GetLocalConfigConnection(CNNLocal) Then
                 ModPrint.DeleteProj(CNNLocal, Me.TreeView1.SelectedNode.Text)
                 ' The node is removed only when the local connection opened and the delete ran.
@@ -225,7 +225,7 @@ Friend Class frmProjMgr
         strNewProjName = Trim(InputBox(ModMain.EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.InputBoxPrompt", "新方案名称："), ModMain.EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.InputBoxTitle", "方案名称"), Me.TreeView1.SelectedNode.Text))
         If strNewProjName = "" Then Exit Sub
         If Me.TreeView1.SelectedNode.Parent Is Me.TreeView1.Nodes(0) Then
-            Dim CNNLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConfig)
+            Dim CNNLocal As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
 
             If ModMain.EasyUser.GetLocalConfigConnection(CNNLocal) Then
                 ' KeyForEdit with the current name lets the unchanged name pass, and the filter

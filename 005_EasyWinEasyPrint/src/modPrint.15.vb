@@ -93,7 +93,7 @@ Partial Module ModPrint
         End With
 
         If RenderReport(ClassID, ParentID, FormatID, RecordSource, ReportDefinitionXmlFileName, ReportName) Then
-            Dim EasyDBConnection As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConfig)
+            Dim EasyDBConnection As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
             ' Without a local config connection the report keeps the margins set above and no
             ' saved settings, options or printer list are read.
             If EasyUser.GetLocalConfigConnection(EasyDBConnection) = True Then

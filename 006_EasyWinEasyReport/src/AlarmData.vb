@@ -29,7 +29,7 @@ Public Class AlarmData
         EasyUser.SetObjectLanguage("Report.frmAlarm", Me)
         Me.UserEvent = EasyUser.EventHandler
 
-        Me.AlarmItem1.EasyGrid1.HighLight = EasyGrid.HighLightEnum.HighLight_Full
+        Me.AlarmItem1.EasyGrid1.HighLight = EasyGrid.HighLightEnum.Always
         Me.AlarmItem1.EasyGrid1.FocusRect = C1.Win.C1FlexGrid.FocusRectEnum.Light
 
         Me.Grid.Connection = CnnMain
@@ -112,7 +112,7 @@ Public Class AlarmData
         ' wins over a master record.
         If Me.Grid.Cols.IndexOf("FBillType") >= 0 AndAlso Me.Grid.Item(Nothing, "FBillType") <> "" AndAlso _
         Me.Grid.Cols.IndexOf("FBillID") >= 0 AndAlso Me.Grid.Item(Nothing, "FBillID") > 0 Then
-            MiriBex.ShowBill(Me.Grid.Item(Nothing, "FBillType"), FormShowConstants.EV_Edit, OperateModeEnum.EV_WriteBill, Me.Grid.Item(Nothing, "FBillID"))
+            MiriBex.ShowBill(Me.Grid.Item(Nothing, "FBillType"), Easy.Win.MiriBex.FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Edit, Me.Grid.Item(Nothing, "FBillID"))
         ElseIf Me.Grid.Cols.IndexOf("FItemClassID") >= 0 AndAlso Me.Grid.Item(Nothing, "FItemClassID") <> "" AndAlso _
         Me.Grid.Cols.IndexOf("FID") >= 0 AndAlso Me.Grid.Item(Nothing, "FID") > 0 Then
             EasyBase.BasicItemEdit(Me.Grid.Item(Nothing, "FItemClassID"), Me.Grid.Item(Nothing, "FID"), , False)
@@ -133,7 +133,7 @@ Public Class AlarmData
     End Sub
 
     Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFind.Click
-        Dim f As New frmPointFind
+        Dim f As New Easy.Win.EasyBase.frmPointFind
         f.Grid = Me.Grid
         f.ShowDialog()
         f.Dispose()

@@ -5,7 +5,7 @@ Imports Easy.Win.DB
 Imports Easy.Win.EasyBase
 Imports Easy.Win.EasyPrint
 Imports Easy.Win.FC
-Imports Easy.Win.EasyGrid
+' Imports Easy.Win.EasyGrid: EasyGrid is the grid class now; importing it hid Strings.Left and Right behind Control.Left and Right.
 Imports Easy.Win.EasyWhere
 
 Partial Friend Module ModRefreshData
@@ -90,7 +90,7 @@ Partial Friend Module ModRefreshData
 	End Function
 	
 	'@Method: 取设置关联报表时用于在第一次显示过滤器时加载默认值的SQL
-	Public Function SetRelReportInitFilter(ByVal strSQL As String, ByVal Parameters As ParameterCollection, ByVal Grid As Win.EasyGrid, ByVal AttachFilter As String, ByVal Descript As Boolean) As String
+	Public Function SetRelReportInitFilter(ByVal strSQL As String, ByVal Parameters As ParameterCollection, ByVal Grid As Win.EasyGrid, Optional ByVal AttachFilter As String = "", Optional ByVal Descript As Boolean = False) As String
 		Dim temp As String
 		Dim i1, i2, i3, i4 As Integer
 		Dim Row As Object

@@ -8,7 +8,7 @@ Imports System.Drawing.Drawing2D
 Imports C1.Win.C1Chart
 Imports C1.Win.C1Command
 Imports Easy.Win.EasyWhere
-Imports Easy.Win.EasyGrid
+' Imports Easy.Win.EasyGrid: EasyGrid is the grid class now; importing it hid Strings.Left and Right behind Control.Left and Right.
 Imports Easy.Win.MiriBex
 Imports Easy.Win.EasyBase
 

@@ -236,9 +236,9 @@ Partial Module ModRefreshData
                 ' Numeric columns align right and checked columns align centre. All other types
                 ' keep the default alignment.
                 If .FieldType = EasyGrid.Column.FieldTypeEnum.Numeric Then
-                    .TextAlign = EasyGrid.Column.AlignEnum.RightCenter
-                ElseIf .FieldType = EasyGrid.Column.FieldTypeEnum.Checked Then
-                    .TextAlign = EasyGrid.Column.AlignEnum.CenterCenter
+                    .TextAlign = EasyGrid.Column.AlignEnum.Right
+                ElseIf .FieldType = EasyGrid.Column.FieldTypeEnum.Boolean Then
+                    .TextAlign = EasyGrid.Column.AlignEnum.Center
                 End If
                 .Width = Row("FWidth")
                 .Caption = Row("FCaption")
@@ -248,7 +248,7 @@ Partial Module ModRefreshData
                 .ForeColor = System.Drawing.Color.FromArgb(Row("FForeColor"))
                 ' Reference columns read the stored fields differently. FExpress holds the editor
                 ' type and FDynamicValueField holds the alignment.
-                If .FieldType = EasyGrid.Column.FieldTypeEnum.Reference Then
+                If .FieldType = EasyGrid.Column.FieldTypeEnum.Object Then
                     .DB_EditorType = Val(Row("FExpress"))
                     .DB_TempAttachFilter = Row("FSourceString")
                     .TextAlign = Val(Row("FDynamicValueField"))
@@ -292,8 +292,8 @@ Partial Module ModRefreshData
         For Each Row In DtData.Rows
             ' Reference columns get no stored text. Only the cell's tag and style are loaded for
             ' them.
-            If Grid.Cols.Item(Row("FColIndex")).FieldType <> EasyGrid.Column.FieldTypeEnum.Reference Then
-                Grid.Item(Row("FRowIndex"), Row("FColIndex"), EasyGrid.BufferNameEnum.Original, True) = Row("FText")
+            If Grid.Cols.Item(Row("FColIndex")).FieldType <> EasyGrid.Column.FieldTypeEnum.Object Then
+                Grid.Item(Row("FRowIndex"), Row("FColIndex"), EasyGrid.BufferNameEnum.PrimaryBuffer, True) = Row("FText")
             End If
             CellInfo = New CellInfo()
             CellInfo.ColSrc_ValueField = Row("FColSrc_ValueField")
@@ -320,7 +320,7 @@ Partial Module ModRefreshData
                 For J As Integer = 0 To Grid.Cols.Count - 1
 
                     If Not .OriginalItemValue.Contains(Grid.Cols.Item(J).FieldName) Then
-                        .OriginalItemValue.Add(Grid.Item(I, J, EasyGrid.BufferNameEnum.Original, True), Grid.Cols.Item(J).FieldName)
+                        .OriginalItemValue.Add(Grid.Item(I, J, EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cols.Item(J).FieldName)
                     End If
 
                 Next

@@ -3,7 +3,7 @@ Imports System.Data.SqlClient
 Imports Easy.Win.EasyUser
 Imports Easy.Win.EasyWhere
 Imports Easy.Win.DB
-Imports Easy.Win.EasyGrid
+' Imports Easy.Win.EasyGrid: EasyGrid is the grid class now; importing it hid Strings.Left and Right behind Control.Left and Right.
 Imports Easy.Win.FC
 Imports Easy.Win.EasyPrint
 
@@ -60,7 +60,7 @@ Partial Module ModRefreshData
                         Else
                             For J = 0 To Grid.Cols.Count - 1
                                 If CType(Grid.Rows(I).Tag, RowInfo).OriginalItemValue.Contains(Grid.Cols(J).FieldName) Then
-                                    Grid(I, J) = Grid.Rows(I).Tag.OriginalItemValue(Grid.Cols(J).FieldName)
+                                    Grid.Item(I, J) = Grid.Rows(I).Tag.OriginalItemValue(Grid.Cols(J).FieldName)
                                 End If
                             Next
                         End If
@@ -128,7 +128,7 @@ Partial Module ModRefreshData
                     ReDim TempI(0)
                     TempI(0) = I
                     For BeginS = 0 To Grid.Rows.Count - 1
-                        Grid(BeginS, I) = ""
+                        Grid.Item(BeginS, I) = ""
                     Next
                     Grid.Cols(I).Caption = Grid.Cols(I).DB_SrcTable
 
@@ -373,7 +373,7 @@ Partial Module ModRefreshData
                                     NewGridRow.Tag = RI
                                     For K = 0 To Grid.Cols.Count - 1
                                         Grid.Cell(Kw_NewDyn, K).Tag = Grid.Cell(TempI(MI), K).Tag
-                                        Grid(Kw_NewDyn, K, EasyGrid.BufferNameEnum.Primary, True) = Grid(TempI(MI), K, EasyGrid.BufferNameEnum.Primary, True)
+                                        Grid.Item(Kw_NewDyn, K, EasyGrid.BufferNameEnum.PrimaryBuffer, True) = Grid.Item(TempI(MI), K, EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                         Grid.Cell(Kw_NewDyn, K).Style = Grid.Cell(TempI(MI), K).Style
                                     Next
                                 Else
@@ -383,7 +383,7 @@ Partial Module ModRefreshData
                                 End If
                                 For K = 0 To Grid.Cols.Count - 1
                                     If DT.Columns.IndexOf(Grid.Cols(K).FieldName) >= 0 Then
-                                        Grid(Kw_NewDyn, K) = DT.Rows(J)(Grid.Cols(K).FieldName)
+                                        Grid.Item(Kw_NewDyn, K) = DT.Rows(J)(Grid.Cols(K).FieldName)
                                     End If
                                 Next
                             Next
@@ -436,17 +436,17 @@ Partial Module ModRefreshData
                     If Grid.Cols.IndexOf(DT.Columns(J).ColumnName) >= 0 Then
 
                         If DT.Rows.Count > 0 Then
-                            Grid(I, DT.Columns(J).ColumnName) = DT.Rows(0)(J)
+                            Grid.Item(I, DT.Columns(J).ColumnName) = DT.Rows(0)(J)
                         Else
-                            Grid(I, DT.Columns(J).ColumnName) = ""
+                            Grid.Item(I, DT.Columns(J).ColumnName) = ""
                         End If
                     ElseIf J Mod 2 = 0 AndAlso DT.Columns.Count Mod 2 = 0 Then
                         For K = 0 To DT.Rows.Count - 1
                             MI = Grid.Cols.IndexOf(DT.Rows(K)(J))
                             If MI >= 0 Then
-                                Grid(I, MI) = DT.Rows(K)(J + 1)
+                                Grid.Item(I, MI) = DT.Rows(K)(J + 1)
                             Else
-                                Grid(I, MI) = ""
+                                Grid.Item(I, MI) = ""
                             End If
                         Next
                     End If
@@ -477,7 +477,7 @@ Partial Module ModRefreshData
                     If DT.Columns.Count = 2 AndAlso Grid.Cols.IndexOf(DT.Columns(0).ColumnName) >= 0 Then
                         For J = 0 To DT.Rows.Count - 1
                             MI = Grid.FindRow(DT.Rows(J)(0), 0, DT.Columns(0).ColumnName, False, True, True)
-                            If MI >= 0 Then Grid(MI, I) = DT.Rows(J)(1)
+                            If MI >= 0 Then Grid.Item(MI, I) = DT.Rows(J)(1)
                         Next
                         Exit For
                     ElseIf DT.Columns.Count > 2 AndAlso Grid.Cols.IndexOf(DT.Columns(0).ColumnName) >= 0 Then
@@ -486,7 +486,7 @@ Partial Module ModRefreshData
                             If MI >= 0 Then
                                 For L = 1 To DT.Columns.Count - 1
                                     If EasyFC.IsNull(DT.Rows(J)(L), "", "", False) <> Nothing AndAlso Grid.Cols.IndexOf(DT.Rows(J)(L)) >= 0 Then
-                                        Grid(MI, DT.Rows(J)(L)) = DT.Rows(J)(L + 1)
+                                        Grid.Item(MI, DT.Rows(J)(L)) = DT.Rows(J)(L + 1)
                                     End If
                                 Next
                             End If
@@ -494,7 +494,7 @@ Partial Module ModRefreshData
                         Exit For
                     End If
                 End If
-                Grid(K, I) = CntCnn.GetSingleValue(SetColPara(S, Grid, K, I))
+                Grid.Item(K, I) = CntCnn.GetSingleValue(SetColPara(S, Grid, K, I))
             Next K
 
             If CntCnn IsNot ReportCnn Then
@@ -524,9 +524,9 @@ Partial Module ModRefreshData
                     '设好系统变量
                     S = EasyWhere.SetSysPara(S)
                     If LCase(Left(Trim(S), 7)) = "select " Then
-                        Grid(I, J) = CntCnn.GetSingleValue(SetColPara(S, Grid, I, J))
+                        Grid.Item(I, J) = CntCnn.GetSingleValue(SetColPara(S, Grid, I, J))
                     Else
-                        Grid(I, J) = CalOperationFc(SetColPara(S, Grid, I, J))
+                        Grid.Item(I, J) = CalOperationFc(SetColPara(S, Grid, I, J))
                     End If
                     If CntCnn IsNot ReportCnn Then
                         CntCnn.Close()

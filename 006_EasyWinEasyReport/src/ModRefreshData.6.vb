@@ -26,12 +26,12 @@ Partial Module ModRefreshData
                     ColName = Trim(GetSubString(ColName, ",", 2))
                 End If
                 If Grid.Cols.IndexOf(ColName) >= 0 Then
-                    strSQL = Left(strSQL, n - 1) & Grid.Item(Row, ColName, EasyGrid.BufferNameEnum.ReportShow_Text, True) & Mid(strSQL, i + 2)
+                    strSQL = Left(strSQL, n - 1) & Grid.Item(Row, ColName, EasyGrid.BufferNameEnum.PrimaryBuffer, True) & Mid(strSQL, i + 2)
                 Else
                     MsgBox("报表数据源语句需要表格列" & ColName & ",而报表中没有提供！", vbExclamation, "提示")
                     Exit Function
                 End If
-                n = InStr(n + Len(Grid.Item(Row, ColName, EasyGrid.BufferNameEnum.ReportShow_Text, True)), strSQL, "[")
+                n = InStr(n + Len(Grid.Item(Row, ColName, EasyGrid.BufferNameEnum.PrimaryBuffer, True)), strSQL, "[")
             Else
                 If i = n Then
                     strSQL = Left(strSQL, n - 1) & Grid.Cols(Col).DB_AttachFilter & Mid(strSQL, i + 2)

@@ -2,7 +2,7 @@ Imports Easy.Win.EasyReport.EasyApp
 Imports System.Data.SqlClient
 Imports Easy.Win.EasyWhere
 Imports C1.Win.C1Command
-Imports Easy.Win.EasyGrid
+' Imports Easy.Win.EasyGrid: EasyGrid is the grid class now; importing it hid Strings.Left and Right behind Control.Left and Right.
 Imports Easy.Win.MiriBex
 Imports Easy.Win.DB
 Imports System.Drawing.Printing

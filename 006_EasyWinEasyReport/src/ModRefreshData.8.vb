@@ -1,4 +1,4 @@
-Imports Easy.Win.EasyGrid
+' Imports Easy.Win.EasyGrid: EasyGrid is the grid class now; importing it hid Strings.Left and Right behind Control.Left and Right.
 Imports Easy.Win.EasyWhere
 Partial Module ModRefreshData
 
@@ -123,14 +123,14 @@ Partial Module ModRefreshData
                                         For RowIndex = 0 To sender.Rows.Count - 1
                                             If sender.Rows(RowIndex).Tag.SrcRow = RowFrom Then
                                                 For ColIndex = ColFrom To Col_SumTo
-                                                    Total += Val(sender.Item(RowIndex, ColIndex, EasyGrid.BufferNameEnum.Current, True))
+                                                    Total += Val(sender.Item(RowIndex, ColIndex, EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                                 Next
                                             End If
                                         Next
                                     ElseIf ColFrom >= 0 Then
                                         For RowIndex = RowFrom To RowTo
                                             For ColIndex = ColFrom To Col_SumTo
-                                                Total = Total + Val(sender.Item(RowIndex, ColIndex, EasyGrid.BufferNameEnum.Current, True))
+                                                Total = Total + Val(sender.Item(RowIndex, ColIndex, EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                                             Next
                                         Next
                                     End If
@@ -186,7 +186,7 @@ Partial Module ModRefreshData
                                             End If
                                         End If
 
-                                        Express = Left(Express, p - 1) & Val(sender.Item(RowIndex, ColIndex, EasyGrid.BufferNameEnum.Current, True)) & Mid(Express, q + 1)
+                                        Express = Left(Express, p - 1) & Val(sender.Item(RowIndex, ColIndex, EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & Mid(Express, q + 1)
                                     Else
                                         MsgBox("单元格[" & (i + 1) & "," & (j + 1) & "]的表达式 " & Express & " 无效！", MsgBoxStyle.Exclamation, "提示")
                                         Exit Sub
@@ -197,12 +197,12 @@ Partial Module ModRefreshData
                                 End If
                                 p = InStr(p + 1, Express, "[")
                             Loop
-                            s = Easy.Win.FC.EasyFC.Evaluate(Express)
+                            s = Easy.Win.EasyFC.Evaluate(Express)
                             If CStr(sender.FlexGrid(i + sender.FlexGrid.Rows.Fixed, j + 1)) <> s Then
                                 If Changed Then
                                     sender.FlexGrid(i + sender.FlexGrid.Rows.Fixed, j + 1) = s
                                 Else
-                                    sender.Item(i, j, EasyGrid.BufferNameEnum.Current, True) = s
+                                    sender.Item(i, j, EasyGrid.BufferNameEnum.PrimaryBuffer, True) = s
                                 End If
                             End If
                         End If
@@ -247,7 +247,7 @@ Partial Module ModRefreshData
 
     Private Function CalOperationFc(ByVal Express As String) As Double
         Express = ExplainOperationFC(Express)
-        Return Easy.Win.FC.EasyFC.Evaluate(Express)
+        Return Easy.Win.EasyFC.Evaluate(Express)
     End Function
 
 End Module

@@ -1,5 +1,5 @@
 Imports C1.Win.C1Chart
-Imports Easy.Win.EasyGrid
+' Imports Easy.Win.EasyGrid: EasyGrid is the grid class now; importing it hid Strings.Left and Right behind Control.Left and Right.
 
 Partial Friend Module ModRefreshData
 

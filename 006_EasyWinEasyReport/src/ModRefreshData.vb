@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports Easy.Win.DB
 Imports Easy.Win.Input
 Imports Easy.Win.EasyUser
-Imports Easy.Win.EasyGrid
+' Imports Easy.Win.EasyGrid: EasyGrid is the grid class now; importing it hid Strings.Left and Right behind Control.Left and Right.
 Imports Easy.Win.MiriBex
 Imports Easy.Win.EasyBase
 Imports Easy.Win.EasyWhere
@@ -48,11 +48,11 @@ Partial Module ModRefreshData
                                 strSQL = Left(strSQL, p1 - 1) & Parameters.Item(sTemp).Value & Mid(strSQL, p2 + 1)
                             Else
                                 Select Case Parameters.Item(sTemp).DataType
-                                    Case EasyFC.FieldType.Varchar, EasyFC.FieldType.DateTime
+                                    Case EasyFC.FieldType.String, EasyFC.FieldType.Date
                                         strSQL = Left(strSQL, p1 - 1) & "'" & Replace("" & Parameters.Item(sTemp).Value, "'", "''") & "'" & Mid(strSQL, p2 + 1)
-                                    Case EasyFC.FieldType.Float, EasyFC.FieldType.Int
+                                    Case EasyFC.FieldType.Numeric
                                         strSQL = Left(strSQL, p1 - 1) & Parameters.Item(sTemp).Value & Mid(strSQL, p2 + 1)
-                                    Case EasyFC.FieldType.Null
+                                    Case EasyFC.FieldType.Boolean
                                         strSQL = Left(strSQL, p1 - 1) & Parameters.Item(sTemp).Value & Mid(strSQL, p2 + 1)
                                 End Select
                             End If

@@ -463,14 +463,14 @@ Partial Public Class ReportForm
                 End If
                 If Me.HasFilterParas = True OrElse Not Me.FilterQueryID = "" Then
                     '清空过滤方案的默认方案
-                    Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.LocalConnection)
+                    Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
                     ' This removes the stored default scheme rows for this report's filter ID,
                     ' "w-<type>-<ReportID>". Errors are swallowed so a failing local store does
                     ' not stop the form from loading. The connection is disposed whether or not it
                     ' opened.
                     If EasyUser.GetLocalConfigConnection(cnn) Then
                         Try
-                            cnn.Execute("delete from t_filterprojDetail Where FFilterID='" & "w-" & EasyWhere.FilterFromTypeEnum.Report & "-" & sqlReportID & "' And FProjName='默认方案' And FJoin is null")
+                            cnn.Execute("delete from t_filterprojDetail Where FFilterID='" & "w-" & CInt(Easy.Win.EasyWhere.QueryTypeEnum.Report) & "-" & sqlReportID & "' And FProjName='默认方案' And FJoin is null")
                         Catch ex As Exception
 
                         End Try
@@ -516,9 +516,9 @@ Partial Public Class ReportForm
 
         If Not ReportTitle = "" Then
             If Me.Parameters Is Nothing Then
-                Me.lblReportTitle.Text = ModFunctionLibs.ReplaceNodeText(Me.ReportTitle, Me.TreeView1)
+                Me.lblReportTitle.Text = ReplaceNodeText(Me.ReportTitle, Me.TreeView1)
             Else
-                Me.lblReportTitle.Text = EasyWhere.ExplainParameterInDescString(ModFunctionLibs.ReplaceNodeText(Me.ReportTitle, Me.TreeView1), Me.Parameters, True)
+                Me.lblReportTitle.Text = EasyWhere.ExplainParameterInDescString(ReplaceNodeText(Me.ReportTitle, Me.TreeView1), Me.Parameters, True)
             End If
         End If
 

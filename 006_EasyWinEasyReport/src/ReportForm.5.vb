@@ -120,7 +120,7 @@ Partial Public Class ReportForm
                                                 End If
                                                 If sRC >= 0 And sRC < Grid.Rows.Count Then
                                                     If Grid.Cols.IndexOf(Field, True) >= 0 Then
-                                                        ParaValue = Grid(sRC, Field)
+                                                        ParaValue = Grid.Item(sRC, Field)
                                                     ElseIf Not Parameters Is Nothing AndAlso Parameters.IndexOf(ParaValue) >= 0 Then
                                                         ParaValue = Parameters(ParaValue).InputValue
                                                     Else
@@ -135,8 +135,8 @@ Partial Public Class ReportForm
                                             ParaValue = Replace(Replace(ParaValue, _
                                                 "@ColIndex", Grid.Col), "@ColName", """" & Grid.Cols(Grid.Col).Name & """")
                                             ParaValue = EasyWhere.GetSysVariableValue(ParaValue, True, Parameter.DataType)
-                                            If Not Parameter.DataType = FieldType.DateType Then
-                                                ParaValue = Evaluate(ParaValue)
+                                            If Not Parameter.DataType = FieldType.Date Then
+                                                ParaValue = EasyFC.Evaluate(ParaValue)
                                             End If
                                         Else
                                             ParaValue = SetRelReportInitFilter(ParaValue, Parameters, Grid)
@@ -150,7 +150,7 @@ Partial Public Class ReportForm
                                             "Where FQueryID='" & Replace(QueryID, "'", "''") & "' And FQueryType=" & QueryType & " And FParaName='" & Replace(ParaName, "'", "''") & "'")
                                         If Not ParaRow Is Nothing Then
                                             Select Case Parameter.DataType
-                                                Case FieldType.DateType
+                                                Case FieldType.Date
                                                     If InStr(ParaValue, " ") > 0 OrElse InStr(ParaValue, ",") > 0 Then
                                                         ParaValue = Format(CDate(ParaValue), "yyyy-MM-dd HH:mm:ss")
                                                         If Microsoft.VisualBasic.Right(ParaValue, 8) = "00:00:00" Then
@@ -235,17 +235,17 @@ Partial Public Class ReportForm
                                         End If
                                     ElseIf Not RelParas(i).MustInput Then
                                         '处理日期范围的查询条件的问题
-                                        If RelParas(i).DataType = FieldType.DateType AndAlso ParaName.Substring(0, 1) <> "@" AndAlso j - 1 < RelParas.Count Then
+                                        If RelParas(i).DataType = FieldType.Date AndAlso ParaName.Substring(0, 1) <> "@" AndAlso j - 1 < RelParas.Count Then
                                             i = j - 1
                                         End If
 
                                         With RelParas(i)
                                             Select Case .DataType
-                                                Case FieldType.CurrencyType, FieldType.NumberType
+                                                Case FieldType.Numeric
                                                     .Value = 0
                                                     .InputValue = ""
                                                     .Descript = ""
-                                                Case FieldType.DateType
+                                                Case FieldType.Date
                                                     .Value = ""
                                                     .InputValue = ""
                                                     .Descript = ""

@@ -327,7 +327,7 @@ Partial Public Class ReportForm
     End Sub
 
     Private Sub cmdLocate_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdLocate.Click
-        With New frmPointFind
+        With New Easy.Win.EasyBase.frmPointFind
             .Grid = Grid
             ' Shown modeless and owned by this form, so it stays above the report while the grid
             ' is still usable.

@@ -690,8 +690,8 @@ Partial Class ReportForm
         Me.FastFilter1.Parameters = Nothing
         Me.FastFilter1.QueryID = Nothing
         Me.FastFilter1.QueryID2 = Nothing
-        Me.FastFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.QueryFast
-        Me.FastFilter1.QueryType2 = Easy.Win.EasyWhere.QueryTypeEnum.QueryFast
+        Me.FastFilter1.QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Report
+        Me.FastFilter1.QueryType2 = Easy.Win.EasyWhere.QueryTypeEnum.Report
         Me.FastFilter1.Size = New System.Drawing.Size(1089, 21)
         Me.FastFilter1.TabIndex = 15
         '

@@ -20,7 +20,7 @@ Partial Class frmMessageMgr
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmMessageMgr))
-        Me.EasyGrid1 = New Easy.Win.EasyReport.EasyGrid()
+        Me.EasyGrid1 = New Easy.Win.EasyGrid()
         Me.btnSearch = New System.Windows.Forms.Button()
         Me.btnLocate = New System.Windows.Forms.Button()
         Me.btnPrint = New System.Windows.Forms.Button()

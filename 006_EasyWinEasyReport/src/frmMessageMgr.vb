@@ -26,7 +26,7 @@ Friend Class frmMessageMgr
         l_objWhere = Nothing
     End Sub
     Private Sub btnLocate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLocate.Click
-        Dim l_frmFind As New Win.frmPointFind
+        Dim l_frmFind As New Easy.Win.EasyBase.frmPointFind
         l_frmFind.Grid = EasyGrid1
         l_frmFind.chkFindHidden.Visible = False
         l_frmFind.ShowDialog()

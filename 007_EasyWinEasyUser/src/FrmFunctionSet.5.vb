@@ -188,11 +188,11 @@ Partial Friend Class FrmFunctionSet
         tvwExtendPower.Nodes(0).Expand()
     End Sub
 
-    Private Sub btnCopyFunctionID_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCopyFunctionID_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopyFunctionID.Click
         cmdCopyFunctionID_Click(cmdCopyFunctionID, Nothing)
     End Sub
 
-    Private Sub cmdCopyFunctionID_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdCopyFunctionID_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdCopyFunctionID.Click
         Dim FunctionID As String
         ' Takes everything before the first space, so it depends on the FCode prefix added when
         ' the tree is loaded.
@@ -277,7 +277,7 @@ Partial Friend Class FrmFunctionSet
         End If
     End Sub
 
-    Private Sub cmdAddGroupNode_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdAddGroupNode_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdAddGroupNode.Click
         Dim dlgFunctionSetCustomNodeEdit As New frmFunctionSetCustomNodeEdit
         dlgFunctionSetCustomNodeEdit.EditMode = DBKeyAddOrEdit.recAdd
         dlgFunctionSetCustomNodeEdit.ParentID = Val(tvwExtendPower.SelectedNode.Tag)
@@ -288,7 +288,7 @@ Partial Friend Class FrmFunctionSet
         dlgFunctionSetCustomNodeEdit = Nothing
     End Sub
 
-    Private Sub cmdAddFunction_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdAddFunction_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdAddFunction.Click
         Dim dlgFunctionSetCustomNodeEdit As New frmFunctionSetCustomNodeEdit
         dlgFunctionSetCustomNodeEdit.EditFunction = True
         dlgFunctionSetCustomNodeEdit.EditMode = DBKeyAddOrEdit.recAdd
@@ -300,7 +300,7 @@ Partial Friend Class FrmFunctionSet
         dlgFunctionSetCustomNodeEdit = Nothing
     End Sub
 
-    Private Sub cmdDeleteNode_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdDeleteNode_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdDeleteNode.Click
         If MsgBox("确定删除选定节点？", MsgBoxStyle.Question + MsgBoxStyle.YesNo, GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
             ' Only leaves are deleted, so no row in t_CustomFunctions is left with an FParentID
             ' that points at a deleted group.
@@ -315,7 +315,7 @@ Partial Friend Class FrmFunctionSet
         End If
     End Sub
 
-    Private Sub cmdModiNode_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdModiNode_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdModiNode.Click
         Dim dlgFunctionSetCustomNodeEdit As New frmFunctionSetCustomNodeEdit
         ' Function nodes (image 2) open the editor in function mode, and group nodes open it in
         ' group mode.
@@ -331,13 +331,13 @@ Partial Friend Class FrmFunctionSet
         dlgFunctionSetCustomNodeEdit = Nothing
     End Sub
 
-    Private Sub cmdExpand_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdExpand_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdExpand.Click
         If Not tvwExtendPower.SelectedNode Is Nothing Then
             tvwExtendPower.SelectedNode.Expand()
         End If
     End Sub
 
-    Private Sub cmdCollapse_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdCollapse_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdCollapse.Click
         If Not tvwExtendPower.SelectedNode Is Nothing Then
             tvwExtendPower.SelectedNode.Collapse()
         End If
@@ -385,7 +385,7 @@ Partial Friend Class FrmFunctionSet
             Dim tvwBasicNode As TreeView
             tvwBasicNode = flxgrdBase.Rows(flxgrdBase.MouseRow).Tag
             If tvwBasicNode Is Nothing Then
-                tvwBasicNode = build_tvwBasicNode(flxgrdBase.MouseRow, flxgrdBase.Item(Nothing, "FID"))
+                tvwBasicNode = build_tvwBasicNode(flxgrdBase.MouseRow, flxgrdBase.Item(flxgrdBase.MouseRow, "FID"))
             End If
             If tvwBasicNode.Visible Then
                 tvwBasicNode.Visible = False

@@ -20,7 +20,7 @@ Partial Friend Class FrmFunctionSet
         Next
     End Sub
 
-    Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnHelp.Click
         ModSys.Help(Me, "EasyUser", Name, "", "授权")
     End Sub
 End Class

@@ -168,7 +168,7 @@ Partial Friend Class FrmFunctionSet
             SetParentNodeChecked2(Node.Parent)
         End If
     End Sub
-    Private Sub flxgrdReport_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub flxgrdReport_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles flxgrdReport.DoubleClick
         With flxgrdReport.FlexGrid
             If .Rows(.Row).IsNode Then
                 .Rows(.Row).Node.Expanded = Not .Rows(.Row).Node.Expanded
@@ -177,7 +177,7 @@ Partial Friend Class FrmFunctionSet
     End Sub
 
 
-    Private Sub btnCustomPowerExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCustomPowerExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCustomPowerExport.Click
         Dim blnChildOnly As Boolean
         If Not tvwExtendPower.SelectedNode Is Nothing AndAlso tvwExtendPower.SelectedNode.ImageIndex = 1 Then
             If MsgBox("是否仅导出当前选中分支？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "提示") = MsgBoxResult.Yes Then
@@ -255,7 +255,7 @@ Partial Friend Class FrmFunctionSet
         tmpTable.Dispose()
         tmpTable = Nothing
     End Sub
-    Private Sub btnCustomPowerImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCustomPowerImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCustomPowerImport.Click
         Dim tmpOpenFile As New System.Windows.Forms.OpenFileDialog
         tmpOpenFile.Filter = "其它权限描述(*.pwr)|*.pwr|所有文件(*.*)|*.*"
         If tmpOpenFile.ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -317,7 +317,7 @@ Partial Friend Class FrmFunctionSet
     End Function
 
 
-    Private Sub cmdFunctionMgr_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdFunctionMgr_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdFunctionMgr.Click
         Dim tmpFunctionSetCustomNodeMgr As New frmFunctionSetCustomNodeMgr
         tmpFunctionSetCustomNodeMgr.ParentID = Val(tvwExtendPower.SelectedNode.Tag)
         tmpFunctionSetCustomNodeMgr.ShowDialog()

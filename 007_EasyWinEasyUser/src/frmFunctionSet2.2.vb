@@ -5,7 +5,7 @@ Partial Friend Class frmFunctionSet2
 
 #Region " 模块/功能树处理 "
 
-    Private Sub tvwModule_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub tvwModule_AfterExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwModule.AfterExpand
         ' Every expandable node is created with one child whose text is empty, so it shows an
         ' expand glyph before its contents are loaded. An empty first child means "not loaded
         ' yet"; once real children exist the first one has text and later expansions stop here.

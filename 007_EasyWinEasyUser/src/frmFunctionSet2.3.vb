@@ -10,7 +10,7 @@ Partial Friend Class frmFunctionSet2
 #Region " 可用用户和用户组 "
 
 
-    Private Sub tvwModule_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs)
+    Private Sub tvwModule_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwModule.AfterSelect
         tvwModule.Tag = "set"
         Dim sAble As String
         Select Case True

@@ -272,7 +272,10 @@ Partial Module ModMain
     '参数默认值：以@开头的为系统变量，其余为常量
     Public Function GetDefaultValue(ByVal Cnn As EasyDBConnection, ByVal DefaultValue As String, ByVal DataType As EasyFC.FieldType) As Object
         If Left(Trim(DefaultValue & ""), 1) = "@" Then
-            Return GetSysVariableValue(Cnn, Trim(DefaultValue), True, DataType)
+            Dim Value As Object = GetSysVariableValue(Cnn, Trim(DefaultValue), True, DataType)
+            '参数的值按文字保存，日期写成 yyyy-MM-dd
+            If TypeOf Value Is Date Then Return Format(Value, IIf(CDate(Value).TimeOfDay.Ticks = 0, "yyyy-MM-dd", "yyyy-MM-dd HH:mm:ss"))
+            Return Value
         End If
         Return DefaultValue
     End Function
