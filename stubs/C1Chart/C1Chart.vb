@@ -287,6 +287,14 @@ Namespace C1.Win.C1Chart
 
         Private ReadOnly m_Groups As ChartGroupsCollection
         Private ReadOnly m_Labels As ChartLabels
+
+        ''' <summary>Saves the chart as drawn now (its size) to a picture file of the given format.</summary>
+        Public Sub SaveImage(ByVal fileName As String, ByVal format As System.Drawing.Imaging.ImageFormat)
+            Using bmp As New Bitmap(Math.Max(1, Width), Math.Max(1, Height))
+                DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
+                bmp.Save(fileName, format)
+            End Using
+        End Sub
         Private ReadOnly m_Area As New ChartArea()
         Private ReadOnly m_Header As New ChartTitle()
         Private ReadOnly m_Legend As New ChartLegend()
