@@ -2,8 +2,8 @@ Imports Easy.Win
 Imports Xunit
 
 ' EasyDBConnection (part 012): every library reads and writes its tables through it.
-<Collection("SqlServer")>
 Public Class EasyDBConnectionTests
+    Implements IClassFixture(Of SqlServerFixture)
 
     Private ReadOnly m_Server As SqlServerFixture
 

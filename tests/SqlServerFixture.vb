@@ -2,8 +2,8 @@ Imports System.IO
 Imports System.Net.Sockets
 Imports Xunit
 
-' Starts the SQL Server stand-in (stubs/SqlServer, built into out/) on a free port with an empty data folder,
-' for the tests of the "SqlServer" collection, and stops it after them.
+' Starts the SQL Server stand-in (stubs/SqlServer, built into out/) on a free port with an empty data folder
+' for the tests of one class (IClassFixture), and stops it after them.
 Public Class SqlServerFixture
     Implements IDisposable
 
@@ -41,9 +41,4 @@ Public Class SqlServerFixture
         If Not m_Process.HasExited Then m_Process.Kill()
         m_Process.WaitForExit()
     End Sub
-End Class
-
-<CollectionDefinition("SqlServer")>
-Public Class SqlServerCollection
-    Implements ICollectionFixture(Of SqlServerFixture)
 End Class

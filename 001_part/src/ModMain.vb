@@ -147,7 +147,8 @@ Module ModMain
         End Select
     End Sub
 
-    Private Function CreateCommand(ByVal strSql As String, ByVal ParamArray values() As Object) As SqlClient.SqlCommand
+    Friend Function CreateCommand(ByVal strSql As String, ByVal ParamArray values() As Object) As SqlClient.SqlCommand
+        Cnn.Open()
         Dim comm As New SqlClient.SqlCommand(strSql, Cnn.Connection)
         comm.Transaction = Cnn.Transaction
         For intIndex As Integer = 0 To values.Length - 1
@@ -544,7 +545,7 @@ Module ModMain
                     ' count again regenerates the loss bill instead of adding a second one.
                     If intLossBillID = 0 Then
                         '需要重新获取登记代码
-                        intLossBillID = EasyUser.GetDBKey("Bill_Loss_Base", "FBillID", Easy.Win.EasyUser.DBKeyDataType.Number, "自动", , , False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！")
+                        intLossBillID = EasyUser.GetDBKey("Bill_Loss_Base", "FBillID", Easy.Win.EasyUser.DBKeyDataType.Numeric, "自动", , , False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！")
                     Else
                         Cnn.Execute("Delete from Bill_Loss_Base Where FBillID=" & intLossBillID)
                         Cnn.Execute("Delete from Bill_Loss_Detail Where FBillID=" & intLossBillID)

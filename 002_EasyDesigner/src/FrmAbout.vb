@@ -68,7 +68,7 @@ Public Class FrmAbout
     Private Sub lblDesignerWebSite_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lblDesignerWebSite.LinkClicked
         Try
             lblDesignerWebSite.LinkVisited = True
-            Process.Start(Me.lblDesignerWebSite.Text)
+            System.Diagnostics.Process.Start(Me.lblDesignerWebSite.Text)
         Catch ex As Exception
         End Try
     End Sub

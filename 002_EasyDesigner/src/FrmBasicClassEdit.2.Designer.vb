@@ -189,7 +189,7 @@ Partial Class FrmBasicClassEdit
         Me.GridFields.FootStyleInfo = resources.GetString("GridFields.FootStyleInfo")
         Me.GridFields.HideZero = True
         Me.GridFields.Location = New System.Drawing.Point(0, 3)
-        Me.GridFields.Modification = Easy.Win.EasyGrid.ModificationEnum.FullModify
+        Me.GridFields.Modification = Easy.Win.EasyGrid.ModificationEnum.DeleteThenInsert
         Me.GridFields.Name = "GridFields"
         Me.GridFields.RowNumberWidth = 32
         Me.GridFields.ShowRowNumber = True
@@ -733,7 +733,7 @@ Partial Class FrmBasicClassEdit
         Me.GridCommand.FooterFont = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.GridCommand.FootStyleInfo = resources.GetString("GridCommand.FootStyleInfo")
         Me.GridCommand.Location = New System.Drawing.Point(0, 69)
-        Me.GridCommand.Modification = Easy.Win.EasyGrid.ModificationEnum.FullModify
+        Me.GridCommand.Modification = Easy.Win.EasyGrid.ModificationEnum.DeleteThenInsert
         Me.GridCommand.Name = "GridCommand"
         Me.GridCommand.RowNumberCaption = "序号|"
         Me.GridCommand.RowNumberWidth = 32
@@ -1353,7 +1353,7 @@ Partial Class FrmBasicClassEdit
         Me.GridCommand2.FooterFont = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.GridCommand2.FootStyleInfo = resources.GetString("GridCommand2.FootStyleInfo")
         Me.GridCommand2.Location = New System.Drawing.Point(0, 47)
-        Me.GridCommand2.Modification = Easy.Win.EasyGrid.ModificationEnum.FullModify
+        Me.GridCommand2.Modification = Easy.Win.EasyGrid.ModificationEnum.DeleteThenInsert
         Me.GridCommand2.Name = "GridCommand2"
         Me.GridCommand2.RowNumberCaption = "序号|"
         Me.GridCommand2.RowNumberWidth = 32

@@ -378,7 +378,7 @@ Partial Public Class FrmBasicClassEdit
         ' Runs after either branch, so default and loaded field rows are shaded the same way. Rows
         ' with FPropType 0 are grayed.
         For i As Integer = 0 To Me.GridFields.Rows.Count - 1
-            If GridFields(i, "FPropType", Easy.Win.EasyGrid.BufferNameEnum.Primary, True) = 0 Then
+            If GridFields.Item(i, "FPropType", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 0 Then
                 Me.GridFields.Rows(i).Style.BackColor = Color.LightGray
             End If
         Next

@@ -13,7 +13,6 @@ Imports C1.Win.C1BarCode
 Imports Easy.Win.EasyReport
 Imports System.Drawing.Drawing2D
 Imports C1.Win.C1Input
-Imports Interop
 Imports C1.C1Excel
 
 Partial Public Class FrmBasicClassEdit
@@ -21,7 +20,7 @@ Partial Public Class FrmBasicClassEdit
 
 #Region " 用户字段相关处理 "
 
-    Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd.Click
         ' The dialog gets this form through pForm and runs modally, so it works on GridFields
         ' before control returns.
         With New FrmBasicClassUserPropEdit
@@ -31,7 +30,7 @@ Partial Public Class FrmBasicClassEdit
         End With
     End Sub
 
-    Private Sub btnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEdit.Click
         With New FrmBasicClassUserPropEdit
             .EditMode = DBKeyAddOrEdit.Edit
             .pForm = Me
@@ -39,7 +38,7 @@ Partial Public Class FrmBasicClassEdit
         End With
     End Sub
 
-    Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
         ' No is the default button, so pressing Enter keeps the current row.
         If MsgBox("确定删除属性""" & GridFields.Item(, "FName") & """？", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "提示") <> MsgBoxResult.Yes Then Exit Sub
         GridFields.Rows.Delete(GridFields.Row)
@@ -86,7 +85,7 @@ Partial Public Class FrmBasicClassEdit
                 '检查是否为自由属性
                 If GridFields.Item(e.Row, "FPropType") = 0 Then
                     e.Cancel = True
-                ElseIf GridFields.ItemState(e.Row, BufferNameEnum.Current) = ModifiedStateEnum.Inserted AndAlso GridFields.Item(e.Row, "FAllowNull") = 1 And Trim(GridFields.Item(e.Row, "FDefault")) = "" Then
+                ElseIf GridFields.ItemState(e.Row, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.NewModified AndAlso GridFields.Item(e.Row, "FAllowNull") = 1 And Trim(GridFields.Item(e.Row, "FDefault")) = "" Then
                     '只有新增行不允许编辑
                     '增加"缺省值"后，"允许为空"必须勾选
                     e.Cancel = True
@@ -165,7 +164,7 @@ Partial Public Class FrmBasicClassEdit
         End Select
     End Sub
 
-    Private Sub rdoDataStyle1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub rdoDataStyle1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoDataStyle1.CheckedChanged
         With GridFields
             Dim R As Integer '行号
 
@@ -234,7 +233,7 @@ Partial Public Class FrmBasicClassEdit
         chkaloneProtect.Visible = rdoDataStyle1.CHECKED
     End Sub
 
-    Private Sub rdoDataStyle2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub rdoDataStyle2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoDataStyle2.CheckedChanged
         chkRecordViewProtect_Team.Visible = Not sender.Checked
 
         Dim R As Integer '行号
@@ -246,7 +245,7 @@ Partial Public Class FrmBasicClassEdit
         If R >= 0 Then GridFields.Item(R, "FAllowBatchModi") = 0 '取消允许批量修改
     End Sub
 
-    Private Sub chkAllowGroup_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkAllowGroup_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAllowGroup.CheckedChanged
         lblGroupTableName.Enabled = chkAllowGroup.Checked
         If EditMode = DBKeyAddOrEdit.Add Then
             lblGroupTableName.Enabled = chkAllowGroup.Checked

@@ -6,7 +6,7 @@ Partial Public Class FrmBasicClassEdit
     Inherits System.Windows.Forms.Form
 
 #Region "类别"
-    Private Sub chkCheckActive_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub chkCheckActive_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkCheckActive.CheckedChanged
         Dim Row As Easy.Win.EasyGrid.RowCollection.Row
         Dim i As Integer
         If chkCheckActive.Checked = True Then
@@ -53,7 +53,7 @@ Partial Public Class FrmBasicClassEdit
         Me.chkDelableAfterCheck.Enabled = Me.chkCheckActive.Checked
     End Sub
 
-    Private Sub cmbGroupTableName_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbGroupTableName_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbGroupTableName.SelectedIndexChanged
         Dim Row As DataRow, bGroup As Boolean
         bGroup = True
         If LCase(cmbGroupTableName.Text) <> "t_itemgroup" Then '不为要资料分组
@@ -103,7 +103,7 @@ Partial Public Class FrmBasicClassEdit
         ' A blank or all-space code is replaced with the text "自动" when focus leaves.
         If Trim(txtCode.Text) = "" Then txtCode.Text = "自动"
     End Sub
-    Private Sub chkRecordViewProtect_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkRecordViewProtect_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkRecordViewProtect.CheckedChanged
         ' The two view-protection options are mutually exclusive. Checking one clears the other,
         ' and unchecking leaves both clear.
         If chkRecordViewProtect.Checked = True Then
@@ -111,7 +111,7 @@ Partial Public Class FrmBasicClassEdit
         End If
     End Sub
 
-    Private Sub chkRecordViewProtect_Team_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkRecordViewProtect_Team_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkRecordViewProtect_Team.CheckedChanged
         ' Mirror of the rule above for the team option.
         If chkRecordViewProtect_Team.Checked = True Then
             chkRecordViewProtect.Checked = False
@@ -129,7 +129,7 @@ Partial Public Class FrmBasicClassEdit
         End If
     End Sub
 
-    Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
         Dim SaveFileDialog1 As New SaveFileDialog, RE As DialogResult
         SaveFileDialog1.DefaultExt = "bas"
         SaveFileDialog1.FileName = "基础资料-" & txtName.Text & ".bas"
@@ -159,7 +159,7 @@ Partial Public Class FrmBasicClassEdit
         SaveFileDialog1.Dispose()
         SaveFileDialog1 = Nothing
     End Sub
-    Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         EasyUser.Help(Me, "Designer", Me.Name, "")
     End Sub
 
@@ -194,10 +194,10 @@ Partial Public Class FrmBasicClassEdit
     Private Sub btnDeleteCommand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteCommand.Click
         ' Deletion needs a selected row and a confirmed prompt.
         If GridCommand.Row >= 0 Then
-            If MsgBox("确定删除命令" & GridCommand.Item(Nothing, "FCommandName", BufferNameEnum.Primary, True) & "？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
+            If MsgBox("确定删除命令" & GridCommand.Item(Nothing, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
                 ' View-menu commands are held under their grid name plus "_1", editor commands
                 ' under "_2". The grid's FCommandName has no suffix.
-                Dim Command As C1.Win.C1Command.C1Command = C1Command(GridCommand.Item(Nothing, "FCommandName", BufferNameEnum.Primary, True) & "_1")
+                Dim Command As C1.Win.C1Command.C1Command = C1Command(GridCommand.Item(Nothing, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_1")
                 ' The command's links are taken off the context menu and toolbar before its grid
                 ' row goes, while the row still supplies the name.
                 Dim ContextMenu As C1.Win.C1Command.C1CommandLink = C1ContextMenu(Command.Name)
@@ -258,28 +258,28 @@ Partial Public Class FrmBasicClassEdit
         If GridCommand.Tag = "Load" Then
             Select Case e.Col
                 Case GridCommand.Cols.IndexOf("FCommandText", True)
-                    C1Command(GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_1").Text = e.NewValue
+                    C1Command(GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_1").Text = e.NewValue
                 Case GridCommand.Cols.IndexOf("FUsed", True)
                     ' FUsed shows or hides the preview command rather than removing it.
-                    C1Command(GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_1").Visible = e.NewValue
+                    C1Command(GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_1").Visible = e.NewValue
                 Case GridCommand.Cols.IndexOf("FContextMenuText", True)
-                    Dim ContextMenu As C1.Win.C1Command.C1CommandLink = C1ContextMenu(GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_1")
+                    Dim ContextMenu As C1.Win.C1Command.C1CommandLink = C1ContextMenu(GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_1")
                     ' A command may have no context-menu link, so text and delimiter are applied
                     ' only when a link exists.
                     If Not ContextMenu Is Nothing Then ContextMenu.Text = e.NewValue
                 Case GridCommand.Cols.IndexOf("FContextMenuDelimiter", True)
-                    Dim ContextMenu As C1.Win.C1Command.C1CommandLink = C1ContextMenu(GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_1")
+                    Dim ContextMenu As C1.Win.C1Command.C1CommandLink = C1ContextMenu(GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_1")
                     If Not ContextMenu Is Nothing Then ContextMenu.Delimiter = e.NewValue
                 Case GridCommand.Cols.IndexOf("FButtonText", True)
-                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar1, GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_1")
+                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar1, GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_1")
                     ' Toolbar text, delimiter and tooltip are set on the link, so the same command
                     ' can read differently in other places.
                     If Not ToolBar Is Nothing Then ToolBar.Text = e.NewValue
                 Case GridCommand.Cols.IndexOf("FButtonDelimiter", True)
-                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar1, GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_1")
+                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar1, GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_1")
                     If Not ToolBar Is Nothing Then ToolBar.Delimiter = e.NewValue
                 Case GridCommand.Cols.IndexOf("FToolTipText", True)
-                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar1, GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_1")
+                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar1, GridCommand.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_1")
                     If Not ToolBar Is Nothing Then ToolBar.ToolTipText = e.NewValue
             End Select
         End If
@@ -310,8 +310,8 @@ Partial Public Class FrmBasicClassEdit
     Private Sub btnDeleteEditorCommand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteEditorCommand.Click
         ' Editor commands have no context-menu link, so only the second toolbar's link is removed.
         If GridCommand2.Row >= 0 Then
-            If MsgBox("确定删除命令" & GridCommand2.Item(Nothing, "FCommandName", BufferNameEnum.Primary, True) & "？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
-                Dim Command As C1.Win.C1Command.C1Command = C1Command(GridCommand2.Item(Nothing, "FCommandName", BufferNameEnum.Primary, True) & "_2")
+            If MsgBox("确定删除命令" & GridCommand2.Item(Nothing, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
+                Dim Command As C1.Win.C1Command.C1Command = C1Command(GridCommand2.Item(Nothing, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_2")
                 Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar2, Command.Name)
                 If Not ToolBar Is Nothing Then C1ToolBar2.CommandLinks.Remove(ToolBar)
                 GridCommand2.Rows.Delete()
@@ -324,17 +324,17 @@ Partial Public Class FrmBasicClassEdit
             Select Case e.Col
                 Case GridCommand2.Cols.IndexOf("FCommandText", True)
                     ' Mirrors the view grid, using the "_2" suffix and C1ToolBar2.
-                    C1Command(GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_2").Text = e.NewValue
+                    C1Command(GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_2").Text = e.NewValue
                 Case GridCommand2.Cols.IndexOf("FUsed", True)
-                    C1Command(GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_2").Visible = e.NewValue
+                    C1Command(GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_2").Visible = e.NewValue
                 Case GridCommand2.Cols.IndexOf("FButtonText", True)
-                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar2, GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_2")
+                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar2, GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_2")
                     If Not ToolBar Is Nothing Then ToolBar.Text = e.NewValue
                 Case GridCommand2.Cols.IndexOf("FButtonDelimiter", True)
-                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar2, GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_2")
+                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar2, GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_2")
                     If Not ToolBar Is Nothing Then ToolBar.Delimiter = e.NewValue
                 Case GridCommand2.Cols.IndexOf("FToolTipText", True)
-                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar2, GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.Primary, True) & "_2")
+                    Dim ToolBar As C1.Win.C1Command.C1CommandLink = C1ToolBar(C1ToolBar2, GridCommand2.Item(e.Row, "FCommandName", BufferNameEnum.PrimaryBuffer, True) & "_2")
                     If Not ToolBar Is Nothing Then ToolBar.ToolTipText = e.NewValue
             End Select
         End If
@@ -348,7 +348,7 @@ Partial Public Class FrmBasicClassEdit
 #End Region
 
 #Region "测试"
-    Private Sub C1CommandHolder1_CommandClick(ByVal sender As Object, ByVal e As C1.Win.C1Command.CommandClickEventArgs)
+    Private Sub C1CommandHolder1_CommandClick(ByVal sender As Object, ByVal e As C1.Win.C1Command.CommandClickEventArgs) Handles C1CommandHolder1.CommandClick
         Dim Index As Integer, s As String
         Select Case TabControl1.SelectedIndex
             Case 1

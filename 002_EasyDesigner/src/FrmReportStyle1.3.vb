@@ -68,7 +68,7 @@ Partial Public Class FrmReportStyle1
                     End If
                 Case .Cols.IndexOf("FFilter")
                     ' Filtering is refused for data types at or above SysDTm.
-                    If .Item(e.Row, "FDataType") >= SysDTm Then
+                    If .Item(e.Row, "FDataType") >= 6 Then
                         e.Cancel = True
                     End If
             End Select
@@ -77,7 +77,7 @@ Partial Public Class FrmReportStyle1
 
     Private Sub CmbSrcTable_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyCode = Keys.F2 Then
-            If GridField.Item(GridField.Row, "FDataType") = Report.FieldItem.SysDStr OrElse GridField.Item(GridField.Row, "FDataType") = Report.FieldItem.SysDDStr Then
+            If GridField.Item(GridField.Row, "FDataType") = 6 OrElse GridField.Item(GridField.Row, "FDataType") = 7 Then
                 Dim frm As New frmDocStoreSet
                 frm.pGrid = GridField
                 frm.ShowDialog()
@@ -87,7 +87,7 @@ Partial Public Class FrmReportStyle1
                 ' Commit the pending edit and copy the combo's value into FSrcTable so the dialog
                 ' sees it. Editing restarts on the same cell after the dialog closes.
                 GridField.FinishEditing()
-                GridField.Item(FCol:="FSrcTable") = sender.Value
+                GridField.Item(Col:="FSrcTable") = sender.Value
                 Dim frm As New frmReportQueryFieldSrcEdit
                 frm.pGrid = GridField
                 frm.ShowDialog()

@@ -41,7 +41,7 @@ Partial Public Class FrmReportStyle1
                     ' The branches below use sTempID as a template ID (Bill, Field) or as an item
                     ' class ID (Item).
                     Select Case GetSrcDataStyle(sTableName, SQLEncode(e.NewValue), tmpFilter, sTempID)
-                        Case EasyWhere.QueryTypeEnum.Bill
+                        Case Win.EasyWhere.QueryTypeEnum.BillBase
                             Dim Row As System.Data.DataRow
                             ' The caption falls back from FDescript to FLabelText to FFieldName. A
                             ' trailing ASCII or full-width colon is cut from the label, so
@@ -73,7 +73,7 @@ Partial Public Class FrmReportStyle1
                             If bFlag = (Row("FCtlClass") = "TextBox") Then
                                 ' The "list:" prefix is matched after trimming and ignoring case.
                                 ' A null source string counts as empty.
-                                If LCase(Left(Trim(IsNull(Row("FSourceString"), "", "")), 5)) = "list:" Then
+                                If LCase(Microsoft.VisualBasic.Left(Trim(IsNull(Row("FSourceString"), "", "")), 5)) = "list:" Then
                                     .Item(, "FSrcTable") = Trim(Row("FSourceString"))
                                     .Item(, "FSourceString") = Trim(Row("FSourceString"))
                                     Dim strLists As String
@@ -108,7 +108,7 @@ Partial Public Class FrmReportStyle1
                                 ' A DatePicker's FFormat serves as the edit mask.
                                 .Item(, "FEditMask") = Row("FFormat")
                             ElseIf bFlag = (Row("FCtlClass") = "ComboBox") Then
-                                If LCase(Left(Trim(IsNull(Row("FSourceString"), "", "")), 5)) = "list:" Then
+                                If LCase(Microsoft.VisualBasic.Left(Trim(IsNull(Row("FSourceString"), "", "")), 5)) = "list:" Then
                                     .Item(, "FSrcTable") = Trim(Row("FSourceString"))
                                     .Item(, "FSourceString") = Trim(Row("FSourceString"))
                                 Else
@@ -121,14 +121,14 @@ Partial Public Class FrmReportStyle1
                                     index = InStrRev(LCase(s01), " order ")
                                     If index > 0 Then
                                         s02 = Mid(s01, index)
-                                        s01 = Left(s01, index - 1)
+                                        s01 = Microsoft.VisualBasic.Left(s01, index - 1)
                                     End If
                                     ' The last " where " and everything after it is dropped, so
                                     ' the template's FFilterAttachFilter replaces the original
                                     ' filter instead of adding to it.
                                     index = InStrRev(LCase(s01), " where ")
                                     If index > 0 Then
-                                        s01 = Left(s01, index - 1)
+                                        s01 = Microsoft.VisualBasic.Left(s01, index - 1)
                                     End If
                                     If Trim(Row("FFilterAttachFilter")) <> "" Then
                                         s01 = s01 & " Where " & Row("FFilterAttachFilter")
@@ -186,7 +186,7 @@ Partial Public Class FrmReportStyle1
                             ' FFieldType, and the item and table catalogs go through
                             ' ConvertSQLDataType.
                             .Item(, "FDataType") = Row("FDataType")
-                        Case EasyWhere.QueryTypeEnum.Field
+                        Case Win.EasyWhere.QueryTypeEnum.BillDetail
                             Dim Row As System.Data.DataRow
                             ' FGridID is found through the grid whose FUpdateTableName is this
                             ' table. It is joined in without quotes, so it must be numeric.
@@ -201,14 +201,14 @@ Partial Public Class FrmReportStyle1
                             ' When the column has neither a list source nor a source table,
                             ' FSourceString and the filter, source, display and column-info
                             ' columns keep their previous values.
-                            If LCase(Left(Trim(IsNull(Row("FSourceString"), "", "")), 5)) = "list:" Then
+                            If LCase(Microsoft.VisualBasic.Left(Trim(IsNull(Row("FSourceString"), "", "")), 5)) = "list:" Then
                                 .Item(, "FSrcTable") = Trim(Row("FSourceString"))
                                 .Item(, "FSourceString") = Trim(Row("FSourceString"))
                             ElseIf Trim(Row("FSrcTable")) <> "" Then
                                 ' The source table is classified by itself, without a field or
                                 ' filter.
                                 Select Case GetSrcDataStyle(Row("FSrcTable"), "", Nothing, Nothing)
-                                    Case EasyWhere.QueryTypeEnum.Item
+                                    Case Win.EasyWhere.QueryTypeEnum.Basic
                                         Dim Row1 As System.Data.DataRow
                                         ' Another column of the same template that uses this
                                         ' source table and has a non-empty source string serves as
@@ -222,11 +222,11 @@ Partial Public Class FrmReportStyle1
                                             index = InStrRev(LCase(s01), " order ")
                                             If index > 0 Then
                                                 s02 = Mid(s01, index)
-                                                s01 = Left(s01, index - 1)
+                                                s01 = Microsoft.VisualBasic.Left(s01, index - 1)
                                             End If
                                             index = InStrRev(LCase(s01), " where ")
                                             If index > 0 Then
-                                                s01 = Left(s01, index - 1)
+                                                s01 = Microsoft.VisualBasic.Left(s01, index - 1)
                                             End If
                                             If Trim(Row("FFilterAttachFilter")) <> "" Then
                                                 ' The test reads the attach filter of the column
@@ -251,7 +251,7 @@ Partial Public Class FrmReportStyle1
                                             .Item(, "FDisplayField") = "FName"
                                             .Item(, "FColumnInfo") = "Name:FID;Visible:False" & vbTab & "Name:FCode;Visible:True" & vbTab & "Name:FName;Visible:True"
                                         End If
-                                    Case EasyWhere.QueryTypeEnum.Bill
+                                    Case Win.EasyWhere.QueryTypeEnum.BillBase
                                         Dim Row1 As System.Data.DataRow
                                         Row1 = ModMain.Cnn.GetSingleRow("Select * from t_m_ctl_gridcol Where FTemplateID='" & SQLEncode(sTempID) & "' And FSrcTable='" & SQLEncode(Row("FSrcTable")) & "' And Not FSourceString like ''")
                                         If Not Row1 Is Nothing Then
@@ -262,11 +262,11 @@ Partial Public Class FrmReportStyle1
                                             index = InStrRev(LCase(s01), " order ")
                                             If index > 0 Then
                                                 s02 = Mid(s01, index)
-                                                s01 = Left(s01, index - 1)
+                                                s01 = Microsoft.VisualBasic.Left(s01, index - 1)
                                             End If
                                             index = InStrRev(LCase(s01), " where ")
                                             If index > 0 Then
-                                                s01 = Left(s01, index - 1)
+                                                s01 = Microsoft.VisualBasic.Left(s01, index - 1)
                                             End If
                                             If Trim(Row("FFilterAttachFilter")) <> "" Then
                                                 s01 = s01 & " Where " & Row1("FFilterAttachFilter")
@@ -290,7 +290,7 @@ Partial Public Class FrmReportStyle1
                                 End Select
                             End If
                             .Item(, "FDataType") = Row("FFieldType")
-                        Case EasyWhere.QueryTypeEnum.Item
+                        Case Win.EasyWhere.QueryTypeEnum.Basic
                             ' An item lookup needs a class ID. Without one the row is left
                             ' unchanged.
                             If sTempID = "" Then Exit Sub
@@ -432,7 +432,7 @@ Partial Public Class FrmReportStyle1
                         .Item(, "FDisplayField") = ""
                         .Item(, "FColumnInfo") = ""
                         .Item(, "FSourceString") = ""
-                    ElseIf UCase(Left(Trim(e.NewValue), 5)) = "LIST:" Then
+                    ElseIf UCase(Microsoft.VisualBasic.Left(Trim(e.NewValue), 5)) = "LIST:" Then
                         Dim strLists As String
                         strLists = Mid(Trim(e.NewValue), 6)
                         Select Case GetSubStringN(GetSubString(strLists, "|", 1), ";")

@@ -452,13 +452,13 @@ Public Class FrmReportStyle1_ImportSQLDefine
                     ' logical) to EasyFC types. Any other name leaves FDataType unset.
                     Select Case drField.Item("FDataType")
                         Case "文本", "备注"
-                            .Item("FDataType") = Easy.Win.EasyFC.FieldType.FC_String
+                            .Item("FDataType") = Easy.Win.EasyFC.FieldType.String
                         Case "整数", "实数", "货币"
-                            .Item("FDataType") = Easy.Win.EasyFC.FieldType.FC_Double
+                            .Item("FDataType") = Easy.Win.EasyFC.FieldType.Numeric
                         Case "日期"
-                            .Item("FDataType") = Easy.Win.EasyFC.FieldType.FC_Date
+                            .Item("FDataType") = Easy.Win.EasyFC.FieldType.Date
                         Case "逻辑"
-                            .Item("FDataType") = Easy.Win.EasyFC.FieldType.FC_Logic
+                            .Item("FDataType") = Easy.Win.EasyFC.FieldType.Boolean
                     End Select
                     .Item("FCaption") = drField.Item("FName")
                 End With

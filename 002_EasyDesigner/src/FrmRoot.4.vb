@@ -10,7 +10,7 @@ Partial Public Class frmRoot
 
 #End Region
 
-    Private Sub btnOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOpen.Click
         ' The first character of the selected node's Tag picks the kind of item to open. A prefix
         ' with no matching case does nothing except reset the status text.
         Select Case Microsoft.VisualBasic.Left(TreeView1.SelectedNode.Tag, 1)
@@ -21,14 +21,14 @@ Partial Public Class frmRoot
                 Dim BasicClassEditForm As FrmBasicClassEdit
                 ' When the item is locked, answering No abandons the open. Answering Yes opens the
                 ' editor read-only through DataLocked.
-                If EasyUser.IsDataLocked("t_ItemClass", Grid(, "FItemClassID"), , LockedBy) Then
+                If EasyUser.IsDataLocked("t_ItemClass", Grid.Item(, "FItemClassID"), , LockedBy) Then
                     If MsgBox("指定基础资料定义已被" & LockedBy & "锁定，是否以只读方式打开？", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "提示") = MsgBoxResult.No Then Exit Sub
                     DataLocked = True
                 End If
                 BasicClassEditForm = New FrmBasicClassEdit
                 BasicClassEditForm.DataLocked = DataLocked
-                BasicClassEditForm.ItemClassID = Grid(, "FItemClassID")
-                BasicClassEditForm.EditMode = DBKeyAddOrEdit.Modify_Mode
+                BasicClassEditForm.ItemClassID = Grid.Item(, "FItemClassID")
+                BasicClassEditForm.EditMode = DBKeyAddOrEdit.Edit
                 ' The dialog is modal, and the grid reloads only when the editor returns OK.
                 If (BasicClassEditForm.ShowDialog = Windows.Forms.DialogResult.OK) Then Call Grid.RefreshData()
                 ' A form shown with ShowDialog is not disposed when it closes, so it is released
@@ -38,8 +38,8 @@ Partial Public Class frmRoot
             Case "A"
                 Dim AssistantClassEditForm As FrmAssistantClassEdit
                 AssistantClassEditForm = New FrmAssistantClassEdit
-                AssistantClassEditForm.FTypeID = Grid(, "FTypeID")
-                AssistantClassEditForm.EditMode = DBKeyAddOrEdit.Modify_Mode
+                AssistantClassEditForm.FTypeID = Grid.Item(, "FTypeID")
+                AssistantClassEditForm.EditMode = DBKeyAddOrEdit.Edit
                 If (AssistantClassEditForm.ShowDialog = Windows.Forms.DialogResult.OK) Then Call Grid.RefreshData()
                 AssistantClassEditForm.Dispose()
                 AssistantClassEditForm = Nothing
@@ -47,12 +47,12 @@ Partial Public Class frmRoot
                 Dim LockedBy As String
                 ' An FClass of -1 marks a menu entry rather than a template, so it is refused
                 ' here.
-                If Grid(, "FClass") = -1 Then
+                If Grid.Item(, "FClass") = -1 Then
                     MsgBox("不能编辑菜单！", MsgBoxStyle.Exclamation, "提示")
                     Exit Sub
                 End If
                 Dim TemplateID As String
-                TemplateID = Grid(, "FTemplateID")
+                TemplateID = Grid.Item(, "FTemplateID")
                 ' This is declared As Object so that TemplateID and Activate are called late-bound
                 ' on whichever MDI child is found.
                 Dim frm As Object
@@ -81,7 +81,7 @@ Partial Public Class frmRoot
                 Dim LockedBy As String
                 Dim DataLocked As Boolean
                 Dim QueryID As String
-                QueryID = Grid(, "FQueryID")
+                QueryID = Grid.Item(, "FQueryID")
                 Dim frm As Object
                 For Each frm In MainWin.MdiChildren
                     If TypeOf frm Is frmReportQuery Then
@@ -105,7 +105,7 @@ Partial Public Class frmRoot
                 Dim LockedBy As String
                 Dim DataLocked As Boolean
                 Dim QueryID As String
-                QueryID = Grid(, "FQueryID")
+                QueryID = Grid.Item(, "FQueryID")
                 Dim frm As Object
                 For Each frm In MainWin.MdiChildren
                     If TypeOf frm Is frmReportQueryFilter Then
@@ -133,8 +133,8 @@ Partial Public Class frmRoot
                 Dim DataLocked As Boolean
                 Dim QueryID As String
                 Dim QueryType As Integer
-                QueryID = Grid(, "FQueryID")
-                QueryType = Grid(, "FQueryType")
+                QueryID = Grid.Item(, "FQueryID")
+                QueryType = Grid.Item(, "FQueryType")
                 Dim frm As Object
                 For Each frm In MainWin.MdiChildren
                     ' The match needs both ID and type, because one QueryID can have parameter
@@ -160,14 +160,14 @@ Partial Public Class frmRoot
             Case "R"
                 ' An FReportStyle of -1 marks a report menu entry rather than a report, so it is
                 ' refused here.
-                If (Grid(, "FReportStyle") = -1) Then
+                If (Grid.Item(, "FReportStyle") = -1) Then
                     MsgBox("不能编辑报表菜单！", MsgBoxStyle.Exclamation, "提示")
                     Exit Sub
                 End If
                 Dim LockedBy As String
                 Dim DataLocked As Boolean
                 Dim ReportID As String
-                ReportID = Grid(, "FReportID")
+                ReportID = Grid.Item(, "FReportID")
                 Dim frm As Object
                 For Each frm In MainWin.MdiChildren
                     If (TypeOf frm Is FrmReportStyle1 Or TypeOf frm Is FrmReportStyle2 Or TypeOf frm Is FrmReportStyle3) AndAlso frm.ReportID = ReportID Then
@@ -189,18 +189,18 @@ Partial Public Class frmRoot
                 Dim ParentID As String = ""
                 ' Class 3 keeps ParentID empty. The same empty value is used in the open-editor
                 ' match, the lock key and the template load, so all three must agree.
-                If Grid(, "FClass") <> 3 Then ParentID = Grid(, "FParentID")
+                If Grid.Item(, "FClass") <> 3 Then ParentID = Grid.Item(, "FParentID")
                 Dim frm As Object
                 For Each frm In MainWin.MdiChildren
                     If TypeOf frm Is frmPrintDesigner AndAlso _
-                    (frm.FormatClass = Grid(, "FClass") And frm.ParentID = ParentID And frm.FormatID = Grid(, "FFormatID")) Then
+                    (frm.FormatClass = Grid.Item(, "FClass") And frm.ParentID = ParentID And frm.FormatID = Grid.Item(, "FFormatID")) Then
                         frm.Activate()
                         Exit Sub
                     End If
                 Next
                 ' The lock key joins class, parent and format ID with no separator. For example,
                 ' class 3, an empty parent and format "12" give "312".
-                If EasyUser.IsDataLocked("t_pnt_form", Grid(, "FClass") & ParentID & Grid(, "FFormatID"), , LockedBy) Then
+                If EasyUser.IsDataLocked("t_pnt_form", Grid.Item(, "FClass") & ParentID & Grid.Item(, "FFormatID"), , LockedBy) Then
                     If MsgBox("指定打印模板已被" & LockedBy & "锁定，是否以只读方式打开？", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "提示") = MsgBoxResult.No Then Exit Sub
                     DataLocked = True
                 End If
@@ -208,13 +208,13 @@ Partial Public Class frmRoot
                 frm = New frmPrintDesigner
                 frm.DataLocked = DataLocked
                 frm.MdiParent = MainWin
-                ModPrintDesign.LoadTemplate(frm, Grid(, "FClass"), ParentID, Grid(, "FFormatID"), Cnn)
+                ModPrintDesign.LoadTemplate(frm, Grid.Item(, "FClass"), ParentID, Grid.Item(, "FFormatID"), Cnn)
                 frm.Show()
             Case "N"
                 Dim LockedBy As String
                 Dim DataLocked As Boolean
                 Dim LayerID As String
-                LayerID = Grid(, "FLayerID")
+                LayerID = Grid.Item(, "FLayerID")
                 Dim frm As Object
                 For Each frm In MainWin.MdiChildren
                     If TypeOf frm Is frmNvgLayerDesigner AndAlso frm.LayerID = LayerID Then

@@ -27,7 +27,7 @@ Partial Module ModBillDesign
         Try
             If Obj.UpdateTableName <> "" Then
                 For i = 0 To Obj.Cols.Count - 1
-                    If UCase$(Left$(Obj.Cols(i).DB_AttachFilter, 7)) = "SELECT " Then
+                    If UCase$(Strings.Left(Obj.Cols(i).DB_AttachFilter, 7)) = "SELECT " Then
                         'Select Item'
                         SQL = Obj.Cols(i).DB_AttachFilter
                         ' A query that already contains '@' gets no derived validation expression
@@ -40,7 +40,7 @@ Partial Module ModBillDesign
                             ' Where FNumber='@'".
                             nPos = InStrRev(UCase$(SQL), " ORDER ")
                             If Trim(Obj.Cols(i).DB_ValidationString) = "" Or Obj.Cols(i).DB_ValidationString = "@MustExists" Then
-                                Obj.Cols(i).ValidationExpression = "Select a.* from (" & IIf(nPos = 0, SQL, Left$(SQL, nPos)) & ") a Where " & Obj.Cols(i).DB_SrcField & "='@'"
+                                Obj.Cols(i).ValidationExpression = "Select a.* from (" & IIf(nPos = 0, SQL, Strings.Left(SQL, nPos)) & ") a Where " & Obj.Cols(i).DB_SrcField & "='@'"
                             Else
                                 Obj.Cols(i).ValidationExpression = Obj.Cols(i).DB_ValidationString
                             End If
@@ -51,14 +51,14 @@ Partial Module ModBillDesign
                                     ' The filter goes in before the ORDER clause, which Mid$ keeps
                                     ' with its leading space. Any " WHERE " in the text, including
                                     ' one inside a subquery, makes it join with And.
-                                    SQL = Left$(SQL, nPos - 1) & IIf(InStrRev(UCase$(SQL), " WHERE ") > 0, " And ", " Where ") & Trim(Obj.Cols(i).DB_TempAttachFilter) & Mid$(SQL, nPos)
+                                    SQL = Strings.Left(SQL, nPos - 1) & IIf(InStrRev(UCase$(SQL), " WHERE ") > 0, " And ", " Where ") & Trim(Obj.Cols(i).DB_TempAttachFilter) & Mid$(SQL, nPos)
                                 Else
                                     SQL = SQL & IIf(InStrRev(UCase$(SQL), " WHERE ") > 0, " And ", " Where ") & Trim(Obj.Cols(i).DB_TempAttachFilter)
                                 End If
                             End If
                         End If
 
-                    ElseIf UCase$(Left$(Obj.Cols(i).DB_AttachFilter, 5)) = "LIST:" Then
+                    ElseIf UCase$(Strings.Left(Obj.Cols(i).DB_AttachFilter, 5)) = "LIST:" Then
                         'List Item'
                         SQL = Obj.Cols(i).DB_AttachFilter
                         ' List items get no SQL check. Here "@MustExists" clears the expression,
@@ -69,7 +69,7 @@ Partial Module ModBillDesign
                             Obj.Cols(i).ValidationExpression = Obj.Cols(i).DB_ValidationString
                         End If
 
-                    ElseIf UCase$(Left$(Obj.Cols(i).DB_AttachFilter, 6)) = "QUERY:" Then
+                    ElseIf UCase$(Strings.Left(Obj.Cols(i).DB_AttachFilter, 6)) = "QUERY:" Then
                         'Query Define
                         SQL = Obj.Cols(i).DB_AttachFilter
                         ' The ID runs from just after the six-character prefix to the first space.
@@ -96,7 +96,7 @@ Partial Module ModBillDesign
                             Obj.Cols(i).ValidationExpression = Obj.Cols(i).DB_ValidationString
                         End If
 
-                    ElseIf UCase$(Left$(Obj.Cols(i).DB_AttachFilter, 5)) = "BILL:" Then
+                    ElseIf UCase$(Strings.Left(Obj.Cols(i).DB_AttachFilter, 5)) = "BILL:" Then
                         'Bill Define
                         SQL = Obj.Cols(i).DB_AttachFilter
                         nPos = InStr(SQL, " ")
@@ -115,7 +115,7 @@ Partial Module ModBillDesign
                         Else
                             Obj.Cols(i).ValidationExpression = Obj.Cols(i).DB_ValidationString
                         End If
-                    ElseIf LCase$(Left$(Obj.Cols(i).DB_AttachFilter, 11)) = "billdetail:" Then
+                    ElseIf LCase$(Strings.Left(Obj.Cols(i).DB_AttachFilter, 11)) = "billdetail:" Then
                         'BillDetail Define'
                         SQL = Obj.Cols(i).DB_AttachFilter
                         nPos = InStr(SQL, " ")
@@ -134,7 +134,7 @@ Partial Module ModBillDesign
                         Else
                             Obj.Cols(i).ValidationExpression = Obj.Cols(i).DB_ValidationString
                         End If
-                    ElseIf LCase$(Left$(Obj.Cols(i).DB_AttachFilter, 11)) = "billdetail." Then
+                    ElseIf LCase$(Strings.Left(Obj.Cols(i).DB_AttachFilter, 11)) = "billdetail." Then
                         'BillDetail Define'
                         SQL = Obj.Cols(i).DB_AttachFilter
                         ' The format is "billdetail.<table>:<template>". For example,
@@ -147,7 +147,7 @@ Partial Module ModBillDesign
                         strSubTable = Mid$(SQL, nPos + 1)
                         nPos = InStr(strSubTable, " ")
                         If nPos > 0 Then
-                            strSubTable = Left(strSubTable, nPos - 1)
+                            strSubTable = Strings.Left(strSubTable, nPos - 1)
                         End If
                         If Cnn.GetSingleValue("Select count(*) from t_m_form Where FTemplateID='" & Replace(strSubTable, "'", "''") & "'") = 0 Then
                             If MsgBox("表格列[" & Obj.Cols(i).Caption & "]下拉列表指定的单据代码：" & strSubTable & "不存在，是否忽略？", MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "提示") = vbYes Then Return True
@@ -166,7 +166,7 @@ Partial Module ModBillDesign
                             Obj.Cols(i).ValidationExpression = Obj.Cols(i).DB_ValidationString
                         End If
 
-                    ElseIf UCase$(Left$(Obj.Cols(i).DB_AttachFilter, 6)) = "BASIC:" Then
+                    ElseIf UCase$(Strings.Left(Obj.Cols(i).DB_AttachFilter, 6)) = "BASIC:" Then
                         'BasicSet Define'
                         SQL = Obj.Cols(i).DB_AttachFilter
                         nPos = InStr(SQL, " ")
@@ -201,12 +201,12 @@ Partial Module ModBillDesign
                                 SQL = SQL & strTemp & ","
                             Next
                             blnWhere = False
-                            SQL = Left$(SQL, Len(SQL) - 1) & " From " & Obj.Cols(i).DB_SrcTable
+                            SQL = Strings.Left(SQL, Len(SQL) - 1) & " From " & Obj.Cols(i).DB_SrcTable
                             If Obj.Cols(i).DB_AttachFilter <> "" Then
                                 ' A filter that starts with "ORDER " is appended as it stands. Any
                                 ' other filter becomes the WHERE clause, and blnWhere makes later
                                 ' conditions join with And.
-                                If UCase$(Left$(Obj.Cols(i).DB_AttachFilter, 6)) = "ORDER " Then
+                                If UCase$(Strings.Left(Obj.Cols(i).DB_AttachFilter, 6)) = "ORDER " Then
                                     SQL = SQL & " " & Obj.Cols(i).DB_AttachFilter
                                 Else
                                     SQL = SQL & " Where " & Obj.Cols(i).DB_AttachFilter
@@ -219,7 +219,7 @@ Partial Module ModBillDesign
                             nPos = InStrRev(UCase$(SQL), " ORDER ")
                             If nPos > 0 Then
                                 SQLWhere = Mid$(SQL, nPos)
-                                SQL = Left$(SQL, nPos - 1)
+                                SQL = Strings.Left(SQL, nPos - 1)
                             Else
                                 SQLWhere = ""
                             End If
@@ -244,7 +244,7 @@ Partial Module ModBillDesign
                     End If
                     ' Prefixed sources such as LIST: or QUERY: do not start with "select " and are
                     ' not test-run.
-                    If LCase$(Left$(SQL, 7)) = "select " Then
+                    If LCase$(Strings.Left(SQL, 7)) = "select " Then
                         ValiSQL = SQL
                         ' Only the last '@' is replaced with 0, through the Mid$ statement on the
                         ' copy, so the parameterised drop-down query can be test-run. Any earlier
@@ -275,7 +275,7 @@ Partial Module ModBillDesign
                 Next i
                 ' The grid query is built only when DB_SourceString is not itself a SELECT. It may
                 ' be empty or begin with "order ".
-                If LCase$(Left$(Trim$(Obj.DB_SourceString), 7)) <> "select " Then
+                If LCase$(Strings.Left(Trim$(Obj.DB_SourceString), 7)) <> "select " Then
                     ' Relations is reset before any join of this grid is built.
                     Relations = 0
                     SQL = "Select "
@@ -297,7 +297,7 @@ Partial Module ModBillDesign
                             End If
                             ' A binary document column must name, in DB_DynFixedAttachFilter, the
                             ' field that stores the file name.
-                            If Obj.Cols(i).FieldType = Column.FieldTypeEnum.cDBTypeImage AndAlso Obj.Cols(i).DB_EditorType = 0 AndAlso Obj.Cols(i).DB_DynFixedAttachFilter = "" Then
+                            If Obj.Cols(i).FieldType = Column.FieldTypeEnum.Image AndAlso Obj.Cols(i).DB_EditorType = 0 AndAlso Obj.Cols(i).DB_DynFixedAttachFilter = "" Then
                                 If MsgBox("文档类型列：" & Obj.Cols(i).Caption & " 的存储方式为二进制，但没有指定文件名称存储字段。是否忽略？", MsgBoxStyle.YesNo + MsgBoxStyle.Critical _
                                     + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "提示") = vbYes Then Return True
                                 LocateObject(Form.Page, Obj.Cols(i))
@@ -343,7 +343,7 @@ Partial Module ModBillDesign
                                     If Trim(.DB_SrcTable) <> "" Then
                                         If InStr(LCase(.Expression), "sql:") = 0 Then
                                             If Trim(.DB_RelationField) <> "" Then
-                                                If .FieldType = Column.FieldTypeEnum.cDBTypeImage AndAlso .DB_EditorType = 0 AndAlso .DB_DynFixedAttachFilter = "" Then
+                                                If .FieldType = Column.FieldTypeEnum.Image AndAlso .DB_EditorType = 0 AndAlso .DB_DynFixedAttachFilter = "" Then
                                                     If MsgBox("文档类型列：" & .Caption & " 的存储方式为二进制，但没有指定文件名称存储字段。是否忽略？", MsgBoxStyle.YesNo + MsgBoxStyle.Critical _
                                                         + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "提示") = vbYes Then Return True
                                                     LocateObject(Form.Page, Obj.Cols(i))
@@ -408,7 +408,7 @@ Partial Module ModBillDesign
                             End If
                         End With
                     Next i
-                    SQL = Left$(SQL, Len(SQL) - 1) & SQL2
+                    SQL = Strings.Left(SQL, Len(SQL) - 1) & SQL2
                     If Obj.DB_SourceFilter = "" Then
                         ' The query is test-run with the key set to 0, so no rows are needed. The
                         ' key field is FBillID when TemplateClass is 0, and FID otherwise.
@@ -420,7 +420,7 @@ Partial Module ModBillDesign
                         SQL = SQL & " Where " & Obj.UpdateTableName & "." & IIf(Form.TemplateClass = 0, "FBillID", "FID") & "=@"
                         ' A DB_SourceString that begins with "order " replaces the default
                         ' ordering by FOrder.
-                        If LCase$(Left$(Trim$(Obj.DB_SourceString), 6)) <> "order " Then
+                        If LCase$(Strings.Left(Trim$(Obj.DB_SourceString), 6)) <> "order " Then
                             SQL = SQL & " Order by " & Obj.UpdateTableName & ".FOrder"
                         Else
                             SQL = SQL & " " & Obj.DB_SourceString
@@ -430,7 +430,7 @@ Partial Module ModBillDesign
                         ' The grid's ORDER text is added only when the custom filter has no "
                         ' order by " of its own.
                         If InStrRev(LCase(SQL), " order by ") = 0 Then
-                            If LCase$(Left$(Trim$(Obj.DB_SourceString), 6)) = "order " Then
+                            If LCase$(Strings.Left(Trim$(Obj.DB_SourceString), 6)) = "order " Then
                                 SQL = SQL & " " & Obj.DB_SourceString
                             End If
                         End If
@@ -486,7 +486,7 @@ Partial Module ModBillDesign
                                 End If
                                 Exit Function
                             Else
-                                strExecStr = Left$(strExecStr, iPos - 1) & "0" & Mid$(strExecStr, i1 + 1)
+                                strExecStr = Strings.Left(strExecStr, iPos - 1) & "0" & Mid$(strExecStr, i1 + 1)
                             End If
                             ' The search restarts just past the '0' that replaced the parameter,
                             ' so each '@' is visited once.
@@ -513,7 +513,7 @@ Partial Module ModBillDesign
             End If
             ' A grid whose source is its own SELECT is checked here, even when an update table is
             ' also set.
-            If LCase$(Left$(Trim$(Obj.DB_SourceString), 7)) = "select " Then 'Self-Defined Source Grid
+            If LCase$(Strings.Left(Trim$(Obj.DB_SourceString), 7)) = "select " Then 'Self-Defined Source Grid
                 ' Without a custom filter, the custom SELECT must carry its own '@' parameter.
                 If Obj.DB_SourceFilter = "" Then
                     If InStrRev(Obj.DB_SourceString, "@") = 0 Then
@@ -521,7 +521,7 @@ Partial Module ModBillDesign
                         Exit Function
                     End If
                     SQL = Obj.DB_SourceString
-                ElseIf LCase$(Left$(Obj.DB_SourceFilter, 6)) = "order " Then
+                ElseIf LCase$(Strings.Left(Obj.DB_SourceFilter, 6)) = "order " Then
                     SQL = Obj.DB_SourceString & Obj.DB_SourceFilter
                 Else
                     SQL = Obj.DB_SourceString & " Where " & Obj.DB_SourceFilter
@@ -577,7 +577,7 @@ Partial Module ModBillDesign
                         End If
                         Exit Function
                     Else
-                        strExecStr = Left$(strExecStr, iPos - 1) & "0" & Mid$(strExecStr, i2 + 1)
+                        strExecStr = Strings.Left(strExecStr, iPos - 1) & "0" & Mid$(strExecStr, i2 + 1)
                     End If
 
                     iPos = InStr(iPos + 1, strExecStr, "@")

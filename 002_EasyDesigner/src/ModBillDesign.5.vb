@@ -16,12 +16,12 @@ Partial Module ModBillDesign
             If Not Grid.Cols(I).Update Then Continue For
             FieldNames = FieldNames & Grid.Cols(I).FieldName & ","
             Select Case Grid.Cols(I).FieldType
-                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.DB_TYPE_DATETIME
+                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.[Date]
                     FieldValues = FieldValues & "'" & Format(Now, "yyyy-MM-dd") & "',"
-                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.DB_TYPE_DUF8, Easy.Win.EasyGrid.Column.FieldTypeEnum.DB_TYPE_INT, Easy.Win.EasyGrid.Column.FieldTypeEnum.DB_TYPE_UINT
+                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric
                     FieldValues = FieldValues & "0" & ","
-                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.DB_TYPE_LOB, Easy.Win.EasyGrid.Column.FieldTypeEnum.DB_TYPE_LINK
-                    If Grid.Cols(I).DB_EditorType = Easy.Win.EasyGrid.Column.EditorTypeEnum.etText Then
+                Case Easy.Win.EasyGrid.Column.FieldTypeEnum.Image, Easy.Win.EasyGrid.Column.FieldTypeEnum.Document
+                    If Grid.Cols(I).DB_EditorType = Easy.Win.EasyGrid.Column.EditorTypeEnum.Standard Then
                         FieldValues = FieldValues & "@" & Grid.Cols(I).FieldName & ","
                         Nm = Cnn.NewParameter("@" & Grid.Cols(I).FieldName, SqlDbType.Image)
                         Nm.Value = DBNull.Value
@@ -74,7 +74,7 @@ Partial Module ModBillDesign
     ''' The search goes into tab pages, group boxes, panels and split panels. SelGrid is skipped
     ''' so a grid never clashes with itself.
     ''' </summary>
-    Public Function GridIDExist(ByVal Container, ByVal ID As Int16, ByVal SelGrid) As Boolean
+    Public Function GridIDExist(ByVal Container As Object, ByVal ID As Int16, ByVal SelGrid As Object) As Boolean
         Dim Obj
         Dim I As Integer
         For Each Obj In Container.Controls

@@ -22,22 +22,22 @@ Partial Friend Module ModData
             rt.Save(ms)
             bs = ms.ToArray()
         End Using
-        SourceCnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OLEDBAccess)
+        SourceCnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             SourceCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             SourceCnn.Open()
             ' Distinct pairs, so each template and type combination is cleared once before the
             ' bulk copy re-adds its rows.
             Dim dt As DataTable = SourceCnn.GetDataTable("Select distinct FTemplateID,FType from t_m_Rel_BillSet")
-            Dim para(0) As SqlParameter
-            para(0) = New SqlParameter("@FIcon", SqlDbType.Binary)
+            Dim para(0) As SqlClient.SqlParameter
+            para(0) = New SqlClient.SqlParameter("@FIcon", SqlDbType.Binary)
             para(0).Value = bs
             ' The transaction starts after the source is opened and read. A failure there has
             ' nothing to roll back, which is why the Catch checks TransBegined.
             Cnn.BeginTrans()
             For Each dr As DataRow In dt.Rows
-                Dim typePara(0) As SqlParameter
-                typePara(0) = New SqlParameter("@FType", dr("FType"))
+                Dim typePara(0) As SqlClient.SqlParameter
+                typePara(0) = New SqlClient.SqlParameter("@FType", dr("FType"))
                 ' Only pairs present in the source are deleted, so settings for other
                 ' templates survive. This delete must run before the copy below, or the copied
                 ' rows would be removed.
@@ -119,7 +119,7 @@ Partial Friend Module ModData
     ''' returns False with nothing changed.
     ''' </summary>
     Public Function ImportDocInfo(ByVal FileName As String, ByVal Prompt As Boolean) As Boolean
-        Dim SourceCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OLEDBAccess, EasyDBConnection.ConnectionKeepTypeEnum.OnceConnection)
+        Dim SourceCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysClose)
         Try
             SourceCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             SourceCnn.Open()
@@ -201,7 +201,7 @@ Partial Friend Module ModData
     ''' their document links.
     ''' </summary>
     Public Function ImportFunc(ByVal FileName As String, ByVal Prompt As Boolean) As Boolean
-        Dim SourceCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OLEDBAccess, EasyDBConnection.ConnectionKeepTypeEnum.OnceConnection)
+        Dim SourceCnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysClose)
         Try
             SourceCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             SourceCnn.Open()

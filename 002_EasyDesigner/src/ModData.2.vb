@@ -54,7 +54,7 @@ Partial Module ModData
                                         ' template code, not as edits of the old ones. Whatever
                                         ' else a row's Tag held is overwritten here.
                                         .Rows(I).Tag = .ItemState(I)
-                                        .ItemState(I) = ModifiedStateEnum.Added
+                                        .ItemState(I) = ModifiedStateEnum.NewModified
                                     Next
                                 End With
                             End If
@@ -66,7 +66,7 @@ Partial Module ModData
                                     For I = 0 To .Rows.Count - 1
                                         .Item(I, "FTemplateID") = DesignerForm.TemplateID
                                         .Rows(I).Tag = .ItemState(I)
-                                        .ItemState(I) = ModifiedStateEnum.Added
+                                        .ItemState(I) = ModifiedStateEnum.NewModified
                                     Next
                                 End With
                             End If
@@ -147,7 +147,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FQueryID") = DesignerForm.ReportID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                             '关联表
@@ -156,7 +156,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FQueryID") = DesignerForm.ReportID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                             '字段表
@@ -165,7 +165,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FQueryID") = DesignerForm.ReportID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                             '参数表
@@ -174,7 +174,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FQueryID") = DesignerForm.ReportID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                         Case TypeOf DesignerForm Is FrmReportStyle2
@@ -184,7 +184,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FQueryID") = DesignerForm.ReportID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                             '列集设置
@@ -197,7 +197,7 @@ Partial Module ModData
                                     For I = 0 To .Rows.Count - 1
                                         .Item(I, "FReportID") = DesignerForm.ReportID
                                         .Rows(I).Tag = .ItemState(I)
-                                        .ItemState(I) = ModifiedStateEnum.Added
+                                        .ItemState(I) = ModifiedStateEnum.NewModified
                                     Next
                                 End With
                             End If
@@ -208,7 +208,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FQueryID") = DesignerForm.ReportID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                     End Select
@@ -221,7 +221,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FReportID") = DesignerForm.ReportID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                         End With
@@ -234,7 +234,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FReportID") = DesignerForm.ReportID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                         End With
@@ -381,7 +381,7 @@ Partial Module ModData
                         For I = 0 To .Rows.Count - 1
                             .Item(I, "FQueryID") = DesignerForm.QueryID
                             .Rows(I).Tag = .ItemState(I)
-                            .ItemState(I) = ModifiedStateEnum.Added
+                            .ItemState(I) = ModifiedStateEnum.NewModified
                         Next
                     End With
                     '关联表
@@ -390,7 +390,7 @@ Partial Module ModData
                         For I = 0 To .Rows.Count - 1
                             .Item(I, "FQueryID") = DesignerForm.QueryID
                             .Rows(I).Tag = .ItemState(I)
-                            .ItemState(I) = ModifiedStateEnum.Added
+                            .ItemState(I) = ModifiedStateEnum.NewModified
                         Next
                     End With
                     '字段表
@@ -399,7 +399,7 @@ Partial Module ModData
                         For I = 0 To .Rows.Count - 1
                             .Item(I, "FQueryID") = DesignerForm.QueryID
                             .Rows(I).Tag = .ItemState(I)
-                            .ItemState(I) = ModifiedStateEnum.Added
+                            .ItemState(I) = ModifiedStateEnum.NewModified
                         Next
                     End With
                     '参数表
@@ -408,7 +408,7 @@ Partial Module ModData
                         For I = 0 To .Rows.Count - 1
                             .Item(I, "FQueryID") = DesignerForm.QueryID
                             .Rows(I).Tag = .ItemState(I)
-                            .ItemState(I) = ModifiedStateEnum.Added
+                            .ItemState(I) = ModifiedStateEnum.NewModified
                         Next
                     End With
                     '附加命令表
@@ -419,7 +419,7 @@ Partial Module ModData
                                 For I = 0 To .Rows.Count - 1
                                     .Item(I, "FQueryID") = DesignerForm.QueryID
                                     .Rows(I).Tag = .ItemState(I)
-                                    .ItemState(I) = ModifiedStateEnum.Added
+                                    .ItemState(I) = ModifiedStateEnum.NewModified
                                 Next
                             End With
                         End With
@@ -517,7 +517,7 @@ Partial Module ModData
                         For I = 0 To .Rows.Count - 1
                             .Item(I, "FQueryID") = DesignerForm.QueryID
                             .Rows(I).Tag = .ItemState(I)
-                            .ItemState(I) = ModifiedStateEnum.Added
+                            .ItemState(I) = ModifiedStateEnum.NewModified
                         Next
                     End With
                     Cnn.BeginTrans()
@@ -573,7 +573,7 @@ Partial Module ModData
                         For I = 0 To .Rows.Count - 1
                             .Item(I, "FQueryID") = DesignerForm.QueryID
                             .Rows(I).Tag = .ItemState(I)
-                            .ItemState(I) = ModifiedStateEnum.Added
+                            .ItemState(I) = ModifiedStateEnum.NewModified
                         Next
                     End With
                     Cnn.BeginTrans()

@@ -34,7 +34,7 @@ Partial Module ModData
             MsgBox("生成文件" & FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
             Exit Function
         End Try
-        Dim MyCn As New Win.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.AccessConnection)
+        Dim MyCn As New Win.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         Dim tblID As Integer, tFormClass As Short
         Dim i As Integer, j As Integer, k As Integer
         Try
@@ -85,8 +85,8 @@ Partial Module ModData
                     ' ones.
                     With CType(DesignerForm, frmBillDesigner).frmCmdMgr.Grid
                         For i = 0 To .Rows.Count - 1
-                            .Rows(i).Tag = .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                            .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
+                            .Rows(i).Tag = .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                            .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                         Next
                     End With
                 End If
@@ -95,8 +95,8 @@ Partial Module ModData
                 Else
                     With CType(DesignerForm, frmBillDesigner).frmChkExpandSet.Grid
                         For i = 0 To .Rows.Count - 1
-                            .Rows(i).Tag = .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                            .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
+                            .Rows(i).Tag = .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                            .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                         Next
                     End With
                 End If
@@ -104,7 +104,7 @@ Partial Module ModData
                 ' Writes the designer's current, possibly unsaved, layout into the new file inside
                 ' one transaction.
                 MyCn.BeginTrans()
-                SaveTemplate(DesignerForm, MyCn)
+                ModBillDesign.SaveTemplate(DesignerForm, MyCn)
                 MyCn.CommitTrans()
 
                 If ExportGridColSetting Then
@@ -120,14 +120,14 @@ Partial Module ModData
                 If DesignerForm.frmCmdMgr IsNot Nothing Then
                     With CType(DesignerForm, frmBillDesigner).frmCmdMgr.Grid
                         For j = 0 To .Rows.Count - 1
-                            .ItemState(j, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CType(.Rows(j).Tag, Easy.Win.EasyGrid.ModifiedStateEnum)
+                            .ItemState(j, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CType(.Rows(j).Tag, Easy.Win.EasyGrid.ModifiedStateEnum)
                         Next
                     End With
                 End If
                 If DesignerForm.frmChkExpandSet IsNot Nothing Then
                     With CType(DesignerForm, frmBillDesigner).frmChkExpandSet.Grid
                         For k = 0 To .Rows.Count - 1
-                            .ItemState(k, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CType(.Rows(k).Tag, Easy.Win.EasyGrid.ModifiedStateEnum)
+                            .ItemState(k, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CType(.Rows(k).Tag, Easy.Win.EasyGrid.ModifiedStateEnum)
                         Next
                     End With
                 End If
@@ -146,14 +146,14 @@ Partial Module ModData
                 If DesignerForm.frmCmdMgr IsNot Nothing Then
                     With CType(DesignerForm, frmBillDesigner).frmCmdMgr.Grid
                         For k = 0 To .Rows.Count - 1
-                            .ItemState(k, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CType(.Rows(k).Tag, Easy.Win.EasyGrid.ModifiedStateEnum)
+                            .ItemState(k, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CType(.Rows(k).Tag, Easy.Win.EasyGrid.ModifiedStateEnum)
                         Next
                     End With
                 End If
                 If DesignerForm.frmChkExpandSet IsNot Nothing Then
                     With CType(DesignerForm, frmBillDesigner).frmChkExpandSet.Grid
                         For k = 0 To .Rows.Count - 1
-                            .ItemState(k, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CType(.Rows(k).Tag, Easy.Win.EasyGrid.ModifiedStateEnum)
+                            .ItemState(k, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CType(.Rows(k).Tag, Easy.Win.EasyGrid.ModifiedStateEnum)
                         Next
                     End With
                 End If

@@ -26,7 +26,7 @@ Partial Module ModData
             MsgBox("生成文件" & FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
             Exit Function
         End Try
-        Dim cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.MSAccess)
+        Dim cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             cnn1.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             cnn1.Open()
@@ -100,32 +100,32 @@ Partial Module ModData
                                 ' the changed ones. The Tag values must survive until the states
                                 ' are restored below.
                                 .Rows(i).Tag = .ItemState(i)
-                                .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                                .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
                         With CType(DesignerForm, FrmReportStyle1).GridRelation
                             For i As Integer = 0 To .Rows.Count - 1
                                 .Rows(i).Tag = .ItemState(i)
-                                .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                                .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
                         With CType(DesignerForm, FrmReportStyle1).GridField
                             For i As Integer = 0 To .Rows.Count - 1
                                 .Rows(i).Tag = .ItemState(i)
-                                .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                                .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
                         With CType(DesignerForm, FrmReportStyle1).GridParas
                             For i As Integer = 0 To .Rows.Count - 1
                                 .Rows(i).Tag = .ItemState(i)
-                                .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                                .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
                     Case TypeOf DesignerForm Is FrmReportStyle2
                         With CType(DesignerForm, FrmReportStyle2).GridField
                             For nCurRow_EasyFC As Integer = 0 To .Rows.Count - 1
                                 .Rows(nCurRow_EasyFC).Tag = .ItemState(nCurRow_EasyFC)
-                                .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                                .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
                         ' For style 2 the script comes from the procedure picked in cmbSpList, and
@@ -148,7 +148,7 @@ Partial Module ModData
                             With CType(DesignerForm, FrmReportStyle2).DataColumnSet.EasyGrid1
                                 For nCurRow_EasyFC As Integer = 0 To .Rows.Count - 1
                                     .Rows(nCurRow_EasyFC).Tag = .ItemState(nCurRow_EasyFC)
-                                    .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                                    .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                                 Next
                             End With
                         Else
@@ -160,7 +160,7 @@ Partial Module ModData
                         With CType(DesignerForm, FrmReportStyle3).GridField
                             For nCurRow_EasyFC As Integer = 0 To .Rows.Count - 1
                                 .Rows(nCurRow_EasyFC).Tag = .ItemState(nCurRow_EasyFC)
-                                .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                                .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
                 End Select
@@ -171,7 +171,7 @@ Partial Module ModData
                     With CType(DesignerForm.frmRelReportsMgr, Easy.Designer.frmRelationReportsMgr).EasyGrid1
                         For nCurRow_EasyFC As Integer = 0 To .Rows.Count - 1
                             .Rows(nCurRow_EasyFC).Tag = .ItemState(nCurRow_EasyFC)
-                            .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                            .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                         Next
                     End With
                 Else
@@ -184,7 +184,7 @@ Partial Module ModData
                     With CType(DesignerForm.frmCommandMgr, frmReportCommandMgr).Grid
                         For nCurRow_EasyFC As Integer = 0 To .Rows.Count - 1
                             .Rows(nCurRow_EasyFC).Tag = .ItemState(nCurRow_EasyFC)
-                            .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.Add
+                            .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                         Next
                     End With
                 Else

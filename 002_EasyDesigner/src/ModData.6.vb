@@ -31,7 +31,7 @@ Partial Module ModData
         '----------------------------------------------------------------------
         '将定义数据从数据库导出到文件
         '----------------------------------------------------------------------
-        Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDbConnection)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         ' Cnn is the export file. ModMain.Cnn is the main database and is the source for every
         ' CopyData call below.
         Try
@@ -175,8 +175,8 @@ Partial Module ModData
                             ' The saved Tag must survive until the restore loops below or in the
                             ' Catch block. Anything else that writes Rows().Tag in between would
                             ' lose the window's original state.
-                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.Updated
+                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
                         ' Every grid is written before any state is restored. A failure in a later
                         ' grid therefore reaches the Catch block, which restores all of them.
@@ -190,8 +190,8 @@ Partial Module ModData
                         ' rows.
                         .Connection = Cnn
                         For Index = 0 To .Rows.Count - 1
-                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.Updated
+                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
                         .Update(False)
                     End With
@@ -203,8 +203,8 @@ Partial Module ModData
                         ' rows.
                         .Connection = Cnn
                         For Index = 0 To .Rows.Count - 1
-                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.Updated
+                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
                         .Update(False)
                     End With
@@ -216,8 +216,8 @@ Partial Module ModData
                         ' parameter rows.
                         .Connection = Cnn
                         For Index = 0 To .Rows.Count - 1
-                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.Updated
+                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
                         .Update(False)
                     End With
@@ -232,7 +232,7 @@ Partial Module ModData
                         ' grid as changed. CInt works because Tag holds the enum value taken from
                         ' ItemState.
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                     '-----------------------------------------------------------
@@ -240,7 +240,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridRelation
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                     '-----------------------------------------------------------
@@ -248,7 +248,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridField
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                     '-----------------------------------------------------------
@@ -256,7 +256,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridParas
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                     '-------------------------------------------------------------------
@@ -277,13 +277,13 @@ Partial Module ModData
                         With DesignerForm.frmCommandMgr.Grid
                             .Connection = Cnn
                             For Index = 0 To .Rows.Count - 1
-                                .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.Updated
+                                .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                             Next
                             .Update(False)
                             ' Restores the command grid's states right after its own Update.
                             For Index = 0 To .Rows.Count - 1
-                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                             Next
                         End With
                     End If
@@ -330,7 +330,7 @@ Partial Module ModData
                     Dim Index As Integer '循环Index
                     With .GridTable
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                     '-----------------------------------------------------------
@@ -338,7 +338,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridRelation
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                     '-----------------------------------------------------------
@@ -346,7 +346,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridField
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                     '-----------------------------------------------------------
@@ -354,7 +354,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridParas
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                     ' The command grid is touched only when the command manager window exists,
@@ -365,7 +365,7 @@ Partial Module ModData
                         '-------------------------------------------------------
                         With .frmCommandMgr.Grid
                             For Index = 0 To .Rows.Count - 1
-                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                             Next
                         End With
                     End If
@@ -403,7 +403,7 @@ Partial Module ModData
         '----------------------------------------------------------------------
         '将定义数据从数据库导出到文件
         '----------------------------------------------------------------------
-        Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDbConnection)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             '-------------------------------------------------------------------
             '连接数据库
@@ -455,8 +455,8 @@ Partial Module ModData
                         ' Each state is saved in Tag and the row is marked Updated, so all field
                         ' rows are written, not only edited ones.
                         For Index = 0 To .Rows.Count - 1
-                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.Updated
+                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
                         .Update(False)
                     End With
@@ -466,7 +466,7 @@ Partial Module ModData
                     With .GridField
                         ' Restores the designer's edit states after the export write.
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                 End With
@@ -486,7 +486,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridField
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                 End With
@@ -523,7 +523,7 @@ Partial Module ModData
         '----------------------------------------------------------------------
         '将定义数据从数据库导出到文件
         '----------------------------------------------------------------------
-        Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDbConnection)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             '-------------------------------------------------------------------
             '连接数据库
@@ -575,8 +575,8 @@ Partial Module ModData
                         ' Each state is saved in Tag and the row is marked Updated, so every field
                         ' row is written.
                         For Index = 0 To .Rows.Count - 1
-                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary)
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = Easy.Win.EasyGrid.ModifiedStateEnum.Updated
+                            .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
                         .Update(False)
                     End With
@@ -586,7 +586,7 @@ Partial Module ModData
                     With .GridField
                         ' Restores the designer's edit states after the export write.
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                 End With
@@ -606,7 +606,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridField
                         For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.Primary) = CInt(.Rows(Index).Tag)
+                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
                     End With
                 End With

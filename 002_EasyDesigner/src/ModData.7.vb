@@ -21,7 +21,7 @@ Partial Module ModData
             MsgBox("生成文件" & FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "提示")
             Exit Function
         End Try
-        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.JetOLEDB)
+        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             DB.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             DB.Open()
@@ -57,7 +57,7 @@ Partial Module ModData
                 Cnn.CopyData("t_pnt_form", DB, "FClass=" & DesignerForm.FormatClass _
                 & IIf(DesignerForm.FormatClass <> 3, " And FParentID='" & Replace(DesignerForm.ParentID, "'", "''") & "'", "") _
                 & " And FFormatID='" & Replace(DesignerForm.FormatID, "'", "''") & "'")
-                SaveTemplate(DesignerForm, DB)
+                ModPrintDesign.SaveTemplate(DesignerForm, DB)
             End If
 
             ' DB is disposed on both the success path and the failure path.
@@ -88,7 +88,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.JetOLEDB)
+        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             DB.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             DB.Open()
@@ -134,7 +134,7 @@ Partial Module ModData
             MsgBox("生成文件" & FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "提示")
             Exit Function
         End Try
-        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.JetOLEDB)
+        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             DB.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             DB.Open()
@@ -222,7 +222,7 @@ Partial Module ModData
             MsgBox("生成文件" & FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "提示")
             Exit Function
         End Try
-        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.JetOLEDB)
+        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
 
         Try
             DB.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
@@ -264,7 +264,7 @@ Partial Module ModData
             MsgBox("生成文件" & FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "提示")
             Exit Function
         End Try
-        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.JetOLEDB)
+        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             DB.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             DB.Open()
@@ -296,7 +296,7 @@ Partial Module ModData
                 ' DB from the form, in place of copying t_menu_nvg_layer_ctl and
                 ' t_menu_nvg_layer_correlative.
                 Cnn.CopyData("t_menu_nvg_layer", DB, "FLayerID='" & Replace(DesignerForm.LayerID, "'", "''") & "'")
-                SaveLayer(DesignerForm, DB)
+                ModNvgLayerDesign.SaveLayer(DesignerForm, DB)
             End If
 
             DB.Dispose()
@@ -326,7 +326,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.JetOLEDB)
+        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             DB.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             DB.Open()
@@ -372,7 +372,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.JetOLEDB)
+        Dim DB As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             DB.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             DB.Open()

@@ -17,7 +17,7 @@ Partial Module ModData
         End Try
 
         ' Created outside the Try so the Catch below can dispose it.
-        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OLAC3)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             Cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" + FileName
             Cnn.Open()
@@ -63,7 +63,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OLAC3)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             Cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" + FileName
             Cnn.Open()
@@ -105,7 +105,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OLAC3)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             Cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" + FileName
             Cnn.Open()
@@ -168,7 +168,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OLAC3)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             Cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" + FileName
             Cnn.Open()
@@ -210,7 +210,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OLAC3)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             Cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" + FileName
             Cnn.Open()
@@ -246,7 +246,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OLAC3)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             Cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" + FileName
             Cnn.Open()
@@ -291,7 +291,7 @@ Partial Module ModData
             Exit Function
         End Try
 
-        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OLAC3)
+        Dim Cnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             Cnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" + FileName
             Cnn.Open()

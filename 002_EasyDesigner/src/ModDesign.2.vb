@@ -48,7 +48,7 @@ Partial Module ModDesign
             End With
         Next
     End Sub
-    Public Function GetSelObjs(ByVal Container As Object)
+    Public Function GetSelObjs(ByVal Container As Object) As Object()
         Dim i As Int16
         i = 0
         Dim SelObj

@@ -100,7 +100,7 @@ Partial Module ModDesign
         InsertControls(c, Container)
         GetControls = c
     End Function
-    Private Sub InsertControls(ByVal Controls As Collection, ByVal Container)
+    Private Sub InsertControls(ByVal Controls As Collection, ByVal Container As Object)
         Dim ctrl
         For Each ctrl In Container.Controls
             If TypeOf ctrl Is TabControl Then
@@ -143,7 +143,7 @@ Partial Module ModDesign
     ''' Depth-first search where the first match wins; returns Nothing when no container has the
     ''' name.
     ''' </summary>
-    Function GetContainer(ByVal Container, ByVal Name As String)
+    Function GetContainer(ByVal Container As Object, ByVal Name As String)
         Dim Ctrl
         For Each ctrl In Container.Controls
             If TypeOf ctrl Is TabControl Then
@@ -259,7 +259,7 @@ Partial Module ModDesign
     ''' With MainSel the last selected control marked Main is returned; without it, the first
     ''' selected one. Returns Nothing when nothing is selected.
     ''' </summary>
-    Function GetSelObj(ByVal Container, ByVal MainSel As Boolean)
+    Function GetSelObj(ByVal Container As Object, ByVal MainSel As Boolean)
         Dim Obj
         For Each Obj In GetControls(Container)
             If Obj.tag Is Nothing = False Then
@@ -281,7 +281,7 @@ Partial Module ModDesign
     ''' SelRectangle must be in screen coordinates because it is compared with the control's client
     ''' area mapped to screen. Borders are excluded, and hidden controls give False.
     ''' </summary>
-    Function ObjectInSelRectangle(ByVal SelRectangle As Rectangle, ByVal Obj) As Boolean
+    Function ObjectInSelRectangle(ByVal SelRectangle As Rectangle, ByVal Obj As Object) As Boolean
         If Obj.Visible Then
             Return SelRectangle.IntersectsWith(Obj.RectangleToScreen(Obj.ClientRectangle))
         End If

@@ -23,7 +23,7 @@ Module ModDoc
         Dim FSQL As String
         Dim dtTmp As DataTable
         Select Case SrcType
-            Case QueryTypeEnum.单据
+            Case QueryTypeEnum.BillBase
                 Dim FDataSetDesc As String = Cnn.GetSingleValue("SELECT FTemplateName FROM t_m_form Where FTemplateID='" & SrcID & "'")
                 ' FFieldDesc is FDescript if set. Otherwise it is FLabelText with one trailing
                 ' ASCII or full-width colon removed, so 客户： gives 客户. With no label, a CheckBox
@@ -72,7 +72,7 @@ Module ModDoc
                 dtTmp.Dispose()
             ' Item class properties take FGridID 0. The type 图像 maps to 6 and every other type
             ' maps to 1. Properties of type 文档 are left out.
-            Case QueryTypeEnum.明细表
+            Case QueryTypeEnum.BillDetail
                 Dim FDataSetDesc As String = Cnn.GetSingleValue("SELECT FName FROM t_ItemClass Where FItemClassID='" & SrcID & "'")
                 FSQL = "Select FDataSet=a.FSQLTableName,FDataSetDesc='" & Replace(FDataSetDesc, "'", "''") & "',FFieldDesc=b.FName,FFieldFullDesc='',FFieldName=b.FSQLColumnName,FDataType=case FDataType when '图像' then 6 else 1 end,FGridID=0 From t_ItemClass a inner join t_ItemPropDesc b on a.FItemClassID=b.FItemClassID where a.FItemClassID='" & SrcID & "' and b.FDataType<>'文档' Order by b.FIndex"
                 dtTmp = Cnn.GetDataTable(FSQL)
@@ -83,7 +83,7 @@ Module ModDoc
                 Next
                 dtTmp.Dispose()
                 dtTmp = Nothing
-            Case QueryTypeEnum.卡片样式
+            Case QueryTypeEnum.Basic
                 ' When FUseFreeEditForm is 0, the card is built from the item class properties
                 ' with FGridID -1. Otherwise SrcID is used as a form template ID with FClass=1,
                 ' and its controls, images and grids are listed.
@@ -133,7 +133,7 @@ Module ModDoc
                     dtTmp.Dispose()
                 End If
             ' This case lists header and image fields only. Grid columns are not added.
-            Case QueryTypeEnum.单据自定义查询
+            Case QueryTypeEnum.CustomFilter
                 Dim FDataSetDesc As String = Cnn.GetSingleValue("SELECT FTemplateName FROM t_m_form Where FTemplateID='" & SrcID & "'")
                 FSQL = "Select FDataSet=a.FUpdateTableName,FDataSetDesc='" & Replace(FDataSetDesc, "'", "''") & "',FFieldDesc=case b.FDescript when '' then case b.FLabelText when '' then case when b.FCtlClass='CheckBox' then case when b.FColumnInfo like '' then b.FFieldName else b.FColumnInfo end else b.FFieldName end else case when right(b.FLabelText,1)='：' or right(b.FLabelText,1)=':' then left(b.FLabelText,len(b.FLabelText)-1) else b.FLabelText end end else b.FDescript end,FFieldFullDesc='',FFieldName=case isnull(b.FDisplayField,'') when '' then b.FFieldName else b.FDisplayField end,b.FDataType,FGridID=-1 From t_m_form a inner join t_m_ctl_base b on a.FTemplateID=b.FTemplateID where a.FTemplateID='" & SrcID & "' and a.FClass=0 And b.FDataType<>7 And b.FFieldName<>'' Order by b.FTop,b.FLeft,b.FVisible desc"
                 dtTmp = Cnn.GetDataTable(FSQL)
@@ -154,7 +154,7 @@ Module ModDoc
                 dtTmp.Dispose()
             ' FDataSet for the query fields is SrcID itself, already quote-doubled. Only query
             ' fields with FQueryType 0 are listed.
-            Case QueryTypeEnum.报表系统
+            Case QueryTypeEnum.Report
                 Dim FDataSetDesc As String = Cnn.GetSingleValue("SELECT FReportName FROM t_r_main Where FReportID='" & SrcID & "'")
                 FSQL = "Select FDataSet='Form',FDataSetDesc='窗体',FFieldDesc='查询条件文本',FFieldFullDesc='',FFieldName='@FilterDesc',FDataType=1,FGridID=-1,FIndex=0" & _
                         " Union All " & _
@@ -176,7 +176,7 @@ Module ModDoc
                 dtTmp = Nothing
             ' Same layout as the report case, but both the query name and the fields are read with
             ' FQueryType 1.
-            Case QueryTypeEnum.自定义查询
+            Case QueryTypeEnum.CustomQuery
                 Dim FDataSetDesc As String = Cnn.GetSingleValue("SELECT FQueryName FROM t_r_sql_query Where FQueryID='" & SrcID & "' And FQueryType=1")
                 FSQL = "Select FDataSet='Form',FDataSetDesc='窗体',FFieldDesc='查询条件文本',FFieldFullDesc='',FFieldName='@FilterDesc',FDataType=1,FGridID=-1,FIndex=0" & _
                         " Union All " & _

@@ -20,7 +20,7 @@ Module ModMain
 
     Public IrisSkin As Sunisoft.IrisSkin.SkinEngine
 
-    Private dpi As Integer = Registry.CurrentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics").GetValue("AppliedDPI")
+    Private dpi As Integer = Registry.CurrentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics")?.GetValue("AppliedDPI")
 
     Public rt As Double = IIf(dpi > 96, dpi, 96) / 96
     Public InitOpenDataType As String
@@ -30,7 +30,7 @@ Module ModMain
     Private WithEvents BillEvent As MiriBex.EventHandler = MiriBex.EventHandler
 
     Public Sub main(ByVal arg() As String)
-        EasyUser.LoginForm = Easy.Win.EasyUser.LoginFormEnum.Style1
+        EasyUser.LoginForm = Easy.Win.EasyUser.LoginFormEnum.UserDB
         EasyUser.ClientNameShow = False
         EasyUser.Register("示例公司", "示例公司", "YOUR_REGISTRATION_KEY")
         EasyUser.ProgramName = "示例企业信息管理系统开发平台"

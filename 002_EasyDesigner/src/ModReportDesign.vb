@@ -219,7 +219,7 @@ Module ModReportDesign
     ''' matched.
     ''' </summary>
     Public Function GetSrcDataStyle(ByVal TableName As String, ByVal FieldName As String, Optional ByVal Filter As String = Nothing, Optional ByRef QueryID As String = Nothing) As QueryTypeEnum
-        If LCase(Left(Filter, 6)) = "query:" Then
+        If LCase(Microsoft.VisualBasic.Left(Filter, 6)) = "query:" Then
             Return 1
         End If
         Dim BillType As String
@@ -452,7 +452,7 @@ L1:
         GetFilterValueFromSQLWhere = Trim(GetFilterValueFromSQLWhere)
         ' A value starting with a quote loses its first and last characters, on the assumption
         ' that it also ends with a quote.
-        If Left(GetFilterValueFromSQLWhere, 1) = "'" Then
+        If Microsoft.VisualBasic.Left(GetFilterValueFromSQLWhere, 1) = "'" Then
             GetFilterValueFromSQLWhere = Mid(GetFilterValueFromSQLWhere, 2, Len(GetFilterValueFromSQLWhere) - 2)
         End If
     End Function
@@ -466,7 +466,7 @@ L1:
         Dim i As Integer, j As Integer
         For i = 0 To item.Length - 1
             j = InStr(item(i), ":")
-            If Left(item(i), j) = Key & ":" Then
+            If Microsoft.VisualBasic.Left(item(i), j) = Key & ":" Then
                 Return Mid(item(i), j + 1)
             End If
         Next
@@ -480,12 +480,12 @@ L1:
         Dim i As Integer
         i = InStr(1, Value, vbTab & vbTab)
         Do While i > 0
-            Value = Left(Value, i - 1) & vbTab & Mid(Value, i + 2)
+            Value = Microsoft.VisualBasic.Left(Value, i - 1) & vbTab & Mid(Value, i + 2)
             i = InStr(i + 1, Value, vbTab & vbTab)
         Loop
         i = InStr(1, Value, ";" & ";")
         Do While i > 0
-            Value = Left(Value, i - 1) & ";" & Mid(Value, i + 2)
+            Value = Microsoft.VisualBasic.Left(Value, i - 1) & ";" & Mid(Value, i + 2)
             i = InStr(i + 1, Value, ";" & ";")
         Loop
         Return Value

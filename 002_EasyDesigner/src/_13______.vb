@@ -234,7 +234,7 @@ Partial Public Class frmNvgLayerProperty
     Public WithEvents Combo_Obj As System.Windows.Forms.ComboBox
     Friend WithEvents C1DropDownControl1 As C1.Win.C1Input.C1DropDownControl
 
-    Private Sub C1DropDownControl1_DropDownClosed(ByVal sender As Object, ByVal e As C1.Win.C1Input.DropDownClosedEventArgs)
+    Private Sub C1DropDownControl1_DropDownClosed(ByVal sender As Object, ByVal e As C1.Win.C1Input.DropDownClosedEventArgs) Handles C1DropDownControl1.DropDownClosed
         Dim obj As Object
         With CType(C1DropDownControl1.DropDownForm, BillDropDownFormAnchor)
             ' The dropdown can close without a choice. Nothing changes in that case.
@@ -262,22 +262,22 @@ Partial Public Class frmNvgLayerProperty
         End With
     End Sub
 
-    Private Sub C1DropDownControl1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub C1DropDownControl1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles C1DropDownControl1.ValueChanged
         ' Any edit typed into the control is reverted, so the value changes only through the
         ' dropdown.
         C1DropDownControl1.Value = C1DropDownControl1.Tag
     End Sub
 
-    Private Sub frmProperty_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmProperty_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' Tag is "Actived" only while this form is the active window.
         Me.Tag = "Actived"
     End Sub
 
-    Private Sub frmProperty_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmProperty_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         Me.Tag = ""
     End Sub
 
-    Private Sub cmdClearImage_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdClearImage_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdClearImage.Click
         Dim obj As Object
         Dim PVName As String
         obj = Me.objs(Combo_Obj.SelectedIndex)

@@ -139,21 +139,21 @@ Public Class frmAddReport
                 End If
                 For i = 0 To grid.Rows.Count - 1
                     If grid.Rows(i).Selected Then
-                        If RelDataGrid.FindRow("FClass", grid("FClass", i), "FRelTemplateID", grid("FRelTemplateID", i), "FRelFieldName", grid("FRelFieldName", i)) = -1 Then
+                        If RelDataGrid.FindRow("FClass", grid.Item(i, "FClass"), "FRelTemplateID", grid.Item(i, "FRelTemplateID"), "FRelFieldName", grid.Item(i, "FRelFieldName")) = -1 Then
                             With RelDataGrid.Rows.Add()
-                                .Item("FClass") = grid("FClass", i)
+                                .Item("FClass") = grid.Item(i, "FClass")
                                 .Item("FType") = Type 'FType
                                 .Item("FTemplateID") = TemplateID   'FTemplateID 
-                                .Item("FRelTemplateID") = grid("FRelTemplateID", i)
-                                .Item("FRelTemplateName") = grid("FRelTemplateName", i)
+                                .Item("FRelTemplateID") = grid.Item(i, "FRelTemplateID")
+                                .Item("FRelTemplateName") = grid.Item(i, "FRelTemplateName")
                                 ' FText takes the plain name, so the "-description" text built for
                                 ' grid links is not carried over.
-                                .Item("FText") = grid("FRelTemplateName", i)
-                                .Item("FGridID") = grid("FGridID", i)   'FGridID
-                                .Item("FDispGridID") = grid("FDispGridID", i)
-                                .Item("FRelGridName") = grid("FGridName", i)
-                                .Item("FDispGridName") = grid("FDispGridName", i)
-                                .Item("FRelFieldName") = grid("FRelFieldName", i) ' 传递字段名
+                                .Item("FText") = grid.Item(i, "FRelTemplateName")
+                                .Item("FGridID") = grid.Item(i, "FGridID")   'FGridID
+                                .Item("FDispGridID") = grid.Item(i, "FDispGridID")
+                                .Item("FRelGridName") = grid.Item(i, "FGridName")
+                                .Item("FDispGridName") = grid.Item(i, "FDispGridName")
+                                .Item("FRelFieldName") = grid.Item(i, "FRelFieldName") ' 传递字段名
                                 .Item("FFilter") = ""
                             End With
                         End If
@@ -168,14 +168,14 @@ Public Class frmAddReport
                 End If
                 For i = 0 To grid.Rows.Count - 1
                     If grid.Rows(i).Selected Then
-                        If RelDataGrid.FindRow("FClass", grid("FClass", i), "FRelTemplateID", grid("FRelTemplateID", i)) = -1 Then
+                        If RelDataGrid.FindRow("FClass", grid.Item(i, "FClass"), "FRelTemplateID", grid.Item(i, "FRelTemplateID")) = -1 Then
                             With RelDataGrid.Rows.Add()
-                                .Item("FClass") = grid("FClass", i)
+                                .Item("FClass") = grid.Item(i, "FClass")
                                 .Item("FType") = Type 'FType
                                 .Item("FTemplateID") = TemplateID   'FTemplateID 
-                                .Item("FRelTemplateID") = grid("FRelTemplateID", i)
-                                .Item("FRelTemplateName") = grid("FRelTemplateName", i)
-                                .Item("FText") = grid("FRelTemplateName", i)
+                                .Item("FRelTemplateID") = grid.Item(i, "FRelTemplateID")
+                                .Item("FRelTemplateName") = grid.Item(i, "FRelTemplateName")
+                                .Item("FText") = grid.Item(i, "FRelTemplateName")
                                 ' Reports and queries never belong to a grid.
                                 .Item("FGridID") = -1   'FGridID
                                 .Item("FDispGridID") = -1

@@ -19,7 +19,7 @@ Public Class frmBasicClassSrcFilter
                 ' "'101'" becomes "101".
                 lngRowNo = EasyGrid1.FindRow(Mid(Arr(i), 2, Len(Arr(i)) - 2), 0, "FItemClassID", False, True, True)
                 If lngRowNo >= 0 Then
-                    EasyGrid1(lngRowNo, "FSelected", Easy.Win.EasyGrid.BufferNameEnum.Primary, True) = 1
+                    EasyGrid1.Item(lngRowNo, "FSelected", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1
                 End If
             Next
         End If
@@ -30,9 +30,9 @@ Public Class frmBasicClassSrcFilter
 
         SrcFilter = ""
         For lngRowNo = 0 To EasyGrid1.Rows.Count - 1
-            If EasyGrid1(lngRowNo, "FSelected", Easy.Win.EasyGrid.BufferNameEnum.Primary, True) = 1 Then
+            If EasyGrid1.Item(lngRowNo, "FSelected", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True) = 1 Then
                 ' Rows 1 and 3 ticked gives "'1','3'"; nothing ticked leaves SrcFilter empty.
-                SrcFilter = SrcFilter & IIf(SrcFilter = "", "", ",") & "'" & EasyGrid1(lngRowNo, "FItemClassID", Easy.Win.EasyGrid.BufferNameEnum.Primary, True) & "'"
+                SrcFilter = SrcFilter & IIf(SrcFilter = "", "", ",") & "'" & EasyGrid1.Item(lngRowNo, "FItemClassID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "'"
             End If
         Next
 

@@ -39,7 +39,7 @@ Partial Public Class frmBillProperty
         Me.Combo_Obj.Tag = ""
     End Sub
 
-    Private Sub PropGrid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PropGrid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PropGrid.DoubleClick
         With Me.PropGrid
             If .Rows(.Row).IsNode Then
                 .Rows(.Row).Node.Expanded = Not .Rows(.Row).Node.Expanded
@@ -69,7 +69,7 @@ Partial Public Class frmBillProperty
         End With
     End Sub
 
-    Private Sub PropGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseDown
         If e.Button = MouseButtons.Left Then
             Try
                 ' The drag band runs from 15 px left to 5 px right of column 1's edge; MouseMove
@@ -82,7 +82,7 @@ Partial Public Class frmBillProperty
         End If
     End Sub
 
-    Private Sub PropGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseMove
         If e.X >= Me.PropGrid.Cols(1).Right - 15 + Me.PropGrid.ScrollPosition.X And e.X <= Me.PropGrid.Cols(1).Right + 5 + Me.PropGrid.ScrollPosition.X Then
             Me.PropGrid.Cursor = Cursors.VSplit
         Else
@@ -93,7 +93,7 @@ Partial Public Class frmBillProperty
         End If
     End Sub
 
-    Private Sub PropGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseUp
         If e.Button = MouseButtons.Left Then
             Me.MouseMoveing = False
         End If
@@ -102,7 +102,7 @@ Partial Public Class frmBillProperty
         End If
     End Sub
 
-    Private Sub Combo_Obj_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Combo_Obj_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Combo_Obj.SelectedIndexChanged
         ' While an editor is finishing, nothing runs, not even ReadProperty.
         If EditorEndEdit Then Exit Sub
         If Me.Combo_Obj.Tag = "" Then

@@ -10,10 +10,10 @@ Partial Public Class frmBillProperty
     ''' Searches nested containers depth-first and returns True at the first clash, or False when
     ''' nothing matches or the container is empty.
     ''' </summary>
-    Private Function ContainerNameExist(ByVal Container, ByVal Name As String, ByVal SelObj) As Boolean
+    Private Function ContainerNameExist(ByVal Container As Object, ByVal Name As String, ByVal SelObj As Object) As Boolean
         ' Controls of any other type are neither compared nor searched.
         For Each a In Container.Controls
-            If TypeOf (a) Is TabControl Then
+            If TypeOf (a) Is System.Windows.Forms.TabControl Then
                 ' LCase makes the check ignore case, so "Tab1" clashes with "TAB1".
                 If LCase(a.Name) = LCase(Name) Then
                     ' The item being renamed keeps its own name without clashing.

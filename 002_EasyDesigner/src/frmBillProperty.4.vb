@@ -17,7 +17,7 @@ Partial Public Class frmBillProperty
     ''' Shows the current row's help text. On the value column it rebuilds that cell's pick list
     ''' from the row's PropEnum.
     ''' </summary>
-    Private Sub PropGrid_EnterCell(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PropGrid_EnterCell(ByVal sender As Object, ByVal e As System.EventArgs) Handles PropGrid.EnterCell
         Dim Combo As String
         Dim FieldStr1 As String
         Dim FieldStr2 As String
@@ -68,7 +68,7 @@ Partial Public Class frmBillProperty
                             .Cols(3).ComboList = Combo
                         ' PropEnum is "FieldName", then one separator character, then the text
                         ' from position 11 that is passed as GetFields' second argument.
-                        Case Left(.Item(.Row, "PropEnum"), 9) = "FieldName"
+                        Case Strings.Left(.Item(.Row, "PropEnum"), 9) = "FieldName"
                             Dim oo As Object = objs(Me.Combo_Obj.SelectedIndex)
                             Dim TableName As String
                             ' A grid column takes its table from its parent grid. Any other
@@ -88,11 +88,11 @@ Partial Public Class frmBillProperty
                                 dt = Nothing
                             End If
                             .Cols(3).ComboList = FieldStr1
-                        Case Left(.Item(.Row, "PropEnum"), 8) = "SrcField"
+                        Case Strings.Left(.Item(.Row, "PropEnum"), 8) = "SrcField"
                             ' A combo whose DB_AttachFilter starts with "list:" (any case) is
                             ' offered its own named columns. Every other object gets the fields of
                             ' DB_SrcTable.
-                            If Not TypeOf objs(Me.Combo_Obj.SelectedIndex) Is EasyComboBox OrElse Left(LCase(CType(objs(Me.Combo_Obj.SelectedIndex), EasyComboBox).DB_AttachFilter), 5) <> "list:" Then
+                            If Not TypeOf objs(Me.Combo_Obj.SelectedIndex) Is EasyComboBox OrElse Strings.Left(LCase(CType(objs(Me.Combo_Obj.SelectedIndex), EasyComboBox).DB_AttachFilter), 5) <> "list:" Then
                                 Dim strTable As String = GetPropertyFromPropGrid("DB_SrcTable")
                                 Dim dt As DataTable = GetFields(strTable, Mid(.Item(.Row, "PropEnum"), 10))
                                 If Not dt Is Nothing Then
@@ -114,7 +114,7 @@ Partial Public Class frmBillProperty
                                 End With
                             End If
                             .Cols(3).ComboList = FieldStr2
-                        Case Left(.Item(.Row, "PropEnum"), 17) = "TemplateBaseField"
+                        Case Strings.Left(.Item(.Row, "PropEnum"), 17) = "TemplateBaseField"
                             ' The suffix after the separator is a data type code. Val gives 0 for
                             ' an empty or non-numeric suffix, and 0 means every data type is
                             ' offered.
@@ -130,7 +130,7 @@ Partial Public Class frmBillProperty
                                 End If
                             Next
                             .Cols(3).ComboList = strList
-                        Case Left(.Item(.Row, "PropEnum"), 19) = "TemplateDetailField"
+                        Case Strings.Left(.Item(.Row, "PropEnum"), 19) = "TemplateDetailField"
                             Dim dt As Short = Val(Mid(.Item(.Row, "PropEnum"), 21))
                             Dim detailGrid As Easy.Win.EasyGrid
                             ' The selection must be a grid or a grid column. Any other type fails
@@ -153,7 +153,7 @@ Partial Public Class frmBillProperty
                             With CType(objs(Me.Combo_Obj.SelectedIndex), EasyComboBox)
                                 ' A database-backed combo offers only columns with Query set. A
                                 ' "list:" combo offers every named column.
-                                If Left(LCase(.DB_AttachFilter), 5) <> "list:" Then
+                                If Strings.Left(LCase(.DB_AttachFilter), 5) <> "list:" Then
                                     Dim i As Integer
                                     For i = 0 To .Cols.Count - 1
                                         If .Cols(i).Name <> "" And .Cols(i).Query = True Then
@@ -183,14 +183,14 @@ Partial Public Class frmBillProperty
                         ' "LIST:" is matched case-sensitively here, unlike DB_AttachFilter above.
                         ' The remainder becomes ComboList verbatim, so its own leading "|" decides
                         ' whether typing is allowed.
-                        Case Left(.Item(.Row, "PropEnum"), 5) = "LIST:"
+                        Case Strings.Left(.Item(.Row, "PropEnum"), 5) = "LIST:"
                             Dim ss As String = Mid(.Item(.Row, "PropEnum"), 6)
                             .Cols(3).ComboList = ss
-                        Case Left(.Item(.Row, "PropEnum"), 7) = "Button:"
+                        Case Strings.Left(.Item(.Row, "PropEnum"), 7) = "Button:"
                             ' "|..." shows an ellipsis button and keeps the text editable. "..."
                             ' below shows the button and makes the cell read-only.
                             .Cols(3).ComboList = "|..."
-                        Case Left(.Item(.Row, "PropEnum"), 16) = "Button-ReadOnly:"
+                        Case Strings.Left(.Item(.Row, "PropEnum"), 16) = "Button-ReadOnly:"
                             .Cols(3).ComboList = "..."
                         Case .Item(.Row, "PropEnum") = "TabIndexEditor"
                             '控件数组先排序

@@ -31,7 +31,7 @@ Partial Public Class frmBillProperty
     End Function
 
 
-    Private Sub PropGrid_BeforeEdit(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs)
+    Private Sub PropGrid_BeforeEdit(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles PropGrid.BeforeEdit
         With PropGrid
             If e.Col = 3 Then
                 _BeforeEditValue = CStr(.Item(e.Row, e.Col))
@@ -40,12 +40,12 @@ Partial Public Class frmBillProperty
             End If
         End With
     End Sub
-    Private Sub frmBillProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmBillProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' Both design modules hold this form, so both references are cleared once it is disposed.
         ModBillDesign.PropForm = Nothing
         ModDesign.PropForm = Nothing
     End Sub
-    Private Sub btnExpandedAndCollapsedAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnExpandedAndCollapsedAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExpandedAndCollapsedAll.Click
         Dim i As Integer
         With PropGrid
             For i = 0 To .Rows.Count - 1

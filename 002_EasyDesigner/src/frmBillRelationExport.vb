@@ -65,7 +65,7 @@ Public Class frmBillRelationExport
                 If Grid.Rows(index).Selected Then
                     ' Copies the rows for each selected (FTemplateID, FType) pair. Quotes in the
                     ' ID are doubled; FType goes in as a bare number.
-                    Cnn.CopyData("t_m_Rel_BillSet", AccessCnn, "FTemplateID='" & Convert.ToString(Grid.Item(index, "FTemplateID", Easy.Win.EasyGrid.BufferNameEnum.Primary, True)).Replace("'", "''") & "' And FType=" & Grid.Item(index, "FType", Easy.Win.EasyGrid.BufferNameEnum.Primary, True))
+                    Cnn.CopyData("t_m_Rel_BillSet", AccessCnn, "FTemplateID='" & Convert.ToString(Grid.Item(index, "FTemplateID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)).Replace("'", "''") & "' And FType=" & Grid.Item(index, "FType", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                 End If
             Next
             AccessCnn.Dispose()

@@ -77,7 +77,7 @@ Partial Class frmBillRelationSet
         'cmbTemplate
         '
         Me.cmbTemplate.ColumnInfo = resources.GetString("cmbTemplate.ColumnInfo")
-        Me.cmbTemplate.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.sdtDate
+        Me.cmbTemplate.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[Date]
         Me.cmbTemplate.DB_AutoPostBack = False
         Me.cmbTemplate.LabelText = "Label"
         Me.cmbTemplate.Location = New System.Drawing.Point(184, 24)

@@ -25,7 +25,7 @@ Public Class frmBillTemplateGroup
 
 		' The new key is derived from the new parent's key, and each child is then renumbered
 		' under this key, so renumbering runs top-down.
-		FNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.Text, "自动", "###", FNewParentNodeKey, False, True, DBKeyAddOrEdit.Add, "", "FClass='Bill'", "000", "此代码已使用！")
+		FNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.[String], "自动", "###", FNewParentNodeKey, False, True, DBKeyAddOrEdit.Add, "", "FClass='Bill'", "000", "此代码已使用！")
 		' An empty key is treated as failure; returning False makes every caller up the recursion
 		' stop and roll back.
 		If FNodeKey = "" Then Exit Function
@@ -136,10 +136,10 @@ Public Class frmBillTemplateGroup
 		End If
 
 		If EditMode = DBKeyAddOrEdit.Add Then
-			FCode = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.Text, txtCode.Text, "##", FParentCode, False, True, DBKeyAddOrEdit.Add, "", "FClass='Bill'", "00", "此代码已使用！")
-			FNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.Text, "自动", "###", FParentNodeKey, False, True, DBKeyAddOrEdit.Add, "", "FClass='Bill'", "000", "此代码已使用！")
+			FCode = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.[String], txtCode.Text, "##", FParentCode, False, True, DBKeyAddOrEdit.Add, "", "FClass='Bill'", "00", "此代码已使用！")
+			FNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.[String], "自动", "###", FParentNodeKey, False, True, DBKeyAddOrEdit.Add, "", "FClass='Bill'", "000", "此代码已使用！")
 		Else
-			FCode = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.Text, txtCode.Text, "##", FParentCode, False, True, DBKeyAddOrEdit.Edit, "", "FClass='Bill' And FID<>" & FItemID, "00", "此代码已使用！")
+			FCode = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.[String], txtCode.Text, "##", FParentCode, False, True, DBKeyAddOrEdit.Edit, "", "FClass='Bill' And FID<>" & FItemID, "00", "此代码已使用！")
 		End If
 		If FCode = "" Then
 			txtCode.Focus()
@@ -149,7 +149,7 @@ Public Class frmBillTemplateGroup
 		If EditMode = DBKeyAddOrEdit.Add Then
 			' The id is taken before the transaction starts; zero means it could not be generated,
 			' and nothing is written.
-			FItemID = Val(EasyUser.GetDBKey("t_menu_tvw_group", "FID", DBKeyDataType.Int, "自动", "", "", False, True, DBKeyAddOrEdit.Add, "", "FClass='Bill'", "", "此代码已使用！"))
+			FItemID = Val(EasyUser.GetDBKey("t_menu_tvw_group", "FID", DBKeyDataType.Numeric, "自动", "", "", False, True, DBKeyAddOrEdit.Add, "", "FClass='Bill'", "", "此代码已使用！"))
 			If FItemID = 0 Then Exit Sub
 		End If
 

@@ -182,11 +182,11 @@ Public Class frmBillTemplateNew
                     txtTemplateName.Focus()
                     Exit Sub
                 End If
-                If EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateID", Code, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的模板代码已存在！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+                If EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateID", Code, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的模板代码已存在！", Easy.Win.EasyUser.DBKeyDataType.[String]) = False Then
                     txtTemplateID.Focus()
                     Exit Sub
                 End If
-                If Not RadioButton3.Checked AndAlso EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateName", Name, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass=0", "指定的模板名称已存在！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+                If Not RadioButton3.Checked AndAlso EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateName", Name, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass=0", "指定的模板名称已存在！", Easy.Win.EasyUser.DBKeyDataType.[String]) = False Then
                     txtTemplateName.Focus()
                     Exit Sub
                 End If
@@ -199,32 +199,32 @@ Public Class frmBillTemplateNew
                     If cmbModel.SelectedIndex > 0 Then
                         ' The arguments ask for the copied rows to get FTemplateID = Code. The
                         ' same source filter is repeated for every control table below.
-                        CnnDBCenter.CopyData("t_m_form", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_form", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
 
                         ' The copied row still carries the source template's name, viewers and
                         ' parent, so they are overwritten for the new code.
-                        Cnn.Execute("Update t_m_form set FTemplateName='" & SQLEncode(Name) & "',FViewableUsers='" & SQLEncode(UserID & "") & "',FParentID=" & txtParentCode.Value(True) & " Where FTemplateID='" & SQLEncode(Code) & "'")
+                        Cnn.Execute("Update t_m_form set FTemplateName='" & EasyFC.SQLEncode(Name) & "',FViewableUsers='" & EasyFC.SQLEncode(UserID & "") & "',FParentID=" & txtParentCode.Value(True) & " Where FTemplateID='" & EasyFC.SQLEncode(Code) & "'")
 
-                        CnnDBCenter.CopyData("t_m_ctl_base", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
-                        CnnDBCenter.CopyData("t_m_ctl_label", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
-                        CnnDBCenter.CopyData("t_m_ctl_image", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
-                        CnnDBCenter.CopyData("t_m_ctl_button", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
-                        CnnDBCenter.CopyData("t_m_ctl_grid", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
-                        CnnDBCenter.CopyData("t_m_ctl_gridcol", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
-                        CnnDBCenter.CopyData("t_m_ctl_line", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
-                        CnnDBCenter.CopyData("t_m_ctl_tabControl", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
-                        CnnDBCenter.CopyData("t_m_command", Cnn, "FTemplateID='" & SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_ctl_base", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_ctl_label", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_ctl_image", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_ctl_button", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_ctl_grid", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_ctl_gridcol", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_ctl_line", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_ctl_tabControl", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
+                        CnnDBCenter.CopyData("t_m_command", Cnn, "FTemplateID='" & EasyFC.SQLEncode(cmbModel.SelectedValue & "") & "'", "FTemplateID", Code)
                     Else
                         ' A blank template gets fixed defaults: an 800x500 form on a 790x490
                         ' portrait page.
-                        MySQL = "Insert into t_m_form(FTemplateID,FTemplateName,FComment,FClass,FParentID,FWidth,FHeight,FPageName,FPageDirection,FPageWidth,FPageHeight,FScaleControlStyle,FModel,FMultiData,FCodeFormat,FModification,FViewableUsers,FVisible,FProtect)values('" & SQLEncode(Code) & "','" & SQLEncode(Name) & "','" & SQLEncode(txtComment.Text) & "',0," & txtParentCode.Value(True) & ",800,500,'自定义','纵向',790,490,0,0,0,'',0,'" & SQLEncode(UserID & "") & "',1,1)"
+                        MySQL = "Insert into t_m_form(FTemplateID,FTemplateName,FComment,FClass,FParentID,FWidth,FHeight,FPageName,FPageDirection,FPageWidth,FPageHeight,FScaleControlStyle,FModel,FMultiData,FCodeFormat,FModification,FViewableUsers,FVisible,FProtect)values('" & EasyFC.SQLEncode(Code) & "','" & EasyFC.SQLEncode(Name) & "','" & EasyFC.SQLEncode(txtComment.Text) & "',0," & txtParentCode.Value(True) & ",800,500,'自定义','纵向',790,490,0,0,0,'',0,'" & EasyFC.SQLEncode(UserID & "") & "',1,1)"
                         Cnn.Execute(MySQL)
                     End If
 
                     ' Appends after the last sibling in the chosen group. For siblings with FIndex
                     ' 1, 2 and 5 this gives 6; an empty group gives 1 through isnull.
                     I = Cnn.GetSingleValue("Select isnull(max(FIndex),0)+1 from t_m_form where FParentID=" & txtParentCode.Value(True))
-                    Cnn.Execute("Update t_m_form set FIndex=" & I & ",FComment='" & SQLEncode(txtComment.Text) & "',FModiDate=getdate() Where FTemplateID='" & SQLEncode(Code) & "'")
+                    Cnn.Execute("Update t_m_form set FIndex=" & I & ",FComment='" & EasyFC.SQLEncode(txtComment.Text) & "',FModiDate=getdate() Where FTemplateID='" & EasyFC.SQLEncode(Code) & "'")
 
                     Cnn.CommitTrans()
                 Catch ex As Exception
@@ -238,7 +238,7 @@ Public Class frmBillTemplateNew
                 MyTpl = New frmBillDesigner
                 MyTpl.MdiParent = MainWin
 
-                LoadTemplate(MyTpl, Code, Cnn)
+                ModBillDesign.LoadTemplate(MyTpl, Code, Cnn)
 
                 MyTpl.Show()
             Case RadioButton2.Checked
@@ -249,10 +249,10 @@ Public Class frmBillTemplateNew
                 ' document template or menu with its own message. The unfiltered check below then
                 ' catches an existing basic-data template. Swapping them would lose the specific
                 ' message.
-                If EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateID", Code, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass<>1", "指定的基础资料编辑模板代码已被单据占用，请修改单据模板代码或基础资料类别代码！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+                If EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateID", Code, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass<>1", "指定的基础资料编辑模板代码已被单据占用，请修改单据模板代码或基础资料类别代码！", Easy.Win.EasyUser.DBKeyDataType.[String]) = False Then
                     Exit Sub
                 End If
-                If EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateID", Code, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的基础资料编辑模板已存在！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+                If EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateID", Code, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的基础资料编辑模板已存在！", Easy.Win.EasyUser.DBKeyDataType.[String]) = False Then
                     txtTemplateID.Focus()
                     Exit Sub
                 End If
@@ -267,7 +267,7 @@ Public Class frmBillTemplateNew
 
                         ' FUpdateTableName is the selected class's FSQLTableName. The & "" turns a
                         ' missing value into an empty string before encoding.
-                        MySQL = "Update t_m_form set FClass=1,FTemplateName='" & SQLEncode(Name) & "',FUpdateTableName='" & SQLEncode(Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & SQLEncode(cmbBasicClass.SelectedValue & "") & "'") & "") & "',FParentID=" & txtParentCode.Value(True) & " Where FTemplateID='" & SQLEncode(Code) & "'"
+                        MySQL = "Update t_m_form set FClass=1,FTemplateName='" & EasyFC.SQLEncode(Name) & "',FUpdateTableName='" & EasyFC.SQLEncode(Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & EasyFC.SQLEncode(cmbBasicClass.SelectedValue & "") & "'") & "") & "',FParentID=" & txtParentCode.Value(True) & " Where FTemplateID='" & EasyFC.SQLEncode(Code) & "'"
                         Cnn.Execute(MySQL)
 
                         CnnDBCenter.CopyData("t_m_ctl_base", Cnn, "FTemplateID='BasalBasic'", "FTemplateID", Code)
@@ -281,11 +281,11 @@ Public Class frmBillTemplateNew
 
                         ' Replaces the placeholder label text 基础资料名称 from the base template with
                         ' the selected class's name.
-                        MySQL = "Update t_m_ctl_label set FText='" & SQLEncode(Cnn.GetSingleValue("Select FName from t_ItemClass Where FItemClassID='" & SQLEncode(cmbBasicClass.SelectedValue & "") & "'") & "") & "' Where FTemplateID='" & SQLEncode(Code) & "' And FText like '基础资料名称'"
+                        MySQL = "Update t_m_ctl_label set FText='" & EasyFC.SQLEncode(Cnn.GetSingleValue("Select FName from t_ItemClass Where FItemClassID='" & EasyFC.SQLEncode(cmbBasicClass.SelectedValue & "") & "'") & "") & "' Where FTemplateID='" & EasyFC.SQLEncode(Code) & "' And FText like '基础资料名称'"
                         Cnn.Execute(MySQL)
 
                         Dim t As DataTable
-                        t = Cnn.GetDataTable("Select * from t_ItemPropDesc Where FItemClassID='" & SQLEncode(cmbBasicClass.SelectedValue & "") & "' Order by FIndex")
+                        t = Cnn.GetDataTable("Select * from t_ItemPropDesc Where FItemClassID='" & EasyFC.SQLEncode(cmbBasicClass.SelectedValue & "") & "' Order by FIndex")
                         For I = 0 To t.Rows.Count - 1
                             ' Only the class's FParentID property changes the copied template. The
                             ' listed standard columns are skipped, and other columns are ignored.
@@ -298,9 +298,9 @@ Public Class frmBillTemplateNew
                                         ' own quotes. The value is encoded once for that inner
                                         ' literal and again because the whole filter sits inside
                                         ' this Update's literal.
-                                        MySQL = "Update t_m_ctl_base set FAttachFilter='t_ItemGroup.FItemClassID=''" & SQLEncode(SQLEncode(t.Rows(I).Item("FSrcFilter") & "")) & "''' Where FTemplateID='" & SQLEncode(Code) & "' And FFieldName='FParentID'"
+                                        MySQL = "Update t_m_ctl_base set FAttachFilter='t_ItemGroup.FItemClassID=''" & EasyFC.SQLEncode(EasyFC.SQLEncode(t.Rows(I).Item("FSrcFilter") & "")) & "''' Where FTemplateID='" & EasyFC.SQLEncode(Code) & "' And FFieldName='FParentID'"
                                     Else
-                                        MySQL = "Update t_m_ctl_base set FSrcTable='" & SQLEncode(t.Rows(I).Item("FSrcTable") & "") & "' Where FTemplateID='" & SQLEncode(Code) & "' And FFieldName='FParentID'"
+                                        MySQL = "Update t_m_ctl_base set FSrcTable='" & EasyFC.SQLEncode(t.Rows(I).Item("FSrcTable") & "") & "' Where FTemplateID='" & EasyFC.SQLEncode(Code) & "' And FFieldName='FParentID'"
                                     End If
                                     Cnn.Execute(MySQL)
                             End Select
@@ -308,12 +308,12 @@ Public Class frmBillTemplateNew
                     Else
                         ' Fallback row for a missing base template: FClass=1, FVisible=0, and
                         ' FUpdateTableName taken from the selected class.
-                        MySQL = "Insert into t_m_form(FTemplateID,FTemplateName,FComment,FClass,FParentID,FUpdateTableName,FWidth,FHeight,FPageName,FPageDirection,FPageWidth,FPageHeight,FScaleControlStyle,FModel,FMultiData,FCodeFormat,FModification,FViewableUsers,FVisible)values('" & SQLEncode(Code) & "','" & SQLEncode(Name) & "','" & SQLEncode(txtComment.Text) & "',1," & txtParentCode.Value(True) & ",'" & SQLEncode(Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & SQLEncode(cmbBasicClass.SelectedValue & "") & "'") & "") & "',800,500,'自定义','纵向',790,490,0,0,0,'',0,'" & SQLEncode(UserID & "") & "',0)"
+                        MySQL = "Insert into t_m_form(FTemplateID,FTemplateName,FComment,FClass,FParentID,FUpdateTableName,FWidth,FHeight,FPageName,FPageDirection,FPageWidth,FPageHeight,FScaleControlStyle,FModel,FMultiData,FCodeFormat,FModification,FViewableUsers,FVisible)values('" & EasyFC.SQLEncode(Code) & "','" & EasyFC.SQLEncode(Name) & "','" & EasyFC.SQLEncode(txtComment.Text) & "',1," & txtParentCode.Value(True) & ",'" & EasyFC.SQLEncode(Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & EasyFC.SQLEncode(cmbBasicClass.SelectedValue & "") & "'") & "") & "',800,500,'自定义','纵向',790,490,0,0,0,'',0,'" & EasyFC.SQLEncode(UserID & "") & "',0)"
                         Cnn.Execute(MySQL)
                     End If
 
                     I = Cnn.GetSingleValue("Select isnull(max(FIndex),0)+1 from t_m_form where FParentID=" & txtParentCode.Value(True))
-                    Cnn.Execute("Update t_m_form set FIndex=" & I & ",FComment='" & SQLEncode(txtComment.Text) & "',FModiDate=getdate() Where FTemplateID='" & SQLEncode(Code) & "'")
+                    Cnn.Execute("Update t_m_form set FIndex=" & I & ",FComment='" & EasyFC.SQLEncode(txtComment.Text) & "',FModiDate=getdate() Where FTemplateID='" & EasyFC.SQLEncode(Code) & "'")
 
                     Cnn.CommitTrans()
                 Catch ex As Exception
@@ -324,7 +324,7 @@ Public Class frmBillTemplateNew
 
                 Dim MyTpl2 As New frmBillDesigner
                 MyTpl2.MdiParent = MainWin
-                LoadTemplate(MyTpl2, Code, Cnn)
+                ModBillDesign.LoadTemplate(MyTpl2, Code, Cnn)
                 MyTpl2.Show()
             ' A menu entry is a single FClass=-1 insert with no transaction. FSourceString holds
             ' the Type:ID command value, FUserSourceString the URL, and FMultiData the
@@ -347,14 +347,14 @@ Public Class frmBillTemplateNew
                     txtTemplateName.Focus()
                     Exit Sub
                 End If
-                If EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateID", Code, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的菜单代码已存在或者已被其它模块使用！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+                If EasyUser.IsUnique(Cnn, "t_m_form", "FTemplateID", Code, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的菜单代码已存在或者已被其它模块使用！", Easy.Win.EasyUser.DBKeyDataType.[String]) = False Then
                     txtTemplateID.Focus()
                     Exit Sub
                 End If
 
                 ' Same max+1 ordering within the parent group as the template branches.
                 I = Cnn.GetSingleValue("Select isnull(max(FIndex),0)+1 from t_m_form where FParentID=" & txtParentCode.Value(True))
-                MySQL = "Insert Into t_m_form(FIndex,FTemplateID,FTemplateName,FComment,FClass,FParentID,FSourceString,FUserSourceString,FMultiData,FVisible,FProtect,FModiDate)values(" & I & ",'" & SQLEncode(Code) & "','" & SQLEncode(Name) & "','" & SQLEncode(txtComment.Text) & "',-1," & txtParentCode.Value(True) & ",'" & SQLEncode(cmbCommand.SelectedValue & "") & "','" & SQLEncode(Trim(txtURL.Text)) & "'," & IIf(chkMenuBatchVisible.Checked, 1, 0) & ",1,0,getdate())"
+                MySQL = "Insert Into t_m_form(FIndex,FTemplateID,FTemplateName,FComment,FClass,FParentID,FSourceString,FUserSourceString,FMultiData,FVisible,FProtect,FModiDate)values(" & I & ",'" & EasyFC.SQLEncode(Code) & "','" & EasyFC.SQLEncode(Name) & "','" & EasyFC.SQLEncode(txtComment.Text) & "',-1," & txtParentCode.Value(True) & ",'" & EasyFC.SQLEncode(cmbCommand.SelectedValue & "") & "','" & EasyFC.SQLEncode(Trim(txtURL.Text)) & "'," & IIf(chkMenuBatchVisible.Checked, 1, 0) & ",1,0,getdate())"
                 Cnn.Execute(MySQL)
         End Select
 

@@ -58,19 +58,19 @@ Partial Public Class frmBillTemplateObjectBuilder
         ' this with GeneralTop.
         Select Case xColumn.FieldType
             Case Win.EasyGrid.Column.FieldTypeEnum.Numeric
-                xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.MiddleRight
+                xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.Right
             Case Win.EasyGrid.Column.FieldTypeEnum.Boolean
-                xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.MiddleCenter
-            Case Win.EasyGrid.Column.FieldTypeEnum.Date, Win.EasyGrid.Column.FieldTypeEnum.DateTime
-                xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.MiddleLeft
+                xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.Center
+            Case Win.EasyGrid.Column.FieldTypeEnum.Date, Win.EasyGrid.Column.FieldTypeEnum.[Date]
+                xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.Left
                 xColumn.DB_Filter = False
-                If xColumn.FieldType = Win.EasyGrid.Column.FieldTypeEnum.DateTime Then
-                    xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.GeneralTop
+                If xColumn.FieldType = Win.EasyGrid.Column.FieldTypeEnum.[Date] Then
+                    xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.Left
                 Else
                     xColumn.Format = "0" '此格式不设置,则取不到正确数据。 
                 End If
             Case Else
-                xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.MiddleLeft
+                xColumn.TextAlign = Win.EasyGrid.Column.AlignEnum.Left
         End Select
         xColumn.Update = True
         ' The match ignores case. The key columns fbillid and forder are hidden, read-only,

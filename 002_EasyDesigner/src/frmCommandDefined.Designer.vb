@@ -60,4 +60,29 @@ Partial Class frmCommandDefined
     Friend WithEvents txtGridDblClickColsActiveOpenBasic As System.Windows.Forms.TextBox
     Friend WithEvents lblGridDblClickColsActiveOpenBasic As System.Windows.Forms.Label
     Friend WithEvents C1DockingTabPage13 As C1.Win.C1Command.C1DockingTabPage
+    ' Controls the code of this form uses.
+    Friend WithEvents chkBasicReadOnly As System.Windows.Forms.CheckBox
+    Friend WithEvents chkBasicShowDetail As System.Windows.Forms.CheckBox
+    Friend WithEvents chkGridDblClickActiveOpenBasic As System.Windows.Forms.CheckBox
+    Friend WithEvents chkGridDblClickActiveOpenBill As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbBasicShowTemplateID As Easy.Win.Input.EasyComboBox
+    Friend WithEvents cmbBillTypeOpen As Easy.Win.Input.EasyComboBox
+    Friend WithEvents cmbItemClassOpen As Easy.Win.Input.EasyComboBox
+    Friend WithEvents cmbReportID As Easy.Win.Input.EasyComboBox
+    Friend WithEvents cmbRptFlagBySaveField1 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbRptFlagCommentSaveField1 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbRptFlagDateSaveField1 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbRptFlagSaveField1 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbRptFlagSaveTable1 As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbSelBill As Easy.Win.Input.EasyComboBox
+    Friend WithEvents cmbSelBillDetail As Easy.Win.Input.EasyComboBox
+    Friend WithEvents cmbSelDetailID As Easy.Win.Input.ComboBox
+    Friend WithEvents cmbSelItemClassID As Easy.Win.Input.EasyComboBox
+    Friend WithEvents GridReportPara As Easy.Win.EasyGrid
+    Friend WithEvents rdoOpenBillType2 As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoOpenItemClassID2 As System.Windows.Forms.RadioButton
+    Friend WithEvents txtOpenBillID_Field As System.Windows.Forms.TextBox
+    Friend WithEvents txtOpenBillType_Field As System.Windows.Forms.TextBox
+    Friend WithEvents txtOpenItemClassID_Field As System.Windows.Forms.TextBox
+    Friend WithEvents txtOpenItemID_Field As System.Windows.Forms.TextBox
 End Class

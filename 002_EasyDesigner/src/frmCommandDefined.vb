@@ -47,7 +47,7 @@ Partial Public Class frmCommandDefined
         ' FDescript to that same key. Ordering by FTop, FLeft makes the first item the grid
         ' nearest the top left.
         dt = Cnn.GetDataTable("Select FGridName=case when FName<>'' then FName else FUpdateTableName end,FDescript=case when FDescript<>'' then FDescript else case when FName<>'' then FName else FUpdateTableName end end" _
-                              & " from t_m_ctl_grid where FTemplateID='" & SQLEncode(e.NewValue) & "' order by FTop,FLeft")
+                              & " from t_m_ctl_grid where FTemplateID='" & EasyFC.SQLEncode(e.NewValue) & "' order by FTop,FLeft")
         Dim dr As DataRow
 
         For Each dr In dt.Rows
@@ -74,11 +74,11 @@ Partial Public Class frmCommandDefined
         Select Case e.NewValue
             Case QueryTypeEnum.Report
                 cmbSelReportID.ReadOnly = False
-            Case QueryTypeEnum.Query
+            Case QueryTypeEnum.CustomQuery
                 cmbSelQueryID.ReadOnly = False
-            Case QueryTypeEnum.ItemClass
+            Case QueryTypeEnum.Basic
                 cmbSelItemClassID.ReadOnly = False
-            Case QueryTypeEnum.Bill
+            Case QueryTypeEnum.BillBase
                 cmbSelBill.ReadOnly = False
             Case QueryTypeEnum.BillDetail
                 cmbSelBillDetail.ReadOnly = False
@@ -108,16 +108,16 @@ Partial Public Class frmCommandDefined
             GridReportPara.Redraw = False
             GridReportPara.Reset()
             '如果采用报表链关联报表主体的报表
-            If Cnn.GetSingleValue("Select FReportStyle from t_r_main Where FReportID='" & SQLEncode(e.NewValue) & "'") = 0 AndAlso CInt(Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='" & SQLEncode(e.NewValue) & "' And FQueryType=0")) > 0 Then
+            If Cnn.GetSingleValue("Select FReportStyle from t_r_main Where FReportID='" & EasyFC.SQLEncode(e.NewValue) & "'") = 0 AndAlso CInt(Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='" & EasyFC.SQLEncode(e.NewValue) & "' And FQueryType=0")) > 0 Then
                 strQueryID = e.NewValue
                 QueryType = 0
             Else
-                strQueryID = Trim(Cnn.GetSingleValue("Select FFilterQueryID from t_r_main Where FReportID='" & SQLEncode(e.NewValue) & "'"))
+                strQueryID = Trim(Cnn.GetSingleValue("Select FFilterQueryID from t_r_main Where FReportID='" & EasyFC.SQLEncode(e.NewValue) & "'"))
                 QueryType = 1
             End If
             If strQueryID <> "" Then
                 Dim dt As DataTable, dr As DataRow, r As EasyGrid.RowCollection.Row
-                dt = Cnn.GetDataTable("Select FParaName,FDataType=case FDataType when 1 then '字符' when 2 then '数值' when 3 then '日期' when 4 then '逻辑' end,FMustInput from t_r_sql_para_field Where FQueryID='" & SQLEncode(strQueryID) & "' And FQueryType=" & QueryType & " Order by FIndex")
+                dt = Cnn.GetDataTable("Select FParaName,FDataType=case FDataType when 1 then '字符' when 2 then '数值' when 3 then '日期' when 4 then '逻辑' end,FMustInput from t_r_sql_para_field Where FQueryID='" & EasyFC.SQLEncode(strQueryID) & "' And FQueryType=" & QueryType & " Order by FIndex")
                 For Each dr In dt.Rows
                     r = GridReportPara.Rows.Add()
                     r.Item("FParaName") = dr("FParaName")
@@ -157,16 +157,16 @@ Partial Public Class frmCommandDefined
         Dim strQueryID As String, QueryType As Integer, i As Integer
         GridReportPara.Redraw = False
         '如果采用报表链关联报表主体的报表
-        If Cnn.GetSingleValue("Select FReportStyle from t_r_main Where FReportID='" & SQLEncode(cmbReportID.Value) & "'") = 0 AndAlso CInt(Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='" & SQLEncode(cmbReportID.Value) & "' And FQueryType=0")) > 0 Then
+        If Cnn.GetSingleValue("Select FReportStyle from t_r_main Where FReportID='" & EasyFC.SQLEncode(cmbReportID.Value) & "'") = 0 AndAlso CInt(Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='" & EasyFC.SQLEncode(cmbReportID.Value) & "' And FQueryType=0")) > 0 Then
             strQueryID = cmbReportID.Value
             QueryType = 0
         Else
-            strQueryID = Trim(Cnn.GetSingleValue("Select FFilterQueryID from t_r_main Where FReportID='" & SQLEncode(cmbReportID.Value) & "'"))
+            strQueryID = Trim(Cnn.GetSingleValue("Select FFilterQueryID from t_r_main Where FReportID='" & EasyFC.SQLEncode(cmbReportID.Value) & "'"))
             QueryType = 1
         End If
         If strQueryID <> "" Then
             Dim dt As DataTable, dr As DataRow, r As EasyGrid.RowCollection.Row
-            dt = Cnn.GetDataTable("Select FParaName,FDataType=case FDataType when 1 then '字符' when 2 then '数值' when 3 then '日期' when 4 then '逻辑' end,FMustInput from t_r_sql_para_field Where FQueryID='" & SQLEncode(strQueryID) & "' And FQueryType=" & QueryType & " Order by FIndex")
+            dt = Cnn.GetDataTable("Select FParaName,FDataType=case FDataType when 1 then '字符' when 2 then '数值' when 3 then '日期' when 4 then '逻辑' end,FMustInput from t_r_sql_para_field Where FQueryID='" & EasyFC.SQLEncode(strQueryID) & "' And FQueryType=" & QueryType & " Order by FIndex")
             ' Every row is marked "" first, and each parameter found in the query marks its row
             ' "Exists". Rows already in the grid keep their edited values, and only parameters not
             ' yet listed are added.
@@ -261,9 +261,9 @@ Partial Public Class frmCommandDefined
         ' table, then an item class with that SQL table, then a grid of a basic form (FClass=1).
         ' With no match, the user-defined function option is selected. This runs on every text
         ' change.
-        strTemplateID = Cnn.GetSingleValue("Select FTemplateID from t_m_form Where FUpdateTableName='" & SQLEncode(sender.[Text]) & "' And FClass=0 And FVisible=1")
+        strTemplateID = Cnn.GetSingleValue("Select FTemplateID from t_m_form Where FUpdateTableName='" & EasyFC.SQLEncode(sender.[Text]) & "' And FClass=0 And FVisible=1")
         If strTemplateID = "" Then
-            strTemplateID = Cnn.GetSingleValue("Select g.FTemplateID from t_m_ctl_grid g inner join t_m_form t on g.FTemplateID=t.FTemplateID Where g.FUpdateTableName='" & SQLEncode(sender.[Text]) & "' And t.FClass=0 And t.FVisible=1")
+            strTemplateID = Cnn.GetSingleValue("Select g.FTemplateID from t_m_ctl_grid g inner join t_m_form t on g.FTemplateID=t.FTemplateID Where g.FUpdateTableName='" & EasyFC.SQLEncode(sender.[Text]) & "' And t.FClass=0 And t.FVisible=1")
         End If
         ' This is assigned even when empty, so a stale bill selection from an earlier table is
         ' cleared.
@@ -271,9 +271,9 @@ Partial Public Class frmCommandDefined
         If strTemplateID <> "" Then
             rdoRptFlagFunctionBill1.Checked = True
         Else
-            strTemplateID = Cnn.GetSingleValue("Select FItemClassID from t_ItemClass Where FSQLTableName='" & SQLEncode(sender.[Text]) & "' And FVisible=1")
+            strTemplateID = Cnn.GetSingleValue("Select FItemClassID from t_ItemClass Where FSQLTableName='" & EasyFC.SQLEncode(sender.[Text]) & "' And FVisible=1")
             If strTemplateID = "" Then
-                strTemplateID = Cnn.GetSingleValue("Select g.FTemplateID from t_m_ctl_grid g inner join t_m_form t on g.FTemplateID=t.FTemplateID Where g.FUpdateTableName='" & SQLEncode(sender.[Text]) & "' And t.FClass=1 And t.FVisible=1")
+                strTemplateID = Cnn.GetSingleValue("Select g.FTemplateID from t_m_ctl_grid g inner join t_m_form t on g.FTemplateID=t.FTemplateID Where g.FUpdateTableName='" & EasyFC.SQLEncode(sender.[Text]) & "' And t.FClass=1 And t.FVisible=1")
             End If
             cmbRptFlagFunctionBasic1.SelectedValue = strTemplateID
             If strTemplateID <> "" Then
@@ -287,17 +287,17 @@ Partial Public Class frmCommandDefined
     Private Sub cmbRptFlagSaveTable2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbRptFlagSaveTable2.TextChanged
         Dim strTemplateID As String
         ' Same lookup order as for the first save table, applied to the second set of controls.
-        strTemplateID = Cnn.GetSingleValue("Select FTemplateID from t_m_form Where FUpdateTableName='" & SQLEncode(sender.[Text]) & "' And FClass=0 And FVisible=1")
+        strTemplateID = Cnn.GetSingleValue("Select FTemplateID from t_m_form Where FUpdateTableName='" & EasyFC.SQLEncode(sender.[Text]) & "' And FClass=0 And FVisible=1")
         If strTemplateID = "" Then
-            strTemplateID = Cnn.GetSingleValue("Select g.FTemplateID from t_m_ctl_grid g inner join t_m_form t on g.FTemplateID=t.FTemplateID Where g.FUpdateTableName='" & SQLEncode(sender.[Text]) & "' And t.FClass=0 And t.FVisible=1")
+            strTemplateID = Cnn.GetSingleValue("Select g.FTemplateID from t_m_ctl_grid g inner join t_m_form t on g.FTemplateID=t.FTemplateID Where g.FUpdateTableName='" & EasyFC.SQLEncode(sender.[Text]) & "' And t.FClass=0 And t.FVisible=1")
         End If
         cmbRptFlagFunctionBill2.SelectedValue = strTemplateID
         If strTemplateID <> "" Then
             rdoRptFlagFunctionBill2.Checked = True
         Else
-            strTemplateID = Cnn.GetSingleValue("Select FItemClassID from t_ItemClass Where FSQLTableName='" & SQLEncode(sender.[Text]) & "' And FVisible=1")
+            strTemplateID = Cnn.GetSingleValue("Select FItemClassID from t_ItemClass Where FSQLTableName='" & EasyFC.SQLEncode(sender.[Text]) & "' And FVisible=1")
             If strTemplateID = "" Then
-                strTemplateID = Cnn.GetSingleValue("Select g.FTemplateID from t_m_ctl_grid g inner join t_m_form t on g.FTemplateID=t.FTemplateID Where g.FUpdateTableName='" & SQLEncode(sender.[Text]) & "' And t.FClass=1 And t.FVisible=1")
+                strTemplateID = Cnn.GetSingleValue("Select g.FTemplateID from t_m_ctl_grid g inner join t_m_form t on g.FTemplateID=t.FTemplateID Where g.FUpdateTableName='" & EasyFC.SQLEncode(sender.[Text]) & "' And t.FClass=1 And t.FVisible=1")
             End If
             cmbRptFlagFunctionBasic2.SelectedValue = strTemplateID
             If strTemplateID <> "" Then
@@ -325,7 +325,7 @@ Partial Public Class frmCommandDefined
         ' The query text is cached in Tag, so the five column lists are reloaded only when the
         ' save table name has changed. An unknown table gives no rows and leaves the lists empty.
         ' Columns are listed in definition order (colid).
-        strSql = "select name from syscolumns where id=object_id('" & SQLEncode(cmbRptFlagSaveTable1.Text) & "') order by colid"
+        strSql = "select name from syscolumns where id=object_id('" & EasyFC.SQLEncode(cmbRptFlagSaveTable1.Text) & "') order by colid"
         If cmbRptFlagDBKey1.Tag <> strSql Then
             cmbRptFlagDBKey1.Items.Clear()
             cmbRptFlagSaveField1.Items.Clear()
@@ -352,7 +352,7 @@ Partial Public Class frmCommandDefined
         Dim strSql As String
         ' Same caching as the first set. Here entering any of the five column lists triggers the
         ' load.
-        strSql = "select name from syscolumns where id=object_id('" & SQLEncode(cmbRptFlagSaveTable2.Text) & "') order by colid"
+        strSql = "select name from syscolumns where id=object_id('" & EasyFC.SQLEncode(cmbRptFlagSaveTable2.Text) & "') order by colid"
         If cmbRptFlagDBKey2.Tag <> strSql Then
             cmbRptFlagDBKey2.Items.Clear()
             cmbRptFlagSaveField2.Items.Clear()

@@ -9,7 +9,7 @@ Public Class frmCustomDBFieldEdit
     Public EditMode As DBKeyAddOrEdit
     Public pForm As frmReportCustomDBInfoEdit
 
-    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
@@ -75,7 +75,7 @@ Public Class frmCustomDBFieldEdit
             If CmbDataType.SelectedItem = "文本" Then
                 ' Only rows that are not in the Insert state are warned about shrinking, because
                 ' OldSize is the length loaded from the existing row.
-                If Val(txtSize.Text) < OldSize And Grid.ItemState(Grid.Row, BufferNameEnum.Current) <> ModifiedStateEnum.Insert Then
+                If Val(txtSize.Text) < OldSize And Grid.ItemState(Grid.Row, BufferNameEnum.PrimaryBuffer) <> ModifiedStateEnum.NewModified Then
                     If MsgBox("警告，存储字段长度变小可能会截断数据，造成数据丢失，确定修改？", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkCancel, "提示") = MsgBoxResult.Cancel Then
                         Exit Sub
                     End If
@@ -83,59 +83,59 @@ Public Class frmCustomDBFieldEdit
             End If
         End If
 
-        Grid.Item(Nothing, "FName", BufferNameEnum.Current, True) = Trim(txtName.Text)
-        Grid.Item(Nothing, "FComment", BufferNameEnum.Current, True) = Trim(txtComment.Text)
+        Grid.Item(Nothing, "FName", BufferNameEnum.PrimaryBuffer, True) = Trim(txtName.Text)
+        Grid.Item(Nothing, "FComment", BufferNameEnum.PrimaryBuffer, True) = Trim(txtComment.Text)
         If CmbRelData.SelectedIndex > 0 Then
             ' Values are "table" or "table|id". Item class tables hold one part and sub-message
             ' types start with t_SubMessage, so both link by FID or FName. Templates hold "update
             ' table|template id" and link by FBillID or FBillNo. An integer field stores the ID,
             ' other types the name or number.
             If GetSubStringN(CmbRelData.SelectedValue, "|") = 1 Or LCase(GetSubString(CmbRelData.SelectedValue, "|", 1)) = "t_submessage" Then
-                Grid.Item(Nothing, "FSrcTable", BufferNameEnum.Current, True) = GetSubString(CmbRelData.SelectedValue, "|", 1)
+                Grid.Item(Nothing, "FSrcTable", BufferNameEnum.PrimaryBuffer, True) = GetSubString(CmbRelData.SelectedValue, "|", 1)
                 If CmbDataType.SelectedItem = "整数" Then
-                    Grid.Item(Nothing, "FSrcField", BufferNameEnum.Current, True) = "FID"
+                    Grid.Item(Nothing, "FSrcField", BufferNameEnum.PrimaryBuffer, True) = "FID"
                 Else
-                    Grid.Item(Nothing, "FSrcField", BufferNameEnum.Current, True) = "FName"
+                    Grid.Item(Nothing, "FSrcField", BufferNameEnum.PrimaryBuffer, True) = "FName"
                 End If
             Else
-                Grid.Item(Nothing, "FSrcTable", BufferNameEnum.Current, True) = GetSubString(CmbRelData.SelectedValue, "|", 1)
+                Grid.Item(Nothing, "FSrcTable", BufferNameEnum.PrimaryBuffer, True) = GetSubString(CmbRelData.SelectedValue, "|", 1)
                 If CmbDataType.SelectedItem = "整数" Then
-                    Grid.Item(Nothing, "FSrcField", BufferNameEnum.Current, True) = "FBillID"
+                    Grid.Item(Nothing, "FSrcField", BufferNameEnum.PrimaryBuffer, True) = "FBillID"
                 Else
-                    Grid.Item(Nothing, "FSrcField", BufferNameEnum.Current, True) = "FBillNo"
+                    Grid.Item(Nothing, "FSrcField", BufferNameEnum.PrimaryBuffer, True) = "FBillNo"
                 End If
             End If
             ' The second part becomes the filter: the sub-message type ID, the template ID, or the
             ' t_Item filter set through btnSetItemSrcFilter.
-            Grid.Item(Nothing, "FSrcFilter", BufferNameEnum.Current, True) = GetSubString(CmbRelData.SelectedValue, "|", 2)
+            Grid.Item(Nothing, "FSrcFilter", BufferNameEnum.PrimaryBuffer, True) = GetSubString(CmbRelData.SelectedValue, "|", 2)
         End If
 
         If CmbDataType.SelectedItem = "文本" Then
-            Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True) = txtSize.Value
+            Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True) = txtSize.Value
         ElseIf CmbDataType.SelectedItem = "实数" Then
             If txtSize.Value > 0 Then
                 If txtPointN.Value = 0 Then
-                    Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True) = txtSize.Value
+                    Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True) = txtSize.Value
                 Else
                     ' Precision 18 with scale 2 is stored as "18,2", scale 0 as "18", and
                     ' precision 0 as an empty string.
-                    Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True) = CStr(txtSize.Value) & "," & CStr(txtPointN.Value)
+                    Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True) = CStr(txtSize.Value) & "," & CStr(txtPointN.Value)
                 End If
             Else
-                Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True) = ""
+                Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True) = ""
             End If
         ElseIf CmbDataType.SelectedItem = "图像" Or CmbDataType.SelectedItem = "文档" Then
             ' A size above 0 marks file-name storage, which sets 50. Binary storage keeps 0 and is
             ' saved as empty.
             If txtSize.Value > 0 Then
-                Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True) = txtSize.Value
+                Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True) = txtSize.Value
             Else
-                Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True) = ""
+                Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True) = ""
             End If
         Else
-            Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True) = ""
+            Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True) = ""
         End If
-        Grid.Item(Nothing, "FDataType", BufferNameEnum.Current, True) = CmbDataType.SelectedItem
+        Grid.Item(Nothing, "FDataType", BufferNameEnum.PrimaryBuffer, True) = CmbDataType.SelectedItem
 
         If Trim(txtDefault.Text) <> "" Then
             Select Case CmbDataType.SelectedItem
@@ -143,25 +143,25 @@ Public Class frmCustomDBFieldEdit
                     ' Text defaults are wrapped in single quotes unless either end already has
                     ' one, e.g. abc becomes 'abc'.
                     If Strings.Left(Trim(txtDefault.Text), 1) <> "'" And Strings.Right(Trim(txtDefault.Text), 1) <> "'" Then
-                        Grid.Item(Nothing, "FDefault", BufferNameEnum.Current, True) = "'" & Trim(txtDefault.Text) & "'"
+                        Grid.Item(Nothing, "FDefault", BufferNameEnum.PrimaryBuffer, True) = "'" & Trim(txtDefault.Text) & "'"
                     Else
-                        Grid.Item(Nothing, "FDefault", BufferNameEnum.Current, True) = Trim(txtDefault.Text)
+                        Grid.Item(Nothing, "FDefault", BufferNameEnum.PrimaryBuffer, True) = Trim(txtDefault.Text)
                     End If
                 Case "整数", "实数", "货币"
                     ' Val keeps only the leading number, e.g. "12abc" gives 12.
-                    Grid.Item(Nothing, "FDefault", BufferNameEnum.Current, True) = Val(txtDefault.Text)
+                    Grid.Item(Nothing, "FDefault", BufferNameEnum.PrimaryBuffer, True) = Val(txtDefault.Text)
                 Case "逻辑"
                     ' Any nonzero value is stored as 1.
-                    Grid.Item(Nothing, "FDefault", BufferNameEnum.Current, True) = IIf(Val(txtDefault.Text) = 0, 0, 1)
+                    Grid.Item(Nothing, "FDefault", BufferNameEnum.PrimaryBuffer, True) = IIf(Val(txtDefault.Text) = 0, 0, 1)
                 Case "日期"
-                    Grid.Item(Nothing, "FDefault", BufferNameEnum.Current, True) = Trim(txtDefault.Text)
+                    Grid.Item(Nothing, "FDefault", BufferNameEnum.PrimaryBuffer, True) = Trim(txtDefault.Text)
             End Select
         Else
-            Grid.Item(Nothing, "FDefault", BufferNameEnum.Current, True) = ""
+            Grid.Item(Nothing, "FDefault", BufferNameEnum.PrimaryBuffer, True) = ""
         End If
-        Grid.Item(Nothing, "FSQLColumnName", BufferNameEnum.Current, True) = Trim(txtSQLColumnName.Text)
-        Grid.Item(Nothing, "FDBKey", BufferNameEnum.Current, True) = chkDBKey.Checked
-        Grid.Item(Nothing, "FAllowNull", BufferNameEnum.Current, True) = chkAllowNull.Checked
+        Grid.Item(Nothing, "FSQLColumnName", BufferNameEnum.PrimaryBuffer, True) = Trim(txtSQLColumnName.Text)
+        Grid.Item(Nothing, "FDBKey", BufferNameEnum.PrimaryBuffer, True) = chkDBKey.Checked
+        Grid.Item(Nothing, "FAllowNull", BufferNameEnum.PrimaryBuffer, True) = chkAllowNull.Checked
         Grid = Nothing
         Me.Close()
     End Sub
@@ -219,27 +219,27 @@ Public Class frmCustomDBFieldEdit
             Me.Text = "字段--修改"
             Dim Grid As EasyGrid
             Grid = pForm.Grid
-            txtName.Text = Grid.Item(Nothing, "FName", BufferNameEnum.Current, True)
-            txtComment.Text = Grid.Item(Nothing, "FComment", BufferNameEnum.Current, True)
-            If LCase(Grid.Item(Nothing, "FSrcTable", BufferNameEnum.Current, True)) = "t_item" Then
+            txtName.Text = Grid.Item(Nothing, "FName", BufferNameEnum.PrimaryBuffer, True)
+            txtComment.Text = Grid.Item(Nothing, "FComment", BufferNameEnum.PrimaryBuffer, True)
+            If LCase(Grid.Item(Nothing, "FSrcTable", BufferNameEnum.PrimaryBuffer, True)) = "t_item" Then
                 CmbRelData.SelectedIndex = 1 '基础资料
                 ' The stored filter is put back into the t_Item entry so that a save keeps it and
                 ' the filter dialog starts from it.
-                CmbRelData.ItemValue(1) = "t_Item|" & Grid.Item(Nothing, "FSrcFilter", BufferNameEnum.Current, True)
+                CmbRelData.ItemValue(1) = "t_Item|" & Grid.Item(Nothing, "FSrcFilter", BufferNameEnum.PrimaryBuffer, True)
             Else
-                CmbRelData.SelectedIndex = SearchPropertyId(CmbRelData, Grid.Item(Nothing, "FSrcTable", BufferNameEnum.Current, True), Grid.Item(Nothing, "FSrcFilter", BufferNameEnum.Current, True))
+                CmbRelData.SelectedIndex = SearchPropertyId(CmbRelData, Grid.Item(Nothing, "FSrcTable", BufferNameEnum.PrimaryBuffer, True), Grid.Item(Nothing, "FSrcFilter", BufferNameEnum.PrimaryBuffer, True))
             End If
 
             ' CmbRelData is set before CmbDataType because its SelectedIndexChanged refills the
             ' type list. Setting the type fires CmbDataType_SelectedIndexChanged, which resets
             ' txtSize, so size and scale must be loaded after it.
-            CmbDataType.Text = Grid.Item(Nothing, "FDataType", BufferNameEnum.Current, True)
+            CmbDataType.Text = Grid.Item(Nothing, "FDataType", BufferNameEnum.PrimaryBuffer, True)
             ' FSize is split on the comma, e.g. "18,2" loads precision 18 and scale 2; an empty
             ' FSize gives 0.
-            txtSize.Text = Val(GetSubString(Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True), ",", 1))
+            txtSize.Text = Val(GetSubString(Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True), ",", 1))
             OldSize = CInt(txtSize.Text)
 
-            txtPointN.Text = Val(GetSubString(Grid.Item(Nothing, "FSize", BufferNameEnum.Current, True), ",", 2))
+            txtPointN.Text = Val(GetSubString(Grid.Item(Nothing, "FSize", BufferNameEnum.PrimaryBuffer, True), ",", 2))
 
             If CmbDataType.Text = "图像" Or CmbDataType.Text = "文档" Then
                 If txtSize.Value > 0 Then
@@ -247,14 +247,14 @@ Public Class frmCustomDBFieldEdit
                 End If
             End If
 
-            txtDefault.Text = Grid.Item(Nothing, "FDefault", BufferNameEnum.Current, True)
-            txtSQLColumnName.Text = Grid.Item(Nothing, "FSQLColumnName", BufferNameEnum.Current, True)
-            chkDBKey.Checked = Grid.Item(Nothing, "FDBKey", BufferNameEnum.Current, True)
-            chkAllowNull.Checked = Grid.Item(Nothing, "FAllowNull", BufferNameEnum.Current, True)
+            txtDefault.Text = Grid.Item(Nothing, "FDefault", BufferNameEnum.PrimaryBuffer, True)
+            txtSQLColumnName.Text = Grid.Item(Nothing, "FSQLColumnName", BufferNameEnum.PrimaryBuffer, True)
+            chkDBKey.Checked = Grid.Item(Nothing, "FDBKey", BufferNameEnum.PrimaryBuffer, True)
+            chkAllowNull.Checked = Grid.Item(Nothing, "FAllowNull", BufferNameEnum.PrimaryBuffer, True)
 
             ' Rows that already exist keep their type, storage name and storage method. Their link
             ' stays editable only for integer fields.
-            If Grid.ItemState(Grid.Row, BufferNameEnum.Current) <> ModifiedStateEnum.Insert Then
+            If Grid.ItemState(Grid.Row, BufferNameEnum.PrimaryBuffer) <> ModifiedStateEnum.NewModified Then
                 If CmbDataType.Text <> "整数" Then
                     CmbRelData.Enabled = False
                 End If

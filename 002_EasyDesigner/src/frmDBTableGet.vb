@@ -9,7 +9,7 @@ Public Class frmDBTableGet
     Private Sub frmDBTableGet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim Cnn As Easy.Win.EasyDBConnection
         Cnn = EasyUser.BuildSrcConnection(ModMain.Cnn, SystemID)
-        If Cnn.ConnectionType = Win.EasyDBConnection.ConnectionTypeEnum.SQLServer Then
+        If Cnn.ConnectionType = Win.EasyDBConnection.ConnectionTypeEnum.SqlClient Then
             Try
                 Cnn.Open()
                 ' Only SQL Server sources fill the list, with user tables (xtype 'U') from

@@ -440,7 +440,7 @@ Partial Public Class frmDocInfo
         Me.cmbFinalCheckerIDInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbFinalCheckerIDInto.ColumnInfo = resources.GetString("cmbFinalCheckerIDInto.ColumnInfo")
-        Me.cmbFinalCheckerIDInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbFinalCheckerIDInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbFinalCheckerIDInto.DB_AutoPostBack = False
         Me.cmbFinalCheckerIDInto.Format = "FFieldName+ +FCaption"
         Me.cmbFinalCheckerIDInto.LabelText = "Label"
@@ -468,7 +468,7 @@ Partial Public Class frmDocInfo
         Me.cmbFinalCheckDateInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbFinalCheckDateInto.ColumnInfo = resources.GetString("cmbFinalCheckDateInto.ColumnInfo")
-        Me.cmbFinalCheckDateInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbFinalCheckDateInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbFinalCheckDateInto.DB_AutoPostBack = False
         Me.cmbFinalCheckDateInto.Format = "FFieldName+ +FCaption"
         Me.cmbFinalCheckDateInto.LabelText = "Label"
@@ -506,7 +506,7 @@ Partial Public Class frmDocInfo
         Me.cmbFinalCheckerInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbFinalCheckerInto.ColumnInfo = resources.GetString("cmbFinalCheckerInto.ColumnInfo")
-        Me.cmbFinalCheckerInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbFinalCheckerInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbFinalCheckerInto.DB_AutoPostBack = False
         Me.cmbFinalCheckerInto.Format = "FFieldName+ +FCaption"
         Me.cmbFinalCheckerInto.LabelText = "Label"
@@ -534,7 +534,7 @@ Partial Public Class frmDocInfo
         Me.cmbFinalStateInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbFinalStateInto.ColumnInfo = resources.GetString("cmbFinalStateInto.ColumnInfo")
-        Me.cmbFinalStateInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbFinalStateInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbFinalStateInto.DB_AutoPostBack = False
         Me.cmbFinalStateInto.Format = "FFieldName+ +FCaption"
         Me.cmbFinalStateInto.LabelText = "Label"
@@ -665,7 +665,7 @@ Partial Public Class frmDocInfo
         Me.cmbCheckerIDInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbCheckerIDInto.ColumnInfo = resources.GetString("cmbCheckerIDInto.ColumnInfo")
-        Me.cmbCheckerIDInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbCheckerIDInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbCheckerIDInto.DB_AutoPostBack = False
         Me.cmbCheckerIDInto.Format = "FFieldName+ +FCaption"
         Me.cmbCheckerIDInto.LabelText = "Label"
@@ -724,7 +724,7 @@ Partial Public Class frmDocInfo
         Me.cmbCheckdateInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbCheckdateInto.ColumnInfo = resources.GetString("cmbCheckdateInto.ColumnInfo")
-        Me.cmbCheckdateInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbCheckdateInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbCheckdateInto.DB_AutoPostBack = False
         Me.cmbCheckdateInto.Format = "FFieldName+ +FCaption"
         Me.cmbCheckdateInto.LabelText = "Label"
@@ -774,7 +774,7 @@ Partial Public Class frmDocInfo
         Me.cmbCheckCommentInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbCheckCommentInto.ColumnInfo = resources.GetString("cmbCheckCommentInto.ColumnInfo")
-        Me.cmbCheckCommentInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbCheckCommentInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbCheckCommentInto.DB_AutoPostBack = False
         Me.cmbCheckCommentInto.Format = "FFieldName+ +FCaption"
         Me.cmbCheckCommentInto.LabelText = "Label"
@@ -822,7 +822,7 @@ Partial Public Class frmDocInfo
         Me.cmbCheckStateInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbCheckStateInto.ColumnInfo = resources.GetString("cmbCheckStateInto.ColumnInfo")
-        Me.cmbCheckStateInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbCheckStateInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbCheckStateInto.DB_AutoPostBack = False
         Me.cmbCheckStateInto.Format = "FFieldName+ +FCaption"
         Me.cmbCheckStateInto.LabelText = "Label"
@@ -840,7 +840,7 @@ Partial Public Class frmDocInfo
         Me.cmbCheckerInto.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbCheckerInto.ColumnInfo = resources.GetString("cmbCheckerInto.ColumnInfo")
-        Me.cmbCheckerInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbCheckerInto.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbCheckerInto.DB_AutoPostBack = False
         Me.cmbCheckerInto.Format = "FFieldName+ +FCaption"
         Me.cmbCheckerInto.LabelText = "Label"
@@ -893,7 +893,7 @@ Partial Public Class frmDocInfo
         '
         Me.cmbFilterFieldName.ColumnInfo = "Name:FFieldName;Alias:;Caption:;DataType:0;Alignment:1;Format:;Visible:True;Quer" & _
             "y:True;Filter:True;SpellSeek:False;Width:0"
-        Me.cmbFilterFieldName.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbFilterFieldName.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbFilterFieldName.DB_AutoPostBack = False
         Me.cmbFilterFieldName.LabelText = "Label"
         Me.cmbFilterFieldName.Location = New System.Drawing.Point(91, 0)
@@ -954,7 +954,7 @@ Partial Public Class frmDocInfo
         'cmbBasic
         '
         Me.cmbBasic.ColumnInfo = resources.GetString("cmbBasic.ColumnInfo")
-        Me.cmbBasic.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbBasic.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbBasic.DB_AutoPostBack = False
         Me.cmbBasic.LabelText = "基础资料："
         Me.cmbBasic.Location = New System.Drawing.Point(32, 50)
@@ -1008,7 +1008,7 @@ Partial Public Class frmDocInfo
         'cmbReport
         '
         Me.cmbReport.ColumnInfo = resources.GetString("cmbReport.ColumnInfo")
-        Me.cmbReport.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbReport.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbReport.DB_AutoPostBack = False
         Me.cmbReport.LabelText = "报表："
         Me.cmbReport.Location = New System.Drawing.Point(56, 50)
@@ -1047,7 +1047,7 @@ Partial Public Class frmDocInfo
         'cmbBillTemplate
         '
         Me.cmbBillTemplate.ColumnInfo = resources.GetString("cmbBillTemplate.ColumnInfo")
-        Me.cmbBillTemplate.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbBillTemplate.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbBillTemplate.DB_AutoPostBack = False
         Me.cmbBillTemplate.LabelText = "对应表单模板："
         Me.cmbBillTemplate.Location = New System.Drawing.Point(8, 50)
@@ -1063,7 +1063,7 @@ Partial Public Class frmDocInfo
         'cmbQuery
         '
         Me.cmbQuery.ColumnInfo = resources.GetString("cmbQuery.ColumnInfo")
-        Me.cmbQuery.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.cFieldTypeString
+        Me.cmbQuery.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.[String]
         Me.cmbQuery.DB_AutoPostBack = False
         Me.cmbQuery.LabelText = "查询："
         Me.cmbQuery.Location = New System.Drawing.Point(56, 50)

@@ -29,7 +29,7 @@ Partial Public Class frmDocInfo
         ' the folder commands (add child, add document, sort) are enabled.
         If e.Node.ImageKey = "folder" Then
             cmbDocType.SelectedIndex = -1
-            rdoSrcType.Value(True) = Easy.Win.EasyWhere.QueryTypeEnum.Qtm_Template
+            rdoSrcType.Value(True) = Easy.Win.EasyWhere.QueryTypeEnum.BillBase
             cmbBillTemplate.Value(True) = ""
             cmbBillTemplate.Visible = True
             cmbReport.Value(True) = ""
@@ -110,20 +110,20 @@ Partial Public Class frmDocInfo
             cmbDocType.SelectedValue = e.Node.ImageKey
             rdoSrcType.Value(True) = rdi.SrcType
             Select Case rdi.SrcType
-                Case Easy.Win.EasyWhere.QueryTypeEnum.Qtm_Template
+                Case Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                     cmbBillTemplate.Value(True) = rdi.SrcID
-                Case Easy.Win.EasyWhere.QueryTypeEnum.Qtm_Report
+                Case Easy.Win.EasyWhere.QueryTypeEnum.Report
                     cmbReport.Value(True) = rdi.SrcID
-                Case Easy.Win.EasyWhere.QueryTypeEnum.Qtm_Query
+                Case Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery
                     cmbQuery.Value(True) = rdi.SrcID
-                Case Easy.Win.EasyWhere.QueryTypeEnum.Qtm_Basic, Easy.Win.EasyWhere.QueryTypeEnum.Qtm_Screen
+                Case Easy.Win.EasyWhere.QueryTypeEnum.Basic, Easy.Win.EasyWhere.QueryTypeEnum.Basic
                     cmbBasic.Value(True) = rdi.SrcID
             End Select
             FillCheckIntoField(rdi.SrcType, rdi.SrcID)
             chkFinalIntoDoc.Checked = rdi.FinalIntoDoc
             cmbFinalStateInto.Value(True) = rdi.FinalStateIntoField
 
-            cmbFilterFieldName.Text(True) = rdi.FilterFieldName
+            cmbFilterFieldName.Text = rdi.FilterFieldName
             ' FFilterFieldType is 1-based and the combo index is 0-based, so 1 selects the first
             ' item and 0 leaves nothing selected.
             cmbFilterFieldType.SelectedIndex = rdi.FilterFieldType - 1

@@ -24,19 +24,19 @@ Partial Public Class frmDocInfo
         ' when not loading. Every type except "basic" is reset to Bill.
         Select Case Me.cmbDocType.SelectedValue
             Case "bill"
-                Me.rdoSrcType.Value = QueryTypeEnum.Bill
+                Me.rdoSrcType.Value = QueryTypeEnum.BillBase
             Case "basic"
-                Me.rdoSrcType.Value = QueryTypeEnum.BasicData
+                Me.rdoSrcType.Value = QueryTypeEnum.Basic
             Case Else
-                Me.rdoSrcType.Value = QueryTypeEnum.Bill
+                Me.rdoSrcType.Value = QueryTypeEnum.BillBase
         End Select
     End Sub
 
     Private Sub rdoSrcType_ValueChanged(ByVal sender As System.Object, ByVal e As Win.Input.ValueChangedEventArgs) Handles rdoSrcType.ValueChanged
-        Me.cmbBillTemplate.Visible = (Me.rdoSrcType.Value = QueryTypeEnum.Bill)
-        Me.cmbBasic.Visible = (Me.rdoSrcType.Value = QueryTypeEnum.BasicData OrElse Me.rdoSrcType.Value = QueryTypeEnum.BasicItem)
+        Me.cmbBillTemplate.Visible = (Me.rdoSrcType.Value = QueryTypeEnum.BillBase)
+        Me.cmbBasic.Visible = (Me.rdoSrcType.Value = QueryTypeEnum.Basic OrElse Me.rdoSrcType.Value = QueryTypeEnum.Basic)
         Me.cmbReport.Visible = (Me.rdoSrcType.Value = QueryTypeEnum.Report)
-        Me.cmbQuery.Visible = (Me.rdoSrcType.Value = QueryTypeEnum.Query)
+        Me.cmbQuery.Visible = (Me.rdoSrcType.Value = QueryTypeEnum.CustomQuery)
         If IsLoading = False Then
             CType(tvwDocInfo.SelectedNode.Tag, DocInfo).SrcType = Me.rdoSrcType.Value
             cmdSave.Enabled = True
@@ -54,18 +54,18 @@ Partial Public Class frmDocInfo
         ' literal closed.
         Dim SafeSrcID As String = Replace(SrcID, "'", "''")
         Select Case SrcType
-            Case QueryTypeEnum.Bill
+            Case QueryTypeEnum.BillBase
                 ' The caption falls back from FDescript to FLabelText to FFieldName. A label's
                 ' trailing colon, full-width or ASCII, is cut off, so "数量：" shows as "数量". For a
                 ' CheckBox with an empty FColumnInfo the field name is used.
                 strSQL = "Select FCaption=case FDescript when '' then case FLabelText when '' then case when FCtlClass='CheckBox' then case when FColumnInfo like '' then FFieldName else FColumnInfo end else FFieldName end else case when right(FLabelText,1)='：' or right(FLabelText,1)=':' then left(FLabelText,len(FLabelText)-1) else FLabelText end end else FDescript end,FFieldName from t_m_ctl_base Where FTemplateID='" & SafeSrcID & "' And FUpdate=1"
-            Case QueryTypeEnum.BasicData
+            Case QueryTypeEnum.Basic
                 strSQL = "Select FCaption=FName,FFieldName=FSQLColumnName from t_ItemPropDesc Where FItemClassID='" & SafeSrcID & "'"
             Case QueryTypeEnum.Report
                 ' Report and Query read the same table and differ only in FQueryType, 0 for
                 ' reports and 1 for queries.
                 strSQL = "Select FCaption,FFieldName=case FFieldAlias when '' then FFieldName else FFieldAlias end from t_r_sql_query_field where FQueryID='" & SafeSrcID & "' And FQueryType=0 And FOutPut=1 Order by FIndex"
-            Case QueryTypeEnum.Query
+            Case QueryTypeEnum.CustomQuery
                 strSQL = "Select FCaption,FFieldName=case FFieldAlias when '' then FFieldName else FFieldAlias end from t_r_sql_query_field where FQueryID='" & SafeSrcID & "' And FQueryType=1 And FOutPut=1 Order by FIndex"
         End Select
         If strSQL <> "" Then
@@ -85,7 +85,7 @@ Partial Public Class frmDocInfo
     Private Sub cmbBillTemplate_ValueChanged(ByVal sender As System.Object, ByVal e As Win.Input.ValueChangedEventArgs) Handles cmbBillTemplate.ValueChanged
         If IsLoading = False Then
             CType(tvwDocInfo.SelectedNode.Tag, DocInfo).SrcID = e.NewValue
-            FillCheckIntoField(QueryTypeEnum.Bill, e.NewValue)
+            FillCheckIntoField(QueryTypeEnum.BillBase, e.NewValue)
             cmdSave.Enabled = True
         End If
     End Sub
@@ -101,7 +101,7 @@ Partial Public Class frmDocInfo
     Private Sub cmbQuery_ValueChanged(ByVal sender As System.Object, ByVal e As Win.Input.ValueChangedEventArgs) Handles cmbQuery.ValueChanged
         If IsLoading = False Then
             CType(tvwDocInfo.SelectedNode.Tag, DocInfo).SrcID = e.NewValue
-            FillCheckIntoField(QueryTypeEnum.Query, e.NewValue)
+            FillCheckIntoField(QueryTypeEnum.CustomQuery, e.NewValue)
             cmdSave.Enabled = True
         End If
     End Sub

@@ -41,7 +41,7 @@ Partial Public Class frmDocInfo
     ''' </summary>
     Private Class DocInfo
         Public IsNew As Boolean
-        Public SrcType As Easy.Win.EasyWhere.QueryTypeEnum = Easy.Win.EasyWhere.QueryTypeEnum.Template
+        Public SrcType As Easy.Win.EasyWhere.QueryTypeEnum = Easy.Win.EasyWhere.QueryTypeEnum.BillBase
         Public SrcID As String
         Public StepInfos As New ArrayList
         Public FinalIntoDoc As Boolean
@@ -86,17 +86,17 @@ Partial Public Class frmDocInfo
                 .DocInfoID = Me.txtDocInfoID.Text
                 .SrcType = Me.rdoSrcType.Value
                 Select Case Me.rdoSrcType.Value
-                    Case Easy.Win.EasyWhere.QueryTypeEnum.Template
+                    Case Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                         .SrcID = Me.cmbBillTemplate.Field("FTemplateID")
                     Case Easy.Win.EasyWhere.QueryTypeEnum.Report
                         .SrcID = Me.cmbReport.Field("FReportID")
-                    Case Easy.Win.EasyWhere.QueryTypeEnum.ItemClass
+                    Case Easy.Win.EasyWhere.QueryTypeEnum.Basic
                         .SrcID = Me.cmbBasic.Field("FItemClassID")
                     ' Source type value 13 is handled like ItemClass and reads its ID from
                     ' cmbBasic as well.
                     Case 13
                         .SrcID = Me.cmbBasic.Field("FItemClassID")
-                    Case Easy.Win.EasyWhere.QueryTypeEnum.Query
+                    Case Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery
                         .SrcID = Me.cmbQuery.Field("FQueryID")
                 End Select
                 ' If the stored size is not a number, the error is swallowed and the form keeps
@@ -118,15 +118,15 @@ Partial Public Class frmDocInfo
             f.DocInfoID = Me.txtDocInfoID.Text
             f.SrcType = Me.rdoSrcType.Value
             Select Case Me.rdoSrcType.Value
-                Case Easy.Win.EasyWhere.QueryTypeEnum.Template
+                Case Easy.Win.EasyWhere.QueryTypeEnum.BillBase
                     f.SrcID = Me.cmbBillTemplate.Field("FTemplateID")
                 Case Easy.Win.EasyWhere.QueryTypeEnum.Report
                     f.SrcID = Me.cmbReport.Field("FReportID")
-                Case Easy.Win.EasyWhere.QueryTypeEnum.ItemClass
+                Case Easy.Win.EasyWhere.QueryTypeEnum.Basic
                     f.SrcID = Me.cmbBasic.Field("FItemClassID")
                 Case 13
                     f.SrcID = Me.cmbBasic.Field("FItemClassID")
-                Case Easy.Win.EasyWhere.QueryTypeEnum.Query
+                Case Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery
                     f.SrcID = Me.cmbQuery.Field("FQueryID")
             End Select
             f.ShowDialog()
@@ -200,7 +200,7 @@ Partial Public Class frmDocInfo
             Exit Sub
         End Try
         '创建数据结构
-        Dim AccessCnn As Win.EasyDBConnection = New Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.Access31)
+        Dim AccessCnn As Win.EasyDBConnection = New Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             AccessCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             AccessCnn.Open()
@@ -309,7 +309,7 @@ Partial Public Class frmDocInfo
     Private Sub btnSetMustProcCondition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetMustProcCondition.Click
         Dim DocInfo As DocInfo = CType(Me.tvwDocInfo.SelectedNode.Tag, DocInfo)
         ' frmSetMustProcCondition works from a TemplateID, so other source types are refused.
-        If DocInfo.SrcType <> EasyWhere.QueryTypeEnum.Template Then
+        If DocInfo.SrcType <> Easy.Win.EasyWhere.QueryTypeEnum.BillBase Then
             MsgBox("对不起，该类型不支持该功能！", MsgBoxStyle.Information, "提示")
         Else
             Dim f As New frmSetMustProcCondition
@@ -368,7 +368,7 @@ Partial Public Class frmDocInfo
         Dim myDocInfo As DocInfo = Me.tvwDocInfo.SelectedNode.Tag
         myDocInfo.SrcID = CType(e.NewValue, String)
         ' A new basic source also reloads the fields that check results can be written into.
-        FillCheckIntoField(EasyWhere.QueryTypeEnum.ItemClass, CType(e.NewValue, String))
+        FillCheckIntoField(Easy.Win.EasyWhere.QueryTypeEnum.Basic, CType(e.NewValue, String))
         Me.cmdSave.Enabled = True
     End Sub
 

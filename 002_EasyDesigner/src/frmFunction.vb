@@ -820,7 +820,7 @@ Public Class frmFunction
                 Exit Sub
             End Try
 
-            Dim AccessCnn As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.Access), SQL As String
+            Dim AccessCnn As New Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB), SQL As String
 
             Try
                 AccessCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName

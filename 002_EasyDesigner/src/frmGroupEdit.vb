@@ -221,7 +221,7 @@ Public Class frmGroupEdit
             ' 0, which the next line treats as failure.
             Me.FItemID = CInt(Val(EasyUser.GetDBKey( _
                 "t_menu_tvw_group", "FID", _
-                Win.EasyUser.DBKeyDataType.Int, _
+                Win.EasyUser.DBKeyDataType.Numeric, _
                 "自动", "", "", _
                 False, True, Win.EasyUser.DBKeyAddOrEdit.Add, _
                 "", "FClass='" & FClass & "'", "", msg)))

@@ -10,7 +10,7 @@ Public Class frmLanguageExportOption
         sfd.Filter = "语言包（*.lan）|*.lan|所有文件（*.*）|*.*"
         ' The name is the current row's language, prefixed only for incremental packages, e.g.
         ' branch "A" and language "English" give "增量语言包(A)-English".
-        sfd.FileName = IIf(Me.CheckBox1.Checked, "增量语言包" & IIf(Me.CheckBox2.Visible And Me.CheckBox2.Checked, "(" & Me.SelectedText & ")", "") & "-", "") & Me.EasyGrid1.Item(Nothing, "FLanguageName", Easy.Win.EasyGrid.BufferNameEnum.Primary, True)
+        sfd.FileName = IIf(Me.CheckBox1.Checked, "增量语言包" & IIf(Me.CheckBox2.Visible And Me.CheckBox2.Checked, "(" & Me.SelectedText & ")", "") & "-", "") & Me.EasyGrid1.Item(Nothing, "FLanguageName", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)
         If sfd.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim fl As IO.FileInfo
             Try
@@ -25,7 +25,7 @@ Public Class frmLanguageExportOption
                 Return
             End Try
             MainWin.stbState.Text = "正在导出语言包..."
-            ExportLanguage(sfd.FileName, CStr(Me.EasyGrid1.Item(Nothing, "FLanguageName", Easy.Win.EasyGrid.BufferNameEnum.Primary, True)), Me.CheckBox1.Checked, Me.SelectedName)
+            ExportLanguage(sfd.FileName, CStr(Me.EasyGrid1.Item(Nothing, "FLanguageName", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)), Me.CheckBox1.Checked, Me.SelectedName)
             ' This status reset is skipped if ExportLanguage throws.
             MainWin.stbState.Text = "就绪"
         End If

@@ -21,7 +21,7 @@ Public Class frmLanguageObjectEdit
     Friend DefaultName As String
 
     Private Sub frmObjectEdit_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If EditMode = DBKeyAddOrEdit.afAdd Then
+        If EditMode = DBKeyAddOrEdit.Add Then
             txtKey.Text = Parent & "." & DefaultName
             txtName.Text = ObjectType
             Text = "添加" & ObjectType
@@ -35,7 +35,7 @@ Public Class frmLanguageObjectEdit
             txtObjectName.Enabled = False
         ElseIf ObjectType = "属性" Then
             lblObjectName.Text = "属性名称："
-            If EditMode = DBKeyAddOrEdit.afAdd Then
+            If EditMode = DBKeyAddOrEdit.Add Then
                 txtObjectName.Text = DefaultName
             End If
         End If
@@ -66,7 +66,7 @@ Public Class frmLanguageObjectEdit
             txtParent.Focus()
             Exit Sub
         End If
-        If EditMode = DBKeyAddOrEdit.afAdd Then
+        If EditMode = DBKeyAddOrEdit.Add Then
             If Cnn.GetSingleValue("Select count(*) from t_LanguageObject Where FKey='" & Trim(txtKey.Text) & "'") > 0 Then
                 MsgBox("指定的对象已经注册！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub

@@ -16,7 +16,7 @@ Partial Public Class frmNvgLayerProperty
 
     Friend WithEvents C1ContextMenu1 As C1.Win.C1Command.C1ContextMenu
 
-    Private Sub PropGrid_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub PropGrid_DoubleClick(sender As Object, e As EventArgs) Handles PropGrid.DoubleClick
         With PropGrid
             If .Rows(.Row).IsNode Then
                 '父
@@ -44,7 +44,7 @@ Partial Public Class frmNvgLayerProperty
             End If
         End With
     End Sub
-    Private Sub PropGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Any error here leaves resizing off.
             Try
@@ -59,7 +59,7 @@ Partial Public Class frmNvgLayerProperty
         End If
     End Sub
 
-    Private Sub PropGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseMove
         If e.X >= PropGrid.Cols(1).Right - 15 + PropGrid.ScrollPosition.X And e.X <= PropGrid.Cols(1).Right + 5 + PropGrid.ScrollPosition.X Then
             PropGrid.Cursor = System.Windows.Forms.Cursors.VSplit
         Else
@@ -72,7 +72,7 @@ Partial Public Class frmNvgLayerProperty
         End If
     End Sub
 
-    Private Sub PropGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             MouseMoveing = False
         End If
@@ -82,7 +82,7 @@ Partial Public Class frmNvgLayerProperty
         End If
     End Sub
 
-    Private Sub Combo_Obj_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Combo_Obj_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo_Obj.SelectedIndexChanged
         If EditorEndEdit Then Exit Sub
         ' A non-empty Tag skips page selection, but the properties are still read below.
         If Combo_Obj.Tag = "" Then

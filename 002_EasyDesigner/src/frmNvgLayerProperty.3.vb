@@ -8,7 +8,7 @@ Partial Public Class frmNvgLayerProperty
 
     Friend WithEvents LblComment As System.Windows.Forms.Label
 
-    Private Sub PropGrid_EnterCell(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PropGrid_EnterCell(ByVal sender As Object, ByVal e As System.EventArgs) Handles PropGrid.EnterCell
         With PropGrid
             If .Row < 0 Then Exit Sub
             ' Without a description, the property text plus a full stop is shown instead.
@@ -29,17 +29,17 @@ Partial Public Class frmNvgLayerProperty
                     Case .Item(.Row, "PropEnum") = "Anchor"
                         .Cols(3).Editor = C1DropDownControl1
                         C1DropDownControl1.Tag = .Item(.Row, 3)
-                    Case Left(CStr(.Item(.Row, "PropEnum")), 5) = "LIST:"
+                    Case Strings.Left(CStr(.Item(.Row, "PropEnum")), 5) = "LIST:"
                         Dim sTmp As String
                         ' Strips the five-character "LIST:" prefix; "LIST:A|B|C" gives the choice
                         ' list "A|B|C".
                         sTmp = Mid(CStr(.Item(.Row, "PropEnum")), 6)
                         .Cols(3).ComboList = sTmp
-                    Case Left(CStr(.Item(.Row, "PropEnum")), 7) = "Button:"
+                    Case Strings.Left(CStr(.Item(.Row, "PropEnum")), 7) = "Button:"
                         ' A leading pipe keeps the text editable next to the ellipsis button,
                         ' while "..." alone gives a button with uneditable text.
                         .Cols(3).ComboList = "|..." '只有编辑按钮的编辑列
-                    Case Left(CStr(.Item(.Row, "PropEnum")), 16) = "Button-ReadOnly:"
+                    Case Strings.Left(CStr(.Item(.Row, "PropEnum")), 16) = "Button-ReadOnly:"
                         .Cols(3).ComboList = "..." '只有只读编辑按钮的编辑列
                     Case .Item(.Row, "PropEnum") = "QueryID" '查询函数的QueryID属性
                         Dim SQL As String, sList As String
@@ -110,7 +110,7 @@ Partial Public Class frmNvgLayerProperty
         End With
     End Function
 
-    Private Sub PropGrid_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs)
+    Private Sub PropGrid_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles PropGrid.BeforeEdit
         With PropGrid
             If e.Col = 3 Then
                 ' The old value is kept even when the edit is cancelled below.
@@ -121,13 +121,13 @@ Partial Public Class frmNvgLayerProperty
         End With
     End Sub
 
-    Private Sub frmProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' Drops both module references so neither keeps pointing at a disposed form.
         ModNvgLayerDesign.PropForm = Nothing
         ModDesign.PropForm = Nothing
     End Sub
 
-    Private Sub btnExpandedAndCollapsedAll_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnExpandedAndCollapsedAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExpandedAndCollapsedAll.Click
         '全部展开、全部收缩节点
         With PropGrid
             Dim i As Integer

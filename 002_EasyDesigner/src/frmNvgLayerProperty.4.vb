@@ -13,7 +13,7 @@ Partial Public Class frmNvgLayerProperty
     ''' Opens the editor for the clicked row's type. A confirmed change is written to the selected
     ''' items of matching type, shown in the grid, and marks the design as edited.
     ''' </summary>
-    Private Sub PropGrid_CellButtonClick(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs)
+    Private Sub PropGrid_CellButtonClick(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles PropGrid.CellButtonClick
         ' obj is the item picked in Combo_Obj. Its type chooses the branch and supplies the
         ' dialog's starting value. objInfos is the whole selection that confirmed changes are
         ' written to.
@@ -291,6 +291,7 @@ Partial Public Class frmNvgLayerProperty
             Case "ActiveNode"
                 Dim nodeText As String
                 Dim frm As New frmNvgActBillGroup
+                frm.ActiveNodeID = DesignerForm.ActiveNodeID & ""
                 With frm
                     If .ShowDialog = Windows.Forms.DialogResult.OK Then
                         ' Checking the second root node means none. The same marker string then
@@ -353,12 +354,12 @@ Partial Public Class frmNvgLayerProperty
         Return strNodes
     End Function
 
-    Private Sub Splitter1_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs)
+    Private Sub Splitter1_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles Splitter1.SplitterMoved
         ' Keeps the grid's bottom edge at the splitter's new position.
         PropGrid.Height = e.Y - PropGrid.Top
     End Sub
 
-    Private Sub C1DropDownControl1_DropDownOpened(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub C1DropDownControl1_DropDownOpened(ByVal sender As Object, ByVal e As System.EventArgs) Handles C1DropDownControl1.DropDownOpened
         ' The drop-down form must be a BillDropDownFormAnchor, or DirectCast throws. It receives
         ' the current text each time it opens.
         DirectCast(C1DropDownControl1.DropDownForm, BillDropDownFormAnchor).SetButton(C1DropDownControl1.Text)

@@ -73,7 +73,7 @@ Partial Public Class frmNvgLayerProperty
                 End If
             Next
             For Each o In my_controls
-                If TypeOf (o) Is TaskMsgGrid Then
+                If TypeOf (o) Is Global.Easy.Win.OA.TaskMsgGrid Then
                     .Items.Add("OA消息表格")
                     ReDim Preserve objs(UBound(objs) + 1)
                     objs(UBound(objs)) = o

@@ -24,12 +24,12 @@ Public Class frmNvgLayerSaveAs
 
 
         ' Both the code and the name must be unused in t_menu_nvg_layer, checked in add mode.
-        If EasyUser.IsUnique(Cnn, "t_menu_nvg_layer", "FLayerID", Trim(txtID.Text), EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的层代码已存在！", EasyUser.DBKeyDataType.Text) = False Then
+        If EasyUser.IsUnique(Cnn, "t_menu_nvg_layer", "FLayerID", Trim(txtID.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的层代码已存在！", Easy.Win.EasyUser.DBKeyDataType.[String]) = False Then
             txtID.Focus()
             Exit Sub
         End If
 
-        If EasyUser.IsUnique(Cnn, "t_menu_nvg_layer", "FLayerName", Trim(txtName.Text), EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的层名称已存在！", EasyUser.DBKeyDataType.Text) = False Then
+        If EasyUser.IsUnique(Cnn, "t_menu_nvg_layer", "FLayerName", Trim(txtName.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的层名称已存在！", Easy.Win.EasyUser.DBKeyDataType.[String]) = False Then
             txtName.Focus()
             Exit Sub
         End If

@@ -30,8 +30,8 @@ Public Class frmPrintGroup
 
         tb = New DataTable
 
-        FNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.NumberType, _
-            "自动", "###", FNewParentNodeKey, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.InputInAdd, "", "FClass='UDFPrintTemplate'", "000", "此代码已使用！")
+        FNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.Numeric, _
+            "自动", "###", FNewParentNodeKey, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass='UDFPrintTemplate'", "000", "此代码已使用！")
 
         ' Leaving here returns False, so the caller rolls back the whole move.
         If FNewNodeKey = "" Then Exit Function
@@ -81,7 +81,7 @@ Public Class frmPrintGroup
         Dim Caption As String
         Dim row As DataRow
 
-        If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.InputInAdd Then
+        If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.Add Then
             Me.Text = Caption & "打印模板组--新增"
             txtCode.Text = "自动"
         Else
@@ -160,15 +160,15 @@ Public Class frmPrintGroup
             End If
         End If
 
-        If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.InputInAdd Then
-            Code = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", Easy.Win.EasyUser.DBKeyDataType.NumberType, _
-                txtCode.Text, "##", FParentCode, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.InputInAdd, "", "FClass='UDFPrintTemplate'", "00", "此代码已使用！")
-            NodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.NumberType, _
-                "自动", "###", FParentNodeKey, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.InputInAdd, "", "FClass='UDFPrintTemplate'", "000", "此代码已使用！")
+        If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.Add Then
+            Code = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", Easy.Win.EasyUser.DBKeyDataType.Numeric, _
+                txtCode.Text, "##", FParentCode, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass='UDFPrintTemplate'", "00", "此代码已使用！")
+            NodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.Numeric, _
+                "自动", "###", FParentNodeKey, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass='UDFPrintTemplate'", "000", "此代码已使用！")
         Else
             ' Excluding this group's own FID lets it keep its current code without being reported
             ' as already used.
-            Code = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", Easy.Win.EasyUser.DBKeyDataType.NumberType, txtCode.Text, "##", FParentCode, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.InPutInEdit, "", "FClass='UDFPrintTemplate' And FID<>" & FItemID, "00", "此代码已使用！")
+            Code = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", Easy.Win.EasyUser.DBKeyDataType.Numeric, txtCode.Text, "##", FParentCode, False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, "", "FClass='UDFPrintTemplate' And FID<>" & FItemID, "00", "此代码已使用！")
         End If
 
         If Code = "" Then
@@ -176,9 +176,9 @@ Public Class frmPrintGroup
             Exit Sub
         End If
 
-        If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.InputInAdd Then
+        If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.Add Then
             ' The new ID is taken before the transaction starts, and 0 cancels the save.
-            FItemID = CInt(Val(EasyUser.GetDBKey("t_menu_tvw_group", "FID", Easy.Win.EasyUser.DBKeyDataType.IntegerType, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.InputInAdd, "", "FClass='UDFPrintTemplate'", "", "此代码已使用！")))
+            FItemID = CInt(Val(EasyUser.GetDBKey("t_menu_tvw_group", "FID", Easy.Win.EasyUser.DBKeyDataType.Numeric, "自动", "", "", False, True, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass='UDFPrintTemplate'", "", "此代码已使用！")))
             If FItemID = 0 Then Exit Sub
         End If
 
@@ -187,7 +187,7 @@ Public Class frmPrintGroup
         Cnn.BeginTrans()
         Try
 
-            If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.InputInAdd Then
+            If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.Add Then
                 Cnn.Execute("INSERT INTO t_menu_tvw_group (FClass,FID,FCode,FName,FParentID,FNodeKey) " & _
                             " VALUES ('UDFPrintTemplate'," & FItemID & ", '" & EasyFc.SQLEncode(Code) & "', '" & _
                             EasyFc.SQLEncode(txtName.Text) & "', " & FParentID & ",'" & NodeKey & "')")

@@ -13,7 +13,7 @@ Partial Public Class frmPrintProperty
 #End Region
 
 #Region "属性表格事件及操作"
-    Private Sub PropGrid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PropGrid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PropGrid.DoubleClick
 
         With Me.PropGrid
             If .Rows(.Row).IsNode Then
@@ -48,7 +48,7 @@ Partial Public Class frmPrintProperty
         End With
     End Sub
     '在列宽改变时记录下来，准备直接改变输入和输出框的位置
-    Private Sub PropGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseDown
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Try
                 ' The drag zone runs from 15 px left to 5 px right of column 1's right edge,
@@ -60,7 +60,7 @@ Partial Public Class frmPrintProperty
             End Try
         End If
     End Sub
-    Private Sub PropGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseMove
         If e.X >= (Me.PropGrid.Cols(1).Right - 15) + Me.PropGrid.ScrollPosition.X And e.X <= Me.PropGrid.Cols(1).Right + 5 + Me.PropGrid.ScrollPosition.X Then
             Me.PropGrid.Cursor = Cursors.VSplit
         Else
@@ -73,7 +73,7 @@ Partial Public Class frmPrintProperty
             End If
         End If
     End Sub
-    Private Sub PropGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PropGrid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PropGrid.MouseUp
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
             MouseMoveing = False
         End If
@@ -83,7 +83,7 @@ Partial Public Class frmPrintProperty
             End If
         End If
     End Sub
-    Private Sub Combo_Obj_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Combo_Obj_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Combo_Obj.SelectedIndexChanged
         If EditorEndEdit Then Exit Sub '如果直接从editor改的，就不管combo中的选择
         ' When Tag is non-empty, the designer selection is left alone and only the properties are
         ' reloaded.

@@ -15,7 +15,7 @@ Partial Public Class frmPrintProperty
     ''' <summary>
     ''' Late-bound: Container must expose Controls at run time.
     ''' </summary>
-    Private Function ContainerNameExist(ByVal Container, ByVal Name As String, ByVal SelObj) As Boolean
+    Private Function ContainerNameExist(ByVal Container As Object, ByVal Name As String, ByVal SelObj As Object) As Boolean
         ' Only direct children are scanned, not nested panels.
         For Each obj In Container.Controls
             If TypeOf obj Is Easy.Win.Input.Panel Then

@@ -30,7 +30,7 @@ Partial Public Class frmPrintProperty
             GetPropertyFromPropGrid = PropGrid(I, "PropValue")
         End If
     End Function
-    Private Sub PropGrid_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs)
+    Private Sub PropGrid_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles PropGrid.BeforeEdit
         With PropGrid
             If e.Col = 3 Then
                 ' Saved before the cancel checks, so the old value is kept even when the edit is
@@ -46,13 +46,13 @@ Partial Public Class frmPrintProperty
         End With
     End Sub
 
-    Private Sub frmProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' Both module references are cleared so neither keeps pointing at the disposed panel.
         ModPrintDesign.PropForm = Nothing
         ModDesign.PropForm = Nothing
     End Sub
 
-    Private Sub btnExpandedAndCollapsedAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnExpandedAndCollapsedAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExpandedAndCollapsedAll.Click
         Dim nRow As Integer
         With PropGrid
             For nRow = 0 To PropGrid.Rows.Count - 1

@@ -8,7 +8,7 @@ Partial Public Class frmPrintProperty
     ''' Opens the editor for the current PropGrid row, applies the result and refreshes the row's
     ''' PropValue cell.
     ''' </summary>
-    Private Sub PropGrid_CellButtonClick(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs)
+    Private Sub PropGrid_CellButtonClick(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles PropGrid.CellButtonClick
 
         ' ctl is the object picked in Combo_Obj and is late bound, so each property below is
         ' resolved by name at run time. The For Each loops further down reuse ctl as their loop
@@ -443,7 +443,7 @@ Partial Public Class frmPrintProperty
                         ModDesign.AddUnDoProcess(DesignerForm, "EditProperty", ModDesign.GetProcessObjInfos(selObjs))
 
                         ctl.StoreFileData = System.IO.File.ReadAllBytes(.FileName)
-                        Dim ms As New System.IO.MemoryStream(ctl.StoreFileData)
+                        Dim ms As New System.IO.MemoryStream(CType(ctl.StoreFileData, Byte()))
 
                         ' ms is not closed here, because Image.FromStream needs its stream for as
                         ' long as the image lives. The stream wraps the same bytes that are kept
@@ -470,9 +470,9 @@ Partial Public Class frmPrintProperty
                         ' row's shown Name, Text and Value. The layout is then reset to match.
                         .RadioButtons.Clear()
                         For i = 0 To frm.Grid1.Rows.Count - 1
-                            .RadioButtons.Add(New Easy.Win.Input.EasyRadioButton.EasyRadioButton(frm.Grid1.Item(i, "Name", Easy.Win.EasyGrid.BufferNameEnum.ShowText, True), _
-                                                                     frm.Grid1.Item(i, "Text", Easy.Win.EasyGrid.BufferNameEnum.ShowText, True), _
-                                                                     frm.Grid1.Item(i, "Value", Easy.Win.EasyGrid.BufferNameEnum.ShowText, True)))
+                            .RadioButtons.Add(New Easy.Win.Input.EasyRadioButton.EasyRadioButton(frm.Grid1.Item(i, "Name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True), _
+                                                                     frm.Grid1.Item(i, "Text", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True), _
+                                                                     frm.Grid1.Item(i, "Value", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         Next
                         .ResetLayout()
                     End With

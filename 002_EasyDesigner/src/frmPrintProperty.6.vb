@@ -6,19 +6,19 @@ Partial Public Class frmPrintProperty
 #End Region
 
 
-    Private Sub Splitter1_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs)
+    Private Sub Splitter1_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles Splitter1.SplitterMoved
         PropGrid.Height = e.Y - PropGrid.Top
     End Sub
 
-    Private Sub frmProperty_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmProperty_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Me.Tag = "Actived"
     End Sub
 
-    Private Sub frmProperty_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmProperty_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         Me.Tag = ""
     End Sub
 
-    Private Sub cmdClearImage_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdClearImage_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdClearImage.Click
         Dim obj As Object
         ' objs must follow the combo's item order; with no selection the index is -1.
         obj = objs(Me.Combo_Obj.SelectedIndex)

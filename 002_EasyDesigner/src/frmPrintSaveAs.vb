@@ -30,11 +30,11 @@ Partial Public Class frmPrintSaveAs
         End If
         ' Codes must be unique within the class and, except for class 3, within the same parent;
         ' quotes in ParentID are doubled to keep it inside the SQL literal.
-        If Not ModMain.EasyUser.IsUnique(ModMain.Cnn, "t_pnt_form", "FFormatID", Trim(txtFormatID.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass=" & FormatClass & IIf(FormatClass <> 3, " And FParentID='" & Replace(ParentID, "'", "''") & "'", ""), "指定的模板代码已存在！", Easy.Win.EasyUser.DBKeyDataType.VarChar) Then
+        If Not ModMain.EasyUser.IsUnique(ModMain.Cnn, "t_pnt_form", "FFormatID", Trim(txtFormatID.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass=" & FormatClass & IIf(FormatClass <> 3, " And FParentID='" & Replace(ParentID, "'", "''") & "'", ""), "指定的模板代码已存在！", Easy.Win.EasyUser.DBKeyDataType.[String]) Then
             txtFormatID.Focus()
             Exit Sub
         End If
-        If Not ModMain.EasyUser.IsUnique(ModMain.Cnn, "t_pnt_form", "FFormatName", Trim(txtFormatName.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass=" & FormatClass & IIf(FormatClass <> 3, " And FParentID='" & Replace(ParentID, "'", "''") & "'", ""), "指定的模板名称已存在！", Easy.Win.EasyUser.DBKeyDataType.VarChar) Then
+        If Not ModMain.EasyUser.IsUnique(ModMain.Cnn, "t_pnt_form", "FFormatName", Trim(txtFormatName.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "FClass=" & FormatClass & IIf(FormatClass <> 3, " And FParentID='" & Replace(ParentID, "'", "''") & "'", ""), "指定的模板名称已存在！", Easy.Win.EasyUser.DBKeyDataType.[String]) Then
             txtFormatName.Focus()
             Exit Sub
         End If

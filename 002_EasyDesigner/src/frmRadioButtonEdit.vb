@@ -15,9 +15,9 @@ Public Class frmRadioButtonEdit
         ' Rows are filled in button order so that row i is compared with RadioButtons(i) on OK.
         For i = 0 To obj.RadioButtons.Count - 1
             ls_row = Grid1.Rows.Insert
-            Grid1(ls_row, "Text") = obj.RadioButtons(i).Text
-            Grid1(ls_row, "Value") = obj.RadioButtons(i).Value
-            Grid1(ls_row, "Name") = obj.RadioButtons(i).Name
+            Grid1.Item(ls_row, "Text") = obj.RadioButtons(i).Text
+            Grid1.Item(ls_row, "Value") = obj.RadioButtons(i).Value
+            Grid1.Item(ls_row, "Name") = obj.RadioButtons(i).Name
         Next
     End Sub
 

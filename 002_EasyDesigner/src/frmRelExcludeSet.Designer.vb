@@ -95,7 +95,7 @@ Partial Class frmRelExcludeSet
         'cmbSrcBillType
         '
         Me.cmbSrcBillType.ColumnInfo = resources.GetString("cmbSrcBillType.ColumnInfo")
-        Me.cmbSrcBillType.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.Char
+        Me.cmbSrcBillType.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.String
         Me.cmbSrcBillType.DB_AutoPostBack = False
         Me.cmbSrcBillType.LabelText = "单据代码：  "
         Me.cmbSrcBillType.Location = New System.Drawing.Point(22, 13)

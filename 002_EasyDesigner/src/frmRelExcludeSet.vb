@@ -13,7 +13,7 @@ Public Class frmRelExcludeSet
     Private Sub frmRelExcludeSet_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         cmbSrcBillType.Connection = Cnn
 
-        If AddOrEdit = EasyUser.DBKeyAddOrEdit.Add Then
+        If AddOrEdit = Win.EasyUser.DBKeyAddOrEdit.Add Then
             ' Index 0 is delete and index n is the level-n withdrawal, so new settings default to
             ' the second-level withdrawal.
             cmbSrcCheckLevel.SelectedIndex = 2

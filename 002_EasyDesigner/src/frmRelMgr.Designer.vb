@@ -157,7 +157,7 @@ Partial Class frmRelMgr
         Me.EasyGrid1.FooterFont = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.EasyGrid1.FootStyleInfo = resources.GetString("EasyGrid1.FootStyleInfo")
         Me.EasyGrid1.Location = New System.Drawing.Point(2, 0)
-        Me.EasyGrid1.Modification = Easy.Win.EasyGrid.ModificationEnum.ReadWrite
+        Me.EasyGrid1.Modification = Easy.Win.EasyGrid.ModificationEnum.Update
         Me.EasyGrid1.Name = "EasyGrid1"
         Me.EasyGrid1.RowNumberWidth = 32
         Me.EasyGrid1.ShowRowNumber = True

@@ -14,7 +14,7 @@ Public Class frmRelMgr
             Case "RelSyn"
                 With EasyGrid1.Cols.Add()
                     .FieldName = "FIndex"
-                    .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Long
+                    .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric
                     .Update = True
                     .Visible = False
                 End With
@@ -61,11 +61,11 @@ Public Class frmRelMgr
 
                 With EasyGrid1.Cols.Add()
                     .FieldName = "FActive"
-                    .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Bit
+                    .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Boolean
                     .Update = True
                     .Caption = "激活|激活"
                     .Width = 32
-                    .TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.CenterCenter
+                    .TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.Center
                 End With
 
                 EasyGrid1.UpdateTableName = "t_bill_relsyn"
@@ -90,7 +90,7 @@ Public Class frmRelMgr
             Case "UnCheckRelExclude"
                 With EasyGrid1.Cols.Add()
                     .FieldName = "FIndex"
-                    .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Long
+                    .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric
                     .Update = True
                     .Visible = False
                 End With
@@ -126,16 +126,16 @@ Public Class frmRelMgr
                     .FieldName = "FExclude"
                     .Caption = "排除|排除"
                     .Width = 32
-                    .TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.CenterCenter
+                    .TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.Center
                 End With
 
                 With EasyGrid1.Cols.Add()
                     .FieldName = "FActive"
-                    .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Bit
+                    .FieldType = Easy.Win.EasyGrid.Column.FieldTypeEnum.Boolean
                     .Update = True
                     .Caption = "激活|激活"
                     .Width = 32
-                    .TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.CenterCenter
+                    .TextAlign = Easy.Win.EasyGrid.Column.AlignEnum.Center
                 End With
 
                 EasyGrid1.UpdateTableName = "t_bill_relsyn"
@@ -193,10 +193,10 @@ Public Class frmRelMgr
                 If EasyGrid1.Rows.Count > 0 Then
                     Dim frm As New frmRelSynBillSet
                     frm.AddOrEdit = Easy.Win.EasyUser.DBKeyAddOrEdit.Edit
-                    frm.SrcBillType = EasyGrid1(Nothing, "FSrcBillType")
-                    frm.SrcRelField = EasyGrid1(Nothing, "FSrcRelField")
-                    frm.TagBillType = EasyGrid1(Nothing, "FTagBillType")
-                    frm.TagRelField = EasyGrid1(Nothing, "FTagRelField")
+                    frm.SrcBillType = EasyGrid1.Item(Nothing, "FSrcBillType")
+                    frm.SrcRelField = EasyGrid1.Item(Nothing, "FSrcRelField")
+                    frm.TagBillType = EasyGrid1.Item(Nothing, "FTagBillType")
+                    frm.TagRelField = EasyGrid1.Item(Nothing, "FTagRelField")
                     If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         EasyGrid1.RefreshData()
                     End If
@@ -206,8 +206,8 @@ Public Class frmRelMgr
             Case "UnCheckRelExclude"
                 Dim frm As New frmRelExcludeSet
                 frm.AddOrEdit = Easy.Win.EasyUser.DBKeyAddOrEdit.Edit
-                frm.SrcBillType = EasyGrid1(Nothing, "FSrcBillType")
-                frm.SrcCheckLevel = EasyGrid1(Nothing, "FSrcCheckLevel")
+                frm.SrcBillType = EasyGrid1.Item(Nothing, "FSrcBillType")
+                frm.SrcCheckLevel = EasyGrid1.Item(Nothing, "FSrcCheckLevel")
                 If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
                     EasyGrid1.RefreshData()
                 End If
@@ -276,7 +276,7 @@ Public Class frmRelMgr
             Exit Sub
         End Try
 
-        Dim fileCnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.MSAccessADO)
+        Dim fileCnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             fileCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & s
             fileCnn.Open()

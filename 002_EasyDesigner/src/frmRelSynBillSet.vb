@@ -19,7 +19,7 @@ Public Class frmRelSynBillSet
         Me.cmbSrcBillType.Connection = Cnn : Me.cmdTrgBillType.Connection = Cnn
         Me.cmbSrcRelField.Connection = Cnn : Me.cmbTagRelField.Connection = Cnn
         ' Add mode reads no row and just starts both levels at the first item.
-        If AddOrEdit = EasyUser.DBKeyAddOrEdit.Add Then
+        If AddOrEdit = Win.EasyUser.DBKeyAddOrEdit.Add Then
             Me.cmbSrcCheckLevel.SelectedIndex = 0
             Me.cmbTagCheckLevel.SelectedIndex = 0
             Exit Sub
@@ -70,7 +70,7 @@ Public Class frmRelSynBillSet
         If Me.cmbSrcRelField.Value(True) = "" Then MsgBox("请指定源单据关联字段和生成单据的关联字段！", MsgBoxStyle.Information, "提示") : Exit Sub
 
         Dim sSQL As String
-        If AddOrEdit = EasyUser.DBKeyAddOrEdit.Add Then
+        If AddOrEdit = Win.EasyUser.DBKeyAddOrEdit.Add Then
             ' A link is identified by all four key columns together. The same source and target
             ' with a different field pair counts as a new link.
             If Cnn.GetSingleValue("Select count(*) from t_bill_relsyn Where FSrcBillType='" & SqlText(Me.cmbSrcBillType.Value(True)) & "' And FSrcRelField='" & SqlText(Me.cmbSrcRelField.Value(True)) & "' And FTagBillType='" & SqlText(Me.cmdTrgBillType.Value(True)) & "' And FTagRelField='" & SqlText(Me.cmbTagRelField.Value(True)) & "'") > 0 Then

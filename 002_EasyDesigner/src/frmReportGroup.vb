@@ -24,7 +24,7 @@ Public Class frmReportGroup
         aTable = New DataTable
         ' An empty result is treated as failure. This key is derived from the new parent's key,
         ' which is why every descendant needs a new key too.
-        FNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.FString, "自动", "###", FNewParentNodeKey, False, True, DBKeyAddOrEdit.EditMode_Add, _
+        FNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.String, "自动", "###", FNewParentNodeKey, False, True, DBKeyAddOrEdit.Add, _
                                         "", "FClass='Report'", "000", "此代码已使用！")
         If FNewNodeKey = "" Then
             Exit Function
@@ -69,7 +69,7 @@ Public Class frmReportGroup
         Dim aDataRow As DataRow
         Dim Str As String
 
-        If EditMode = DBKeyAddOrEdit.EditMode_Add Then
+        If EditMode = DBKeyAddOrEdit.Add Then
             Me.Text = Str & "报表组--新增"
             txtCode.Text = "自动"
         Else
@@ -148,13 +148,13 @@ Public Class frmReportGroup
 
         ' Add mode generates both the code and the node key. Edit mode only re-checks the code,
         ' excluding its own row with FID<>.
-        If EditMode = DBKeyAddOrEdit.EditMode_Add Then
-            FNewCode = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.FString, txtCode.Text, "##", FParentCode, False, True, DBKeyAddOrEdit.EditMode_Add, _
+        If EditMode = DBKeyAddOrEdit.Add Then
+            FNewCode = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.String, txtCode.Text, "##", FParentCode, False, True, DBKeyAddOrEdit.Add, _
                                         "", "FClass='Report'", "00", "此代码已使用！")
-            FNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.FString, "自动", "###", FParentNodeKey, False, True, DBKeyAddOrEdit.EditMode_Add, _
+            FNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.String, "自动", "###", FParentNodeKey, False, True, DBKeyAddOrEdit.Add, _
                                       "", "FClass='Report'", "000", "此代码已使用！")
         Else
-            FNewCode = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.FString, txtCode.Text, "##", FParentCode, False, True, DBKeyAddOrEdit.EditMode_Edit, _
+            FNewCode = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.String, txtCode.Text, "##", FParentCode, False, True, DBKeyAddOrEdit.Edit, _
                                         "", "FClass='Report' And FID<>" & FItemID, "00", "此代码已使用！")
         End If
 
@@ -164,10 +164,10 @@ Public Class frmReportGroup
         End If
 
        '-----------
-        If EditMode = DBKeyAddOrEdit.EditMode_Add Then
+        If EditMode = DBKeyAddOrEdit.Add Then
             ' The ID is obtained before the transaction starts. A zero result stops here without
             ' writing anything.
-            FItemID = CInt(Val(EasyUser.GetDBKey("t_menu_tvw_group", "FID", DBKeyDataType.FInteger, "自动", "", "", False, True, DBKeyAddOrEdit.EditMode_Add, _
+            FItemID = CInt(Val(EasyUser.GetDBKey("t_menu_tvw_group", "FID", DBKeyDataType.Numeric, "自动", "", "", False, True, DBKeyAddOrEdit.Add, _
                                         "", "FClass='Report'", "", "此代码已使用！")))
 
             If FItemID = 0 Then Exit Sub
@@ -179,7 +179,7 @@ Public Class frmReportGroup
         ' half-moved tree.
         Try
 
-            If EditMode = DBKeyAddOrEdit.EditMode_Add Then
+            If EditMode = DBKeyAddOrEdit.Add Then
                 Cnn.Execute("INSERT INTO t_menu_tvw_group (FClass,FID,FCode,FName,FParentID,FNodeKey) " & _
                            " VALUES ('Report'," & FItemID & ", '" & EasyFc.SQLEncode(FNewCode) & "', '" & EasyFc.SQLEncode(txtName.Text) & "', " & FParentID & ",'" & FNewNodeKey & "')")
             Else

@@ -123,7 +123,7 @@ Partial Class frmReportParameter
         'CmbSrcTable
         '
         Me.CmbSrcTable.ColumnInfo = resources.GetString("CmbSrcTable.ColumnInfo")
-        Me.CmbSrcTable.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.TablePara
+        Me.CmbSrcTable.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.String
         Me.CmbSrcTable.DB_AutoPostBack = False
         Me.CmbSrcTable.LabelBackColor = System.Drawing.Color.Empty
         Me.CmbSrcTable.LabelFont = Nothing
@@ -131,7 +131,7 @@ Partial Class frmReportParameter
         Me.CmbSrcTable.LabelText = Nothing
         Me.CmbSrcTable.Location = New System.Drawing.Point(440, 64)
         Me.CmbSrcTable.Name = "CmbSrcTable"
-        Me.CmbSrcTable.OpenDropDownStyle = Easy.Win.Input.EasyComboBox.OpenDropDownStyleEnum.Always
+        Me.CmbSrcTable.OpenDropDownStyle = Easy.Win.Input.EasyComboBox.OpenDropDownStyleEnum.Default
         Me.CmbSrcTable.OriginalValue = Nothing
         Me.CmbSrcTable.Size = New System.Drawing.Size(132, 21)
         Me.CmbSrcTable.SourceString = resources.GetString("CmbSrcTable.SourceString")

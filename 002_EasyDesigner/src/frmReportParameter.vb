@@ -37,13 +37,13 @@ Public Class frmReportParameter
             End If
             Me.cmdSave.Enabled = m_Edited
             Select Case QueryType
-                Case Win.EasyWhere.QueryTypeEnum.SQL
+                Case Win.EasyWhere.QueryTypeEnum.CustomQuery
                     Me.Text = "查询参数表-" & QueryID & "-" & QueryName & "(自定义)"
-                Case Win.EasyWhere.QueryTypeEnum.Table
+                Case Win.EasyWhere.QueryTypeEnum.Basic
                     ' For Table and Bill queries each assignment runs this lookup, so every cell
                     ' change costs one database round trip.
                     Me.Text = "查询参数表-" & QueryID & "-" & QueryName & "(基础资料-" & ModMain.Cnn.GetSingleValue("Select FName from t_ItemClass Where FItemClassID='" & VB.Replace(QueryID, "'", "''") & "'") & ")"
-                Case Win.EasyWhere.QueryTypeEnum.Bill
+                Case Win.EasyWhere.QueryTypeEnum.BillBase
                     Me.Text = "查询参数表-" & QueryID & "-" & QueryName & "(单据主表-" & ModMain.Cnn.GetSingleValue("Select FTemplateName from t_m_form Where FTemplateID='" & VB.Replace(QueryID, "'", "''") & "'") & ")"
             End Select
 
@@ -70,11 +70,11 @@ Public Class frmReportParameter
         End With
 
         Select Case QueryType
-            Case Win.EasyWhere.QueryTypeEnum.SQL
+            Case Win.EasyWhere.QueryTypeEnum.CustomQuery
                 Me.Text = "查询参数表-" & QueryID & "-" & QueryName & "(自定义)"
-            Case Win.EasyWhere.QueryTypeEnum.Table
+            Case Win.EasyWhere.QueryTypeEnum.Basic
                 Me.Text = "查询参数表-" & QueryID & "-" & QueryName & "(基础资料-" & ModMain.Cnn.GetSingleValue("Select FName from t_ItemClass Where FItemClassID='" & VB.Replace(QueryID, "'", "''") & "'") & ")"
-            Case Win.EasyWhere.QueryTypeEnum.Bill
+            Case Win.EasyWhere.QueryTypeEnum.BillBase
                 Me.Text = "查询参数表-" & QueryID & "-" & QueryName & "(单据主表-" & ModMain.Cnn.GetSingleValue("Select FTemplateName from t_m_form Where FTemplateID='" & VB.Replace(QueryID, "'", "''") & "'") & ")"
         End Select
 
@@ -119,7 +119,7 @@ Public Class frmReportParameter
     ''' </summary>
     Private Sub AddPara(ByVal Type As String)
         Dim iRow As Win.EasyGrid.RowCollection.Row
-        If Me.QueryType = Win.EasyWhere.QueryTypeEnum.SQL Then
+        If Me.QueryType = Win.EasyWhere.QueryTypeEnum.CustomQuery Then
             If Type = "Append" Then
                 iRow = Me.GridField.Rows.Add
             Else
@@ -131,7 +131,7 @@ Public Class frmReportParameter
 
             frmNameSel.EasyGrid1.Connection = ModMain.Cnn
             Select Case QueryType
-                Case Win.EasyWhere.QueryTypeEnum.Table
+                Case Win.EasyWhere.QueryTypeEnum.Basic
                     ' Parameter names take the form table.column. Only properties flagged as
                     ' filterable are offered, image and document properties are left out, and
                     ' filterable grid columns of the class's form with FClass=1 are added.
@@ -139,7 +139,7 @@ Public Class frmReportParameter
                         & " Union All " _
                         & "Select a.FUpdateTableName+'.'+b.FFieldName as FParaName,case when b.FDescript='' then b.FCaption else b.FDescript end as FCaption,case b.FFieldType when 1 then '字符' when 2 then '数值' when 3 then '日期' when 4 then '逻辑' when 5 then '备注' end as FDataType" _
                         & " from t_m_form m Inner Join t_m_ctl_grid a On m.FTemplateID=a.FTemplateID Inner Join t_m_ctl_gridcol b on a.FTemplateID=b.FTemplateID and a.FGridID=b.FGridID where a.FTemplateID='" & VB.Replace(QueryID, "'", "''") & "' and a.FFilter=1 and b.FFilter=1 and m.FClass=1"
-                Case Win.EasyWhere.QueryTypeEnum.Bill
+                Case Win.EasyWhere.QueryTypeEnum.BillBase
                     ' The caption falls back from FDescript to the label text with one trailing
                     ' full-width or ASCII colon removed. Check boxes use FColumnInfo instead.
                     frmNameSel.EasyGrid1.SourceString = "Select '" & ModMain.Cnn.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" & VB.Replace(QueryID, "'", "''") & "'") & ".'+FFieldName as FParaName,case when FDescript='' then case when FCtlClass='CheckBox' then FColumnInfo else case when right(FLabelText,1)='：' or right(FLabelText,1)=':' then left(FLabelText,len(FLabelText)-1) else FLabelText end end else FDescript end as FCaption," _
@@ -149,7 +149,7 @@ Public Class frmReportParameter
                         & " from t_m_ctl_grid a Inner Join t_m_ctl_gridcol b on a.FTemplateID=b.FTemplateID and a.FGridID=b.FGridID where a.FTemplateID='" & VB.Replace(QueryID, "'", "''") & "' and a.FFilter=1 and b.FFilter=1"
                 ' No SourceString is set for this type, so the dialog opens on whatever the grid
                 ' holds by default.
-                Case Win.EasyWhere.QueryTypeEnum.AnyTalbe
+                Case Win.EasyWhere.QueryTypeEnum.BillDetail
 
             End Select
             frmNameSel.EasyGrid1.Retrieve()

@@ -26,7 +26,7 @@ Public Class frmReportParameterEdit
             txtQueryName.Focus()
             Exit Sub
         End If
-        If Not EasyUser.IsUnique(Cnn, "t_r_sql_para", "FQueryID", Trim(txtQueryID.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, "", "FQueryType=" & QueryType & " And FQueryID<>'" & SQLEncode(QueryID) & "'", "代码已经存在，请改用其他代码！", Easy.Win.EasyUser.DBKeyDataType.KeyIsNonNum) Then
+        If Not EasyUser.IsUnique(Cnn, "t_r_sql_para", "FQueryID", Trim(txtQueryID.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, "", "FQueryType=" & QueryType & " And FQueryID<>'" & SQLEncode(QueryID) & "'", "代码已经存在，请改用其他代码！", Easy.Win.EasyUser.DBKeyDataType.String) Then
             txtQueryID.Focus()
             Exit Sub
         End If
@@ -62,11 +62,11 @@ Public Class frmReportParameterEdit
                 With CType(frmDesigner, frmReportParameter).GridField
                     .Cols("FQueryID").DefaultValue = Trim(txtQueryID.Text)
                     For X = 0 To .Rows.Count - 1
-                        XRowState = .ItemState(X, "FQueryID", EasyGrid.BufferNameEnum.Primary)
-                        XColState = .ItemState(X, EasyGrid.BufferNameEnum.Primary)
-                        .Item(X, "FQueryID", EasyGrid.BufferNameEnum.Primary, False) = Trim(txtQueryID.Text)
-                        .ItemState(X, "FQueryID", EasyGrid.BufferNameEnum.Primary) = XRowState
-                        .ItemState(X, EasyGrid.BufferNameEnum.Primary) = XColState
+                        XRowState = .ItemState(X, "FQueryID", EasyGrid.BufferNameEnum.PrimaryBuffer)
+                        XColState = .ItemState(X, EasyGrid.BufferNameEnum.PrimaryBuffer)
+                        .Item(X, "FQueryID", EasyGrid.BufferNameEnum.PrimaryBuffer, False) = Trim(txtQueryID.Text)
+                        .ItemState(X, "FQueryID", EasyGrid.BufferNameEnum.PrimaryBuffer) = XRowState
+                        .ItemState(X, EasyGrid.BufferNameEnum.PrimaryBuffer) = XColState
                     Next X
                 End With
             End If
@@ -75,7 +75,7 @@ Public Class frmReportParameterEdit
         Dim I As Integer
         For I = 0 To MainWin.frmRoot.Grid.Rows.Count - 1
             If MainWin.frmRoot.Grid.Rows(I).Selected And I <> MainWin.frmRoot.Grid.Row Then
-                Cnn.Execute("Update t_r_sql_para set FParentID=" & txtParentCode.Value(True) & " Where FQueryID='" & SQLEncode(MainWin.frmRoot.Grid.Item(I, "FQueryID", EasyGrid.BufferNameEnum.Primary, True) & "") & "' And FQueryType=" & QueryType)
+                Cnn.Execute("Update t_r_sql_para set FParentID=" & txtParentCode.Value(True) & " Where FQueryID='" & SQLEncode(MainWin.frmRoot.Grid.Item(I, "FQueryID", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "") & "' And FQueryType=" & QueryType)
             End If
         Next
         MainWin.frmRoot.Grid.RefreshData() '刷新数据

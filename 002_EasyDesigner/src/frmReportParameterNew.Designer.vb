@@ -91,7 +91,7 @@ Partial Class frmReportParameterNew
         'EasyComboBox1
         '
         Me.EasyComboBox1.ColumnInfo = resources.GetString("EasyComboBox1.ColumnInfo")
-        Me.EasyComboBox1.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.kkString
+        Me.EasyComboBox1.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.String
         Me.EasyComboBox1.DB_AutoPostBack = False
         Me.EasyComboBox1.Enabled = False
         Me.EasyComboBox1.Format = "FName"
@@ -109,7 +109,7 @@ Partial Class frmReportParameterNew
         'EasyComboBox2
         '
         Me.EasyComboBox2.ColumnInfo = resources.GetString("EasyComboBox2.ColumnInfo")
-        Me.EasyComboBox2.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.kkString
+        Me.EasyComboBox2.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.String
         Me.EasyComboBox2.DB_AutoPostBack = False
         Me.EasyComboBox2.Enabled = False
         Me.EasyComboBox2.Format = "FTemplateName"

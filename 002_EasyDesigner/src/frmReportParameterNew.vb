@@ -70,22 +70,22 @@ Public Class frmReportParameterNew
         Dim QueryType As EasyWhere.QueryTypeEnum
         Select Case True
             Case rdoCustom.Checked
-                QueryType = EasyWhere.QueryTypeEnum.kkEmpty
+                QueryType = Win.EasyWhere.QueryTypeEnum.CustomQuery
             Case rdoBasic.Checked
                 If EasyComboBox1.Value = "" Then
                     MsgBox("请指定基础资料类别！", MsgBoxStyle.Exclamation, "提示")
                     Exit Sub
                 End If
-                QueryType = EasyWhere.QueryTypeEnum.kkBasic
+                QueryType = Win.EasyWhere.QueryTypeEnum.Basic
             Case rdoBillBase.Checked
                 If EasyComboBox2.Value = "" Then
                     MsgBox("请指定单据代码！", MsgBoxStyle.Exclamation, "提示")
                     Exit Sub
                 End If
-                QueryType = EasyWhere.QueryTypeEnum.kkBase
+                QueryType = Win.EasyWhere.QueryTypeEnum.BillBase
         End Select
         Try
-            If EasyUser.IsUnique(Cnn, "t_r_sql_para", "FQueryID", Trim(txtQueryID.Text), EasyUser.DBKeyAddOrEdit.kkAdd, "", "FQueryType=" & QueryType, "代码已经存在，请改用其他代码！", EasyUser.DBKeyDataType.kkString) Then
+            If EasyUser.IsUnique(Cnn, "t_r_sql_para", "FQueryID", Trim(txtQueryID.Text), Win.EasyUser.DBKeyAddOrEdit.Add, "", "FQueryType=" & QueryType, "代码已经存在，请改用其他代码！", Win.EasyUser.DBKeyDataType.String) Then
             Else
                 txtQueryID.Focus()
                 Exit Sub

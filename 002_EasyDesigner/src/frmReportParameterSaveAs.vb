@@ -21,9 +21,9 @@ Public Class frmReportParameterSaveAs
 
         ' Both uniqueness checks are scoped to FQueryType, so QueryType must be set before the
         ' dialog is shown; the same code may exist under another type.
-        If EasyUser.IsUnique(Cnn, "t_r_sql_para", "FQueryID", Trim(txtQueryID.Text), EasyUser.DBKeyAddOrEdit.Add, "", "FQueryType=" & QueryType, "指定代码已存在！", EasyUser.DBKeyDataType.String) = False Then txtQueryID.Focus() : Exit Sub
+        If EasyUser.IsUnique(Cnn, "t_r_sql_para", "FQueryID", Trim(txtQueryID.Text), Win.EasyUser.DBKeyAddOrEdit.Add, "", "FQueryType=" & QueryType, "指定代码已存在！", Win.EasyUser.DBKeyDataType.String) = False Then txtQueryID.Focus() : Exit Sub
 
-        If EasyUser.IsUnique(Cnn, "t_r_sql_para", "FQueryName", Trim(txtQueryName.Text), EasyUser.DBKeyAddOrEdit.Add, "", "FQueryType=" & QueryType, "指定的名称已存在！", EasyUser.DBKeyDataType.String) = False Then txtQueryName.Focus() : Exit Sub
+        If EasyUser.IsUnique(Cnn, "t_r_sql_para", "FQueryName", Trim(txtQueryName.Text), Win.EasyUser.DBKeyAddOrEdit.Add, "", "FQueryType=" & QueryType, "指定的名称已存在！", Win.EasyUser.DBKeyDataType.String) = False Then txtQueryName.Focus() : Exit Sub
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()

@@ -215,7 +215,7 @@ Partial Public Class frmReportQuery
 
             End Try
             Dim strSQLText As String
-            strSQLText = MiriBex.GetQuerySQL(QueryID, Easy.Win.EasyBase.QueryTypeEnum.SQL, False)
+            strSQLText = MiriBex.GetQuerySQL(QueryID, Easy.Win.EasyReport.QueryTypeEnum.SQL, False)
 
             ' The definition was saved only to build the SQL text, so it is rolled back again.
             Cnn.RollbackTrans()
@@ -271,7 +271,7 @@ Partial Public Class frmReportQuery
                     If Strings.Left(MainWin.frmRoot.TreeView1.SelectedNode.Tag, 1) = "Q" Then
                         Dim i As Integer
                         i = MainWin.frmRoot.Grid.FindRow(QueryID, 0, "FQueryID")
-                        If i >= 0 Then MainWin.frmRoot.Grid.RetrieveRow(i)
+                        If i >= 0 Then MainWin.frmRoot.Grid.RetrieveRow(i, "FQueryID")
                     End If
                     MainWin.stbState.Text = "就绪"
                 Case MsgBoxResult.No
@@ -296,7 +296,8 @@ Partial Public Class frmReportQuery
         Dim frm As New frmReportQueryEdit
         With frm
             .QueryID = QueryID
-            .QueryType = Easy.Win.EasyBase.QueryTypeEnum.SQL
+            .QueryType = Easy.Win.EasyReport.QueryTypeEnum.SQL
+            .AddOrEdit = Win.EasyUser.DBKeyAddOrEdit.Edit
             .frmDesigner = Me
 
 

@@ -49,7 +49,7 @@ Partial Public Class frmReportQuery
                     ' strColInfo is then used as the template id in the control branches and as
                     ' the item class id in the item branch.
                     Select Case ModReportDesign.GetSrcDataStyle(strParam, Win.EasyFC.Sqlencode(e.NewValue), sSourceString, strColInfo)
-                        Case Win.EasyWhere.QueryTypeEnum.qtCTable
+                        Case Win.EasyWhere.QueryTypeEnum.BillBase
                             ' The caption is FDescript when it is non-empty. Otherwise it is
                             ' FLabelText with one trailing colon removed, either the half-width or
                             ' the full-width form. If both are empty, it is FFieldName. Example:
@@ -184,7 +184,7 @@ Partial Public Class frmReportQuery
                             End Select
 
                             .Item(, "FDataType") = rowT("FDataType")
-                        Case Win.EasyWhere.QueryTypeEnum.qtCGridCol
+                        Case Win.EasyWhere.QueryTypeEnum.BillDetail
                             '不应该：最大顺序取
                             rowT = Cnn.GetSingleRow("Select * from t_m_ctl_gridcol Where FTemplateID='" & strColInfo & "' And FGridID=" & Cnn.GetSingleValue("Select FGridID from t_m_ctl_grid Where FUpdateTableName='" & Replace(strParam, "'", "''") & "'") & " And FFieldName='" & Win.EasyFC.Sqlencode(e.NewValue) & "'")  '获取模板定义信息
                             If rowT Is Nothing Then Exit Select
@@ -204,7 +204,7 @@ Partial Public Class frmReportQuery
                                     ' sources filter on FCode and store FID. Table-style sources
                                     ' filter and display FBillNo and store FBillID.
                                     Select Case ModReportDesign.GetSrcDataStyle(rowT("FSrcTable"), "", Nothing, Nothing)
-                                        Case Win.EasyWhere.QueryTypeEnum.qtCItem
+                                        Case Win.EasyWhere.QueryTypeEnum.Basic
                                             ' This reuses the query of another column in the same
                                             ' template that points at the same source table and
                                             ' has a non-empty FSourceString. When there is none, a
@@ -238,7 +238,7 @@ Partial Public Class frmReportQuery
                                                 .Item(, "FDisplayField") = "FName"
                                                 .Item(, "FColumnInfo") = "Name:FID;Visible:False" & Chr(9) & "Name:FCode;Visible:True" & Chr(9) & "Name:FName;Visible:True"
                                             End If
-                                        Case Win.EasyWhere.QueryTypeEnum.qtCTable
+                                        Case Win.EasyWhere.QueryTypeEnum.BillBase
                                             rowC = Cnn.GetSingleRow("Select * from t_m_ctl_gridcol Where FTemplateID='" & strColInfo & "' And FSrcTable='" & rowT("FSrcTable") & "' And not FSourceString like ''") '获取模板定义信息   '可能没有排除自己
 
                                             If Not rowC Is Nothing Then
@@ -274,7 +274,7 @@ Partial Public Class frmReportQuery
                             ' Grid columns keep their type in FFieldType, whereas controls keep it
                             ' in FDataType.
                             .Item(, "FDataType") = rowT("FFieldType")
-                        Case Win.EasyWhere.QueryTypeEnum.qtCItem
+                        Case Win.EasyWhere.QueryTypeEnum.Basic
                             ' Without an item class id there is no definition to read, so the row
                             ' is left as it is.
                             If strColInfo = "" Then Exit Select

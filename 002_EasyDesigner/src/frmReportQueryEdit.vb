@@ -214,7 +214,7 @@ Public Class frmReportQueryEdit
             For I As Integer = 0 To MainWin.frmRoot.Grid.Rows.Count - 1
                 If MainWin.frmRoot.Grid.Rows(I).Selected Then
                     If I <> MainWin.frmRoot.Grid.Row Then
-                        Cnn.Execute("Update t_r_sql_query set FParentID=" & txtParentCode.Value & " Where FQueryID='" & Easy.Win.EasyFC.SQLEncode(Convert.ToString(MainWin.frmRoot.Grid(I, "FQueryID"))) & "' And FQueryType=" & QueryType)
+                        Cnn.Execute("Update t_r_sql_query set FParentID=" & txtParentCode.Value & " Where FQueryID='" & Easy.Win.EasyFC.SQLEncode(Convert.ToString(MainWin.frmRoot.Grid.Item(I, "FQueryID"))) & "' And FQueryType=" & QueryType)
                     End If
                 End If
             Next
@@ -248,7 +248,7 @@ Public Class frmReportQueryEdit
                 txtQueryID.Text = dr("FQueryID")
                 txtQueryName.Text = dr("FQueryName")
                 ' A null comment is shown as an empty string.
-                txtComment.Text = Easy.Win.EasyFC.IsNull(dr("FComment"), , "")
+                txtComment.Text = Easy.Win.EasyFC.IsNull(dr("FComment"), "", "")
             End If
         End If
     End Sub

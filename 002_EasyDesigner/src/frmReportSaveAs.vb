@@ -39,11 +39,11 @@ Public Class frmReportSaveAs
         End If
 
         '检查是否已存在当前代码 报表名称
-        If EasyUser.IsUnique(Cnn, "t_r_main", "FReportID", Trim(txtReportID.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定报表代码已存在！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+        If EasyUser.IsUnique(Cnn, "t_r_main", "FReportID", Trim(txtReportID.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定报表代码已存在！", Easy.Win.EasyUser.DBKeyDataType.String) = False Then
             txtReportID.Focus()
             Return
         End If
-        If EasyUser.IsUnique(Cnn, "t_r_main", "FReportName", Trim(txtReportName.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的报表名称已存在！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+        If EasyUser.IsUnique(Cnn, "t_r_main", "FReportName", Trim(txtReportName.Text), Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定的报表名称已存在！", Easy.Win.EasyUser.DBKeyDataType.String) = False Then
             txtReportName.Focus()
             Return
         End If

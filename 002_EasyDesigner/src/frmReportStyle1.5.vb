@@ -238,7 +238,7 @@ Partial Public Class FrmReportStyle1
 
         ' Importing replaces every parameter row with the file's rows and rebinds them to this
         ' report.
-        Dim vCnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim vCnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             vCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;" & _
                 "User ID=Admin;Data Source=" & vFile
@@ -252,7 +252,7 @@ Partial Public Class FrmReportStyle1
                 For vI = 0 To .Rows.Count - 1
                     ' Rows are marked DBConvert with FQueryType 0 and this ReportID, so the next
                     ' report save writes them under this report.
-                    .ItemState(vI) = ModifiedStateEnum.DBConvert
+                    .ItemState(vI) = ModifiedStateEnum.NewModified
                     .Item(vI, "FQueryType") = 0
                     .Item(vI, "FQueryID") = ReportID
                 Next
@@ -306,7 +306,7 @@ Partial Public Class FrmReportStyle1
             vFileObj = Nothing
             Exit Sub
         End Try
-        Dim vCnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.Access)
+        Dim vCnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         Try
             vCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;" & _
                 "User ID=Admin;Data Source=" & vFile
@@ -322,7 +322,7 @@ Partial Public Class FrmReportStyle1
                     ' Each row's real state is kept in its Tag, and every row is marked DBConvert
                     ' so Update writes the whole grid into the new file.
                     .Rows(vI).Tag = .ItemState(vI)
-                    .ItemState(vI) = ModifiedStateEnum.DBConvert
+                    .ItemState(vI) = ModifiedStateEnum.NewModified
                 Next
                 .Connection = vCnn
                 .Update(False)

@@ -79,11 +79,11 @@ Public Class frmReportStyle3_CellExpBuilder
 
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) _
             Handles btnOk.Click
-        If Me.TextBox1.Text <> PropForm.PropGrid.Item(PropForm.PropGrid.Row, "PropValue") Then
-            PropForm.PropGrid.Item(PropForm.PropGrid.Row, "PropValue") = Me.TextBox1.Text
+        If Me.TextBox1.Text <> ModReportDesign.PropForm.PropGrid.Item(ModReportDesign.PropForm.PropGrid.Row, "PropValue") Then
+            ModReportDesign.PropForm.PropGrid.Item(ModReportDesign.PropForm.PropGrid.Row, "PropValue") = Me.TextBox1.Text
             ' Setting the cell from code runs no edit handling, so AfterEdit is called directly to
             ' apply the change.
-            PropForm.PropGrid_AfterEdit(PropForm.PropGrid, New C1.Win.C1FlexGrid.RowColEventArgs(PropForm.PropGrid.Row, PropForm.PropGrid.Cols("PropValue").Index))
+            ModReportDesign.PropForm.PropGrid_AfterEdit(ModReportDesign.PropForm.PropGrid, New C1.Win.C1FlexGrid.RowColEventArgs(ModReportDesign.PropForm.PropGrid.Row, ModReportDesign.PropForm.PropGrid.Cols("PropValue").Index))
         End If
         Me.Close()
     End Sub

@@ -81,7 +81,7 @@ Partial Class frmReportStyle3_GridSrc
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbSpList.ColumnInfo = "Name:name;Alias:;Caption:;DataType:0;Alignment:1;Format:;Visible:True;Query:False;" & _
             "Filter:False;SpellSeek:False;Width:0"
-        Me.cmbSpList.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.ftString
+        Me.cmbSpList.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.String
         Me.cmbSpList.DB_AutoPostBack = False
         Me.cmbSpList.Font = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.cmbSpList.LabelBackColor = System.Drawing.Color.Empty
@@ -104,7 +104,7 @@ Partial Class frmReportStyle3_GridSrc
         Me.cmbQueryID.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmbQueryID.ColumnInfo = resources.GetString("cmbQueryID.ColumnInfo")
-        Me.cmbQueryID.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.ftString
+        Me.cmbQueryID.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.String
         Me.cmbQueryID.DB_AutoPostBack = False
         Me.cmbQueryID.Font = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.cmbQueryID.LabelBackColor = System.Drawing.Color.Empty

@@ -44,7 +44,7 @@ Public Class frmReportStyle3_OperationFCEdit
     End Sub
 
     Private Sub btnNewFN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNewFN.Click
-        Dim dlg As New frmReportSQLSPEdit
+        Dim dlg As New frmSQLSPEdit
         dlg._Type = 1
         If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
             LoadFN()
@@ -75,7 +75,7 @@ Public Class frmReportStyle3_OperationFCEdit
 
     Private Sub btnModiFN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnModiFN.Click
         If cmbFN.SelectedIndex >= 0 Then
-            Dim dlg As New frmReportSQLSPEdit
+            Dim dlg As New frmSQLSPEdit
             dlg._Name = cmbFN.Text
             dlg._Type = 1
             If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -105,14 +105,14 @@ Public Class frmReportStyle3_OperationFCEdit
         End If
 
         If FN_Name = "" Then
-            If Not EasyUser.IsUnique(Cnn, "t_r_ud_fc", "FFunctionName", SQLEncode(Trim(txtName.Text)), EasyUser.DBKeyAddOrEdit.DBKeyAdd, "", "", "该业务函数定义已经存在！", EasyUser.DBKeyDataType.DBKeyString) Then
+            If Not EasyUser.IsUnique(Cnn, "t_r_ud_fc", "FFunctionName", SQLEncode(Trim(txtName.Text)), Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "该业务函数定义已经存在！", Win.EasyUser.DBKeyDataType.String) Then
                 txtName.Focus()
                 Exit Sub
             End If
         Else
             ' When editing, the row with the original name is excluded, so keeping the same name
             ' passes the uniqueness check.
-            If Not EasyUser.IsUnique(Cnn, "t_r_ud_fc", "FFunctionName", SQLEncode(Trim(txtName.Text)), EasyUser.DBKeyAddOrEdit.DBKeyAdd, "", "FFunctionName<>'" & SQLEncode(FN_Name) & "'", "该业务函数定义已经存在！", EasyUser.DBKeyDataType.DBKeyString) Then
+            If Not EasyUser.IsUnique(Cnn, "t_r_ud_fc", "FFunctionName", SQLEncode(Trim(txtName.Text)), Win.EasyUser.DBKeyAddOrEdit.Add, "", "FFunctionName<>'" & SQLEncode(FN_Name) & "'", "该业务函数定义已经存在！", Win.EasyUser.DBKeyDataType.String) Then
                 txtName.Focus()
                 Exit Sub
             End If

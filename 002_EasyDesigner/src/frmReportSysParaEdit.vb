@@ -41,12 +41,12 @@ Public Class frmReportSysParaEdit
         End If
 
         If AddOrEdit = DBKeyAddOrEdit.Add Then
-            If Not EasyUser.IsUnique(Cnn, "t_r_syspara", "FKey", ParaKey, DBKeyAddOrEdit.Add, "", "", "该参数代码已存在！", DBKeyDataType.StringType) Then
+            If Not EasyUser.IsUnique(Cnn, "t_r_syspara", "FKey", ParaKey, DBKeyAddOrEdit.Add, "", "", "该参数代码已存在！", DBKeyDataType.String) Then
                 Me.txtKey.Focus()
                 Exit Sub
             End If
         Else
-            If Not EasyUser.IsUnique(Cnn, "t_r_syspara", "FKey", ParaKey, DBKeyAddOrEdit.Edit, OldParaKey, "", "该参数代码已存在！", DBKeyDataType.StringType) Then
+            If Not EasyUser.IsUnique(Cnn, "t_r_syspara", "FKey", ParaKey, DBKeyAddOrEdit.Edit, OldParaKey, "", "该参数代码已存在！", DBKeyDataType.String) Then
                 Me.txtKey.Focus()
                 Exit Sub
             End If

@@ -11,7 +11,7 @@ Partial Public Class frmRoot
     ''' at the group. Only then does it ask for confirmation, delete the group and reload the
     ''' tree.
     ''' </summary>
-    Private Sub cmdDeleteGroup_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdDeleteGroup_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdDeleteGroup.Click
         If TreeView1.SelectedNode Is Nothing Then Return
         Dim sSql As String, iMainID As Integer, iQueryMainID As Integer, iWhereMainID As Integer
         Dim iParaMainID As Integer, iNvgMainID As Integer, iFormMainID As Integer

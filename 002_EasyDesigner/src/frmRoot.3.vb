@@ -21,7 +21,7 @@ Partial Public Class frmRoot
     ''' Dispatches on the first character of the selected node's Tag, which names the object kind. A
     ''' node must be selected, because SelectedNode is Nothing otherwise and reading its Tag throws.
     ''' </summary>
-    Private Sub btnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNew.Click
         Select Case Microsoft.VisualBasic.Left(TreeView1.SelectedNode.Tag, 1)
             Case "B"                  '基本分类
                 Dim frm As New FrmBasicClassEdit
@@ -119,7 +119,7 @@ Partial Public Class frmRoot
 #End Region
 
 #Region "菜单编辑描述单击"
-    Private Sub btnEditName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnEditName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditName.Click
         ' Declared as Object so that TemplateID, QueryID, DataLocked and the other members are
         ' resolved by late binding on whichever designer type matches.
         Dim i As Object
@@ -128,17 +128,17 @@ Partial Public Class frmRoot
                 ' For a basic classification only its SQL is shown. OK is hidden and Cancel
                 ' becomes Close, so nothing is saved.
                 Dim frm As New frmReportTextEditor
-                CType(frm, Form).Text = Grid("", "FName") & "的SQL语句"
+                CType(frm, Form).Text = Grid.Item("", "FName") & "的SQL语句"
                 frm.btnOk.Visible = False
                 CType(frm.btnCancel, Button).Text = "关闭(&C)"
-                frm.TextBox1.Text = EasyBase.GetBasicSQL(Grid("", "FItemClassID"), False)
+                frm.TextBox1.Text = EasyBase.GetBasicSQL(Grid.Item("", "FItemClassID"), False)
                 frm.ShowDialog()
                 frm.Dispose()
                 frm = Nothing
             ' Assistant classifications have no description edit, so nothing happens.
             Case "A"
             Case "T" '票据模板
-                Dim templateId As String = Grid("", "FTemplateID")
+                Dim templateId As String = Grid.Item("", "FTemplateID")
                 Dim designerForm As frmBillDesigner = Nothing
                 ' If several open designers match, the loop keeps the last one.
                 For Each i In MainWin.MdiChildren
@@ -174,7 +174,7 @@ Partial Public Class frmRoot
                     EasyUser.UnLockData("t_m_form", templateId)
                 End If
             Case "Q"                     '数据查询
-                Dim queryID As String = Grid("", "FQueryID")
+                Dim queryID As String = Grid.Item("", "FQueryID")
                 Dim designerForm As frmReportQuery = Nothing
                 For Each i In MainWin.MdiChildren
                     If TypeOf i Is frmReportQuery Then
@@ -208,7 +208,7 @@ Partial Public Class frmRoot
                     EasyUser.UnLockData("t_r_sql_query", "1-" & queryID)
                 End If
             Case "W"
-                Dim queryID As String = Grid("", "FQueryID")
+                Dim queryID As String = Grid.Item("", "FQueryID")
                 Dim designerForm As frmReportQueryFilter = Nothing
                 For Each i In MainWin.MdiChildren
                     If TypeOf i Is frmReportQueryFilter Then
@@ -237,10 +237,10 @@ Partial Public Class frmRoot
                     EasyUser.UnLockData("t_r_sql_query", "2-" & queryID)
                 End If
             Case "P"
-                Dim queryID As String = Grid("", "FQueryID")
+                Dim queryID As String = Grid.Item("", "FQueryID")
                 ' Parameter tables are keyed by both query type and query ID, so a designer must
                 ' match on both.
-                Dim queryType As Integer = Grid("", "FQueryType")
+                Dim queryType As Integer = Grid.Item("", "FQueryType")
                 Dim designerForm As frmReportParameter = Nothing
                 For Each i In MainWin.MdiChildren
                     If TypeOf i Is frmReportParameter AndAlso i.QueryID = queryID AndAlso i.QueryType = queryType Then
@@ -271,7 +271,7 @@ Partial Public Class frmRoot
                     EasyUser.UnLockData("t_r_sql_para", queryType & "-" & queryID)
                 End If
             Case "R"
-                Dim reportID As String = Grid("", "FReportID")
+                Dim reportID As String = Grid.Item("", "FReportID")
                 ' Typed as Object because a report may be open in any of three designer styles.
                 Dim designerForm As Object = Nothing
                 For Each i In MainWin.MdiChildren
@@ -300,9 +300,9 @@ Partial Public Class frmRoot
                     EasyUser.UnLockData("t_r_main", reportID)
                 End If
             Case "M"
-                Dim formatClass As Integer = Grid("", "FClass")
-                Dim parentID As String = Grid("", "FParentID")
-                Dim formatID As String = Grid("", "FFormatID")
+                Dim formatClass As Integer = Grid.Item("", "FClass")
+                Dim parentID As String = Grid.Item("", "FParentID")
+                Dim formatID As String = Grid.Item("", "FFormatID")
                 Dim designerForm As Object = Nothing
                 For Each i In MainWin.MdiChildren
                     ' A print designer matches only when class, parent ID and format ID are all
@@ -335,7 +335,7 @@ Partial Public Class frmRoot
                     EasyUser.UnLockData("t_pnt_form", formatClass & parentID & formatID)
                 End If
             Case "N"
-                Dim layerID As String = Grid("", "FLayerID")
+                Dim layerID As String = Grid.Item("", "FLayerID")
                 Dim designerForm As frmNvgLayerDesigner = Nothing
                 For Each i In MainWin.MdiChildren
                     If TypeOf i Is frmNvgLayerDesigner Then
@@ -367,7 +367,7 @@ Partial Public Class frmRoot
 #End Region
 
 #Region "双击表格"
-    Private Sub Grid_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Grid_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Grid.DoubleClick
         ' A double-click on the grid does the same as the Open button.
         btnOpen_Click(btnOpen, e)
     End Sub

@@ -8,7 +8,7 @@ Partial Public Class frmRoot
     Friend WithEvents lblRight As System.Windows.Forms.Label
 
 #Region "TreeView和Grid响应事件"
-    Private Sub Grid_RetrieveEnd(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Grid_RetrieveEnd(ByVal sender As Object, ByVal e As EventArgs) Handles Grid.RetrieveEnd
         ' Row -1 means no current row. The five item buttons are always enabled or disabled
         ' together.
         If Grid.Row = -1 Then
@@ -53,7 +53,7 @@ Partial Public Class frmRoot
         End Select
     End Sub
 
-    Private Sub Grid_AfterDeleteRow(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.AfterDeleteRowEventArgs)
+    Private Sub Grid_AfterDeleteRow(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.AfterDeleteRowEventArgs) Handles Grid.AfterDeleteRow
         ' Reruns the refresh so the buttons and the record count follow the smaller grid. The
         ' event argument is passed as Nothing because the handler does not read it.
         Grid_RetrieveEnd(sender, Nothing)

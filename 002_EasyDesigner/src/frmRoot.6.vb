@@ -10,7 +10,7 @@ Partial Public Class frmRoot
     ''' deleted in its own transaction, so rows finished before a later row is rejected stay
     ''' deleted. Any rejection exits the whole method, not just that row.
     ''' </summary>
-    Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDelete.Click
         Dim i As Integer
         ' The first character of the selected tree node's Tag picks the kind of definition that
         ' the grid lists.
@@ -22,7 +22,7 @@ Partial Public Class frmRoot
                 For i = 0 To Grid.Rows.Count - 1
                     If Grid.Rows(i).Selected Then
                         Try
-                            Dim strItemClassID As String = CStr(Grid.Item(i, "FItemClassID", BufferNameEnum.Primary, True))
+                            Dim strItemClassID As String = CStr(Grid.Item(i, "FItemClassID", BufferNameEnum.PrimaryBuffer, True))
                             Dim rsTemp As DataTable
                             ' Single quotes are doubled so that the ID can be embedded in a SQL
                             ' string literal.
@@ -109,7 +109,7 @@ Partial Public Class frmRoot
                     If Grid.Rows(i).Selected Then
                         Try
                             Dim strTypeID As String
-                            strTypeID = CStr(Grid.Item(i, "FTypeID", BufferNameEnum.Primary, True))
+                            strTypeID = CStr(Grid.Item(i, "FTypeID", BufferNameEnum.PrimaryBuffer, True))
                             Dim strTagetStr As String
                             '被其它基础类别内定引用
                             strTagetStr = Cnn.GetSingleValue("Select FItemClassID From t_ItemPropDesc Where FSrcTable='t_SubMessage' And FSrcFilter='" & Replace(strTypeID, "'", "''") & "'")
@@ -182,7 +182,7 @@ Partial Public Class frmRoot
                 For i = 0 To Grid.Rows.Count - 1
                     If Grid.Rows(i).Selected Then
                         Dim strTemplateID As String
-                        strTemplateID = CStr(Grid.Item(i, "FTemplateID", BufferNameEnum.Primary, True))
+                        strTemplateID = CStr(Grid.Item(i, "FTemplateID", BufferNameEnum.PrimaryBuffer, True))
                         Dim frmTemp As Object
                         ' Every open MDI child is checked. The form is late-bound as Object, so
                         ' TemplateID is resolved by name at run time.
@@ -222,10 +222,10 @@ Partial Public Class frmRoot
                             Cnn.Execute("Delete from t_m_chkexpand Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
                             ' Script objects are removed under two classes derived from the grid's
                             ' FClass. For example, FClass 0 clears script rows of FClass 1 and 11.
-                            Cnn.Execute("Delete from t_script_obj Where (FClass=" & Grid.Item(, "FClass", BufferNameEnum.Primary, True) + 1 & " Or FClass=" & Grid.Item(, "FClass", BufferNameEnum.Primary, True) + 11 & ") And FParentID='" & Replace(strTemplateID, "'", "''") & "'")
+                            Cnn.Execute("Delete from t_script_obj Where (FClass=" & Grid.Item(, "FClass", BufferNameEnum.PrimaryBuffer, True) + 1 & " Or FClass=" & Grid.Item(, "FClass", BufferNameEnum.PrimaryBuffer, True) + 11 & ") And FParentID='" & Replace(strTemplateID, "'", "''") & "'")
                             ' Only FClass 0 templates own a storage table, so only they get the
                             ' table clean-up below.
-                            If Grid.Item(, "FClass", BufferNameEnum.Primary, True) = 0 Then
+                            If Grid.Item(, "FClass", BufferNameEnum.PrimaryBuffer, True) = 0 Then
                                 '关联处理:
                                 Dim strTName As String
                                 strTName = Cnn.GetSingleValue("Select isnull(FUpdateTableName,'') as FUpdateTableName from t_m_form Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
@@ -284,7 +284,7 @@ Partial Public Class frmRoot
                 For i = 0 To Grid.Rows.Count - 1
                     If Grid.Rows(i).Selected Then
                         Dim strQueryID As String
-                        strQueryID = CStr(Grid.Item(i, "FQueryID", BufferNameEnum.Primary, True))
+                        strQueryID = CStr(Grid.Item(i, "FQueryID", BufferNameEnum.PrimaryBuffer, True))
                         Dim frmTemp As Object
                         For Each frmTemp In MainWin.MdiChildren
                             ' Any open query editor with the same QueryID blocks the delete,
@@ -323,7 +323,7 @@ Partial Public Class frmRoot
                 For i = 0 To Grid.Rows.Count - 1
                     If Grid.Rows(i).Selected Then
                         Dim strQueryID As String
-                        strQueryID = CStr(Grid.Item(i, "FQueryID", BufferNameEnum.Primary, True))
+                        strQueryID = CStr(Grid.Item(i, "FQueryID", BufferNameEnum.PrimaryBuffer, True))
                         Dim frmTemp As Object
                         For Each frmTemp In MainWin.MdiChildren
                             If TypeOf frmTemp Is frmReportQuery Then
@@ -358,10 +358,10 @@ Partial Public Class frmRoot
                     If Grid.Rows(i).Selected Then
                         Dim strQueryID As String
                         Dim lngQueryType As Integer
-                        strQueryID = CStr(Grid.Item(i, "FQueryID", BufferNameEnum.Primary, True))
+                        strQueryID = CStr(Grid.Item(i, "FQueryID", BufferNameEnum.PrimaryBuffer, True))
                         ' Parameter sets exist per query type, so the type from the row is part of
                         ' both the lock key and every delete filter.
-                        lngQueryType = CInt(Grid.Item(i, "FQueryType", BufferNameEnum.Primary, True))
+                        lngQueryType = CInt(Grid.Item(i, "FQueryType", BufferNameEnum.PrimaryBuffer, True))
 
                         Dim frmTemp As Object
                         For Each frmTemp In MainWin.MdiChildren
@@ -392,7 +392,7 @@ Partial Public Class frmRoot
                 For i = 0 To Grid.Rows.Count - 1
                     If Grid.Rows(i).Selected Then
                         Dim strReportID As String
-                        strReportID = CStr(Grid.Item(i, "FReportID", BufferNameEnum.Primary, True))
+                        strReportID = CStr(Grid.Item(i, "FReportID", BufferNameEnum.PrimaryBuffer, True))
                         Dim frmTemp As Object
                         For Each frmTemp In MainWin.MdiChildren
                             ' Any of the three report editor styles may hold the report open.
@@ -456,13 +456,13 @@ Partial Public Class frmRoot
                         Dim strParentID As String
                         Dim strFormatID As String
 
-                        intFormatClass = CShort(Grid.Item(i, "FClass", BufferNameEnum.Primary, True))
+                        intFormatClass = CShort(Grid.Item(i, "FClass", BufferNameEnum.PrimaryBuffer, True))
                         ' FClass 3 print templates have no parent, so strParentID is left unset
                         ' for them.
                         If intFormatClass <> 3 Then
-                            strParentID = CStr(Grid.Item(i, "FParentID", BufferNameEnum.Primary, True))
+                            strParentID = CStr(Grid.Item(i, "FParentID", BufferNameEnum.PrimaryBuffer, True))
                         End If
-                        strFormatID = CStr(Grid.Item(i, "FFormatID", BufferNameEnum.Primary, True))
+                        strFormatID = CStr(Grid.Item(i, "FFormatID", BufferNameEnum.PrimaryBuffer, True))
                         Dim frmTemp As Object
                         For Each frmTemp In MainWin.MdiChildren
                             ' Forms other than the print designer are skipped, so the late-bound
@@ -509,7 +509,7 @@ NextForm:
                 For i = 0 To Grid.Rows.Count - 1
                     If Grid.Rows(i).Selected Then
                         Dim strLayerID As String
-                        strLayerID = CStr(Grid.Item(i, "FLayerID", BufferNameEnum.Primary, True))
+                        strLayerID = CStr(Grid.Item(i, "FLayerID", BufferNameEnum.PrimaryBuffer, True))
                         Dim frmTemp As Object
                         For Each frmTemp In MainWin.MdiChildren
                             If TypeOf frmTemp Is frmNvgLayerDesigner Then

@@ -1,12 +1,12 @@
 Partial Public Class frmRoot
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTest.Click
         EasyReport.ShowReport(CType(Me.Grid.Item("FReportID"), String))
     End Sub
 
 
-    Private Sub btnCopyCode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnCopyCode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCopyCode.Click
         ' The first letter of the selected node's Tag picks which grid column is copied. A node
         ' must be selected, and any other letter copies nothing and shows no message.
         Dim strFirst As String = Microsoft.VisualBasic.Left(CType(TreeView1.SelectedNode.Tag, String), 1)
@@ -41,18 +41,18 @@ Partial Public Class frmRoot
         End If
     End Sub
 
-    Private Sub btnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImport.Click
         Call ModData.Import()
     End Sub
 
 
-    Private Sub Grid_AfterDragRow(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs)
+    Private Sub Grid_AfterDragRow(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) Handles Grid.AfterDragRow
         ' This runs after the grid has already moved the dragged row, so the new order is what
         ' gets saved.
         Grid.Update()
     End Sub
 
-    Private Sub frmRoot_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub frmRoot_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         ' Closing is cancelled unless Tag holds a non-empty value, so other code must set Tag
         ' before the window can close. An unset Tag compares equal to "" and also blocks closing.
         If Me.Tag = "" Then e.Cancel = True

@@ -14,7 +14,7 @@ Partial Public Class frmRoot
     Private Sub TreeView1_MouseUp( _
        ByVal sender As Object, _
        ByVal e As System.Windows.Forms.MouseEventArgs _
-       )
+       ) Handles TreeView1.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim ClickNode As TreeNode
             ClickNode = TreeView1.GetNodeAt(e.X, e.Y)
@@ -54,7 +54,7 @@ Partial Public Class frmRoot
         End If
     End Sub
 
-    Private Sub cmdAddGroup_Click(sender As Object, e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdAddGroup_Click(sender As Object, e As C1.Win.C1Command.ClickEventArgs) Handles cmdAddGroup.Click
         If Me.TreeView1.SelectedNode Is Nothing Then Exit Sub
 
         ' When adding, the selected node's id becomes the parent of the new group. When editing,
@@ -104,7 +104,7 @@ Partial Public Class frmRoot
         f = Nothing
     End Sub
 
-    Private Sub cmdEditGroup_Click(sender As Object, e As C1.Win.C1Command.ClickEventArgs)
+    Private Sub cmdEditGroup_Click(sender As Object, e As C1.Win.C1Command.ClickEventArgs) Handles cmdEditGroup.Click
         If Me.TreeView1.SelectedNode Is Nothing Then Exit Sub
 
         Dim f As frmGroupEdit = New frmGroupEdit

@@ -78,7 +78,7 @@ Public Class frmSQLSPMgr
     Private Sub btnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEdit.Click
         Dim frmEdit As New frmSQLSPEdit
         ' This assumes each tab holds its grid as its first control.
-        frmEdit._Name = CStr(CType(TabControl1.SelectedTab.Controls(0), Easy.Win.EasyGrid).Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True))
+        frmEdit._Name = CStr(CType(TabControl1.SelectedTab.Controls(0), Easy.Win.EasyGrid).Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
         frmEdit._Type = TabControl1.SelectedIndex
         If frmEdit.ShowDialog() = Windows.Forms.DialogResult.OK Then
             btnRefresh_Click(btnRefresh, e)
@@ -103,35 +103,35 @@ Public Class frmSQLSPMgr
     Private Sub btnDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDel.Click
         Select Case TabControl1.SelectedIndex
             Case 0
-                If MsgBox("确定删除存储过程""" & GridSP.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True) & """", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
+                If MsgBox("确定删除存储过程""" & GridSP.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
                     Try
                         ' The object is dropped before the row is removed, so if the drop throws,
                         ' the row stays and the grid still matches the database.
-                        Cnn.Execute("drop procedure " & QuoteSqlName(GridSP.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True)))
+                        Cnn.Execute("drop procedure " & QuoteSqlName(GridSP.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         GridSP.Rows.Delete()
                     Catch
                     End Try
                 End If
             Case 1
-                If MsgBox("确定删除函数""" & GridFN.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True) & """", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
+                If MsgBox("确定删除函数""" & GridFN.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
                     Try
-                        Cnn.Execute("drop function " & QuoteSqlName(GridFN.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True)))
+                        Cnn.Execute("drop function " & QuoteSqlName(GridFN.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         GridFN.Rows.Delete()
                     Catch
                     End Try
                 End If
             Case 2
-                If MsgBox("确定删除触发器""" & GridTrigger.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True) & """", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
+                If MsgBox("确定删除触发器""" & GridTrigger.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
                     Try
-                        Cnn.Execute("drop trigger " & QuoteSqlName(GridTrigger.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True)))
+                        Cnn.Execute("drop trigger " & QuoteSqlName(GridTrigger.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         GridTrigger.Rows.Delete()
                     Catch
                     End Try
                 End If
             Case 3
-                If MsgBox("确定删除视图""" & GridView.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True) & """", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
+                If MsgBox("确定删除视图""" & GridView.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True) & """", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
                     Try
-                        Cnn.Execute("drop view " & QuoteSqlName(GridView.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.Primary, True)))
+                        Cnn.Execute("drop view " & QuoteSqlName(GridView.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         GridView.Rows.Delete()
                     Catch
                     End Try

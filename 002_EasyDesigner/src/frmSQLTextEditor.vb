@@ -18,7 +18,7 @@ Public Class frmSQLTextEditor
         If (frm.ShowDialog() = DialogResult.OK) Then
             ' Inserts the angle-bracketed pick at the caret; any selected text is kept, not
             ' replaced.
-            Me.txtSQL.Text = Me.txtSQL.Text.Insert(Me.txtSQL.SelectionStart, "<" & frm.EasyGrid1("FFunctionDesc") & ">")
+            Me.txtSQL.Text = Me.txtSQL.Text.Insert(Me.txtSQL.SelectionStart, "<" & frm.EasyGrid1.Item(, "FFunctionDesc") & ">")
         End If
 
         frm.Dispose()

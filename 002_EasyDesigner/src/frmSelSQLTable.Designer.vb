@@ -51,7 +51,7 @@ Partial Class frmSelSQLTable
             "Filter:True;SpellSeek:False"
         Me.EasyComboBox1.Connection = Nothing
         Me.EasyComboBox1.ContextMenuTextBox = Nothing
-        Me.EasyComboBox1.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.Text
+        Me.EasyComboBox1.DataType = Easy.Win.Input.EasyComboBox.FieldTypeEnum.String
         Me.EasyComboBox1.DB_AbleUsers = Nothing
         Me.EasyComboBox1.DB_Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.EasyComboBox1.DB_AttachFilter = Nothing

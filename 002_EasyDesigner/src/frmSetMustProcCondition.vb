@@ -12,7 +12,7 @@ Friend Class frmSetMustProcCondition
         frmWhere.Connection = Cnn
         frmWhere.UserID = UserID
         ' The boxes keep their old text if the query builder returns False.
-        If frmWhere.GetWhere(Me.TemplateID, QueryTypeEnum.qtBill, Nothing, True, Nothing) Then
+        If frmWhere.GetWhere(Me.TemplateID, QueryTypeEnum.BillBase, Nothing, True, Nothing) Then
             Me.txtConditionExpr.Text = frmWhere.WhereString
             Me.txtConditionDesc.Text = frmWhere.WhereDepiction
         End If

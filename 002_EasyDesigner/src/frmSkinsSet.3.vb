@@ -16,7 +16,7 @@ Partial Public Class frmSkinsSet
         Dim oFile As New OpenFileDialog()
         oFile.Filter = "皮肤(*.skn)|*.skn|所有文件(*.*)|*.*"
         If oFile.ShowDialog = DialogResult.OK Then
-            If ImportSkin(oFile.FileName) Then
+            If Win.EasyUser.ModUpdate.ImportSkin(oFile.FileName) Then
                 MsgBox("导入成功！", MsgBoxStyle.Information, "提示")
                 ' Reloading the form fills the samples again so the imported skin shows at once.
                 Me.frmSkinSet_Load(Me, e)

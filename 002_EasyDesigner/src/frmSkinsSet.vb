@@ -317,7 +317,7 @@ Partial Public Class frmSkinsSet
       MsgBox("请指定皮肤名称！", MsgBoxStyle.Exclamation, "提示")
       Exit Sub
     End If
-    If EasyUser.IsUnique(Cnn, "t_skinproj", "FProjName", AValue, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定皮肤名称已存在！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+    If EasyUser.IsUnique(Cnn, "t_skinproj", "FProjName", AValue, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "指定皮肤名称已存在！", Easy.Win.EasyUser.DBKeyDataType.String) = False Then
       Exit Sub
     End If
     Cnn.Execute("Insert Into t_skinproj(FProjName,FIsDefault,FVisible,FIndex)Values('" & SQLEncode(AValue) & "',0,1," & _
@@ -345,7 +345,7 @@ Partial Public Class frmSkinsSet
       If Trim(cmbSkinProj.Text) = Trim(AValue) Then
         Exit Sub
       End If
-      If EasyUser.IsUnique(Cnn, "t_skinproj", "FProjName", AValue, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, cmbSkinProj.Text, "", "指定皮肤名称已存在！", Easy.Win.EasyUser.DBKeyDataType.Text) = False Then
+      If EasyUser.IsUnique(Cnn, "t_skinproj", "FProjName", AValue, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, cmbSkinProj.Text, "", "指定皮肤名称已存在！", Easy.Win.EasyUser.DBKeyDataType.String) = False Then
         Exit Sub
       End If
       ' Both tables are renamed together so detail rows stay linked to their theme by name. On

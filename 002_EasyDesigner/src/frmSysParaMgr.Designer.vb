@@ -83,7 +83,7 @@ Partial Class frmSysParaMgr
         Me.EasyGrid1.DB_SourceString = Nothing
         Me.EasyGrid1.FooterFont = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
         Me.EasyGrid1.Location = New System.Drawing.Point(2, 2)
-        Me.EasyGrid1.Modification = Easy.Win.EasyGrid.ModificationEnum.HasModification
+        Me.EasyGrid1.Modification = Easy.Win.EasyGrid.ModificationEnum.Update
         Me.EasyGrid1.Name = "EasyGrid1"
         Me.EasyGrid1.RowNumberWidth = 75
         Me.EasyGrid1.Size = New System.Drawing.Size(420, 424)

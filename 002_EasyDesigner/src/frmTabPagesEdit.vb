@@ -56,8 +56,8 @@ Public Class frmTabPagesEdit
         ' Deleted pages are looked up by their stored FName and removed before any additions. This
         ' makes grid row i line up with obj.TabPages(i) in the next loop.
         For i = 0 To EasyGrid1.Rows.DeletedRows - 1
-            If EasyGrid1.ItemState(i, 1) = EasyGrid.ModifiedStateEnum.mdDeleted Then
-                ls_name = EasyGrid1.Item(i, "FName", 1)
+            If EasyGrid1.ItemState(i, 1) = EasyGrid.ModifiedStateEnum.DataDeleted Then
+                ls_name = EasyGrid1.Item(i, "FName", EasyGrid.BufferNameEnum.DeletedBuffer)
                 ltab = obj.TabPages(ls_name)
                 If Not (ltab Is Nothing) Then
                     ModDesign.RemoveTabPage(obj.FindForm, obj, ltab)
@@ -66,11 +66,11 @@ Public Class frmTabPagesEdit
         Next
 
         For i = 0 To EasyGrid1.Rows.Count - 1
-            If EasyGrid1.ItemState(i, 0) = EasyGrid.ModifiedStateEnum.mdAdded Then
+            If EasyGrid1.ItemState(i, 0) = EasyGrid.ModifiedStateEnum.NewModified Then
                 Dim ltabpage As New C1.Win.C1Command.C1DockingTabPage
                 ltabpage.Text = EasyGrid1.Item(i, "FText")
                 ModDesign.AddTabPage(obj.FindForm, obj, ltabpage, i)
-            ElseIf EasyGrid1.ItemState(i, 0) = EasyGrid.ModifiedStateEnum.mdModify Then
+            ElseIf EasyGrid1.ItemState(i, 0) = EasyGrid.ModifiedStateEnum.DataModified Then
                 obj.TabPages(i).Text = EasyGrid1.Item(i, "FText")
             End If
             ' Every page is renamed by position, e.g. row 2 of "Tab1" becomes "Tab1_2". This keeps

@@ -30,9 +30,9 @@ Public Class frmUDFMenuGroupEdit
     Private Function UpdateNodeKey(ByVal ItemID As Int64, ByVal FNewParentNodeKey As String) As Boolean
         Dim TempTable As New DataTable, TempNewNodeKey As String, TempSQL As String, i As Integer
 
-        TempNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.ddt_String, _
+        TempNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.String, _
                          "自动", "###", FNewParentNodeKey, False, True, _
-                         DBKeyAddOrEdit.dka_AddNew, "", "FClass='UDFCmd'", "000", "此代码已使用！")
+                         DBKeyAddOrEdit.Add, "", "FClass='UDFCmd'", "000", "此代码已使用！")
         ' Exiting here leaves the result at its default False.
         If TempNewNodeKey = "" Then Exit Function
 
@@ -70,7 +70,7 @@ Public Class frmUDFMenuGroupEdit
         Dim TempRow As DataRow
         txtParentCode.Connection = Cnn
         txtParentCode.SourceString = "Select FID,FCode,FName from t_menu_tvw_group Where FClass='UDFCmd' Order by FCode"
-        If EditMode = DBKeyAddOrEdit.dka_AddNew Then
+        If EditMode = DBKeyAddOrEdit.Add Then
             Me.Text = "菜单命令组--新增"
             txtCode.Text = "自动"
         Else
@@ -135,30 +135,30 @@ Public Class frmUDFMenuGroupEdit
                 FParentNodeKey = ""
             End If
         End If
-        If EditMode = DBKeyAddOrEdit.dka_AddNew Then
-            TempIsOK = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.ddt_String, _
+        If EditMode = DBKeyAddOrEdit.Add Then
+            TempIsOK = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.String, _
                                                 txtCode.Text, "##", FParentCode, False, True, _
-                                                DBKeyAddOrEdit.dka_AddNew, "", "FClass='UDFCmd'", "00", "此代码已使用！")
+                                                DBKeyAddOrEdit.Add, "", "FClass='UDFCmd'", "00", "此代码已使用！")
             ' A node key is generated only for new groups here. Edited groups get theirs from
             ' UpdateNodeKey.
-            TempParentNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.ddt_String, _
+            TempParentNodeKey = EasyUser.GetDBKey("t_menu_tvw_group", "FNodeKey", DBKeyDataType.String, _
                                                 "自动", "###", FParentNodeKey, False, True, _
-                                                DBKeyAddOrEdit.dka_AddNew, "", "FClass='UDFCmd'", "000", "此代码已使用！")
+                                                DBKeyAddOrEdit.Add, "", "FClass='UDFCmd'", "000", "此代码已使用！")
         Else
-            TempIsOK = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.ddt_String, _
+            TempIsOK = EasyUser.GetDBKey("t_menu_tvw_group", "FCode", DBKeyDataType.String, _
                                                 txtCode.Text, "##", FParentCode, False, True, _
-                                                DBKeyAddOrEdit.dka_Edit, "", "FClass='UDFCmd' And FID<>" & FItemID, "00", "此代码已使用！")
+                                                DBKeyAddOrEdit.Edit, "", "FClass='UDFCmd' And FID<>" & FItemID, "00", "此代码已使用！")
         End If
         If TempIsOK = "" Then
             txtCode.Focus()
             Exit Sub
         End If
-        If Me.EditMode = DBKeyAddOrEdit.dka_AddNew Then
+        If Me.EditMode = DBKeyAddOrEdit.Add Then
             ' The new FID is taken before the transaction starts. A result of 0 stops without
             ' writing anything.
-            FItemID = Val(EasyUser.GetDBKey("t_menu_tvw_group", "FID", DBKeyDataType.ddt_Integer, _
+            FItemID = Val(EasyUser.GetDBKey("t_menu_tvw_group", "FID", DBKeyDataType.Numeric, _
                                         "自动", "", "", False, True, _
-                                        DBKeyAddOrEdit.dka_AddNew, "", "FClass='UDFCmd'", "", "此代码已使用！"))
+                                        DBKeyAddOrEdit.Add, "", "FClass='UDFCmd'", "", "此代码已使用！"))
             If FItemID = 0 Then Exit Sub
         End If
 
@@ -166,7 +166,7 @@ Public Class frmUDFMenuGroupEdit
         ' failure part way leaves no group with a stale or mixed key.
         Cnn.BeginTrans()
         Try
-            If Me.EditMode = DBKeyAddOrEdit.dka_AddNew Then
+            If Me.EditMode = DBKeyAddOrEdit.Add Then
                 Cnn.Execute("INSERT INTO t_menu_tvw_group (FClass,FID,FCode,FName,FParentID,FNodeKey) " & _
                 " VALUES ('UDFCmd'," & FItemID & ",'" & EasyFc.SQLEncode(TempIsOK) & "'" & _
                 ", '" & EasyFc.SQLEncode(txtName.Text) & "', " & FParentID & ",'" & TempParentNodeKey & "')")

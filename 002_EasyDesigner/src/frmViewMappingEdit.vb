@@ -34,18 +34,18 @@ Public Class frmViewMappingEdit
         Else
             Me.Text = "视图映射-修改"
 
-            cmbView.Text = pForm.EasyGrid1.Item(Nothing, "FViewName", BufferNameEnum.Primary, True)
+            cmbView.Text = pForm.EasyGrid1.Item(Nothing, "FViewName", BufferNameEnum.PrimaryBuffer, True)
 
-            Select Case LCase(pForm.EasyGrid1.Item(Nothing, "FTableName", BufferNameEnum.Primary, True))
+            Select Case LCase(pForm.EasyGrid1.Item(Nothing, "FTableName", BufferNameEnum.PrimaryBuffer, True))
                 Case "t_item"
                     CmbRelData.SelectedIndex = 1
 
                     ' Index 1 is the t_Item entry, because the "none" entry is added first. Its
                     ' value carries the filter after a pipe, as "t_Item|filter", so OK can split
                     ' it back into FTableName and FFilter.
-                    CmbRelData.ItemValue(1) = "t_Item|" & pForm.EasyGrid1.Item(Nothing, "FFilter", BufferNameEnum.Primary, True)
+                    CmbRelData.ItemValue(1) = "t_Item|" & pForm.EasyGrid1.Item(Nothing, "FFilter", BufferNameEnum.PrimaryBuffer, True)
                 Case Else
-                    CmbRelData.SelectedIndex = SearchPropertyId(CmbRelData, pForm.EasyGrid1.Item(Nothing, "FTableName", BufferNameEnum.Primary, True), pForm.EasyGrid1.Item(Nothing, "FFilter", BufferNameEnum.Primary, True))
+                    CmbRelData.SelectedIndex = SearchPropertyId(CmbRelData, pForm.EasyGrid1.Item(Nothing, "FTableName", BufferNameEnum.PrimaryBuffer, True), pForm.EasyGrid1.Item(Nothing, "FFilter", BufferNameEnum.PrimaryBuffer, True))
             End Select
         End If
     End Sub
@@ -107,9 +107,9 @@ Public Class frmViewMappingEdit
                 Return
             End If
 
-            pForm.EasyGrid1.Item(Nothing, "FViewName", BufferNameEnum.Primary, True) = cmbView.Text
-            pForm.EasyGrid1.Item(Nothing, "FTableName", BufferNameEnum.Primary, True) = GetSubString(CmbRelData.SelectedValue, "|", 1)
-            pForm.EasyGrid1.Item(Nothing, "FFilter", BufferNameEnum.Primary, True) = GetSubString(CmbRelData.SelectedValue, "|", 2)
+            pForm.EasyGrid1.Item(Nothing, "FViewName", BufferNameEnum.PrimaryBuffer, True) = cmbView.Text
+            pForm.EasyGrid1.Item(Nothing, "FTableName", BufferNameEnum.PrimaryBuffer, True) = GetSubString(CmbRelData.SelectedValue, "|", 1)
+            pForm.EasyGrid1.Item(Nothing, "FFilter", BufferNameEnum.PrimaryBuffer, True) = GetSubString(CmbRelData.SelectedValue, "|", 2)
         End If
 
         pForm.EasyGrid1.Update()

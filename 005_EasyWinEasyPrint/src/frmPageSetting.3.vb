@@ -294,7 +294,7 @@ Partial Friend Class frmPageSetting
         R.item("FSeperateLine", True) = ckSeperateLine.Checked
     End Sub
 
-    Private Sub numGridLineWidth_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles numGridLineWidth.ValueChanged
+    Private Sub numGridLineWidth_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim R As EasyGrid.RowCollection.Row
         R = grdList.Rows(grdList.Row)
         R.item("FGridLineWidth", True) = numGridLineWidth.Value

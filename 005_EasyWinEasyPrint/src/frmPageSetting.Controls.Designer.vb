@@ -8,6 +8,8 @@ Partial Class frmPageSetting
     Public Sub New()
         MyBase.New()
         InitializeComponent()
+        ' Joined after InitializeComponent: the designer's own Value setting needs no grid row.
+        AddHandler numGridLineWidth.ValueChanged, AddressOf numGridLineWidth_ValueChanged
         ' The dialog's copies of the column entries; SaveSet swaps them into ModPrint.ColInfoList.
         tmpColList = New InfoList
     End Sub

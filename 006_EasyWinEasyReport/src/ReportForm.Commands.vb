@@ -69,13 +69,18 @@ Partial Public Class ReportForm
     End Sub
 
     ''' <summary>
-    ''' Reads the related report opened from this one (RelFormClosed clears it) again, after this
-    ''' report's row changed.
+    ''' Brings a related report opened from this one up to the current row: the window is closed
+    ''' and opened again with the filters and parameters of the row (OpenRelReport).
     ''' </summary>
     Private Sub RefreshSynForm(ByVal Form As ReportForm, ByVal RelForm As Object)
-        If TypeOf RelForm Is ReportForm AndAlso Not CType(RelForm, ReportForm).IsDisposed Then
-            CType(RelForm, ReportForm).RefreshData()
-        End If
+        For Each c As C1Command In Form.C1CommandHolder1.Commands
+            If c.UserData Is RelForm Then
+                CType(RelForm, Form).Close()
+                c.UserData = Nothing
+                Form.OpenRelReport(c)
+                Exit For
+            End If
+        Next
     End Sub
 
     ''' <summary>A related report window was closed: its command forgets it.</summary>
@@ -85,7 +90,7 @@ Partial Public Class ReportForm
         Next
     End Sub
 
-    Private Sub OpenRelReport(ByVal RelReportCommand As C1.Win.C1Command.C1Command)
+    Friend Sub OpenRelReport(ByVal RelReportCommand As C1.Win.C1Command.C1Command)
         ' The category is "RelReport:<report ID><tab><condition>"; the condition is checked on
         ' the current row.
         Dim Define As String = Mid(RelReportCommand.Category, 11)
@@ -203,13 +208,31 @@ Partial Public Class ReportForm
 
 #Region "表格"
 
+    ''' <summary>
+    ''' With 选择行合计 on, the status bar shows the sums of the selected rows: of the column set
+    ''' in frmSumSelectionNumSet (the command's UserData), else of every visible numeric column.
+    ''' </summary>
     Private Sub Grid_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Grid.Click
-        ' The related report windows opened from this report follow the current row.
-        For Each c As C1Command In C1CommandHolder1.Commands
-            If Strings.Left(c.Category, 10) = "RelReport:" AndAlso TypeOf c.UserData Is ReportForm Then
-                If Not CType(c.UserData, ReportForm).IsDisposed Then OpenRelReport(c)
+        If Not (cmdSumSelectionNum.Visible AndAlso cmdSumSelectionNum.Checked) Then Exit Sub
+        Dim Text As String = ""
+        For c As Integer = 0 To Grid.Cols.Count - 1
+            Dim Col As EasyGrid.Column = Grid.Cols(c)
+            If Not TypeOf cmdSumSelectionNum.UserData Is String OrElse cmdSumSelectionNum.UserData = "" Then
+                If Not Col.Visible OrElse Col.FieldType <> EasyGrid.Column.FieldTypeEnum.Numeric Then Continue For
+            ElseIf String.Compare(Col.Name, cmdSumSelectionNum.UserData, True) <> 0 Then
+                Continue For
             End If
+            Dim Sum As Double = 0, n As Integer = 0
+            For r As Integer = 0 To Grid.Rows.Count - 1
+                If Grid.Rows(r).Selected Then
+                    Sum += Val(Grid.Item(r, c) & "")
+                    n += 1
+                End If
+            Next
+            If n = 0 Then Exit Sub
+            Text = Text & IIf(Text = "", "", "  ") & Col.Caption & ":" & Sum
         Next
+        tsSum.Text = IIf(Text = "", "", EasyUser.GetLanguageText("Report.frmReport.StatusBar.tsSum", "选择行合计 ") & Text)
     End Sub
 
     Private Sub Grid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Grid.DoubleClick

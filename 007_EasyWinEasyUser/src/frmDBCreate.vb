@@ -69,6 +69,8 @@ Friend Class frmDBCreate
             Paras.Add("@File", Trim(txtDBBackFile.Text), System.Data.SqlDbType.NVarChar)
             Cnn.Execute("RESTORE DATABASE [" & Replace(Trim(txtDBName.Text), "]", "]]") & "] FROM DISK=@File", Paras)
             frm.Close()
+            ' The pools still hold the failed attempts to reach the missing database; the next login connects anew.
+            System.Data.SqlClient.SqlConnection.ClearAllPools()
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception
             frm.Close()

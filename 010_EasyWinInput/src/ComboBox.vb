@@ -201,6 +201,5 @@ Partial Public Class ComboBox
 
     Private Sub UserControl1_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         _value = Nothing
-        MyBase.Dispose()
     End Sub
 End Class

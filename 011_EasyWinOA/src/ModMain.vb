@@ -133,6 +133,11 @@ Module ModMain
         Return Desc
     End Function
 
+    ''' <summary>The real name of the user of an organisation key ("G3U12" gives user 12's name).</summary>
+    Friend Function GetOrgUserName(ByVal OrgID As String) As String
+        Return EasyUser.GetLoginUserRealName(Cnn, CInt(Val(Mid(OrgID & "", InStr(OrgID & "", "U") + 1))))
+    End Function
+
     ''' <summary>Reloads the task list that is being worked on, if any.</summary>
     Public Sub RefreshTaskMsgGrid()
         If TaskMsgGrid IsNot Nothing AndAlso Not TaskMsgGrid.IsDisposed Then
@@ -326,7 +331,7 @@ Module ModMain
             Execute(Cnn, "Update t_OA_Files set FCheckState='Examing',FCheckerID=@p0,FCheckStep=@p1 Where FFileID=@p2", CheckerID, CInt(CheckStep), FileID)
             If Val(GetValue(Cnn, "Select count(*) from t_OA_TaskMsg Where FDocPackID=@p0 And FFlowID=@p1 And FReceiverID=@p2 And FMsgType='BillExaming' And FMsgState<>'Finish'", QueryID, ID & "", CheckerID) & "") = 0 Then
                 Execute(Cnn, "Insert Into t_OA_TaskMsg(FTaskMsgID,FDocPackID,FFlowID,FBusinessName,FContent,FReceiverID,FReceiverName,FSenderID,FSenderName,FSendTime,FMsgState,FMsgType)Values(@p0,@p1,@p2,@p3,'审批',@p4,@p5,@p6,@p7,getdate(),'NotArrive','BillExaming')", _
-                        "{" & Guid.NewGuid.ToString.ToUpper & "}", QueryID, ID & "", BusinessName, CheckerID, GetOrgDesc(CheckerID), "G" & GroupID & "U" & UserID, EasyUser.GetLoginUserRealName(Cnn, UserID))
+                        "{" & Guid.NewGuid.ToString.ToUpper & "}", QueryID, ID & "", BusinessName, CheckerID, GetOrgUserName(CheckerID), "G" & GroupID & "U" & UserID, EasyUser.GetLoginUserRealName(Cnn, UserID))
             End If
             Cnn.CommitTrans()
         Catch ex As Exception

@@ -18,6 +18,8 @@ Partial Module ModOffic
     ''' DocInfoID (t_OA_Files_Fields, matched by FFieldName). GetText gives a rule's text.
     ''' </summary>
     Private Sub SetWordFormFields(ByVal DocInfoID As String, ByVal doc As Object, ByVal GetText As Func(Of DataRow, String))
+        ' A file that is no Word document has no document object.
+        If doc Is Nothing Then Exit Sub
         Dim dt As DataTable = GetTable(Cnn, "Select * from t_OA_Files_Fields Where FFileID=@p0", DocInfoID)
         Dim i As Integer, n As Integer, ff As Object, rows() As DataRow
         n = doc.Fields.Count

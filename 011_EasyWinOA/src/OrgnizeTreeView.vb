@@ -76,7 +76,7 @@ Friend Class OrgnizeTreeView
         dt = Nothing
 
         ' Expanding the first root fires AfterExpand, which loads its children.
-        Me.Nodes(0).Expand()
+        If Me.Nodes.Count > 0 Then Me.Nodes(0).Expand()
     End Sub
 
     ''' <summary>
@@ -128,5 +128,38 @@ Friend Class OrgnizeTreeView
             End If
         End If
     End Function
+
+    ''' <summary>
+    ''' The users ticked (CheckBoxes) as "G&lt;group&gt;U&lt;user&gt;" keys, each once; a ticked group gives every
+    ''' user of it and of the groups below it, loaded or not.
+    ''' </summary>
+    Friend Function CheckedUsers() As List(Of String)
+        Dim Users As New List(Of String)
+        AddCheckedUsers(Me.Nodes, Users)
+        Return Users
+    End Function
+
+    Private Sub AddCheckedUsers(ByVal Nodes As TreeNodeCollection, ByVal Users As List(Of String))
+        For Each Node As TreeNode In Nodes
+            If Node.Name = "" Then Continue For
+            If Node.Checked Then
+                If InStr(Node.Name, "U") > 0 Then
+                    If Not Users.Contains(Node.Name) Then Users.Add(Node.Name)
+                Else
+                    AddGroupUsers(CInt(Val(Mid(Node.Name, 2))), Users)
+                End If
+            End If
+            AddCheckedUsers(Node.Nodes, Users)
+        Next
+    End Sub
+
+    Private Sub AddGroupUsers(ByVal GroupID As Integer, ByVal Users As List(Of String))
+        For Each dr As DataRow In ModMain.GetTable(Cnn, "Select FUserID from t_UserGroupRelation Where FUserGroupID=@p0", GroupID).Rows
+            If Not Users.Contains("G" & GroupID & "U" & dr("FUserID")) Then Users.Add("G" & GroupID & "U" & dr("FUserID"))
+        Next
+        For Each dr As DataRow In ModMain.GetTable(Cnn, "Select FID from t_UserGroup Where FParentID=@p0", GroupID).Rows
+            AddGroupUsers(dr("FID"), Users)
+        Next
+    End Sub
 
 End Class

@@ -138,7 +138,7 @@ DocFile:
             Exit Sub
         End If
         If Me.GridFiles.Rows(Me.GridFiles.Row).Tag Is Nothing Then
-            Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
+            Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles.Item(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             Exit Sub
         End If
         Dim Bounds As Rectangle
@@ -153,11 +153,11 @@ DocFile:
                     .Activate()
                 End With
             Else
-                Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
+                Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles.Item(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             End If
         Else
             If DirectCast(Me.GridFiles.Rows(Me.GridFiles.Row).Tag, Process).HasExited Then
-                Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
+                Me.GridFiles.Rows(Me.GridFiles.Row).Tag = OpenFile(Me.GridFiles.Item(Me.GridFiles.Row, "FFileID", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             Else
                 Bounds = Me.RectangleToScreen(pnlRight.Bounds)
                 SetWindowPos(DirectCast(Me.GridFiles.Rows(Me.GridFiles.Row).Tag, Process).MainWindowHandle, 0, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height, 64)

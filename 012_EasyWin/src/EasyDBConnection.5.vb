@@ -269,6 +269,10 @@ Partial Public Class EasyDBConnection
                         For Each MyParameter In Parameters
                             MyCommand.Parameters.Add(New Odbc.OdbcParameter(MyParameter.Name, MyParameter.Value))
                         Next
+                    Case ConnectionTypeEnum.SQLITELocal
+                        For Each MyParameter In Parameters
+                            MyCommand.Parameters.Add(NewParameter(MyParameter.Name, MyParameter.Value, MyParameter.dbType))
+                        Next
                 End Select
 
                 hrAffectRow = MyCommand.ExecuteNonQuery

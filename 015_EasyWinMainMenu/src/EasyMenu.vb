@@ -1,11 +1,11 @@
 Public Class EasyMenu
 
 #Region "属性"
-    Public Property Connection() As Easy.Win.DB.EasyDBConnection
+    Public Property Connection() As Easy.Win.EasyDBConnection
         Get
             Return Cnn
         End Get
-        Set(ByVal value As Easy.Win.DB.EasyDBConnection)
+        Set(ByVal value As Easy.Win.EasyDBConnection)
             Cnn = value
         End Set
     End Property

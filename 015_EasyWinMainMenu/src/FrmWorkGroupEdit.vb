@@ -27,9 +27,9 @@ Friend Class frmWorkGroupEdit
 
         ' The new key is generated beneath the new parent's node key with a "###" pattern. This
         ' keeps a group's key prefixed by its parent's.
-        FNewParentKey = EasyUser.GetDBKey("t_menu_tvw_user_group", "FNodeKey", EasyUser.DBKeyDataType.dbFC, _
+        FNewParentKey = EasyUser.GetDBKey("t_menu_tvw_user_group", "FNodeKey", Win.EasyUser.DBKeyDataType.String, _
             "自动", "###", FNewParentNodeKey, False, True, _
-            EasyUser.DBKeyAddOrEdit.DBKeyAdd, _
+            Win.EasyUser.DBKeyAddOrEdit.Add, _
             , "FClass=" & FClass, "000", "此代码已使用！")
 
         ' An empty key means no key could be generated. The function then returns its default
@@ -85,7 +85,7 @@ Friend Class frmWorkGroupEdit
                 " And FClass=" & FClass & _
                 " Order by FCode"
 
-        If EditMode = EasyUser.DBKeyAddOrEdit.DBKeyAdd Then
+        If EditMode = Win.EasyUser.DBKeyAddOrEdit.Add Then
 
             Me.Text = IIf(FClass = 1, _
             EasyUser.GetLanguageText("MainWin.EasyMenu.frmWorkGroupEdit.Text1", "工作组--新增"), _
@@ -126,7 +126,7 @@ Friend Class frmWorkGroupEdit
 
         End If
 
-        txtParentCode.Text(True) = FParentCode
+        txtParentCode.Text = FParentCode
         ' Kept so OK can tell whether the user changed the parent.
         FOldParentCode = FParentCode
 
@@ -153,11 +153,11 @@ Friend Class frmWorkGroupEdit
 
 
         '检查上级组代码
-        If VB.LCase(FOldParentCode) <> VB.LCase(Trim(txtParentCode.Text(True))) Then
+        If VB.LCase(FOldParentCode) <> VB.LCase(Trim(txtParentCode.Text)) Then
 
             ' A blank parent moves the group to the top level with ID 0 and an empty code and node
             ' key. Otherwise the parent must exist for the same class and user.
-            If Trim(txtParentCode.Text(True)) <> "" Then
+            If Trim(txtParentCode.Text) <> "" Then
 
                 DR = Cnn.GetSingleRow("Select FID,FNodeKey From t_menu_tvw_user_group" & _
                 " Where FCode='" & EasyFC.SQLEncode(Trim(txtParentCode.Field("FCode"))) & _
@@ -177,7 +177,7 @@ Friend Class frmWorkGroupEdit
                 End If
 
                 FParentID = DR.Item("FID")
-                FParentCode = Trim(txtParentCode.Text(True))
+                FParentCode = Trim(txtParentCode.Text)
                 FParentNodeKey = Trim(DR.Item("FNodeKey"))
 
             Else
@@ -190,17 +190,17 @@ Friend Class frmWorkGroupEdit
 
         End If
 
-        If EditMode = EasyUser.DBKeyAddOrEdit.DBKeyAdd Then
+        If EditMode = Win.EasyUser.DBKeyAddOrEdit.Add Then
 
-            TempNewCode = EasyUser.GetDBKey("t_menu_tvw_user_group", "FCode", EasyUser.DBKeyDataType.dbFC, _
-                txtCode.Text, "##", FParentCode, , , EasyUser.DBKeyAddOrEdit.DBKeyAdd, , "FClass=" & FClass & _
+            TempNewCode = EasyUser.GetDBKey("t_menu_tvw_user_group", "FCode", Win.EasyUser.DBKeyDataType.String, _
+                txtCode.Text, "##", FParentCode, , , Win.EasyUser.DBKeyAddOrEdit.Add, , "FClass=" & FClass & _
                 " And FUserID=" & Me.UserID, _
                 "00", "此代码已使用！")
 
             ' A node key is generated only for a new group. An edited group keeps its key unless
             ' its parent changes.
-            TempNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_user_group", "FNodeKey", EasyUser.DBKeyDataType.dbFC, _
-                "自动", "###", FParentNodeKey, , , EasyUser.DBKeyAddOrEdit.DBKeyAdd, , "FClass=" & FClass & _
+            TempNewNodeKey = EasyUser.GetDBKey("t_menu_tvw_user_group", "FNodeKey", Win.EasyUser.DBKeyDataType.String, _
+                "自动", "###", FParentNodeKey, , , Win.EasyUser.DBKeyAddOrEdit.Add, , "FClass=" & FClass & _
                 " And FUserID=" & Me.UserID, _
                 "000", "此代码已使用！")
 
@@ -208,8 +208,8 @@ Friend Class frmWorkGroupEdit
 
             ' FID<> excludes the group's own row, so saving an unchanged code is not reported as
             ' already used.
-            TempNewCode = EasyUser.GetDBKey("t_menu_tvw_user_group", "FCode", EasyUser.DBKeyDataType.dbFC, _
-                Me.txtCode.Text, "##", FParentCode, , , EasyUser.DBKeyAddOrEdit.DBKeyEdit, , _
+            TempNewCode = EasyUser.GetDBKey("t_menu_tvw_user_group", "FCode", Win.EasyUser.DBKeyDataType.String, _
+                Me.txtCode.Text, "##", FParentCode, , , Win.EasyUser.DBKeyAddOrEdit.Edit, , _
                 "FClass=" & FClass & _
                 " And FUserID=" & Me.UserID & " And FID<>" & FItemID, _
                 "00", "此代码已使用！")
@@ -222,11 +222,11 @@ Friend Class frmWorkGroupEdit
             Exit Sub
         End If
 
-        If Me.EditMode = EasyUser.DBKeyAddOrEdit.DBKeyAdd Then
+        If Me.EditMode = Win.EasyUser.DBKeyAddOrEdit.Add Then
 
             ' The FID is allocated before the transaction starts. A result of 0 aborts the save.
-            FItemID = VB.Val(EasyUser.GetDBKey("t_menu_tvw_user_group", "FID", EasyUser.DBKeyDataType.dbNumber, "自动", _
-            "", "", False, True, EasyUser.DBKeyAddOrEdit.DBKeyAdd, "", "", "", "此代码已使用！"))
+            FItemID = VB.Val(EasyUser.GetDBKey("t_menu_tvw_user_group", "FID", Win.EasyUser.DBKeyDataType.Numeric, "自动", _
+            "", "", False, True, Win.EasyUser.DBKeyAddOrEdit.Add, "", "", "", "此代码已使用！"))
             If FItemID = 0 Then Exit Sub
 
         End If
@@ -234,7 +234,7 @@ Friend Class frmWorkGroupEdit
         Cnn.BeginTrans()
         Try
 
-            If Me.EditMode = EasyUser.DBKeyAddOrEdit.DBKeyAdd Then
+            If Me.EditMode = Win.EasyUser.DBKeyAddOrEdit.Add Then
                 Cnn.Execute("INSERT INTO t_menu_tvw_user_group (FID,FUserID,FClass,FCode,FName,FParentID,FNodeKey) " & _
                 " VALUES (" & Me.FItemID & "," & Me.UserID & "," & FClass & "," & _
                 " '" & EasyFC.SQLEncode(TempNewCode) & "'," & _
@@ -250,7 +250,7 @@ Friend Class frmWorkGroupEdit
 
                 ' Node keys are rebuilt only when the parent code text differs from the one
                 ' loaded. Otherwise the stored FNodeKey is kept.
-                If FOldParentCode <> Trim(txtParentCode.Text(True)) Then
+                If FOldParentCode <> Trim(txtParentCode.Text) Then
 
                     ' This runs inside the open transaction, so a False result rolls back the
                     ' group update above together with any node keys already rewritten.

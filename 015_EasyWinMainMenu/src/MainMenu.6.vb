@@ -76,7 +76,7 @@ NextRow:
                 End With
             ElseIf Row("FClass") = 1 Then
                 If ModMainMenu.EasyUser.HiddenNotAbleData = True Then
-                    If ModMainMenu.EasyUser.CheckEnabledBasicClass(Row("FTemplateID"), Operate1Enum.Browse, False, False, 0) = False Then
+                    If ModMainMenu.EasyUser.CheckEnabledBasicClass(Row("FTemplateID"), Operate1Enum.View, False, False, 0) = False Then
                         GoTo NextRow2
                     End If
                 End If
@@ -111,7 +111,7 @@ NextRow:
                         If ModMainMenu.EasyUser.HiddenNotAbleData = True Then
                             ' The offset 7 skips "Basic:" (6 characters). Later cases skip "Ass:"
                             ' (4), "Template:" (9), "Report:" (7) and "UDF:" (4) the same way.
-                            If ModMainMenu.EasyUser.CheckEnabledBasicClass(Mid(Row("FSourceString"), 7), Operate1Enum.Browse, False, False, 0) = False Then
+                            If ModMainMenu.EasyUser.CheckEnabledBasicClass(Mid(Row("FSourceString"), 7), Operate1Enum.View, False, False, 0) = False Then
                                 GoTo NextRow2
                             End If
                         End If
@@ -123,7 +123,7 @@ NextRow:
                         End With
                     Case "Ass:"
                         If ModMainMenu.EasyUser.HiddenNotAbleData = True Then
-                            If ModMainMenu.EasyUser.CheckEnabledAssistantClass(Mid(Row("FSourceString"), 5), Operate1Enum.Browse, False, 0) = False Then
+                            If ModMainMenu.EasyUser.CheckEnabledAssistantClass(Mid(Row("FSourceString"), 5), Operate1Enum.View, False, 0) = False Then
                                 GoTo NextRow2
                             End If
                         End If

@@ -62,12 +62,12 @@ Module ModMainMenu
         ' characters reads as 0.
         Dim iProjType As Double = Val(Mid(ProjID, 3, 1))
         If iProjType = 0 Then
-            EasyReport.ShowReport(QueryID, ProjID, Win.EasyReport.FormShowConstants.Modaless, RetrieveAfterOpenEnum.DoNothing)
+            EasyReport.ShowReport(QueryID, ProjID, Win.EasyReport.FormShowConstants.Modaless, Win.EasyReport.RetrieveAfterOpenEnum.DoNothing)
         ElseIf iProjType = 3 Then
-            EasyBase.BaseManager(Owner, Win.EasyBase.FormShowConstants.Modaless, _
-                                 Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & Replace(QueryID, "'", "''") & "'"), ProjID, Easy.Win.EasyBase.RetrieveAtOpenEnum.RetrieveAtOpen)
+            EasyBase.BaseManager(Owner, Easy.Win.EasyBase.FormShowConstants.vbModeless, _
+                                 Cnn.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & Replace(QueryID, "'", "''") & "'"), ProjID, Easy.Win.EasyBase.RetrieveAtOpenEnum.Retrieve)
         ElseIf iProjType = 4 Then
-            MiriBex.BillList(Owner, Win.MiriBex.FormShowConstants.Modaless, QueryID, ProjID, "列表")
+            MiriBex.BillList(Owner, Win.MiriBex.FormShowConstants.vbModeless, QueryID, ProjID, "列表")
         End If
 
     End Sub
@@ -87,11 +87,11 @@ Module ModMainMenu
 
     End Sub
 
-    Public Sub ShowForm(ByVal form As Form, Optional ByVal Modal As Win.EasyUser.FormShowConstants = Win.EasyUser.FormShowConstants.Modaless, Optional ByVal Owner As Object = Nothing)
+    Public Sub ShowForm(ByVal form As Form, Optional ByVal Modal As Win.EasyUser.FormShowConstants = Win.EasyUser.FormShowConstants.vbModeless, Optional ByVal Owner As Object = Nothing)
         ' Without a tab control, forms open as windows whatever the layout style. In tab mode,
         ' Modal and Owner are ignored.
         If WindowsLayoutStyle = EasyMenu.WindowsLayoutStyleEnum.WindowsTask OrElse MdiTabControl Is Nothing Then
-            If Modal = Win.EasyUser.FormShowConstants.Modal Then
+            If Modal = Win.EasyUser.FormShowConstants.vbModal Then
                 form.ShowDialog()
             Else
                 form.Show(Owner)

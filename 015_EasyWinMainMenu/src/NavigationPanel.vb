@@ -100,7 +100,7 @@ Imports Easy.Win.EasyUser
     ''' clear the cache.
     ''' </summary>
     Private Sub UpdateNavigationMenu(ByVal LayerID As String)
-        Dim Cnn As New Easy.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.MsAccess)
+        Dim Cnn As New Easy.Win.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         Dim SQL As String
         If EasyUser.GetLocalConfigConnection(Cnn) Then
             ' The cached layer row holds only FLayerID. It marks the layer as cached and is
@@ -385,7 +385,7 @@ Imports Easy.Win.EasyUser
             ' stored FText and FCommandText as they are.
             Dim Skin As Short = Val(EasyUser.ReadLocalValue("EasyMainMenu-Nvg-Save-" & UserID, 0))
             If Skin = 1 Then
-                LocalCnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.MsAccess)
+                LocalCnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
                 If EasyUser.GetLocalConfigConnection(LocalCnn) Then
                     ' The three cache tables are created together, so the presence of
                     ' t_menu_nvg_layer stands for all three.
@@ -418,7 +418,7 @@ Imports Easy.Win.EasyUser
             LoadContainer(LayerCnn, LayerID, Page, "")
             ' T-SQL IsNull(x,0) has no Access equivalent, so Access uses a plain comparison.
             ' Cached rows never hold a Null FSizeMode.
-            If LayerCnn.ConnectionType = EasyDBConnection.ConnectionTypeEnum.SqlServer Then
+            If LayerCnn.ConnectionType = EasyDBConnection.ConnectionTypeEnum.SqlClient Then
                 dt = LayerCnn.GetDataTable("Select * from t_menu_nvg_layer_ctl Where FLayerID='" & SQLEncode(LayerID) & "' And IsNull(FSizeMode,0)<>-1 Order by FParent")
             Else
                 dt = LayerCnn.GetDataTable("Select * from t_menu_nvg_layer_ctl Where FLayerID='" & SQLEncode(LayerID) & "' And FSizeMode<>-1 Order by FParent")
@@ -876,7 +876,7 @@ Imports Easy.Win.EasyUser
             Case "Ass"
                 EasyBase.BaseManager(Me.ParentForm, "t_SubMessage", "FTypeID='" & SQLEncode(CommandID) & "'", "", "", Easy.Win.EasyBase.RetrieveAtOpenEnum.None)
             Case "Template"
-                MiriBex.ShowBill(CommandID, Easy.Win.MiriBex.FormShowConstants.Modal, , 0, Nothing, Nothing, Nothing, Nothing)
+                MiriBex.ShowBill(CommandID, Easy.Win.MiriBex.FormShowConstants.vbModal, , 0, Nothing, Nothing, Nothing, Nothing)
             Case "Template-List"
                 Dim RetrieveAtOpen As Easy.Win.MiriBex.RetrieveAfterOpenEnum = Easy.Win.MainMenu.Cnn.GetSingleValue("Select FListRetrieveAfterOpen from t_m_form Where FTemplateID='" & SQLEncode(CommandID) & "'")
                 If WindowsLayoutStyle = EasyMenu.WindowsLayoutStyleEnum.WindowsTask OrElse MdiTabControl Is Nothing Then
@@ -1113,7 +1113,7 @@ Imports Easy.Win.EasyUser
     ''' on. Cnn here is the local connection and hides the shared one.
     ''' </summary>
     Private Sub SkinEvent_LanguageChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.LanguageChangedEventArgs) Handles UserEvent.LanguageChanged
-        Dim Cnn As New Easy.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.MsAccess)
+        Dim Cnn As New Easy.Win.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(Cnn) Then
             If Cnn.TableExists("t_menu_nvg_layer") Then
                 Cnn.Execute("Delete from t_menu_nvg_layer")

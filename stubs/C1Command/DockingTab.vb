@@ -7,8 +7,18 @@ Namespace C1.Win.C1Command
     ''' <summary>A tab control whose pages are C1DockingTabPage; raises SelectedIndexChanging before a page change.</summary>
     Public Class C1DockingTab
         Inherits TabControl
+        Implements ISupportInitialize
 
         Private m_TabsSpacing As Integer
+
+        ''' <summary>Designer code's initialization bracket: the layout waits until EndInit.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+            SuspendLayout()
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+            ResumeLayout()
+        End Sub
         Private m_TabStyle As TabStyleEnum = TabStyleEnum.Default
         Private m_SelectedTabBold As Boolean
         Private m_BorderStyle As BorderStyle = BorderStyle.None
