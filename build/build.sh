@@ -11,14 +11,14 @@ STRICT=(
   stubs/*/*.vbproj
   009_EasyWin/src/EasyWin.vbproj
   007_EasyWinEasyUser/src/EasyWinEasyUser.vbproj
-  tests/Tests.vbproj
-)
-# Projects that do not compile yet: only their error counts are printed.
-PENDING=(
   011_EasyWinOA/src/EasyWinOA.vbproj
   015_EasyWinMainMenu/src/EasyWinMainMenu.vbproj
   001_part/src/part.vbproj
   002_EasyDesigner/src/EasyDesigner.vbproj
+  tests/Tests.vbproj
+)
+# Projects that do not compile yet: only their error counts are printed.
+PENDING=(
 )
 
 failed=0

@@ -1677,6 +1677,15 @@ CREATE TABLE t_view_mapping (
     FViewScript nvarchar(max)
 )
 GO
+-- ---------------------------------------------------------------- bills (MiriBex) additions
+-- Columns the bill window reads from a grid's row (ModDW.LoadTemplate) and the designer writes there.
+ALTER TABLE t_m_ctl_grid ADD FrozenCols int, FRowNumberCaption nvarchar(255), FFooterText nvarchar(max), FFooterMerging nvarchar(255)
+GO
+-- ---------------------------------------------------------------- reports and filters (EasyReport, EasyWhere) additions
+-- The report settings the report window reads from its t_r_main row (ReportForm.frmReport_Load); the designer's new
+-- report row leaves them at these defaults.
+ALTER TABLE t_r_main ADD FAllowDragColumn bit DEFAULT 1, FAllowLeverGroup bit DEFAULT 0, FAllowSetGrid bit DEFAULT 1, FAllowSetGridColCaption bit DEFAULT 1, FAllowSetGridColFooter bit DEFAULT 1, FAllowSetGridColFormat bit DEFAULT 1, FAllowSort bit DEFAULT 1, FChartLoad int DEFAULT 0, FDefCollapseLevel int DEFAULT 0, FFilterBasicAttachFilter nvarchar(max), FFilterBasicGroupTableAlias nvarchar(255), FFilterBasicTableAlias nvarchar(255), FFilterDescDefault nvarchar(max), FFilterParaDescFormat nvarchar(255), FFilterQueryIDAsAppendFilter bit DEFAULT 0, FGridFilterRow int DEFAULT 1, FHideZero bit DEFAULT 1, FLeverGroupReport bit DEFAULT 0, FMerging bit DEFAULT 0, FMergingColsName nvarchar(255), FRetrieveAtOpen int DEFAULT 0, FSelectionMode int DEFAULT 0, FShowFooter bit DEFAULT 1, FShowRowNumber bit DEFAULT 1, FSubtotalTexts nvarchar(255)
+GO
 -- ---------------------------------------------------------------- the rights filter
 -- 1 when the user may: a member of the super-user group (2), or his ID is in the list's users (before ';'), or one
 -- of his groups or its parent group is in the list's groups (after ';'); else 0. As EasyUser's CheckEnabled.

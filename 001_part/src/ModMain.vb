@@ -722,6 +722,7 @@ Module ModMain
                 If EasyUser.CheckIsAdministrator Then
                     Dim fmP As New frmSysInitialize
                     fmP.ShowDialog()
+                    fmP.Dispose()
                     fmP = Nothing
                 End If
             Case "MatInitMgr"
@@ -756,6 +757,7 @@ Module ModMain
                 If EasyUser.CheckEnabledBillCommand("CheckBill", "cmdNew", False, strReason) Then
                     Dim fmPoint As New frmSavePointStock
                     fmPoint.ShowDialog()
+                    fmPoint.Dispose()
                     fmPoint = Nothing
                 Else
                     MsgBox("对不起，您没有盘点单的录入权限，所以不能下发库存数据！", MsgBoxStyle.Exclamation, "提示")

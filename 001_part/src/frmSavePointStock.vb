@@ -25,7 +25,7 @@ Public Class frmSavePointStock
         intStorageID = Me.cmbStorage.SelectedValue
         Using comm As SqlClient.SqlCommand = CreateCommand("Select count(*) from Materiel_Stock_Check Where FStorageID=@p0 And FDate=@p1", intStorageID, dtmDate)
             If comm.ExecuteScalar() > 0 Then
-                If MsgBox("【" & Me.cmbStorage.Text & "】" & Format(dtmDate, "yyyy-MM-dd") & "的库存数据已经下发，是否重新下发？", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "提示") = MsgBoxResult.No Then Exit Sub
+                If MsgBox("已有【" & Me.cmbStorage.Text & "】" & Format(dtmDate, "yyyy-MM-dd") & "的帐面库存数据，是否重新下发？", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "提示") = MsgBoxResult.No Then Exit Sub
             End If
         End Using
         Cnn.BeginTrans()

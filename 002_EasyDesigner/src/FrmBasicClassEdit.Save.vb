@@ -194,6 +194,8 @@ Partial Public Class FrmBasicClassEdit
     ''' </summary>
     Private Sub AlterClassTable(ByVal TableName As String)
         Dim Stored As DataTable = Cnn.GetDataTable("Select FSQLColumnName,FDataType,FSize,FAllowNull from t_ItemPropDesc Where FItemClassID='" & Easy.Win.EasyFC.SQLEncode(OldItemClassID) & "'")
+        ' The table's present columns, read from its schema.
+        Dim Existing As DataColumnCollection = Cnn.GetDataTable("Select * from [" & TableName & "] Where 1<>1").Columns
         Dim Kept As New List(Of String)
         For i As Integer = 0 To GridFields.Rows.Count - 1
             Dim Column As String = Trim(ModReportData.CellText(GridFields.Item(i, "FSQLColumnName")))
@@ -201,7 +203,7 @@ Partial Public Class FrmBasicClassEdit
             Kept.Add(LCase(Column))
             Dim Old() As DataRow = Stored.Select("FSQLColumnName='" & Replace(Column, "'", "''") & "'")
             If Old.Length = 0 Then
-                If Not Cnn.FieldExists(TableName, Column) Then Cnn.Execute("Alter Table [" & TableName & "] Add " & ColumnSQL(i))
+                If Not Existing.Contains(Column) Then Cnn.Execute("Alter Table [" & TableName & "] Add " & ColumnSQL(i))
             ElseIf ModReportData.CellText(Old(0)("FDataType")) <> ModReportData.CellText(GridFields.Item(i, "FDataType")) _
                 OrElse ModReportData.CellText(Old(0)("FSize")) <> ModReportData.CellText(GridFields.Item(i, "FSize")) _
                 OrElse ModReportData.CellBool(Old(0)("FAllowNull")) <> ModReportData.CellBool(GridFields.Item(i, "FAllowNull")) Then
@@ -212,14 +214,14 @@ Partial Public Class FrmBasicClassEdit
         Next
         For Each Row As DataRow In Stored.Rows
             Dim Column As String = Trim(ModReportData.CellText(Row("FSQLColumnName")))
-            If Not Kept.Contains(LCase(Column)) AndAlso Cnn.FieldExists(TableName, Column) Then
+            If Not Kept.Contains(LCase(Column)) AndAlso Existing.Contains(Column) Then
                 Cnn.Execute("Alter Table [" & TableName & "] Drop Column [" & Column & "]")
             End If
         Next
         Dim NeedViewers As Boolean = (DataStyle = 1 OrElse RecordViewProtect = 2)
-        If NeedViewers And Not Cnn.FieldExists(TableName, "FViewableUsers") Then
+        If NeedViewers And Not Existing.Contains("FViewableUsers") Then
             Cnn.Execute("Alter Table [" & TableName & "] Add FViewableUsers varchar(255) Null")
-        ElseIf Not NeedViewers And Cnn.FieldExists(TableName, "FViewableUsers") Then
+        ElseIf Not NeedViewers And Existing.Contains("FViewableUsers") Then
             Cnn.Execute("Alter Table [" & TableName & "] Drop Column FViewableUsers")
         End If
     End Sub

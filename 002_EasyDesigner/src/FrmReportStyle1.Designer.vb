@@ -22,8 +22,8 @@ Partial Public Class FrmReportStyle1
     Friend WithEvents cmdImportSysQuery As C1.Win.C1Command.C1Command
 
     ''' <summary>The related-reports and command windows, made when first opened; SaveReport writes them.</summary>
-    Friend frmRelReportsMgr As frmRelationReportsMgr
-    Friend frmCommandMgr As frmReportCommandMgr
+    Public frmRelReportsMgr As frmRelationReportsMgr
+    Public frmCommandMgr As frmReportCommandMgr
 
     Public Sub New()
         InitializeComponent()
@@ -200,6 +200,21 @@ Partial Public Class FrmReportStyle1
         " Union All Select 't_SubMessage',FName,2,FTypeID from t_SubMesType" & _
         " Union All Select FUpdateTableName,FTemplateName,3,FTemplateID from t_m_form Where FClass=0" & _
         " Union All Select FSQLTableName,FSQLTableName,4,'' from t_CustomTable"
+
+    ''' <summary>Saves the report in one transaction (the main window's Save); False with a message when it fails.</summary>
+    Public Function Save() As Boolean
+        MainWin.stbState.Text = "正在保存报表..."
+        Cnn.BeginTrans()
+        Try
+            ModReportData.SaveReport(Me, Cnn)
+            Cnn.CommitTrans()
+            Save = True
+        Catch ex As Exception
+            Cnn.RollbackTrans()
+            MsgBox("保存报表出错，信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
+        End Try
+        MainWin.stbState.Text = "就绪"
+    End Function
 
     Private Sub cmdCopyID_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdCopyID.Click
         Clipboard.SetDataObject(ReportID)

@@ -14,11 +14,11 @@ Public Class FrmReportStyle2
     Private m_Edited As Boolean
 
     ''' <summary>Windows made when first opened; SaveReport writes their grids.</summary>
-    Friend frmRelReportsMgr As frmRelationReportsMgr
-    Friend frmCommandMgr As frmReportCommandMgr
-    Friend DataColumnSet As FrmReportSPColSet
+    Public frmRelReportsMgr As frmRelationReportsMgr
+    Public frmCommandMgr As frmReportCommandMgr
+    Public DataColumnSet As FrmReportSPColSet
 
-    Friend WithEvents cmbSpList As Easy.Win.Input.EasyComboBox
+    Public WithEvents cmbSpList As Easy.Win.Input.EasyComboBox
     Friend WithEvents GridField As Easy.Win.EasyGrid
     Friend WithEvents C1MainMenu1 As C1.Win.C1Command.C1MainMenu
     Friend WithEvents C1CommandHolder1 As C1.Win.C1Command.C1CommandHolder
@@ -142,7 +142,7 @@ Public Class FrmReportStyle2
     End Sub
 
     ''' <summary>Saves in one transaction; False (with a message) when it fails.</summary>
-    Friend Function Save() As Boolean
+    Public Function Save() As Boolean
         ModMain.MainWin.stbState.Text = "正在保存报表..."
         ModMain.Cnn.BeginTrans()
         Try
@@ -233,9 +233,9 @@ End Class
 Public Class FrmReportSPColSet
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents EasyGrid1 As Easy.Win.EasyGrid
-    Friend ReportID As String
-    Friend pForm As Object
+    Public WithEvents EasyGrid1 As Easy.Win.EasyGrid
+    Public ReportID As String
+    Public pForm As Object
     Private Loaded As Boolean
 
     Public Sub New()

@@ -15,8 +15,8 @@ Public Class FrmReportStyle3
     Private m_Edited As Boolean
 
     ''' <summary>Windows made when first opened; SaveReport writes their grids.</summary>
-    Friend frmRelReportsMgr As frmRelationReportsMgr
-    Friend frmCommandMgr As frmReportCommandMgr
+    Public frmRelReportsMgr As frmRelationReportsMgr
+    Public frmCommandMgr As frmReportCommandMgr
 
     Friend WithEvents txtSourceString As System.Windows.Forms.TextBox
     Friend WithEvents GridField As Easy.Win.EasyGrid
@@ -210,7 +210,7 @@ Public Class FrmReportStyle3
     End Sub
 
     ''' <summary>Saves in one transaction; False (with a message) when it fails.</summary>
-    Friend Function Save() As Boolean
+    Public Function Save() As Boolean
         ModMain.MainWin.stbState.Text = "正在保存报表..."
         ModMain.Cnn.BeginTrans()
         Try

@@ -229,10 +229,10 @@ Partial Module ModDesign
         For Each o As Object In objs
             If ToFront Then
                 o.BringToFront()
-                o.Tag.BringToFront()
             Else
                 o.SendToBack()
             End If
+            If TypeOf o.Tag Is Selector Then o.Tag.PlaceBehindObject()
         Next
         Form.Edited = True
     End Sub

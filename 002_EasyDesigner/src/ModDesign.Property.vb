@@ -35,6 +35,8 @@ Partial Module ModDesign
                 Else
                     Value = GetPropertyValue(Obj, Prop, Found)
                     If Not Found Then Continue For
+                    ' Only plain values are edited in a cell, not objects such as a grid's columns.
+                    If Value IsNot Nothing AndAlso Not IsCellValue(Value) Then Continue For
                     PropType = PropertyTypeOf(Obj, Prop)
                 End If
                 If PropEnum = "" AndAlso PropType IsNot Nothing Then PropEnum = EnumForType(PropType)
@@ -52,6 +54,12 @@ Partial Module ModDesign
         End If
         Grid.Redraw = True
     End Sub
+
+    Private Function IsCellValue(ByVal Value As Object) As Boolean
+        Dim t As Type = Value.GetType
+        Return t.IsPrimitive OrElse t.IsEnum OrElse TypeOf Value Is String OrElse TypeOf Value Is Decimal OrElse TypeOf Value Is Date OrElse _
+            TypeOf Value Is Color OrElse TypeOf Value Is Font OrElse TypeOf Value Is Image OrElse TypeOf Value Is Byte()
+    End Function
 
     Public Function PropertyTypeOf(ByVal Obj As Object, ByVal PropPath As String) As Type
         Dim Parts() As String = Split(PropPath, ".")
@@ -89,6 +97,7 @@ Partial Module ModDesign
     End Function
 
     Public Function ColorText(ByVal c As Color) As String
+        If c.IsEmpty Then Return ""
         If c.IsNamedColor Then Return c.Name
         Return c.R & "," & c.G & "," & c.B & IIf(c.A < 255, "," & c.A, "")
     End Function
@@ -105,6 +114,7 @@ Partial Module ModDesign
         End If
         If t Is GetType(Font) Then Return FontConv.ConvertFromString(Text)
         If t Is GetType(Color) Then
+            If Trim(Text) = "" Then Return Color.Empty
             Dim p() As String = Split(Text, ",")
             If p.Length >= 3 AndAlso IsNumeric(p(0)) Then
                 Return Color.FromArgb(IIf(p.Length > 3, Val(p(3)), 255), Val(p(0)), Val(p(1)), Val(p(2)))

@@ -41,6 +41,9 @@ Partial Module ModDesign
             If Not Row.Table.Columns.Contains(Col) Then Continue For
             Dim Found As Boolean
             Dim v As Object = GetPropertyValue(Obj, Prop, Found)
+            ' An unset fore colour (Empty, "the default") is stored as the default text colour: the
+            ' bill window reads the column with Color.FromArgb, where 0 would be transparent.
+            If Found AndAlso TypeOf v Is Color AndAlso CType(v, Color).IsEmpty AndAlso Col.EndsWith("ForeColor") Then v = SystemColors.ControlText
             If Found Then Row(Col) = ToColumnValue(v, Row.Table.Columns(Col).DataType)
         Next
     End Sub
@@ -107,7 +110,8 @@ Partial Module ModDesign
         If PropType.IsInstanceOfType(Value) AndAlso Not PropType Is GetType(Object) Then Return Value
         If PropType Is GetType(Object) Then Return Value
         If PropType Is GetType(Font) Then Return FontConv.ConvertFromString(CStr(Value))
-        If PropType Is GetType(Color) Then Return Color.FromArgb(CInt(Val(Value)))
+        ' 0 (transparent black) is what an unset colour was stored as: it reads back as unset.
+        If PropType Is GetType(Color) Then Return IIf(CInt(Val(Value)) = 0, Color.Empty, Color.FromArgb(CInt(Val(Value))))
         If PropType.IsEnum Then Return [Enum].ToObject(PropType, CInt(Val(Value)))
         If PropType Is GetType(Boolean) Then
             If TypeOf Value Is String Then Return Val(Value) <> 0 OrElse LCase(Value) = "true"
@@ -167,14 +171,18 @@ Partial Module ModDesign
 
     ''' <summary>
     ''' A copy of Row in the layout of Schema: the columns both have are copied, the others are
-    ''' empty. Nothing gives an empty row.
+    ''' empty. Nothing gives an empty row. A value the column's type cannot hold (a text stored in
+    ''' a number column) stays empty.
     ''' </summary>
     Public Function CopyRow(ByVal Row As DataRow, ByVal Schema As DataTable) As DataRow
         Dim NewRow As DataRow = NewEmptyRow(Schema)
         If Row IsNot Nothing Then
             For Each c As DataColumn In Schema.Columns
                 If Row.Table.Columns.Contains(c.ColumnName) AndAlso Not IsDBNull(Row(c.ColumnName)) Then
-                    NewRow(c) = Row(c.ColumnName)
+                    Try
+                        NewRow(c) = Row(c.ColumnName)
+                    Catch ex As ArgumentException
+                    End Try
                 End If
             Next
         End If

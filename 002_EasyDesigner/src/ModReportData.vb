@@ -337,19 +337,24 @@ Module ModReportData
         frm.SystemID = CInt(EasyFC.IsNull(Row("FSystemID"), 0, "", False))
         frm.DataLocked = DataLocked
         Dim Source As String = CStr(EasyFC.IsNull(Row("FSourceString"), "", "", False))
+        ' The controls are Friend, which late binding does not reach, so each style is set up
+        ' through its own type.
         Select Case True
             Case TypeOf frm Is FrmReportStyle1
-                ' The designer's grids read and write through the main connection.
-                For Each Grid As EasyGrid In New EasyGrid() {frm.GridTable, frm.GridRelation, frm.GridField, frm.GridParas}
-                    Grid.Connection = Cnn
-                Next
-                ' The SQL text is built from the definition unless it was written by hand.
-                frm.txtSQL.Text = Source
-                frm.cmdAutoBuildSQL.Checked = (Trim(Source) = "" OrElse Trim(Source) = BuildReportSQL(Cnn, ReportID))
+                With DirectCast(frm, FrmReportStyle1)
+                    ' The designer's grids read and write through the main connection.
+                    For Each Grid As EasyGrid In New EasyGrid() {.GridTable, .GridRelation, .GridField, .GridParas}
+                        Grid.Connection = Cnn
+                    Next
+                    ' The SQL text is built from the definition unless it was written by hand.
+                    Dim Built As String = BuildReportSQL(Cnn, ReportID)
+                    .cmdAutoBuildSQL.Checked = (Trim(Source) = "" OrElse Trim(Source) = Built)
+                    .txtSQL.Text = IIf(Trim(Source) = "", Built, Source)
+                End With
             Case TypeOf frm Is FrmReportStyle2
-                frm.cmbSpList.Text = Source
+                DirectCast(frm, FrmReportStyle2).cmbSpList.Text = Source
             Case TypeOf frm Is FrmReportStyle3
-                frm.txtSourceString.Text = Source
+                DirectCast(frm, FrmReportStyle3).txtSourceString.Text = Source
         End Select
         frm.MdiParent = MainWin
         frm.Show()
@@ -428,14 +433,20 @@ Module ModReportData
         Select Case True
             Case TypeOf DesignerForm Is FrmReportStyle1
                 With DirectCast(DesignerForm, FrmReportStyle1)
-                    Paras.Add("@S", .txtSQL.Text, SqlDbType.NVarChar)
-                    Paras.Add("@ID", ReportID, SqlDbType.NVarChar)
-                    Cnn.Execute("Update t_r_main Set FSourceString=@S Where FReportID=@ID", Paras)
                     SaveGrid(.GridTable, Cnn, "FQueryType=0 And FQueryID=@P0", ReportID)
                     SaveGrid(.GridRelation, Cnn, "FQueryType=0 And FQueryID=@P0", ReportID)
                     SaveGrid(.GridField, Cnn, "FQueryType=0 And FQueryID=@P0", ReportID)
                     SaveParaHead(Cnn, ReportID, 0, DesignerForm.ReportName, .GridParas.Rows.Count > 0)
                     SaveGrid(.GridParas, Cnn, "FQueryType=0 And FQueryID=@P0", ReportID)
+                    ' A SQL text built from the definition is built again from the rows just
+                    ' written, so the report runs the definition as saved.
+                    If Cnn Is ModMain.Cnn AndAlso .cmdAutoBuildSQL.Checked Then
+                        .txtSQL.Text = BuildReportSQL(Cnn, ReportID)
+                        .SQLDefineEdited = False
+                    End If
+                    Paras.Add("@S", .txtSQL.Text, SqlDbType.NVarChar)
+                    Paras.Add("@ID", ReportID, SqlDbType.NVarChar)
+                    Cnn.Execute("Update t_r_main Set FSourceString=@S Where FReportID=@ID", Paras)
                 End With
             Case TypeOf DesignerForm Is FrmReportStyle2
                 With DirectCast(DesignerForm, FrmReportStyle2)
@@ -476,7 +487,9 @@ Module ModReportData
         Paras.Add("@ID", QueryID, SqlDbType.NVarChar)
         Paras.Add("@Type", QueryType, SqlDbType.Int)
         Paras.Add("@Name", QueryName, SqlDbType.NVarChar)
-        Cnn.Execute("Insert into t_r_sql_para(FQueryID,FQueryType,FQueryName,FParentID,FIndex) Values(@ID,@Type,@Name,0,0)", Paras)
+        ' A report's own head is in no group of the parameter tables (FParentID -1), so the root
+        ' tree does not list it beside them.
+        Cnn.Execute("Insert into t_r_sql_para(FQueryID,FQueryType,FQueryName,FParentID,FIndex) Values(@ID,@Type,@Name,-1,0)", Paras)
     End Sub
 
     ''' <summary>

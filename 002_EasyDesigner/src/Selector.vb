@@ -90,7 +90,19 @@ Public Class Selector
 
     Protected Overrides Sub OnParentChanged(ByVal e As EventArgs)
         MyBase.OnParentChanged(e)
-        If Me.Parent IsNot Nothing Then Me.BringToFront()
+        PlaceBehindObject()
+    End Sub
+
+    ''' <summary>
+    ''' The frame lies right behind its object, so that where the ring is not cut out (Mono keeps
+    ''' child controls rectangular) the object stays visible and takes the mouse itself.
+    ''' </summary>
+    Friend Sub PlaceBehindObject()
+        If Me.Parent Is Nothing OrElse m_BindingObject Is Nothing OrElse Not TypeOf m_BindingObject Is Control Then Exit Sub
+        Dim Obj As Control = m_BindingObject
+        If Obj.Parent IsNot Me.Parent Then Exit Sub
+        Dim ObjIndex As Integer = Parent.Controls.GetChildIndex(Obj)
+        Parent.Controls.SetChildIndex(Me, IIf(Parent.Controls.GetChildIndex(Me) < ObjIndex, ObjIndex, ObjIndex + 1))
     End Sub
 
     ''' <summary>

@@ -137,7 +137,7 @@ Partial Class frmBillProperty
         For i As Integer = 0 To Names.Length - 1
             Grid.Cols(i).Name = Names(i)
         Next
-        Grid.Cols(0).Width = 12
+        Grid.Cols(0).Visible = False
         Grid.Cols(1).Width = 110
         Grid.Cols(1).AllowEditing = False
         Grid.Cols(2).Visible = False

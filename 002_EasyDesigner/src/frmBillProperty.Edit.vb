@@ -120,7 +120,9 @@ Partial Public Class frmBillProperty
             ModDesign.FillPropertyGrid(PropGrid, obj, PageDefs, AddressOf GetPageValue)
         Else
             ' "@" rows the object does not stand for (GetSpecialValue gives Nothing) are left out.
-            ModDesign.FillPropertyGrid(PropGrid, obj, ObjectDefs, Function(Name As String) GetSpecialValue(obj, Name))
+            ' A grid's ColumnInfo is its column list in text form, written by the columns, not a value to edit.
+            Dim Defs As String = IIf(TypeOf obj Is Easy.Win.EasyGrid, Replace(ObjectDefs, "数据|下拉列|ColumnInfo|Button:Text|" & vbLf, ""), ObjectDefs)
+            ModDesign.FillPropertyGrid(PropGrid, obj, Defs, Function(Name As String) GetSpecialValue(obj, Name))
         End If
     End Sub
 

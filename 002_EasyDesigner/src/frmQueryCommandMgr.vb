@@ -6,11 +6,11 @@
 Public Class frmQueryCommandMgr
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents Grid As Easy.Win.EasyGrid
+    Public WithEvents Grid As Easy.Win.EasyGrid
     ''' <summary>The query whose commands are edited; save-as switches it.</summary>
-    Friend QueryID As String
+    Public QueryID As String
     ''' <summary>The query designer, marked edited when a row changes.</summary>
-    Friend pForm As Object
+    Public pForm As Object
     Private Loaded As Boolean
 
     Public Sub New()

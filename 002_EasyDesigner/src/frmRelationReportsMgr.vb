@@ -6,12 +6,12 @@
 Public Class frmRelationReportsMgr
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents EasyGrid1 As Easy.Win.EasyGrid
+    Public WithEvents EasyGrid1 As Easy.Win.EasyGrid
     Friend WithEvents cmbRelReport As Easy.Win.Input.EasyComboBox
     ''' <summary>The report whose related reports are edited; save-as switches it.</summary>
-    Friend ReportID As String
+    Public ReportID As String
     ''' <summary>The report designer, marked edited when a row changes.</summary>
-    Friend pForm As Object
+    Public pForm As Object
     Private Loaded As Boolean
 
     Public Sub New()

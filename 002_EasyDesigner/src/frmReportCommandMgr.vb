@@ -6,11 +6,11 @@
 Public Class frmReportCommandMgr
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents Grid As Easy.Win.EasyGrid
+    Public WithEvents Grid As Easy.Win.EasyGrid
     ''' <summary>The report whose commands are edited; save-as switches it.</summary>
-    Friend ReportID As String
+    Public ReportID As String
     ''' <summary>The report designer, marked edited when a row changes.</summary>
-    Friend pForm As Object
+    Public pForm As Object
     Private Loaded As Boolean
 
     Public Sub New()

@@ -122,17 +122,24 @@ Public Class frmReportEdit
     ''' <summary>The grids of the open designer and of its open windows that carry the report's code.</summary>
     Private Function DesignerGrids() As List(Of Easy.Win.EasyGrid)
         Dim Grids As New List(Of Easy.Win.EasyGrid)
+        ' Friend controls are out of reach of late binding, so each style is read through its type.
         Select Case True
             Case TypeOf frmDesigner Is FrmReportStyle1
-                Grids.AddRange(New Easy.Win.EasyGrid() {frmDesigner.GridTable, frmDesigner.GridRelation, frmDesigner.GridField, frmDesigner.GridParas})
+                With DirectCast(frmDesigner, FrmReportStyle1)
+                    Grids.AddRange(New Easy.Win.EasyGrid() {.GridTable, .GridRelation, .GridField, .GridParas})
+                End With
             Case TypeOf frmDesigner Is FrmReportStyle2
-                Grids.Add(frmDesigner.GridField)
-                If frmDesigner.DataColumnSet IsNot Nothing Then Grids.Add(frmDesigner.DataColumnSet.EasyGrid1)
+                With DirectCast(frmDesigner, FrmReportStyle2)
+                    Grids.Add(.GridField)
+                    If .DataColumnSet IsNot Nothing Then Grids.Add(.DataColumnSet.EasyGrid1)
+                End With
             Case TypeOf frmDesigner Is FrmReportStyle3
-                Grids.AddRange(New Easy.Win.EasyGrid() {frmDesigner.GridField, frmDesigner.GridCol, frmDesigner.GridRow, frmDesigner.GridCell})
+                With DirectCast(frmDesigner, FrmReportStyle3)
+                    Grids.AddRange(New Easy.Win.EasyGrid() {.GridField, .GridCol, .GridRow, .GridCell})
+                End With
         End Select
-        If frmDesigner.frmRelReportsMgr IsNot Nothing Then Grids.Add(frmDesigner.frmRelReportsMgr.EasyGrid1)
-        If frmDesigner.frmCommandMgr IsNot Nothing Then Grids.Add(frmDesigner.frmCommandMgr.Grid)
+        If frmDesigner.frmRelReportsMgr IsNot Nothing Then Grids.Add(DirectCast(frmDesigner.frmRelReportsMgr, frmRelationReportsMgr).EasyGrid1)
+        If frmDesigner.frmCommandMgr IsNot Nothing Then Grids.Add(DirectCast(frmDesigner.frmCommandMgr, frmReportCommandMgr).Grid)
         Return Grids
     End Function
 

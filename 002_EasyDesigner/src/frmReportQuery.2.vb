@@ -19,7 +19,7 @@ Partial Public Class frmReportQuery
     ''' </summary>
     Public DataLocked As Boolean
 
-    Friend frmCommandMgr As frmQueryCommandMgr
+    Public frmCommandMgr As frmQueryCommandMgr
 
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
     Friend WithEvents GridField As Easy.Win.EasyGrid

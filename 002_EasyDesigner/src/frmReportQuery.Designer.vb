@@ -208,7 +208,7 @@ Partial Public Class frmReportQuery
     End Sub
 
     ''' <summary>Saves in one transaction; False (with a message) when it fails.</summary>
-    Friend Function Save() As Boolean
+    Public Function Save() As Boolean
         MainWin.stbState.Text = "正在保存查询..."
         Cnn.BeginTrans()
         Try

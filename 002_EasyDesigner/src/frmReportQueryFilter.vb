@@ -121,7 +121,7 @@ Public Class frmReportQueryFilter
     End Sub
 
     ''' <summary>Saves in one transaction; False (with a message) when it fails.</summary>
-    Friend Function Save() As Boolean
+    Public Function Save() As Boolean
         ModMain.MainWin.stbState.Text = "正在保存查询条件..."
         ModMain.Cnn.BeginTrans()
         Try

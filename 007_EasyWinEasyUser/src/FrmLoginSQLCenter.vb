@@ -487,7 +487,7 @@ Friend Class FrmLoginSQLCenter
             Exit Sub
         End If
         Dim tCnn As New EasyDBConnection
-        If OpenCnn(tCnn, Trim(TxtDBServer.Text), Trim(TxtDBUser.Text), Trim(TxtDBPWD.Text), CType(IIf(rdoCnnectType1.Checked, 0, 1), SQLConnectType), dt_DB.Rows(Me.CmbDB.SelectedIndex).Item("FDBName")) = False Then
+        If OpenCnn(tCnn, Trim(TxtDBServer.Text), Trim(TxtDBUser.Text), Trim(TxtDBPWD.Text), CType(IIf(rdoCnnectType1.Checked, 0, 1), SQLConnectType), dt_DB.Rows(Me.CmbDB.SelectedIndex).Item(IIf(dt_DB.Columns.Count > 1, "FDBName", "name"))) = False Then
             tCnn = Nothing
             Exit Sub
         End If

@@ -542,7 +542,7 @@ Module ModMain
     '数据库服务器名称，本机时为计算机名
     Public Function GetDBServerName(ByVal DBCenter As Boolean) As String
         Dim Name As String = IIf(DBCenter, m_DBServer, m_AccountDBServer)
-        If IsDBServer(Name) Then Return Environment.MachineName
+        If IsDBServer(Name) Then Return Environment.MachineName & Mid(Name & "", Len(Split(Split(Name & "", ",")(0), "\")(0)) + 1)
         Return Name
     End Function
 #End Region

@@ -78,7 +78,7 @@ Module ModSys
         If UserID = 0 Then UserID = m_LoginUserID
         If CheckIsAdministrator(Cnn, UserID, False) Then Return True
         For Each ID As Integer In EntrustingUsers(Cnn, UserID)
-            If IDIsInList(PowerString, ID, 1) OrElse GroupIdIsInList(PowerString, ID, Cnn) Then Return True
+            If IDIsInList(PowerString, ID, 1) OrElse GroupIdIsInList(PowerString, ID, Cnn) OrElse (ID <> UserID AndAlso CheckIsAdministrator(Cnn, ID, False)) Then Return True
         Next
         Return False
     End Function
@@ -122,7 +122,7 @@ Module ModSys
             Case Operate1Enum.UnCheck : Field = "FUnCheckableUsers"
             Case Else : Field = "FViewableUsers"
         End Select
-        Return CheckRow(Cnn, UserID, Prompt, NoRight, "Select IsNull(" & Field & ",'') from t_ItemClass Where FItemClassID=@p0", ItemClassID)
+        Return CheckRow(Cnn, UserID, Prompt, NoRight, "Select IsNull(" & Field & ",'') from t_ItemClass Where FItemClassID=@p0 And FProtect=1", ItemClassID)
     End Function
 
     Public Function CheckEnabledBasicField(ByVal Cnn As EasyDBConnection, ByVal ItemClassID As String, ByVal FieldName As String, ByVal Operate As Operate2Enum, ByVal Prompt As Boolean, ByVal UserID As Integer) As Boolean
@@ -150,12 +150,12 @@ Module ModSys
             Case Operate1Enum.LogicDelete : Field = "FLogicDelableUsers"
             Case Else : Field = "FViewableUsers"
         End Select
-        Return CheckRow(Cnn, UserID, Prompt, NoRight, "Select IsNull(" & Field & ",'') from t_SubMesType Where FTypeID=@p0", TypeID)
+        Return CheckRow(Cnn, UserID, Prompt, NoRight, "Select IsNull(" & Field & ",'') from t_SubMesType Where FTypeID=@p0 And FProtect=1", TypeID)
     End Function
 
     '单据
     Public Function CheckEnabledBillView(ByVal Cnn As EasyDBConnection, ByVal TemplateID As String, ByVal Prompt As Boolean, ByVal UserID As Integer) As Boolean
-        Return CheckRow(Cnn, UserID, Prompt, NoRight, "Select IsNull(FViewableUsers,'') from t_m_form Where FTemplateID=@p0", TemplateID)
+        Return CheckRow(Cnn, UserID, Prompt, NoRight, "Select IsNull(FViewableUsers,'') from t_m_form Where FTemplateID=@p0 And FProtect=1", TemplateID)
     End Function
 
     Public Function CheckEnabledBillCommand(ByVal Cnn As EasyDBConnection, ByVal TemplateID As String, ByVal CommandName As String, ByVal Prompt As Boolean, ByRef ReturnPromptMessage As String, ByVal UserID As Integer) As Boolean
@@ -193,7 +193,7 @@ Module ModSys
 
     '报表
     Public Function CheckEnabledReport(ByVal Cnn As EasyDBConnection, ByVal ReportID As String, ByVal Prompt As Boolean, ByVal UserID As Integer) As Boolean
-        Return CheckRow(Cnn, UserID, Prompt, NoRight, "Select IsNull(FViewableUsers,'') from t_r_main Where FReportID=@p0", ReportID)
+        Return CheckRow(Cnn, UserID, Prompt, NoRight, "Select IsNull(FViewableUsers,'') from t_r_main Where FReportID=@p0 And FProtect=1", ReportID)
     End Function
 
     '自定义的独立功能

@@ -3,7 +3,7 @@ Imports Easy.Win.FC
 Imports Easy.Win.DB
 Imports System.IO
 
-Module ModUpdate
+Public Module ModUpdate
 
     Sub UpdateModeSet()
         If Not ModMain.m_Cnn Is Nothing Then
@@ -1083,7 +1083,7 @@ Cnt_0:
 
 #Region "更新皮肤"
     Sub UpdateSkin()
-        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
+        Dim c As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If GetLocalConfigConnection(c) Then
             If c.TableExists("t_skindetail") Then
                 c.Execute("Delete from t_skindetail")

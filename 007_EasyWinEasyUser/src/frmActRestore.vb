@@ -1,6 +1,11 @@
 Public Class frmActRestore
     Friend pForm As frmActMgr
 
+    Public Sub New()
+        MyBase.New()
+        InitializeComponent()
+    End Sub
+
     Private Sub frmDBProperty_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetFormLanguage("User.frmActRestore", LanguageName, Me)
         SetSkin(Me, ModSkin.Skin)
@@ -161,6 +166,7 @@ Public Class frmActRestore
             frm.Close()
             frm = Nothing
             MsgBox(GetLanguageText("User.frmActRestore.StringFolder.Prompt14", "数据还原失败！") & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, GetLanguageText("MsgBoxTitle", "提示"))
+            Exit Sub
         End Try
 
         If chkNewReg.Checked Then

@@ -45,7 +45,7 @@ Friend Class frmCodeFormatSet
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
-        Grid.EndEdit()
+        Grid.EndEdit() : Me.BindingContext(Table).EndCurrentEdit()
         For Each Row As DataRow In Table.Rows
             If Row.RowState <> DataRowState.Modified Then Continue For
             If IsNullValue(Row("FMaxKey")) <> "" AndAlso Not ModDB.CodeIsFormated(IsNullValue(Row("FMaxKey")), IsNullValue(Row("FFormat"))) Then

@@ -158,6 +158,8 @@ Public Class EasyComboBox
         Me.Controls.Add(m_Button)
         Me.Controls.Add(m_ModalButton)
         SetEditor(m_TextBox)
+        ' A new combo has three columns (value, filter and display field), which its callers name.
+        For i As Integer = 1 To 3 : m_Cols.Add() : Next
     End Sub
 
 #Region "属性"

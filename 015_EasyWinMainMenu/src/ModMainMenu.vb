@@ -19,7 +19,7 @@ Module ModMainMenu
     Public UserID As Integer
 
     Public IEventHandler As New EventHandler
-    Private dpi As Integer = CType(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics").GetValue("AppliedDPI"), Integer)
+    Private dpi As Integer = CType(Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics")?.GetValue("AppliedDPI"), Integer)
     ''' <summary>
     ''' Screen scale relative to 96 DPI, never below 1; for example an AppliedDPI of 144 gives 1.5,
     ''' and 96 or less gives 1.

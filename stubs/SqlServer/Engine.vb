@@ -163,7 +163,7 @@ Namespace SqlServerStandIn
                 Return New SqlError("Cannot insert the value NULL into column '" & p.Last() & "', table '" & p(0) & "'; column does not allow nulls. INSERT fails.", 515, 16)
             End If
             If msg.StartsWith("table ") AndAlso msg.EndsWith(" already exists") Then
-                Return New SqlError("There is already an object named '" & msg.Substring(6, msg.Length - 21).Trim(""""c) & "' in the database.", 2714, 16)
+                Return New SqlError("There is already an object named '" & msg.Substring(6, msg.Length - 21).Trim(""""c, "`"c) & "' in the database.", 2714, 16)
             End If
             If msg.Contains("syntax error") Then Return New SqlError("Incorrect syntax: " & msg, 102, 15)
             If msg.StartsWith("ambiguous column name: ") Then Return New SqlError("Ambiguous column name '" & msg.Substring(23) & "'.", 209, 16)

@@ -119,8 +119,9 @@ Namespace SqlServerStandIn
                         End If
                     End While
                     t.Kind = TK.Str : t.Text = sb.ToString()
-                ElseIf c = "["c OrElse c = """"c Then
-                    Dim close = If(c = "["c, "]"c, """"c)
+                ElseIf c = "["c OrElse c = """"c OrElse c = "`"c Then
+                    ' back-quotes: the names the stand-in gives SQLite (Parser.Q) and reads back from its table definitions
+                    Dim close = If(c = "["c, "]"c, c)
                     Dim sb As New StringBuilder
                     i += 1
                     While True

@@ -180,8 +180,10 @@ Namespace SqlServerStandIn
             End Get
         End Property
 
+        ' Identifiers go to SQLite in back-quotes: a double-quoted name of a column that doesn't exist would be
+        ' taken as a string literal instead of failing as SQL Server does.
         Public Shared Function Q(ByVal name As String) As String
-            Return """" & name.Replace("""", """""") & """"
+            Return "`" & name.Replace("`", "``") & "`"
         End Function
 
         Public Shared Function Lit(ByVal s As String) As String
@@ -470,7 +472,8 @@ Namespace SqlServerStandIn
             End If
             If Op("(") Then
                 [Next]()
-                Dim a = If(AcceptKw("MAX"), "-1", [Next]().Text)
+                ' "(-1)" is max as a stored definition writes it back
+                Dim a = If(AcceptKw("MAX"), "-1", If(AcceptOp("-"), "-" & [Next]().Text, [Next]().Text))
                 If AcceptOp(",") Then a &= "," & [Next]().Text
                 ExpectOp(")")
                 n &= "(" & a & ")"
