@@ -4,11 +4,12 @@ Imports System.Windows.Forms
 ' Answers the modal forms a job opens, as a user would: a WinForms timer looks at the form opened last and hands
 ' it to the step registered for its class name, with the number of times it was handed before (a form that stays
 ' open after an answer, e.g. a login form after a refused password, is handed again a second later); message
-' boxes are recorded and closed.
+' boxes are recorded and closed (or, where Answer gives a button for the text, answered with it).
 Public Class FormDriver
     Implements IDisposable
 
     Public ReadOnly Messages As New List(Of String)
+    Public Answer As Func(Of String, DialogResult)
     Private ReadOnly m_Steps As New Dictionary(Of String, Action(Of Form, Integer))
     Private ReadOnly m_Tries As New Dictionary(Of Form, Integer)
     Private ReadOnly m_Last As New Dictionary(Of Form, Date)
@@ -37,8 +38,10 @@ Public Class FormDriver
         Dim box = open.FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
         If box IsNot Nothing Then
             Dim fi = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-            Messages.Add(If(fi IsNot Nothing, CStr(fi.GetValue(box)), box.Text))
-            box.Close()
+            Dim text = If(fi IsNot Nothing, CStr(fi.GetValue(box)), box.Text)
+            Messages.Add(text)
+            Dim r = If(Answer IsNot Nothing, Answer(text), DialogResult.None)
+            If r <> DialogResult.None Then box.DialogResult = r Else box.Close()
             Return
         End If
         Dim f = open.LastOrDefault()

@@ -572,7 +572,7 @@ CREATE TABLE t_m_ctl_button (
 )
 GO
 CREATE TABLE t_m_ctl_grid (
-    FActiveColBeginNew bit,
+    FActiveColBeginNew nvarchar(255),
     FAllowEdit bit,
     FAllowEmpty bit,
     FAllowUpdate int,
@@ -819,7 +819,7 @@ CREATE TABLE t_m_def_gridcol (
 )
 GO
 CREATE TABLE t_m_form (
-    FActiveEditorBeginNew bit,
+    FActiveEditorBeginNew nvarchar(255),
     FBackColor int,
     FClass int,
     FClosedChkLevel int,
@@ -842,7 +842,7 @@ CREATE TABLE t_m_form (
     FModiDate datetime,
     FModification int,
     FMultiData int,
-    FPageDirection int,
+    FPageDirection nvarchar(50),
     FPageHeight int,
     FPageName nvarchar(255),
     FPageWidth int,
@@ -1188,39 +1188,39 @@ GO
 CREATE TABLE t_pnt_ctl_base (
     FClass int,
     FFormatID nvarchar(50),
-    FParentID int
+    FParentID nvarchar(50)
 )
 GO
 CREATE TABLE t_pnt_ctl_grid (
     FClass int,
     FFormatID nvarchar(50),
     FGridID int,
-    FParentID int,
+    FParentID nvarchar(50),
     FPrintRows bit
 )
 GO
 CREATE TABLE t_pnt_ctl_gridcol (
     FClass int,
     FFormatID nvarchar(50),
-    FParentID int
+    FParentID nvarchar(50)
 )
 GO
 CREATE TABLE t_pnt_ctl_image (
     FClass int,
     FFormatID nvarchar(50),
-    FParentID int
+    FParentID nvarchar(50)
 )
 GO
 CREATE TABLE t_pnt_ctl_label (
     FClass int,
     FFormatID nvarchar(50),
-    FParentID int
+    FParentID nvarchar(50)
 )
 GO
 CREATE TABLE t_pnt_ctl_line (
     FClass int,
     FFormatID nvarchar(50),
-    FParentID int
+    FParentID nvarchar(50)
 )
 GO
 CREATE TABLE t_pnt_form (
@@ -1236,7 +1236,7 @@ CREATE TABLE t_pnt_form (
     FMarginRight nvarchar(255),
     FMarginTop int,
     FPageCount int,
-    FPageDirection int,
+    FPageDirection nvarchar(50),
     FPageFooterAlign int,
     FPageFooterFont nvarchar(255),
     FPageFooterText nvarchar(max),
@@ -1246,7 +1246,7 @@ CREATE TABLE t_pnt_form (
     FPageHeight int,
     FPageName nvarchar(255),
     FPageWidth int,
-    FParentID int,
+    FParentID nvarchar(50),
     FUserSourceString nvarchar(max),
     FVisible bit,
     FXmlDetailTableName nvarchar(255),
@@ -1677,14 +1677,41 @@ CREATE TABLE t_view_mapping (
     FViewScript nvarchar(max)
 )
 GO
--- ---------------------------------------------------------------- bills (MiriBex) additions
--- Columns the bill window reads from a grid's row (ModDW.LoadTemplate) and the designer writes there.
-ALTER TABLE t_m_ctl_grid ADD FrozenCols int, FRowNumberCaption nvarchar(255), FFooterText nvarchar(max), FFooterMerging nvarchar(255)
-GO
 -- ---------------------------------------------------------------- reports and filters (EasyReport, EasyWhere) additions
 -- The report settings the report window reads from its t_r_main row (ReportForm.frmReport_Load); the designer's new
 -- report row leaves them at these defaults.
 ALTER TABLE t_r_main ADD FAllowDragColumn bit DEFAULT 1, FAllowLeverGroup bit DEFAULT 0, FAllowSetGrid bit DEFAULT 1, FAllowSetGridColCaption bit DEFAULT 1, FAllowSetGridColFooter bit DEFAULT 1, FAllowSetGridColFormat bit DEFAULT 1, FAllowSort bit DEFAULT 1, FChartLoad int DEFAULT 0, FDefCollapseLevel int DEFAULT 0, FFilterBasicAttachFilter nvarchar(max), FFilterBasicGroupTableAlias nvarchar(255), FFilterBasicTableAlias nvarchar(255), FFilterDescDefault nvarchar(max), FFilterParaDescFormat nvarchar(255), FFilterQueryIDAsAppendFilter bit DEFAULT 0, FGridFilterRow int DEFAULT 1, FHideZero bit DEFAULT 1, FLeverGroupReport bit DEFAULT 0, FMerging bit DEFAULT 0, FMergingColsName nvarchar(255), FRetrieveAtOpen int DEFAULT 0, FSelectionMode int DEFAULT 0, FShowFooter bit DEFAULT 1, FShowRowNumber bit DEFAULT 1, FSubtotalTexts nvarchar(255)
+GO
+-- The description format of a parameter table is read as text (EasyWhere.SetInitParameter, ParasFilter, the parameter
+-- dialog); a report's head row the designer adds leaves it empty.
+ALTER TABLE t_r_sql_para ADD CONSTRAINT DF_t_r_sql_para_FParaDescFormat DEFAULT '' FOR FParaDescFormat
+GO
+-- The rows a designed print format's grid is padded to (EasyPrint RenderReport): a count.
+ALTER TABLE t_pnt_ctl_grid ALTER COLUMN FPrintRows int
+GO
+-- ---------------------------------------------------------------- bills (MiriBex) additions
+-- The frozen columns, row-number caption and footer of a bill's grid, which the bill window reads from the grid's
+-- row (ModDW.LoadTemplate) and the designer writes there (ModBillDesign.SaveTemplate).
+ALTER TABLE t_m_ctl_grid ADD FrozenCols int, FRowNumberCaption nvarchar(255), FFooterText nvarchar(max), FFooterMerging nvarchar(255)
+GO
+-- ---------------------------------------------------------------- designer (EasyDesigner) additions
+-- The container of a bill template's tab, group, panel and split controls (ModBillDesign.LoadContainers and
+-- SaveTemplate; the bill window's ModDW reads it the same way): "" for the page, else the container's name.
+ALTER TABLE t_m_ctl_tabControl ADD FParent nvarchar(255)
+GO
+-- The objects of a print format as the print designer writes them (ModPrintDesign.SaveTemplate) and the bill
+-- window's print layout reads them (ModDW.LoadPrintTemplate): place, font, text and binding of each object.
+ALTER TABLE t_pnt_ctl_label ADD FName nvarchar(255), FParent nvarchar(255), FTop int, FLeft int, FWidth int, FHeight int, FFont nvarchar(255), FForeColor int, FBackColor int, FVisible int, FVisibleExpress nvarchar(max), FPrint bit, FText nvarchar(max), FTextAlign int, FBorderStyle int
+GO
+ALTER TABLE t_pnt_ctl_base ADD FName nvarchar(255), FParent nvarchar(255), FCtlClass nvarchar(50), FTop int, FLeft int, FWidth int, FHeight int, FFont nvarchar(255), FForeColor int, FBackColor int, FVisible int, FVisibleExpress nvarchar(max), FPrint bit, FMultiLine bit, FLabelText nvarchar(255), FShowLabel bit, FLabelFont nvarchar(255), FLabelForeColor int, FLabelAlign int, FFormat nvarchar(255), FDataType int, FExpression nvarchar(max), FFieldName nvarchar(255), FBorderStyle int, FTextAlign int, FColumnInfo nvarchar(max)
+GO
+ALTER TABLE t_pnt_ctl_image ADD FName nvarchar(255), FParent nvarchar(255), FTop int, FLeft int, FWidth int, FHeight int, FFont nvarchar(255), FForeColor int, FVisible int, FVisibleExpress nvarchar(max), FPrint bit, FFieldName nvarchar(255), FStoreType int, FServerStorePath nvarchar(255), FSizeMode int, FImage image, FBorderStyle int
+GO
+ALTER TABLE t_pnt_ctl_line ADD FName nvarchar(255), FParent nvarchar(255), FTop int, FLeft int, FWidth int, FHeight int, FFont nvarchar(255), FForeColor int, FVisible int, FVisibleExpress nvarchar(max), FPrint bit, FLineStyle int, FBorderWidth int, FBorderColor int, FDashStyle int, FBorderStyle int
+GO
+ALTER TABLE t_pnt_ctl_grid ADD FName nvarchar(255), FParent nvarchar(255), FTop int, FLeft int, FWidth int, FHeight int, FFont nvarchar(255), FForeColor int, FVisible int, FVisibleExpress nvarchar(max), FPrint bit, FUpdateTableName nvarchar(255), FSourceString nvarchar(max), FShowRowNumber bit, FShowFooter bit, FBorderStyle int
+GO
+ALTER TABLE t_pnt_ctl_gridcol ADD FGridID int, FIndex int, FFieldName nvarchar(255), FName nvarchar(255), FCaption nvarchar(255), FWidth int, FVisible int, FDataType int, FFormat nvarchar(255), FExpression nvarchar(max), FTextAlign int, FFooter1 nvarchar(255), FFooter2 nvarchar(255), FHideZero bit, FBackColor int, FForeColor int
 GO
 -- ---------------------------------------------------------------- the rights filter
 -- 1 when the user may: a member of the super-user group (2), or his ID is in the list's users (before ';'), or one
@@ -1799,7 +1826,8 @@ CREATE TABLE Materiel_Stock_Check (
     CONSTRAINT PK_Materiel_Stock_Check PRIMARY KEY (FStorageID,FMaterielID,FDate)
 )
 GO
--- Bills the program's own code writes or reads (the others come with their templates).
+-- Bills the program's own code writes or reads (the others come with their templates); FCheck, FChecker1 and
+-- FCheckDate1 are what the bill window's approval writes (MiriBex ModCheck).
 CREATE TABLE Bill_StorageCheck_Base (
     FBillID int NOT NULL,
     FBillNo nvarchar(50),
@@ -1809,7 +1837,10 @@ CREATE TABLE Bill_StorageCheck_Base (
     FMaker nvarchar(50),
     FMakeDate datetime,
     FDisabled bit DEFAULT 0,
+    FCheck int DEFAULT 0,
     FCheck1 int DEFAULT 0,
+    FChecker1 nvarchar(50),
+    FCheckDate1 datetime,
     FLossBillID int DEFAULT 0,
     CONSTRAINT PK_Bill_StorageCheck_Base PRIMARY KEY (FBillID)
 )
@@ -1821,7 +1852,10 @@ CREATE TABLE Bill_StorageCheckInput_Base (
     FDate datetime,
     FStorageID int,
     FDisabled bit DEFAULT 0,
+    FCheck int DEFAULT 0,
     FCheck1 int DEFAULT 0,
+    FChecker1 nvarchar(50),
+    FCheckDate1 datetime,
     CONSTRAINT PK_Bill_StorageCheckInput_Base PRIMARY KEY (FBillID)
 )
 GO
@@ -1843,6 +1877,7 @@ CREATE TABLE Bill_Loss_Base (
     FMaker nvarchar(50),
     FMakeDate datetime,
     FDisabled bit DEFAULT 0,
+    FCheck int DEFAULT 0,
     FCheck1 int DEFAULT 0,
     FChecker1 nvarchar(50),
     FCheckDate1 datetime,

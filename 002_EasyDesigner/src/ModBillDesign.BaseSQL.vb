@@ -6,8 +6,8 @@ Partial Module ModBillDesign
     ''' <summary>
     ''' Builds the drop-down sources of the template's combo boxes and the template's own data query
     ''' (Form.SourceString): the bound fields of its update table, the shown fields read through a
-    ''' related field's source table, and the key condition "=@" (FBillID for bills, FID for basic
-    ''' data). Like BuildGridSQL it returns True when everything checks out or the designer chose to
+    ''' related field's source table, checked with the key (FBillID for bills, FID for basic data).
+    ''' Like BuildGridSQL it returns True when everything checks out or the designer chose to
     ''' ignore a reported problem, False otherwise.
     ''' </summary>
     Public Function BuildBaseSQL(ByVal Form As frmBillDesigner) As Boolean
@@ -80,8 +80,9 @@ Partial Module ModBillDesign
             SQL = SQL & RelAlias & "." & Trim(Obj.DB_SrcField) & " As " & Trim(Obj.DB_FieldName) & ","
         Next
         If SQL = "Select " Then SQL = "Select " & UpdateTable & ".*,"
-        SQL = Strings.Left(SQL, Len(SQL) - 1) & SQL2 & " Where " & UpdateTable & "." & KeyField & "=@"
-        If Not Cnn.ValiditySQL(Strings.Left(SQL, Len(SQL) - 1) & "0") Then
+        ' The bill window adds its own key condition (ModDW ReadData), so the query ends with its joins.
+        SQL = Strings.Left(SQL, Len(SQL) - 1) & SQL2
+        If Not Cnn.ValiditySQL(SQL & " Where " & UpdateTable & "." & KeyField & "=0") Then
             If MsgBox("单据数据源定义错误：" & Cnn.ErrDescription & "是否忽略？", MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, "提示") = vbYes Then Return True
             Exit Function
         End If

@@ -44,7 +44,8 @@ Partial Module ModDesign
             ' An unset fore colour (Empty, "the default") is stored as the default text colour: the
             ' bill window reads the column with Color.FromArgb, where 0 would be transparent.
             If Found AndAlso TypeOf v Is Color AndAlso CType(v, Color).IsEmpty AndAlso Col.EndsWith("ForeColor") Then v = SystemColors.ControlText
-            If Found Then Row(Col) = ToColumnValue(v, Row.Table.Columns(Col).DataType)
+            ' A property left Nothing is stored as the column's empty value, which the runtime's readers take.
+            If Found Then Row(Col) = IIf(v Is Nothing, EmptyValue(Row.Table.Columns(Col).DataType), ToColumnValue(v, Row.Table.Columns(Col).DataType))
         Next
     End Sub
 

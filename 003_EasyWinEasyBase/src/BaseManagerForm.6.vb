@@ -186,7 +186,7 @@ Partial Public Class BaseManagerForm
             SetEditMenu()
             ' Disabled rows keep red text while highlighted. The check is skipped when the grid
             ' has no FDisabled column.
-            If Grid.Cols.IndexOf("FDisabled") >= 0 Then
+            If Grid.Cols.IndexOf("FDisabled", False) >= 0 Then
                 If Grid.Item(e.NewRow, "FDisabled") = 1 Then
                     Grid.Styles.Highlight.ForeColor = Color.Red
                 Else

@@ -93,6 +93,8 @@ Partial Module ModDW
                         Dim KeyCol As Integer = G.Cols.IndexOf(dw.DBPrimaryKey, False)
                         Dim OrderCol As Integer = G.Cols.IndexOf("FOrder", False)
                         For r As Integer = 0 To G.Rows.Count - 1
+                            ' A new row nothing was entered in is no line of the record.
+                            If G.ItemState(r, EasyGrid.BufferNameEnum.PrimaryBuffer) = EasyGrid.ModifiedStateEnum.NewNotModified Then Continue For
                             If KeyCol >= 0 AndAlso Val(G.Item(r, KeyCol, EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "") <> Val(DataID & "") Then
                                 G.Item(r, KeyCol, EasyGrid.BufferNameEnum.PrimaryBuffer, True) = DataID
                             End If

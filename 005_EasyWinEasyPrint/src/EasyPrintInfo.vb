@@ -479,7 +479,7 @@ Public Class EasyExcel
         ' Releasing runs from the inner object to the outer one: sheet, then workbook, then
         ' application. This lets the Excel process exit once all references are gone.
         If Not m_Sheet Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_Sheet)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_Sheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_Sheet)
             m_Sheet = Nothing
         End If
 
@@ -488,14 +488,14 @@ Public Class EasyExcel
             ' Template changes are never saved here.
             m_App.DisplayAlerts = False
             If Not IsWorkbookClosed Then m_Book.Close()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_Book)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_Book) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_Book)
             m_Book = Nothing
             m_App.DisplayAlerts = True
         End If
 
         If Not m_App Is Nothing Then
             m_App.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_App)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_App) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_App)
             m_App = Nothing
             ' Forces collection of any remaining runtime callable wrappers that still hold
             ' Excel references.

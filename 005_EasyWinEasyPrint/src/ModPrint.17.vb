@@ -299,8 +299,8 @@ Partial Module ModPrint
         End Try
 DoNext:
         ' Releasing the COM references lets the Excel process end once the export is done.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkSheet)
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
+        If System.Runtime.InteropServices.Marshal.IsComObject(xlWorkSheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(xlWorkSheet)
+        If System.Runtime.InteropServices.Marshal.IsComObject(xlApp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
         xlApp = Nothing
         dlg.Dispose()
         dlg = Nothing

@@ -314,7 +314,7 @@ Partial Friend Class frmPageSetting
 
         ' Selecting the first entry first leaves a selection in place even when the saved source
         ' name is not in the new list.
-        cmbPaperSrc.SelectedIndex = 0
+        If cmbPaperSrc.Items.Count > 0 Then cmbPaperSrc.SelectedIndex = 0
         cmbPaperSrc.Text = PageSettings.PaperSource.SourceName
 
         cmbPapers.Items.Clear()

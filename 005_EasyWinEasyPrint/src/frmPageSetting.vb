@@ -398,7 +398,8 @@ Partial Friend Class frmPageSetting
         ' Paper source and size are matched by list position. Both combos must be filled in the
         ' same order as the chosen printer's collections, and both need a selection, because an
         ' index of -1 has no entry.
-        PageSettings.PaperSource = PrintSettings.PaperSources(Me.cmbPaperSrc.SelectedIndex)
+        ' A printer that reports no paper source (a PDF printer) leaves the list empty.
+        If Me.cmbPaperSrc.SelectedIndex >= 0 Then PageSettings.PaperSource = PrintSettings.PaperSources(Me.cmbPaperSrc.SelectedIndex)
         PageSettings.PaperSize = PrintSettings.PaperSizes(Me.cmbPapers.SelectedIndex)
         If Me.RadioButton2.Checked Then
             PageSettings.Landscape = True

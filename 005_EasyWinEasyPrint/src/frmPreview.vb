@@ -428,6 +428,8 @@ Friend Class frmPreview
         Dim GI As GridInfo
         Dim HB() As HeaderBoundStru
         Dim ColInfo As GridColInfo
+        ' A report preview (XML format) has no grid settings.
+        If ModPrint.GridInfoList Is Nothing Then Exit Sub
         For i = 0 To ModPrint.GridInfoList.Count - 1
             GI = CType(ModPrint.GridInfoList.Item(i).tag, GridInfo)
             HB = GI.HeaderBound

@@ -150,7 +150,7 @@ Module ModReport
             dt.Dispose()
         End If
         For Each c As DataColumn In Data.Columns
-            If Grid.Cols.IndexOf(c.ColumnName, True) >= 0 Then Continue For
+            If Grid.Cols.IndexOf(c.ColumnName, False) >= 0 Then Continue For
             Dim col As EasyGrid.Column = Grid.Cols.Add()
             col.Name = c.ColumnName
             col.FieldName = c.ColumnName

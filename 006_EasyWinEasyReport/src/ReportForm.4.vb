@@ -426,7 +426,7 @@ Partial Public Class ReportForm
             Me.Text = EasyUser.GetLanguageText("Report.frmReport", "报表") & "-" & IIf(temptext = "", drMain("FReportName"), temptext)
         End If
         Dim reporttext As String = EasyFC.IsNull(drMain("FReportTitle"), "", "", False)
-        ReportTitle = EasyFC.GetSubString(drMain("FReportTitle"), vbTab, 1)
+        ReportTitle = EasyFC.GetSubString(reporttext, vbTab, 1)
         If ReportTitle = "" Then
             ' In the default language temptext is never assigned and stays Nothing, which VB
             ' compares equal to "", so the report name is used.

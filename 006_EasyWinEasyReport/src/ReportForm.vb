@@ -162,6 +162,11 @@ Partial Public Class ReportForm
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If
+        ' The login and filter-scheme handlers are detached, so a later login does not refresh a closed report.
+        If disposing Then
+            UserEvent = Nothing
+            WhereEvent = Nothing
+        End If
         ' The base form must be disposed on both the explicit path and the finalizer path, so that
         ' its window handle and child controls are released.
         MyBase.Dispose(disposing)

@@ -60,7 +60,7 @@ Friend Class frmUserEntrustEdit
             ' The employee name is added in brackets only when there is one, as "FUserName
             ' [FEmpName]".
             strUserName = cmbUser.Field("FUserName") & _
-            IIf(cmbUser.Field("FEmpName") <> "", " [" & cmbUser.Field("FEmpName") & "]", "")
+            IIf(IsNullValue(cmbUser.Field("FEmpName")) <> "", " [" & cmbUser.Field("FEmpName") & "]", "")
         End If
 
         If Grid Is Nothing Then

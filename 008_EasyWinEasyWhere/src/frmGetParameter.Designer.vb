@@ -11,6 +11,10 @@ Partial Class FrmGetParameter
 
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
 #Region "Windows 窗体设计器生成的代码 "
 
     '注意: 以下过程是 Windows 窗体设计器所必需的

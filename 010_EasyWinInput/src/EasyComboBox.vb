@@ -677,6 +677,10 @@ Public Class EasyComboBox
         MyBase.Refresh()
     End Sub
 
+    Public Overrides Sub FinishEditing()
+        If Not m_DroppedDown Then ResolveTypedText()
+    End Sub
+
     ''' <summary>
     ''' Looks up the typed text: a row whose text or value equals it, else a row returned by
     ''' ValidationString. Without a match the text becomes the value when Validation is off, and is

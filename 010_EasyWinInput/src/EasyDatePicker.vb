@@ -147,6 +147,10 @@ Public Class EasyDatePicker
         ShowValue()
     End Sub
 
+    Public Overrides Sub FinishEditing()
+        CommitText()
+    End Sub
+
     Private Sub CommitText()
         If Not m_Editing Then Exit Sub
         ReadTypedText()

@@ -245,6 +245,13 @@ Public MustInherit Class EasyInputBase
 
     Public Overridable Sub OpenDropDown()
     End Sub
+
+    ''' <summary>
+    ''' Ends the typing in the editor: the text typed becomes the value, as leaving the editor does
+    ''' (a data window calls it before it saves or cancels).
+    ''' </summary>
+    Public Overridable Sub FinishEditing()
+    End Sub
 #End Region
 
 #Region "外观"

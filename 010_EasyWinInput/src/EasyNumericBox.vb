@@ -170,6 +170,10 @@ Public Class EasyNumericBox
         If Trim(m_TextBox.Text) <> "" Then SetValue(GetValue())
     End Sub
 
+    Public Overrides Sub FinishEditing()
+        CommitText()
+    End Sub
+
     Private Sub CommitText()
         If Not m_Editing Then Exit Sub
         Dim NewValue As Object = GetValue()

@@ -121,6 +121,10 @@ Public Class EasyTextBox
         If e.KeyCode = Keys.Enter AndAlso Not m_TextBox.Multiline Then CommitText()
     End Sub
 
+    Public Overrides Sub FinishEditing()
+        CommitText()
+    End Sub
+
     Private Sub CommitText()
         If Not m_Editing Then Exit Sub
         Dim NewValue As Object = GetValue()

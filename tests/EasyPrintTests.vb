@@ -1,0 +1,167 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Easy.Win
+Imports Xunit
+
+' EasyPrint (part 005): a grid previewed on pages with its page settings and print schemes, a designed print
+' format chosen and printed, and a grid exported to Excel.
+Public Class EasyPrintTests
+    Implements IClassFixture(Of StockDatabaseFixture)
+
+    Private ReadOnly m_Cnn As EasyDBConnection
+    Private ReadOnly m_Print As New Easy.Win.EasyPrint.EasyPrint
+
+    Public Sub New(ByVal Db As StockDatabaseFixture)
+        Dim eu = Db.LoginAsAdmin()
+        ReportDefinitions.Wire(eu)
+        m_Cnn = eu.Connection
+    End Sub
+
+    Private Shared Function StockGrid(ByVal Host As Form) As EasyGrid
+        Dim t As New DataTable
+        t.Columns.Add("FCode", GetType(String))
+        t.Columns.Add("FName", GetType(String))
+        t.Columns.Add("FQty", GetType(Double))
+        For i As Integer = 1 To 70
+            t.Rows.Add("A" & i.ToString("000"), "物料 " & i, i * 3)
+        Next
+        Dim g As New EasyGrid With {.Dock = DockStyle.Fill, .Name = "GridStock"}
+        Host.Controls.Add(g)
+        g.Fill(t, True)
+        g.Cols(0).Caption = "编码"
+        g.Cols(1).Caption = "名称"
+        g.Cols(2).Caption = "数量"
+        Return g
+    End Function
+
+    Private Shared Function TempFile(ByVal Name As String) As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "easy-print-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Return Path.Combine(dir, Name)
+    End Function
+
+    <Fact>
+    Public Sub AGridExportedToExcelIsWrittenWithItsTitleCaptionsAndRows()
+        Dim FileName = TempFile("库存.xls")
+        Using Host As New Form
+            Dim g = StockGrid(Host)
+            Host.Show()
+            Using d As New FormDriver
+                d.On("DialogForm", Sub(f, n) Ui.AnswerFileDialog(f, FileName))
+                m_Print.ExportData("库存表", "范围：全部", g, True, False, "库存")
+                Assert.Equal(New String() {"已成功导出到文档" & FileName & "，是否打开该文档？"}, d.Messages.ToArray())
+            End Using
+        End Using
+        Using s = File.OpenRead(FileName)
+            Dim Sheet = New NPOI.HSSF.UserModel.HSSFWorkbook(s).GetSheetAt(0)
+            Assert.Equal("库存表", Sheet.GetRow(0).GetCell(0).StringCellValue)
+            Assert.Equal("范围：全部", Sheet.GetRow(1).GetCell(0).StringCellValue)
+            Assert.Equal(New String() {"编码", "名称", "数量"}, Enumerable.Range(0, 3).Select(Function(c) Sheet.GetRow(2).GetCell(c).StringCellValue).ToArray())
+            Assert.Equal("A001", Sheet.GetRow(3).GetCell(0).StringCellValue)
+            Assert.Equal(210.0, Sheet.GetRow(72).GetCell(2).NumericCellValue)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub APreviewedGridIsLaidOutOnPagesUnderItsTitle()
+        Dim Pages As Integer, Title As String = Nothing
+        Using Host As New Form
+            Dim g = StockGrid(Host)
+            Host.Show()
+            Using d As New FormDriver
+                d.On("FrmAbout", Sub(f, n) f.Close())
+                d.On("frmPreview", Sub(f, n)
+                                       Dim p As Object = f.Controls.Find("C1PrintPreview1", True)(0)
+                                       Pages = p.PageCount
+                                       Title = p.DocumentName
+                                       Ui.ClickPreviewButton(f, "c1pBtnClose")
+                                   End Sub)
+                m_Print.Preview("P01", g, "物料清单", "全部物料")
+            End Using
+        End Using
+        Assert.Equal("物料清单", Title)
+        Assert.True(Pages >= 2, "pages: " & Pages)
+    End Sub
+
+    <Fact>
+    Public Sub PageSettingsSavedAsTheDefaultSchemeAreUsedByTheNextPreview()
+        Dim Portrait, Landscape, Again As Integer
+        Dim LandscapeAgain As Boolean
+        Using Host As New Form
+            Dim g = StockGrid(Host)
+            Host.Show()
+            Using d As New FormDriver
+                d.On("FrmAbout", Sub(f, n) f.Close())
+                d.On("frmPageSetting", Sub(f, n)
+                                           Ui.Find(Of RadioButton)(f, "RadioButton2").Checked = True
+                                           FormDriver.Click(f, "btnOk")
+                                       End Sub)
+                d.On("frmPreview", Sub(f, n)
+                                       Dim p As Object = f.Controls.Find("C1PrintPreview1", True)(0)
+                                       Select Case n
+                                           Case 0
+                                               Portrait = p.PageCount
+                                               Ui.ClickPreviewButton(f, "c1pBtnPageSetup1")
+                                           Case 1
+                                               Landscape = p.PageCount
+                                               Ui.ClickPreviewButton(f, "c1pBtnSaveProj")
+                                               Ui.ClickPreviewButton(f, "c1pBtnClose")
+                                       End Select
+                                   End Sub)
+                m_Print.Preview("P01B", g, "物料清单")
+                d.On("frmPreview", Sub(f, n)
+                                       Dim p As Object = f.Controls.Find("C1PrintPreview1", True)(0)
+                                       Again = p.PageCount
+                                       LandscapeAgain = m_Print.PrintDocument.PageSettings.Landscape
+                                       Ui.ClickPreviewButton(f, "c1pBtnClose")
+                                   End Sub)
+                m_Print.Preview("P01B", g, "物料清单")
+            End Using
+        End Using
+        Assert.NotEqual(Portrait, Landscape)
+        Assert.True(LandscapeAgain)
+        Assert.Equal(Landscape, Again)
+    End Sub
+    <Fact>
+    Public Sub AChosenPrintFormatIsRememberedAsDefaultAndRendersTheRecordsPaddedToItsRows()
+        Dim Xml = "<Reports><Report><Name>入库单</Name><Section><Name>Header</Name><Field><Name>T</Name><Text>入库单</Text><Left>0</Left><Top>0</Top><Width>2880</Width><Height>400</Height></Field></Section>" &
+                  "<Section><Name>Detail</Name><Field><Name>C</Name><Text>=FCode</Text><Left>0</Left><Top>0</Top><Width>1440</Width><Height>300</Height></Field></Section></Report></Reports>"
+        For Each f In New String() {"F1", "F2"}
+            Dim p As New EasyDBConnection.ParameterCollection
+            p.Add("@F", f, SqlDbType.NVarChar)
+            p.Add("@X", Xml, SqlDbType.NVarChar)
+            m_Cnn.Execute("Insert into t_pnt_form(FClass,FParentID,FFormatID,FFormatName,FIndex,FDefault,FVisible,FXMLDocument,FXmlReportName) Values(0,'StockIn',@F,N'入库单'+@F,1,0,1,@X,N'入库单')", p)
+        Next
+        m_Cnn.Execute("Insert into t_pnt_ctl_grid(FClass,FParentID,FFormatID,FGridID,FPrintRows) Values(0,'StockIn','F2',0,5)")
+        Dim Bill As New DataTable
+        Bill.Columns.Add("FCode", GetType(String))
+        Bill.Rows.Add("M01")
+        Bill.Rows.Add("M02")
+        Dim Chosen, Again As String, Pages As Integer, DocName As String = Nothing
+        Using d As New FormDriver
+            d.On("FrmAbout", Sub(f, n) f.Close())
+            d.On("frmPrintFormatSel", Sub(f, n)
+                                          Dim l = Ui.Find(Of ListView)(f, "ListView1")
+                                          l.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "入库单F2").Selected = True
+                                          FormDriver.Click(f, "btnSetAsDefault")
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            Chosen = m_Print.PrintFormatSel(Easy.Win.EasyPrint.PrintTemplateClassEnum.Bill, "StockIn")
+            d.On("frmPrintFormatSel", Sub(f, n) FormDriver.Click(f, "btnOk"))
+            Again = m_Print.PrintFormatSel(Easy.Win.EasyPrint.PrintTemplateClassEnum.Bill, "StockIn")
+            d.On("frmPreview", Sub(f, n)
+                                   Dim p As Object = f.Controls.Find("C1PrintPreview1", True)(0)
+                                   Pages = p.PageCount
+                                   DocName = p.Document.DocumentName
+                                   Ui.ClickPreviewButton(f, "c1pBtnClose")
+                               End Sub)
+            m_Print.Preview(Easy.Win.EasyPrint.PrintTemplateClassEnum.Bill, "StockIn", Again, Bill)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("F2", Chosen)
+        Assert.Equal("F2", Again)
+        Assert.Equal("入库单", DocName)
+        Assert.True(Pages >= 1)
+        Assert.Equal(5, Bill.Rows.Count)
+    End Sub
+End Class
