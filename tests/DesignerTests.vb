@@ -40,9 +40,17 @@ Public Class DesignerTests
         Return CType(f.Controls.Find(Name, True)(0), T)
     End Function
 
+    ' A control or command of a form by its member name (for controls the form builds without a Name).
+    Private Shared Function Member(Of T)(ByVal f As Object, ByVal Name As String) As T
+        Return CType(f.GetType().GetProperty(Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), T)
+    End Function
+
     ' Clicks a command of the command library (a menu item or toolbar button), as a user does.
     Private Shared Sub Command(ByVal f As Form, ByVal Name As String)
-        Dim c As Object = f.GetType().GetProperty(Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f)
+        Invoke(Member(Of Object)(f, Name))
+    End Sub
+
+    Private Shared Sub Invoke(ByVal c As Object)
         Dim src = c.GetType().Assembly.GetType("C1.Win.C1Command.ClickSourceEnum")
         c.GetType().GetMethod("Invoke", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {[Enum].ToObject(src, 0), Nothing})
     End Sub
@@ -71,15 +79,19 @@ Public Class DesignerTests
         Find(Of Button)(f, Name).PerformClick()
     End Sub
 
+    ' Presses the left button on the grid's point p, moves to q and lets go, as a user drags.
+    Private Shared Sub Drag(ByVal c As Control, ByVal p As Drawing.Point, ByVal q As Drawing.Point)
+        For Each Stp In {Tuple.Create("OnMouseDown", p), Tuple.Create("OnMouseMove", q), Tuple.Create("OnMouseMove", q), Tuple.Create("OnMouseUp", q)}
+            GetType(Control).GetMethod(Stp.Item1, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, Stp.Item2.X, Stp.Item2.Y, 0)})
+        Next
+    End Sub
+
     ' Starts the designer as its users do (Sub Main, the login form, administrator), runs Job once the main window
     ' shows the root browser, then closes the main window (designers left open are closed unsaved).
     Private Sub InDesigner(ByVal d As FormDriver, ByVal Job As Action(Of frmRoot))
         PointAtDatabase(CType([Global]("EasyUser"), EasyUser))
         ModMain.GetField("MainWin").SetValue(Nothing, New frmMain)
         Dim Failure As Exception = Nothing
-        Dim dbg As New Timer With {.Interval = 2000} 'DBG
-        AddHandler dbg.Tick, Sub() IO.File.AppendAllText("/tmp/tda/forms.txt", String.Join(",", Application.OpenForms.Cast(Of Form)().Select(Function(x) x.GetType().Name & ":" & x.Visible & ":" & x.Text)) & " | " & String.Join(";", d.Messages) & vbLf) 'DBG
-        dbg.Start() 'DBG
         d.On("FrmLoginSQLCenter", Sub(f, n)
                                       FormDriver.SetText(f, "CmbLoginUser", "admin")
                                       FormDriver.SetText(f, "TxtLoginPWD", "admin")
@@ -124,6 +136,185 @@ Public Class DesignerTests
         End Using
         Assert.Equal(2, CInt([Global]("UserID")))
         Assert.Equal(New String() {"基础资料", "辅助资料", "单据模板", "数据查询", "查询条件", "查询参数", "报表", "打印模板", "图形导航"}, Kinds.ToArray())
+    End Sub
+
+    ' D02: a row dragged before another in the root browser's list keeps its new place (FIndex of its table).
+    <Fact>
+    Public Sub ARowDraggedInTheRootBrowserKeepsItsNewPlace()
+        AddBlankTemplate("Drag1", "甲")
+        AddBlankTemplate("Drag2", "乙")
+        m_Cnn.Execute("Update t_m_form Set FIndex=2 Where FTemplateID='Drag2'")
+        Using d As New FormDriver
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "T0")
+                              Dim Grid = Find(Of EasyGrid)(Root, "Grid")
+                              Dim Cell = Function(ID As String) Grid.FlexGrid.GetCellRect(Grid.FlexGrid.Rows.Fixed + Enumerable.Range(0, Grid.Rows.Count).First(Function(r) CStr(Grid.Item(r, "FTemplateID")) = ID), 0)
+                              Dim p = Cell("Drag2"), q = Cell("Drag1")
+                              Drag(Grid.FlexGrid, New Drawing.Point(p.X + p.Width \ 2, p.Y + p.Height \ 2), New Drawing.Point(q.X + q.Width \ 2, q.Y + q.Height \ 2))
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.True(CInt(m_Cnn.GetSingleValue("Select FIndex from t_m_form Where FTemplateID='Drag2'")) < CInt(m_Cnn.GetSingleValue("Select FIndex from t_m_form Where FTemplateID='Drag1'")))
+    End Sub
+
+    ' D03: a group added on the basic-data classes' node is stored as their group and appears in the tree.
+    <Fact>
+    Public Sub AGroupAddedOnAKindsNodeIsStoredAsItsGroup()
+        Using d As New FormDriver
+            d.On("frmGroupEdit", Sub(f, n)
+                                     FormDriver.SetText(f, "txtName", "原料类")
+                                     FormDriver.Click(f, "btnOk")
+                                 End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B0")
+                              Command(Root, "cmdAddGroup")
+                              SelectNode(Root, "B" & m_Cnn.GetSingleValue("Select FID from t_menu_tvw_group Where FClass='Basic' And FName='原料类'"))
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='Basic' And FName='原料类'")))
+    End Sub
+
+    ' D03: groups are numbered within their kind, so a kind's first group may share its number with another kind's.
+    <Fact>
+    Public Sub AGroupOfAnotherKindMayShareAGroupsNumber()
+        m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Nvg',1,'01','门户',0,'001')")
+        Using d As New FormDriver
+            d.On("frmGroupEdit", Sub(f, n)
+                                     FormDriver.SetText(f, "txtName", "库存查询组")
+                                     FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
+                                 End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "Q0")
+                              Command(Root, "cmdAddGroup")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select FID from t_menu_tvw_group Where FClass='Query' And FName='库存查询组'")))
+    End Sub
+
+    ' D04: a new basic-data class is stored with its standard properties and its data table is created.
+    <Fact>
+    Public Sub ANewBasicDataClassIsStoredWithItsDataTable()
+        Using d As New FormDriver
+            d.On("FrmBasicClassEdit", Sub(f, n)
+                                          FormDriver.SetText(f, "txtName", "客户")
+                                          FormDriver.SetText(f, "txtTableName", "t_CustomerX")
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B0")
+                              ClickButton(Root, "btnNew")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Dim ID = CStr(m_Cnn.GetSingleValue("Select FItemClassID from t_ItemClass Where FSQLTableName='t_CustomerX'"))
+        Assert.Equal("客户", m_Cnn.GetSingleValue("Select FName from t_ItemClass Where FItemClassID='" & ID & "'"))
+        Assert.Equal(5, CInt(m_Cnn.GetSingleValue("Select count(*) from t_ItemPropDesc Where FItemClassID='" & ID & "'")))
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(FCode) from t_CustomerX")))
+    End Sub
+
+    ' D05: a new auxiliary-data type is stored and listed under the auxiliary data.
+    <Fact>
+    Public Sub ANewAuxiliaryDataTypeIsStoredAndListed()
+        Dim Listed As Boolean
+        Using d As New FormDriver
+            d.On("FrmAssistantClassEdit", Sub(f, n)
+                                              Member(Of TextBox)(f, "txtTypeID").Text = "Colour"
+                                              Member(Of TextBox)(f, "txtName").Text = "颜色"
+                                              Dim Ok = Member(Of Button)(f, "btnOk")
+                                              f.BeginInvoke(New MethodInvoker(AddressOf Ok.PerformClick))
+                                          End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "A0")
+                              ClickButton(Root, "btnNew")
+                              Dim Grid = Find(Of EasyGrid)(Root, "Grid")
+                              Listed = Enumerable.Range(0, Grid.Rows.Count).Any(Function(r) CStr(Grid.Item(r, "FTypeID")) = "Colour")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.True(Listed)
+        Assert.Equal("颜色", m_Cnn.GetSingleValue("Select FName from t_SubMesType Where FTypeID='Colour' And FParentID=0"))
+    End Sub
+
+    ' D09: a data synchronisation between two bills, added in the tools' relation manager, is stored.
+    <Fact>
+    Public Sub ABillSynchronisationAddedInTheRelationManagerIsStored()
+        AddBlankTemplate("RelSrc", "同步源单")
+        AddBlankTemplate("RelTag", "同步目标单")
+        Using d As New FormDriver
+            d.On("frmRelMgr", Sub(f, n)
+                                  If n = 0 Then
+                                      Dim Tree = Find(Of TreeView)(f, "TreeView1")
+                                      Tree.SelectedNode = Tree.Nodes.Find("RelSyn", True)(0)
+                                      FormDriver.Click(f, "btnAdd")
+                                  Else
+                                      FormDriver.Click(f, "btnClose")
+                                  End If
+                              End Sub)
+            d.On("frmRelSynBillSet", Sub(f, n)
+                                         Find(Of Easy.Win.Input.EasyComboBox)(f, "cmbSrcBillType").Value(True) = "RelSrc"
+                                         Find(Of Easy.Win.Input.EasyComboBox)(f, "cmbSrcRelField").Value(True) = "FBillNo"
+                                         Find(Of Easy.Win.Input.EasyComboBox)(f, "cmdTrgBillType").Value(True) = "RelTag"
+                                         Find(Of Easy.Win.Input.EasyComboBox)(f, "cmbTagRelField").Value(True) = "FOrderNo"
+                                         FormDriver.Click(f, "btnOK")
+                                     End Sub)
+            InDesigner(d, Sub(Root)
+                              For Each c In Member(Of Object)(MainWin, "C1CommandHolder1").Commands
+                                  If CStr(c.Text).StartsWith("单据关联及数据同步") Then Invoke(c)
+                              Next
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("RelTag", m_Cnn.GetSingleValue("Select FTagBillType from t_bill_relsyn Where FSrcBillType='RelSrc' And FSrcRelField='FBillNo' And FTagRelField='FOrderNo'"))
+    End Sub
+
+    ' D10: a new data query made with "new" on the queries' node is stored and opens in the query designer.
+    <Fact>
+    Public Sub ANewDataQueryIsStoredAndOpensInTheQueryDesigner()
+        Dim Opened As frmReportQuery = Nothing
+        Using d As New FormDriver
+            d.On("frmReportQueryEdit", Sub(f, n)
+                                           FormDriver.SetText(f, "txtQueryID", "Q1")
+                                           FormDriver.SetText(f, "txtQueryName", "库存查询")
+                                           FormDriver.Click(f, "btnOk")
+                                       End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "Q0")
+                              ClickButton(Root, "btnNew")
+                              Opened = Root.MdiParent.MdiChildren.OfType(Of frmReportQuery)().Single()
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("Q1", Opened.QueryID)
+        Assert.Equal("库存查询", m_Cnn.GetSingleValue("Select FQueryName from t_r_sql_query Where FQueryID='Q1' And FQueryType=1 And FParentID=0"))
+    End Sub
+
+    ' D11: a new query-parameter table gets a parameter in its designer; the main window's "save" stores it.
+    <Fact>
+    Public Sub AParameterAddedToANewParameterTableIsSavedByTheMainWindow()
+        Using d As New FormDriver
+            d.On("frmReportParameterNew", Sub(f, n)
+                                              FormDriver.SetText(f, "txtQueryID", "P1")
+                                              FormDriver.SetText(f, "txtQueryName", "日期参数")
+                                              FormDriver.Click(f, "btnOk")
+                                          End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "P0")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of frmReportParameter)().Single()
+                              ClickButton(f, "btnFieldAdd")
+                              Dim Grid = Find(Of EasyGrid)(f, "GridField")
+                              Grid.Item(0, "FParaName") = "FDate"
+                              Grid.Item(0, "FCaption") = "日期"
+                              Grid.Item(0, "FDataType") = 3
+                              Application.DoEvents()
+                              Command(MainWin, "cmdSave")
+                              Assert.False(f.Edited)
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("日期", m_Cnn.GetSingleValue("Select FCaption from t_r_sql_para_field Where FQueryID='P1' And FParaName='FDate'"))
     End Sub
 
     ' D06: a blank bill template made with "new" on the bill templates' node is stored and opens in the bill designer.

@@ -138,7 +138,12 @@ CREATE TABLE t_DBSource (
 )
 GO
 CREATE TABLE t_DevelopLog (
-    FDate datetime
+    FID nvarchar(50) PRIMARY KEY,
+    FDate datetime,
+    FModule nvarchar(255),
+    FTemplate nvarchar(255),
+    FUserName nvarchar(50),
+    FDevelopLog nvarchar(max)
 )
 GO
 CREATE TABLE t_filterexpand (
@@ -215,6 +220,35 @@ CREATE TABLE t_gridstyleproj (
 )
 GO
 CREATE TABLE t_gridstyleproj_col (
+    FAlign int,
+    FBackColor int,
+    FCaption nvarchar(255),
+    FDynamicCellStyleExpress nvarchar(max),
+    FFieldName nvarchar(255),
+    FFieldType int,
+    FFooter1 nvarchar(255),
+    FFooter2 nvarchar(255),
+    FForeColor int,
+    FFormat nvarchar(255),
+    FGridID nvarchar(255),
+    FIndex int,
+    FLanguageName nvarchar(50),
+    FProjName nvarchar(255),
+    FUserID int,
+    FVisible bit,
+    FWidth int,
+    FWordWrap bit
+)
+GO
+CREATE TABLE t_gridstyleproj_col_web (
+    FGridID nvarchar(255),
+    FIndex int,
+    FLanguageName nvarchar(50),
+    FProjName nvarchar(255),
+    FUserID int
+)
+GO
+CREATE TABLE t_gridstyleproj_web (
     FGridID nvarchar(255),
     FIndex int,
     FLanguageName nvarchar(50),
@@ -415,6 +449,7 @@ CREATE TABLE t_LanguageType (
     FIndex int,
     FIsDefault bit,
     FLanguageName nvarchar(50),
+    FMenuText nvarchar(50),
     FVisible bit
 )
 GO
@@ -933,7 +968,7 @@ CREATE TABLE t_menu_tvw_group (
     FName nvarchar(255),
     FParentID int,
     FNodeKey nvarchar(255),
-    CONSTRAINT PK_t_menu_tvw_group PRIMARY KEY (FID)
+    CONSTRAINT PK_t_menu_tvw_group PRIMARY KEY (FClass, FID)
 )
 GO
 CREATE TABLE t_menu_tvw_udf_command (
@@ -1047,7 +1082,7 @@ CREATE TABLE t_OA_FileExamines (
     FCheckerID nvarchar(50),
     FCheckerName nvarchar(255),
     FCheckResult bit,
-    FCheckStep bit,
+    FCheckStep int,
     FCheckTime datetime,
     FDocInfoID nvarchar(50),
     FFileID nvarchar(50),
@@ -1152,8 +1187,8 @@ CREATE TABLE t_OA_TaskMsg (
     FFinishTime datetime,
     FFlowID nvarchar(50),
     FFuncID nvarchar(50),
-    FMsgState int,
-    FMsgType int,
+    FMsgState nvarchar(50),
+    FMsgType nvarchar(50),
     FReceiverID nvarchar(50),
     FReceiverName nvarchar(50),
     FReceiveTime datetime,

@@ -58,7 +58,7 @@ Public Class frmMain
     End Sub
 
     Private Function IsOwnDesigner(ByVal f As Object) As Boolean
-        Return TypeOf f Is frmBillDesigner OrElse TypeOf f Is frmPrintDesigner OrElse TypeOf f Is frmNvgLayerDesigner
+        Return TypeOf f Is frmBillDesigner OrElse TypeOf f Is frmPrintDesigner OrElse TypeOf f Is frmNvgLayerDesigner OrElse TypeOf f Is FrmReportStyle1 OrElse TypeOf f Is FrmReportStyle2 OrElse TypeOf f Is FrmReportStyle3 OrElse TypeOf f Is frmReportQuery OrElse TypeOf f Is frmReportQueryFilter OrElse TypeOf f Is frmReportParameter
     End Function
 
     Private Sub cmdSave_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdSave.Click

@@ -91,6 +91,7 @@ Partial Public Class frmRoot
         Grid.Cols.Clear()
         Grid.UpdateTableName = ""
         Grid.DataOrderColumn = ""
+        Grid.AllowDragging = C1.Win.C1FlexGrid.AllowDraggingEnum.Columns
         Select Case Strings.Left(Tag, 1)
             Case "B"
                 AddCol("FItemClassID", "内码", 80, True)
@@ -202,6 +203,7 @@ Partial Public Class frmRoot
     Private Sub SetOrder(ByVal TableName As String)
         Grid.UpdateTableName = TableName
         Grid.DataOrderColumn = "FIndex"
+        Grid.AllowDragging = C1.Win.C1FlexGrid.AllowDraggingEnum.Both
         Grid.AllowUpdate = True
         Grid.Cols("FIndex").Update = True
     End Sub

@@ -4,11 +4,12 @@
 Public Enum DBKeyAddOrEdit
     '-----------------------------------------
     '新增
-    recAdd = 0
+    recAdd = 1
     '-----------------------------------------
     '修改
-    recEdit = 1
+    recEdit = 2
     '-----------------------------------------
+    ' The numbers are those of MiriBex.OperateModeEnum, which BasicItemEditorForm passes as its EditMode.
     ' Add and Edit are the spellings most callers in the other parts use (33 and 15 files).
     Add = recAdd
     Edit = recEdit

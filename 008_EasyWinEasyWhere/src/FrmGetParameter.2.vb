@@ -52,7 +52,7 @@ Partial Friend Class FrmGetParameter
                 Select Case Me.Grid.Item(iRow, "DataType") '1字符串，2数字
                     Case 1, 5 '字符串/null  
                         If InStr(Me.Grid.Item(iRow, "Operater"), "包括") = 0 Then
-                            Parameters.Item(iParameterIndex).Value = EasyFC.SQLEncode(Me.Grid.Item(iRow, "ReturnValue"))
+                            Parameters.Item(iParameterIndex).Value = Me.Grid.Item(iRow, "ReturnValue")
                             strTag = "'"
                         Else
                             Parameters.Item(iParameterIndex).Value = Me.Grid.Item(iRow, "ReturnValue")

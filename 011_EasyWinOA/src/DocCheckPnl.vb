@@ -262,14 +262,14 @@ Friend Class DocCheckPnl
             frm.DocInfoID = DocInfoID
             frm.ChkStep = NextStep
             If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
-                LeadID = frm.tvwOperator.SelectedNode.Name
+                LeadID = frm.LeaderID
             End If
             frm.Dispose()
             frm = Nothing
         Else
             Dim frm As New frmSelExamineLeader
             If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
-                LeadID = frm.tvwOperator.SelectedNode.Name
+                LeadID = frm.LeaderID
             End If
             frm.Dispose()
             frm = Nothing

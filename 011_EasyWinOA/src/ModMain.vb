@@ -151,8 +151,8 @@ Module ModMain
         frm.DocInfoID = DocInfoID
         frm.ChkStep = ExamineStep
         SelExamineLeader = ""
-        If frm.ShowDialog() = DialogResult.OK AndAlso frm.tvwOperator.SelectedNode IsNot Nothing Then
-            SelExamineLeader = frm.tvwOperator.SelectedNode.Name
+        If frm.ShowDialog() = DialogResult.OK Then
+            SelExamineLeader = frm.LeaderID
         End If
         frm.Dispose()
     End Function

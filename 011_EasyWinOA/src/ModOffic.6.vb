@@ -163,6 +163,10 @@ Partial Module ModOffic
 A:
             DialogSaveAs.Dispose()
             DialogSaveAs = Nothing
+        Else
+            ExcelApp = New Excel.ApplicationClass
+            ExcelApp.Workbooks.Open(TempFileName)
+            Sheet = CType(ExcelApp.Sheets(1), Excel.Worksheet)
         End If
 
         If FileName = "" Then

@@ -183,7 +183,7 @@ Partial Friend Class frmDocPackProc
                         If fsel.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                             ' The approver key is the selected node's Name. Cancelling leaves
                             ' CheckerID empty, so nothing is written.
-                            CheckerID = fsel.tvwOperator.SelectedNode.Name
+                            CheckerID = fsel.LeaderID
                         End If
                         fsel.Dispose() : fsel = Nothing
                     Else

@@ -292,7 +292,7 @@ Partial Friend Class frmDocPackProc
                     If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         ' The chosen operator node's Name is stored as the checker and receiver
                         ' ID.
-                        sOpID = frm.tvwOperator.SelectedNode.Name
+                        sOpID = frm.LeaderID
                     End If
                     frm.Dispose()
                     frm = Nothing
@@ -311,7 +311,7 @@ L0:         If Cnn.GetSingleValue("Select IsNull(FLeaderID,'') from t_UserGroup 
             Else
                 Dim frm As New frmSelExamineLeader
                 If frm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                    sOpID = frm.tvwOperator.SelectedNode.Name
+                    sOpID = frm.LeaderID
                 End If
                 frm.Dispose()
                 frm = Nothing

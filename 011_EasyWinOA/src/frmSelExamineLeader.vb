@@ -1,6 +1,11 @@
 Friend Class frmSelExamineLeader
     Friend DocInfoID As String
     Friend ChkStep As Short
+    ''' <summary>
+    ''' The key of the approver chosen with OK. Mono's TreeView no longer answers SelectedNode once
+    ''' the closed dialog's handle is gone, so callers read the choice here.
+    ''' </summary>
+    Friend LeaderID As String = ""
 
     ''' <summary>
     ''' Node keys encode type: "U7" is user 7, "G5" is group 5, and "G5U7" is user 7 shown under
@@ -153,6 +158,7 @@ Friend Class frmSelExamineLeader
             Exit Sub
         End If
 
+        LeaderID = tvwOperator.SelectedNode.Name
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

@@ -364,6 +364,9 @@ Partial Public Class EasyDBConnection
                 NewCommand = New System.Data.OleDb.OleDbCommand(cmdText)
                 NewCommand.CommandTimeout = m_Command.CommandTimeout
 
+            Case ConnectionTypeEnum.SQLITELocal
+                NewCommand = m_Connection.CreateCommand()
+                NewCommand.CommandText = cmdText
 
         End Select
     End Function
@@ -410,6 +413,8 @@ Partial Public Class EasyDBConnection
             Case ConnectionTypeEnum.OleDB
                 Return New System.Data.OleDb.OleDbDataAdapter(selectCommand)
 
+            Case ConnectionTypeEnum.SQLITELocal
+                Return Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteDataAdapter, " & SqliteAssembly, True), selectCommand)
 
         End Select
     End Function
@@ -497,6 +502,8 @@ Partial Public Class EasyDBConnection
             Case ConnectionTypeEnum.OleDB
                 Return New System.Data.OleDb.OleDbCommandBuilder(adapter)
 
+            Case ConnectionTypeEnum.SQLITELocal
+                Return Activator.CreateInstance(Type.GetType("Mono.Data.Sqlite.SqliteCommandBuilder, " & SqliteAssembly, True), adapter)
 
         End Select
     End Function

@@ -23,7 +23,7 @@ Partial Public Class EasyGrid
         For I = 0 To m_Cols.Count - 1
             If m_Cols(I).DBKey Then
                 Mark = EasyFC.GetMark(m_Cols(I).FieldType)
-                Where = Where & m_Cols(I).FieldName & "=" & Mark & EasyFC.SQLEncode(Me.Item(Row, I, Buffer)) & Mark
+                Where = Where & m_Cols(I).FieldName & "=" & Mark & EasyFC.SQLEncode(Me.ItemOriginal(Row, I, Buffer)) & Mark
                 Exit For
             End If
         Next
@@ -32,7 +32,7 @@ Partial Public Class EasyGrid
             If m_Cols(I).DBKey Then
                 j += 1
                 Mark = EasyFC.GetMark(m_Cols(I).FieldType)
-                Where = Where & " And " & m_Cols(I).FieldName & "=" & Mark & EasyFC.SQLEncode(Me.Item(Row, I, Buffer)) & Mark
+                Where = Where & " And " & m_Cols(I).FieldName & "=" & Mark & EasyFC.SQLEncode(Me.ItemOriginal(Row, I, Buffer)) & Mark
             End If
         Next
 
@@ -44,14 +44,14 @@ Partial Public Class EasyGrid
                             If m_Cols(I).Update Then
                                 Mark = EasyFC.GetMark(m_Cols(I).FieldType)
                                 Where = Where & " And " & m_Cols(I).FieldName & "=" _
-                                        & Mark & EasyFC.SQLEncode(Me.Item(Row, I, Buffer)) & Mark
+                                        & Mark & EasyFC.SQLEncode(Me.ItemOriginal(Row, I, Buffer)) & Mark
                             End If
                         Case WhereClauseEnum.KeyAndModifiedColumns
                             If Buffer = BufferNameEnum.PrimaryBuffer Then
                                 If m_Rows.nRowState(Row).CellState(I).ModifiedState = ModifiedStateEnum.DataModified Then
                                     Mark = EasyFC.GetMark(m_Cols(I).FieldType)
                                     Where = Where & " And " & m_Cols(I).FieldName & "=" _
-                                            & Mark & EasyFC.SQLEncode(Me.Item(Row, I, Buffer)) & Mark
+                                            & Mark & EasyFC.SQLEncode(Me.ItemOriginal(Row, I, Buffer)) & Mark
                                 End If
                             End If
                     End Select

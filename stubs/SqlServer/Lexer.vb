@@ -199,7 +199,7 @@ Namespace SqlServerStandIn
         Public Function SplitGo(ByVal s As String) As List(Of String)
             Dim batches As New List(Of String)
             Dim sb As New StringBuilder
-            For Each line In s.Replace(vbCrLf, vbLf).Split(vbLf(0))
+            For Each line In s.Split(vbLf(0))
                 Dim t = line.Trim()
                 If t.Equals("go", StringComparison.OrdinalIgnoreCase) OrElse t.StartsWith("go ", StringComparison.OrdinalIgnoreCase) AndAlso t.Substring(3).Trim().All(AddressOf Char.IsDigit) Then
                     If sb.ToString().Trim() <> "" Then batches.Add(sb.ToString())

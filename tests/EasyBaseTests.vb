@@ -1,0 +1,394 @@
+Imports System.Windows.Forms
+Imports Easy.Win
+Imports Easy.Win.EasyBase
+Imports Xunit
+
+' EasyBase (part 003): basic data of the warehouse program. The goods class "04" (Base_Materiel) is given as the
+' designer writes a class (t_ItemClass, t_ItemPropDesc, t_DBKey; 002 FrmBasicClassEdit): the five properties every
+' new class starts with plus the program's FName_Spell.
+Public Class EasyBaseTests
+    Implements IClassFixture(Of StockDatabaseFixture)
+
+    Private ReadOnly m_Db As StockDatabaseFixture
+    Private ReadOnly Cnn As EasyDBConnection
+    Private ReadOnly Base As New Easy.Win.EasyBase.EasyBase
+
+    Public Sub New(ByVal Db As StockDatabaseFixture)
+        m_Db = Db
+        Db.LoginAsAdmin()
+        Cnn = Db.Connect()
+        Base.ConnectionMain = Cnn
+        Base.ConnectionAccount = Cnn
+        Base.UserID = 2
+        ' as the warehouse program's Sub Main wires the libraries
+        Dim Bills As New Easy.Win.MiriBex.MiriBex With {.ConnectionMain = Cnn, .ConnectionAccount = Cnn, .UserID = 2}
+        Dim Where As New Easy.Win.EasyWhere.EasyWhere With {.ConnectionMain = Cnn, .ConnectionAccount = Cnn, .UserID = 2}
+        Dim Report As New Easy.Win.EasyReport.EasyReport With {.ConnectionMain = Cnn, .ConnectionAccount = Cnn, .UserID = 2}
+        Dim Print As New Easy.Win.EasyPrint.EasyPrint With {.Connection = Cnn, .UserID = 2}
+        If CInt(Cnn.GetSingleValue("select count(*) from t_ItemClass where FItemClassID='04'")) = 0 Then
+            AddClass("04", "商品", "Base_Materiel")
+            AddProp("04", 6, "拼音码", "FName_Spell", "文本", "255", PropType:=2)
+        End If
+    End Sub
+
+#Region "a class as the designer writes it"
+    Private Sub AddClass(ByVal ID As String, ByVal Name As String, ByVal Table As String, Optional ByVal CheckActive As Boolean = False)
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@ID", ID, SqlDbType.NVarChar)
+        p.Add("@Name", Name, SqlDbType.NVarChar)
+        p.Add("@Table", Table, SqlDbType.NVarChar)
+        p.Add("@Check", CheckActive, SqlDbType.Bit)
+        Cnn.Execute("Insert into t_ItemClass(FItemClassID,FParentID,FIndex,FName,FComment,FSQLTableName,FVisible,FProtect,FType,FUpdateType,FCodeType," &
+            "FDataStyle,FUseFreeEditForm,FRetrieveAtOpen,FAllowGroup,FGroupTableName,FDataMustAtLeaf,FRecordViewProtect,FFixedAttachFilter,FNodeKeyLength," &
+            "FGroupLevels,FGroupCodeRule,FGroupNodeFormat,FGroupAloneProtect,FCheckActive,FEditableAfterCheck,FDelableAfterCheck,FCodeFormat,FModiDate) " &
+            "Values(@ID,0,1,@Name,'',@Table,1,0,0,0,0,0,0,1,1,'t_ItemGroup',0,0,'',2,0,'','',0,@Check,0,0,'',getdate())", p)
+        Cnn.Execute("Insert into t_DBKey(FTableName,FFieldName,FFieldType,FFormat,FMaxKey) Values(@Table,'FCode',1,'',0)", p)
+        AddProp(ID, 1, "内码", "FID", "整数", "", Visible:=False, Unique:=True, MustInput:=True)
+        AddProp(ID, 2, "上级组", "FParentID", "整数", "", SrcTable:="t_ItemGroup", SrcField:="FID", DisplayField:="FName", FilterField:="FCode", Copy:=True)
+        AddProp(ID, 3, "代码", "FCode", "文本", "50", Unique:=True, MustInput:=True, DefaultValue:="自动")
+        AddProp(ID, 4, "名称", "FName", "文本", "255", Unique:=True, MustInput:=True, Copy:=True)
+        AddProp(ID, 5, "禁用", "FDisabled", "逻辑", "", Visible:=False, DefaultValue:="0")
+    End Sub
+
+    Private Sub AddProp(ByVal ID As String, ByVal Index As Integer, ByVal Name As String, ByVal Column As String, ByVal DataType As String, ByVal Size As String,
+                        Optional ByVal PropType As Integer = 0, Optional ByVal Visible As Boolean = True, Optional ByVal Unique As Boolean = False,
+                        Optional ByVal MustInput As Boolean = False, Optional ByVal Copy As Boolean = False, Optional ByVal DefaultValue As String = "",
+                        Optional ByVal SrcTable As String = "", Optional ByVal SrcField As String = "", Optional ByVal DisplayField As String = "",
+                        Optional ByVal FilterField As String = "", Optional ByVal Page As String = "1.基本资料")
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@ID", ID, SqlDbType.NVarChar)
+        p.Add("@Index", Index, SqlDbType.Int)
+        p.Add("@Name", Name, SqlDbType.NVarChar)
+        p.Add("@Column", Column, SqlDbType.NVarChar)
+        p.Add("@Type", DataType, SqlDbType.NVarChar)
+        p.Add("@Size", Size, SqlDbType.NVarChar)
+        p.Add("@Default", DefaultValue, SqlDbType.NVarChar)
+        p.Add("@SrcTable", SrcTable, SqlDbType.NVarChar)
+        p.Add("@SrcField", SrcField, SqlDbType.NVarChar)
+        p.Add("@Display", DisplayField, SqlDbType.NVarChar)
+        p.Add("@Filter", FilterField, SqlDbType.NVarChar)
+        p.Add("@Page", Page, SqlDbType.NVarChar)
+        p.Add("@PropType", PropType, SqlDbType.Int)
+        p.Add("@Visible", Visible, SqlDbType.Bit)
+        p.Add("@Unique", Unique, SqlDbType.Bit)
+        p.Add("@Must", MustInput, SqlDbType.Bit)
+        p.Add("@Copy", Copy, SqlDbType.Bit)
+        Cnn.Execute("Insert into t_ItemPropDesc(FItemClassID,FIndex,FName,FComment,FSQLColumnName,FDataType,FSize,FDefault,FDefaultValue,FEditMask,FFormat," &
+            "FSrcTable,FSrcField,FSrcFilter,FDisplayField,FFilterField,FPageName,FPropType,FFilter,FVisible,FVisibleExpress,FEditable,FEditableExpress," &
+            "FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FExpress,FValidExpress,FValidMessage,FDynFixedAttachFilter,FDynTempAttachFilter,FProtect," &
+            "FRelDataProtectMap,FEditorType,FAutoPostBack,FImageStoreType,FImageServerStorePath,FColumnInfo,FViewableUsers,FEditableUsers) " &
+            "Values(@ID,@Index,@Name,'',@Column,@Type,@Size,'',@Default,'','',@SrcTable,@SrcField,'',@Display,@Filter,@Page,@PropType,1,@Visible,'',@Visible,''," &
+            "1,@Copy,@Unique,1-@Must,@Must,'','','','','',0,0,0,0,0,'','','','')", p)
+    End Sub
+
+    ' A goods item as the editor writes it (t_Item and the class table share FID).
+    Private Function AddGoods(ByVal Code As String, ByVal Name As String, Optional ByVal ParentID As Integer = 0) As Integer
+        Dim ID = CInt(Cnn.GetSingleValue("select isnull(max(FID),0)+1 from t_Item"))
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@ID", ID, SqlDbType.Int)
+        p.Add("@Parent", ParentID, SqlDbType.Int)
+        p.Add("@Code", Code, SqlDbType.NVarChar)
+        p.Add("@Name", Name, SqlDbType.NVarChar)
+        Cnn.Execute("Insert into t_Item(FItemClassID,FParentID,FID,FCode,FName,FFullName,FDetail,FDisabled) Values('04',@Parent,@ID,@Code,@Name,@Name,1,0)", p)
+        Cnn.Execute("Insert into Base_Materiel(FID,FCode,FParentID,FName,FDisabled,FName_Spell) Values(@ID,@Code,@Parent,@Name,0,'')", p)
+        Return ID
+    End Function
+
+    Private Function Goods(ByVal ID As Integer, ByVal Column As String) As Object
+        Return Cnn.GetSingleValue("select " & Column & " from Base_Materiel where FID=" & ID)
+    End Function
+#End Region
+
+#Region "driving the forms"
+    ' Clicks the toolbar or menu item of a command, as the user does.
+    Private Shared Sub Press(ByVal f As Form, ByVal CommandName As String)
+        Dim it = Items(f).First(Function(x) x.Name = CommandName)
+        f.BeginInvoke(New MethodInvoker(Sub() it.PerformClick()))
+    End Sub
+
+    Private Shared Function Items(ByVal c As ToolStripItemCollection) As IEnumerable(Of ToolStripItem)
+        Dim l As New List(Of ToolStripItem)
+        For Each it As ToolStripItem In c
+            l.Add(it)
+            If TypeOf it Is ToolStripDropDownItem Then l.AddRange(Items(CType(it, ToolStripDropDownItem).DropDownItems))
+        Next
+        Return l
+    End Function
+
+    Private Shared Function Items(ByVal c As Control) As IEnumerable(Of ToolStripItem)
+        Dim l As New List(Of ToolStripItem)
+        If TypeOf c Is ToolStrip Then
+            l.AddRange(Items(CType(c, ToolStrip).Items))
+        End If
+        For Each ch As Control In c.Controls
+            l.AddRange(Items(ch))
+        Next
+        Return l
+    End Function
+
+    Private Shared Function Find(Of T As Control)(ByVal f As Control, ByVal Name As String) As T
+        Return CType(f.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ' Makes the grid row of an item the current one, as a click on its name does.
+    Private Shared Sub Choose(ByVal g As EasyGrid, ByVal ID As Integer)
+        Dim r = g.FindRow(CStr(ID), 0, "FID", False, True, True)
+        Assert.True(r >= 0, "no row for " & ID)
+        g.FlexGrid.Select(r + g.FlexGrid.Rows.Fixed, g.Cols.IndexOf("FName", False) + 1)
+        If g.SelectionMode = C1.Win.C1FlexGrid.SelectionModeEnum.ListBox Then g.Rows(r).Selected = True
+        Assert.Equal(r, g.Row)
+    End Sub
+
+    Private Shared Sub CloseForm(ByVal f As Form)
+        f.BeginInvoke(New MethodInvoker(Sub() f.Close()))
+    End Sub
+
+    ' The property grid row of a field in the grid editor (BasicItemEditorForm), on its first page.
+    Private Shared Function PropGrid(ByVal f As Form) As EasyGrid
+        Dim pp As Object = f.Controls.Find("PropPage", True)(0)
+        Return pp.TabPages(0).Tag
+    End Function
+
+    ' Types a value into the property grid's Value cell of a field, as the user does.
+    Private Shared Sub SetProp(ByVal f As Form, ByVal Column As String, ByVal Value As String)
+        Dim g = PropGrid(f)
+        Dim fg = g.FlexGrid
+        Assert.True(fg.StartEditing(g.FindRow(Column, 0, "SQLColumnName", False, True, True) + fg.Rows.Fixed, g.Cols.IndexOf("Value", True) + 1), "not editable: " & Column)
+        fg.Editor.Text = Value
+        fg.FinishEditing()
+    End Sub
+#End Region
+
+    ' B03: a new goods item typed into the editor is saved with the next code, its spell code filled by the
+    ' warehouse program's BasicItemPropChanged handler, and kept in t_Item as well.
+    <Fact>
+    Public Sub NewGoodsItemIsSavedWithNextCodeAndSpellCode()
+        Dim handler = Sub(s As Object, e As EventHandler.BasicItemPropChangedEventArgs)
+                          If e.ItemClassID = "04" AndAlso e.FieldName = "FName" Then e.DataEditor.ItemValue("FName_Spell") = EasyFC.GetChineseSpell(e.NewValue)
+                      End Sub
+        AddHandler Base.EventHandler.BasicItemPropChanged, handler
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("zh-CN")
+        Try
+            Using d As New FormDriver
+                d.On("BasicItemEditorForm", Sub(f, n)
+                                                If n = 0 Then
+                                                    SetProp(f, "FName", "螺丝刀")
+                                                    Press(f, "cmdSave")
+                                                Else
+                                                    CloseForm(f)
+                                                End If
+                                            End Sub)
+                Dim ID = Base.BasicItemAdd("04", 0)
+                Assert.True(ID > 0, String.Join("|", d.Messages))
+                Dim r = Cnn.GetSingleRow("select FCode,FName,FName_Spell from Base_Materiel where FID=" & ID)
+                Assert.Equal("00001", CStr(r("FCode")))
+                Assert.Equal("螺丝刀", CStr(r("FName")))
+                Assert.Equal("LSD", CStr(r("FName_Spell")))
+                Assert.Equal("04", CStr(Cnn.GetSingleValue("select FItemClassID from t_Item where FID=" & ID)))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+            RemoveHandler Base.EventHandler.BasicItemPropChanged, handler
+        End Try
+    End Sub
+
+    ' B01: the management centre lists the classes under "基础资料"; choosing the goods class lists its items, and
+    ' disabling the chosen item (with the user's yes) disables it in both tables.
+    <Fact>
+    Public Sub ManagementCentreListsTheGoodsOfTheChosenClassAndDisablesOne()
+        Dim ID = AddGoods("B0101", "扳手")
+        Dim listed As New List(Of String)
+        Using d As New FormDriver
+            d.Answer = Function(t)
+                           Return DialogResult.Yes
+                       End Function
+            d.On("FrmAbout", Sub(f, n) CloseForm(f))
+            d.On("BaseManagerForm", Sub(f, n)
+                                        If n = 0 Then
+                                            Dim tv = Find(Of TreeView)(f, "TreeView1")
+                                            tv.Nodes(0).Expand()
+                                            tv.SelectedNode = tv.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(x) x.Text = "商品")
+                                            Dim g = Find(Of EasyGrid)(f, "Grid")
+                                            For r As Integer = 0 To g.Rows.Count - 1
+                                                listed.Add(CStr(g.Item(r, "FName")))
+                                            Next
+                                            Choose(g, ID)
+                                            Press(f, "cmdDisable")
+                                        Else
+                                            CloseForm(f)
+                                        End If
+                                    End Sub)
+            Base.Show(FormShowConstants.vbModal)
+            Assert.Contains("扳手", listed)
+            Assert.True(CBool(Goods(ID, "FDisabled")), String.Join("|", d.Messages))
+            Assert.True(CBool(Cnn.GetSingleValue("select FDisabled from t_Item where FID=" & ID)))
+        End Using
+    End Sub
+
+    ' B02: the list of the goods class shows its items; deleting the chosen one removes it from both tables.
+    <Fact>
+    Public Sub GoodsListDeletesTheChosenItem()
+        Dim ID = AddGoods("B0201", "钳子")
+        Dim shown As Integer
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            d.On("BasicItemManagerForm", Sub(f, n)
+                                             If n = 0 Then
+                                                 Press(f, "cmdRefresh")
+                                             ElseIf n = 1 Then
+                                                 Dim g = Find(Of EasyGrid)(f, "Grid")
+                                                 shown = g.Rows.Count
+                                                 Choose(g, ID)
+                                                 Press(f, "cmdDelete")
+                                             Else
+                                                 CloseForm(f)
+                                             End If
+                                         End Sub)
+            Base.BaseManager("Base_Materiel", FormModal:=FormShowConstants.vbModal)
+            Assert.True(shown > 0)
+            Assert.Equal(0, CInt(Cnn.GetSingleValue("select count(*) from Base_Materiel where FID=" & ID)))
+            Assert.Equal(0, CInt(Cnn.GetSingleValue("select count(*) from t_Item where FID=" & ID)))
+        End Using
+    End Sub
+
+    ' B04: an auxiliary item typed into its editor is kept under its type with the next code; the same name twice is
+    ' refused.
+    <Fact>
+    Public Sub AuxiliaryItemIsAddedUnderItsTypeOnce()
+        Dim p As New EasyDBConnection.ParameterCollection
+        Cnn.Execute("Insert into t_SubMesType(FParentID,FTypeID,FIndex,FName,FNumFormat,FVisible,FProtect,FInput,FComment,FModifier,FViewableUsers,FAddableUsers,FEditableUsers,FLogicDelableUsers,FDelableUsers) " &
+                    "Values(0,'Unit',1,N'计量单位','###',1,0,1,'','','','','','','')")
+        Using d As New FormDriver
+            d.On("FrmAssistantItemEdit", Sub(f, n)
+                                             If n = 0 Then
+                                                 FormDriver.SetText(f, "txtName", "个")
+                                                 FormDriver.Click(f, "tlbOk")
+                                             Else
+                                                 CloseForm(f)
+                                             End If
+                                         End Sub)
+            Dim ID = Base.AssistantItemAdd("Unit")
+            Assert.True(ID > 0)
+            Assert.Equal("001", CStr(Cnn.GetSingleValue("select FCode from t_SubMessage where FTypeID='Unit' and FName=N'个'")))
+            Assert.Equal(0, Base.AssistantItemAdd("Unit"))
+            Assert.Contains(d.Messages, Function(m) m.Contains("已存在"))
+            Assert.Equal(1, CInt(Cnn.GetSingleValue("select count(*) from t_SubMessage where FTypeID='Unit'")))
+        End Using
+    End Sub
+
+    ' B05: a category gets the next node key of its level and a sub-category its parent's key plus its own; a
+    ' category that holds goods is not deleted.
+    <Fact>
+    Public Sub CategoriesGetNodeKeysUnderTheirParentAndACategoryInUseStays()
+        Dim Name As String = "五金"
+        Using d As New FormDriver
+            d.On("FrmBasicClassNodeEdit", Sub(f, n)
+                                              If n = 0 Then
+                                                  FormDriver.SetText(f, "txtName", Name)
+                                                  FormDriver.Click(f, "btnOk")
+                                              Else
+                                                  CloseForm(f)
+                                              End If
+                                          End Sub)
+            Dim Top = Base.BasicNodeAdd("04", 0)
+            Name = "手动工具"
+            Dim Child = Base.BasicNodeAdd("04", Top)
+            Assert.True(Top > 0 AndAlso Child > 0, String.Join("|", d.Messages))
+            Dim TopKey = CStr(Cnn.GetSingleValue("select FNodeKey from t_ItemGroup where FID=" & Top))
+            Dim ChildKey = CStr(Cnn.GetSingleValue("select FNodeKey from t_ItemGroup where FID=" & Child))
+            Assert.Equal(2, TopKey.Length)
+            Assert.Equal(TopKey & "01", ChildKey)
+            Assert.Equal("五金\手动工具", CStr(Cnn.GetSingleValue("select FFullName from t_ItemGroup where FID=" & Child)))
+
+            AddGoods("B0501", "锤子", Child)
+            Assert.False(Base.BasicNodeDelete("04", Child))
+            Assert.Equal(1, CInt(Cnn.GetSingleValue("select count(*) from t_ItemGroup where FID=" & Child)))
+        End Using
+    End Sub
+
+    ' B06: another screen picks goods from the class's list: the chosen row comes back.
+    <Fact>
+    Public Sub PickingGoodsReturnsTheChosenRow()
+        Dim ID = AddGoods("B0601", "卷尺")
+        Using d As New FormDriver
+            d.On("BasicItemManagerForm", Sub(f, n)
+                                             If n = 0 Then
+                                                 Press(f, "cmdRefresh")
+                                             ElseIf n = 1 Then
+                                                 Choose(Find(Of EasyGrid)(f, "Grid"), ID)
+                                                 Press(f, "cmdSelect")
+                                             Else
+                                                 CloseForm(f)
+                                             End If
+                                         End Sub)
+            Dim dt = Base.BaseSelect("Base_Materiel")
+            Assert.NotNull(dt)
+            Assert.Equal(1, dt.Rows.Count)
+            Assert.Equal("卷尺", CStr(dt.Rows(0)("FName")))
+        End Using
+    End Sub
+
+    ' B08: a command the designer gave the goods list (class 13, run a program with its arguments) runs the program
+    ' from the list's toolbar.
+    <Fact>
+    Public Sub ADesignedCommandOfTheGoodsListRunsItsProgram()
+        Dim Done = IO.Path.Combine(IO.Path.GetTempPath(), "easybase-b08-" & Guid.NewGuid().ToString("N"))
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@Defined", "/bin/sh" & vbTab & "-c ""echo ok > " & Done & """", SqlDbType.NVarChar)
+        Cnn.Execute("Insert into t_ItemCommand(FItemClassID,FForm,FIndex,FCommandName,FCommandText,FCommandClass,FCommandDefined,FShortCut,FUsed,FInMenuBar,FMenuText,FMenuIndex,FMenuDelimiter," &
+            "FButtonText,FButtonIndex,FButtonIndexName,FButtonDelimiter,FToolTipText,FContextMenuText,FContextMenuIndex,FContextMenuIndexName,FContextMenuDelimiter,FEnabledExpress,FDisabledPrompt," &
+            "FVisibleExpress,FBatchProcessable,FProtect,FDoableUsers,FFunctionID) Values('04',0,1,'cmdLabel',N'标签',13,@Defined,0,1,0,'',0,0,N'标签',0,'',0,'','',0,'',0,'','','',0,0,'','')", p)
+        Using d As New FormDriver
+            d.On("BasicItemManagerForm", Sub(f, n)
+                                             If n = 0 Then Press(f, "cmdLabel") Else CloseForm(f)
+                                         End Sub)
+            Base.BaseManager("Base_Materiel", FormModal:=FormShowConstants.vbModal)
+            Dim Waited = 0
+            Do While Not IO.File.Exists(Done) AndAlso Waited < 50
+                Threading.Thread.Sleep(100) : Waited += 1
+            Loop
+            Assert.True(IO.File.Exists(Done), String.Join("|", d.Messages))
+            IO.File.Delete(Done)
+        End Using
+    End Sub
+
+    ' Codes are unique within the class: an item given a code in use is not saved, a free code is kept as typed.
+    <Fact>
+    Public Sub ACodeInUseIsRefusedAndAFreeOneKept()
+        AddGoods("U001", "螺母")
+        Dim Code As String = "U001"
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            If n = 0 Then
+                                                SetProp(f, "FCode", Code)
+                                                SetProp(f, "FName", "垫圈" & Code)
+                                                Press(f, "cmdSave")
+                                            Else
+                                                CloseForm(f)
+                                            End If
+                                        End Sub)
+            d.Answer = Function(t) DialogResult.No
+            Assert.Equal(0, Base.BasicItemAdd("04", 0))
+            Assert.Contains(d.Messages, Function(m) m.Contains("已使用"))
+            Code = "U002"
+            Dim ID = Base.BasicItemAdd("04", 0)
+            Assert.Equal("U002", CStr(Goods(ID, "FCode")))
+        End Using
+    End Sub
+
+    ' Logical delete disables an item in both tables and undelete brings it back; a physical delete removes it.
+    <Fact>
+    Public Sub LogicalDeleteDisablesAndUndeleteRestores()
+        Dim ID = AddGoods("L001", "锉刀")
+        Assert.True(Base.BasicItemDelete("04", ID, True, False))
+        Assert.True(CBool(Goods(ID, "FDisabled")))
+        Assert.True(CBool(Cnn.GetSingleValue("select FDisabled from t_Item where FID=" & ID)))
+        Assert.True(Base.BasicItemUnDelete("04", ID))
+        Assert.False(CBool(Goods(ID, "FDisabled")))
+        Assert.False(CBool(Cnn.GetSingleValue("select FDisabled from t_Item where FID=" & ID)))
+        Assert.True(Base.BasicItemDelete("04", ID, False, False))
+        Assert.Equal(0, CInt(Cnn.GetSingleValue("select count(*) from Base_Materiel where FID=" & ID)))
+    End Sub
+
+End Class

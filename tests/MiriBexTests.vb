@@ -1,0 +1,586 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Easy.Win
+Imports Easy.Win.MiriBex
+Imports Xunit
+Imports Hub = Easy.Win.MiriBex.EventHandler
+
+' MiriBex (part 004): the bills of templates made in the designer: a stock-in bill "StockIn" (head table
+' Bill_StockIn_Base, lines Bill_StockIn_Detail) and a return bill "StockReturn" kept in the same tables that refers
+' to a stock-in bill. They are entered, checked, voided, listed, picked, printed, imported and given their own
+' commands through the program's facade (MiriBex) and the windows it opens; the handlers on its event hub read
+' what the warehouse program's handlers read (001_part/src/ModMain.vb) and refuse where those refuse.
+Public Class MiriBexTests
+    Implements IClassFixture(Of StockDatabaseFixture), IDisposable
+
+    Private ReadOnly m_Db As StockDatabaseFixture
+    Private ReadOnly m_Cnn As EasyDBConnection
+    Private ReadOnly MiriBex As New MiriBex
+    ' As the warehouse program does: its handlers read the hub through a WithEvents field.
+    Private WithEvents BillEvent As Hub
+    Private ReadOnly Seen As New List(Of String)
+    ' The event the handlers refuse (e.Cancel), as the program's handlers refuse a date before the period.
+    Private Refuse As String = ""
+
+    Public Sub New(ByVal Db As StockDatabaseFixture)
+        m_Db = Db
+        Dim eu = Db.LoginAsAdmin()
+        m_Cnn = eu.Connection
+        ' the connections and user every part gets, as the program's Sub Main hands them out
+        ReportDefinitions.Wire(eu)
+        MiriBex.AppPath = Db.AppDir
+        BillEvent = MiriBex.EventHandler
+        If CInt(m_Cnn.GetSingleValue("select count(*) from t_m_form where FTemplateID='StockIn'")) = 0 Then MakeTemplates()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        BillEvent = Nothing
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If TypeOf f Is BillManagerForm Then f.Dispose()
+        Next
+    End Sub
+
+#Region "The templates, as the designer writes them"
+    ' A row of a designer table: every column empty (text "", numbers 0, flags off), then the given values, as the
+    ' designer's save writes a control (an empty row, then the control's properties).
+    Private Sub InsertDesignRow(ByVal Table As String, ByVal ParamArray Values() As Object)
+        Dim Schema As DataTable = m_Cnn.GetDataTable("select * from " & Table & " where 1=0")
+        Dim Row As DataRow = Schema.NewRow
+        For Each c As DataColumn In Schema.Columns
+            If c.DataType Is GetType(String) Then
+                Row(c) = ""
+            ElseIf c.DataType Is GetType(Boolean) Then
+                Row(c) = False
+            ElseIf c.DataType IsNot GetType(Byte()) AndAlso c.DataType IsNot GetType(Date) AndAlso c.DataType IsNot GetType(Object) Then
+                Row(c) = Convert.ChangeType(0, c.DataType)
+            End If
+        Next
+        For i As Integer = 0 To Values.Length - 1 Step 2
+            Row(CStr(Values(i))) = Values(i + 1)
+        Next
+        Dim Fields As String = "", Paras As String = ""
+        Dim p As New EasyDBConnection.ParameterCollection
+        For Each c As DataColumn In Schema.Columns
+            If IsDBNull(Row(c)) Then Continue For
+            Fields &= IIf(Fields = "", "", ",") & c.ColumnName
+            Paras &= IIf(Paras = "", "", ",") & "@p" & p.Count
+            p.Add("@p" & p.Count, Row(c), If(TypeOf Row(c) Is String, SqlDbType.NVarChar, If(TypeOf Row(c) Is Boolean, SqlDbType.Bit, SqlDbType.Int)))
+        Next
+        m_Cnn.Execute("insert into " & Table & " (" & Fields & ") values (" & Paras & ")", p)
+    End Sub
+
+    Private Const Font9 As String = "宋体, 9pt"
+
+    ' A field of a bill's head: a control of class CtlClass bound to FieldName (not saved by the window when Update
+    ' is False: the state fields that the commands set; hidden when Visible is False, as the designer puts the key FBillID).
+    Private Sub HeadField(ByVal TemplateID As String, ByVal CtlClass As String, ByVal FieldName As String, ByVal Label As String, ByVal DataType As Integer, ByVal Top As Integer,
+                          Optional ByVal Update As Boolean = True, Optional ByVal SrcTable As String = "", Optional ByVal SrcField As String = "", Optional ByVal Visible As Boolean = True)
+        InsertDesignRow("t_m_ctl_base", "FTemplateID", TemplateID, "FCtlClass", CtlClass, "FName", FieldName, "FFieldName", FieldName, "FLabelText", Label,
+                        "FShowLabel", True, "FLeft", 10, "FTop", Top, "FWidth", 200, "FHeight", 21, "FFont", Font9, "FLabelFont", Font9,
+                        "FForeColor", Drawing.Color.Black.ToArgb, "FLabelForeColor", Drawing.Color.Black.ToArgb, "FBackColor", -1, "FDataType", DataType,
+                        "FVisible", If(Visible, 1, 0), "FEditable", 1, "FEnabled", 1, "FUpdate", If(Update, 1, 0), "FPrint", True, "FDescript", Label,
+                        "FSrcTable", SrcTable, "FSrcField", SrcField, "FValue1", If(CtlClass = "TextBox", "32767", ""), "FValue2", If(CtlClass = "TextBox", "0", ""))
+    End Sub
+
+    Private Sub LineColumn(ByVal TemplateID As String, ByVal Index As Integer, ByVal FieldName As String, ByVal Caption As String, Optional ByVal Visible As Boolean = True,
+                           Optional ByVal DBKey As Boolean = False, Optional ByVal Expression As String = "")
+        InsertDesignRow("t_m_ctl_gridcol", "FTemplateID", TemplateID, "FGridID", 0, "FIndex", Index, "FName", FieldName, "FFieldName", FieldName, "FCaption", Caption,
+                        "FWidth", 80, "FVisible", If(Visible, 1, 0), "FAllowEdit", Expression = "", "FUpdate", 1, "FDBKey", DBKey, "FFieldType", 2, "FPrint", True,
+                        "FBackColor", Drawing.Color.White.ToArgb, "FForeColor", Drawing.Color.Black.ToArgb, "FExpression", Expression)
+    End Sub
+
+    Private Sub Command(ByVal TemplateID As String, ByVal Index As Integer, ByVal Name As String, ByVal Text As String, Optional ByVal CommandClass As Integer = 0, Optional ByVal Defined As String = "")
+        InsertDesignRow("t_m_Command", "FTemplateID", TemplateID, "FIndex", Index, "FCommandName", Name, "FCommandText", Text, "FMenuText", Text, "FButtonText", If(Name = "cmdMark" OrElse Name = "cmdPickLines", Text, ""),
+                        "FUsed", True, "FCommandClass", CommandClass, "FCommandDefined", Defined, "FInMenuBar", 1, "FMenuIndex", 20, "FButtonIndex", 30)
+    End Sub
+
+    ' StockIn: numbers RK0001, RK0002, ...; two check levels; voiding, deleting and its own commands "cmdMark" (class
+    ' 6: marks the bill, its marker and the time) and "cmdPickLines" (no class: the program's handler does it).
+    ' StockReturn (TH0001 ...) refers to the stock-in bill it returns (FSrcBillID, source Bill_StockIn_Base.FBillID).
+    Private Sub MakeTemplates()
+        m_Cnn.Execute("create table Bill_StockIn_Base (FBillID int not null primary key, FBillNo nvarchar(50), FBillType nvarchar(50), FDate datetime, FStorageID int, FRemark nvarchar(255), " &
+                      "FDisabled int default 0, FCheck int default 0, FClosed int default 0, FCheck1 int default 0, FCheck2 int default 0, FCheck3 int default 0, FCheck4 int default 0, " &
+                      "FChecker1 nvarchar(50), FChecker2 nvarchar(50), FChecker3 nvarchar(50), FChecker4 nvarchar(50), FCheckDate1 datetime, FCheckDate2 datetime, FCheckDate3 datetime, FCheckDate4 datetime, " &
+                      "FReturn1 int default 0, FReturn2 int default 0, FReturn3 int default 0, FReturn4 int default 0, FCheckComment1 nvarchar(255), FCheckComment2 nvarchar(255), FCheckComment3 nvarchar(255), FCheckComment4 nvarchar(255), " &
+                      "FSrcBillID int default 0, FMarked int default 0, FMarker nvarchar(50), FMarkDate datetime)")
+        m_Cnn.Execute("create table Bill_StockIn_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FNumber decimal(18,4), FPrice decimal(18,4), FMoney decimal(18,4), primary key (FBillID, FOrder))")
+        InsertDesignRow("t_m_DBTable", "FGroupID", 1, "FIndex", 1, "FTableID", 1, "FSQLTableName", "Bill_StockIn_Base", "FName", "入库单")
+        InsertDesignRow("t_m_DBTable", "FGroupID", 1, "FIndex", 2, "FTableID", 2, "FSQLTableName", "Bill_StockIn_Detail", "FName", "入库单明细")
+        For Each t In New String() {"StockIn", "StockReturn"}
+            Dim Name As String = If(t = "StockIn", "入库单", "退货单")
+            InsertDesignRow("t_m_form", "FTemplateID", t, "FTemplateName", Name, "FClass", 0, "FUpdateTableName", "Bill_StockIn_Base",
+                            "FSourceString", "Select Bill_StockIn_Base.* From Bill_StockIn_Base", "FWidth", 720, "FHeight", 480, "FPageWidth", 700, "FPageHeight", 440,
+                            "FCodeFormat", If(t = "StockIn", "RK####", "TH####"), "FMultiData", 1, "FFinalCheckLevel", 2, "FVisible", 1, "FIndex", If(t = "StockIn", 1, 2),
+                            "FBackColor", Drawing.SystemColors.Control.ToArgb)
+            HeadField(t, "TextBox", "FBillID", "内码", 2, 0, False, Visible:=False)
+            HeadField(t, "TextBox", "FBillNo", "单号", 1, 10)
+            HeadField(t, "DatePicker", "FDate", "日期", 3, 40)
+            HeadField(t, "TextBox", "FStorageID", "仓库", 2, 70)
+            HeadField(t, "TextBox", "FRemark", "备注", 1, 100)
+            If t = "StockReturn" Then HeadField(t, "TextBox", "FSrcBillID", "原入库单", 2, 130, True, "Bill_StockIn_Base", "FBillID")
+            HeadField(t, "CheckBox", "FDisabled", "作废", 2, 160, False)
+            HeadField(t, "CheckBox", "FCheck1", "审核", 2, 190, False)
+            HeadField(t, "CheckBox", "FCheck2", "复核", 2, 220, False)
+            HeadField(t, "TextBox", "FChecker1", "审核人", 1, 250, False)
+            HeadField(t, "TextBox", "FCheckComment1", "审核意见", 1, 280, False)
+            HeadField(t, "CheckBox", "FMarked", "标记", 2, 310, False)
+            InsertDesignRow("t_m_ctl_grid", "FTemplateID", t, "FGridID", 0, "FName", "Lines", "FUpdateTableName", "Bill_StockIn_Detail",
+                            "FSourceString", "Select Bill_StockIn_Detail.* From Bill_StockIn_Detail Where Bill_StockIn_Detail.FBillID=@ Order By Bill_StockIn_Detail.FOrder",
+                            "FLeft", 220, "FTop", 10, "FWidth", 460, "FHeight", 400, "FFont", Font9, "FAllowUpdate", 1, "FAllowEdit", True, "FVisible", 1,
+                            "FShowCaption", True, "FShowRowNumber", True, "FSelectionMode", 3, "FRowNumberColWidth", 30, "FDescript", "明细")
+            LineColumn(t, 0, "FBillID", "内码", False, True)
+            LineColumn(t, 1, "FOrder", "行号", False, True)
+            LineColumn(t, 2, "FMaterielID", "商品")
+            LineColumn(t, 3, "FNumber", "数量")
+            LineColumn(t, 4, "FPrice", "单价")
+            LineColumn(t, 5, "FMoney", "金额", Expression:="FNumber*FPrice")
+            Dim i As Integer = 0
+            For Each c In New String() {"cmdCheck1|审核", "cmdUnCheck1|反审核", "cmdCheck2|复核", "cmdUnCheck2|反复核", "cmdDisable|作废", "cmdUnDisable|恢复", "cmdDelete|删除"}
+                i += 1
+                Command(t, i, c.Split("|"c)(0), c.Split("|"c)(1))
+            Next
+        Next
+        Command("StockIn", 10, "cmdMark", "标记", 6, "0" & vbTab & "FMarked" & vbTab & "FMarker" & vbTab & "FMarkDate")
+        Command("StockReturn", 10, "cmdPickLines", "选入库明细")
+        ' The print format "F1" of StockIn: its number, date and lines.
+        InsertDesignRow("t_pnt_form", "FClass", 0, "FParentID", "StockIn", "FFormatID", "F1", "FFormatName", "入库单格式", "FPageWidth", 210, "FPageHeight", 297,
+                        "FMarginLeft", 1, "FMarginTop", 1, "FMarginRight", "1", "FMarginBottom", "1", "FPageDirection", "纵向", "FFixPrint", "0", "FVisible", True, "FDefault", True)
+        InsertDesignRow("t_pnt_ctl_base", "FClass", 0, "FParentID", "StockIn", "FFormatID", "F1", "FName", "FBillNo", "FFieldName", "FBillNo", "FCtlClass", "TextBox",
+                        "FTop", 20, "FLeft", 20, "FWidth", 200, "FHeight", 24, "FFont", Font9, "FVisible", 1, "FPrint", True, "FDataType", 1, "FLabelText", "单号", "FShowLabel", True)
+        InsertDesignRow("t_pnt_ctl_base", "FClass", 0, "FParentID", "StockIn", "FFormatID", "F1", "FName", "FRemark", "FFieldName", "FRemark", "FCtlClass", "TextBox",
+                        "FTop", 50, "FLeft", 20, "FWidth", 200, "FHeight", 24, "FFont", Font9, "FVisible", 1, "FPrint", True, "FDataType", 1, "FLabelText", "备注", "FShowLabel", True)
+    End Sub
+#End Region
+
+#Region "What the program's handlers read"
+    Private Sub BillEvent_BeforeSave(ByVal sender As Object, ByVal e As Hub.BeforeSaveEventArgs) Handles BillEvent.BeforeSave
+        Seen.Add("BeforeSave " & e.TemplateID & " " & Format(e.DataWindow.BaseItemValue("FDate"), "yyyy-MM-dd"))
+        If Refuse = "BeforeSave" Then e.Cancel = True
+    End Sub
+
+    Private Sub BillEvent_BeforeCheck1(ByVal sender As Object, ByVal e As Hub.CancelEventArgs) Handles BillEvent.BeforeCheck1
+        Seen.Add("BeforeCheck1 " & e.TemplateID & " " & e.BillID & " " & e.DataWindow.BaseItemValue("FRemark") & " " & e.DataWindow.Grid.Rows.Count)
+        If Refuse = "BeforeCheck1" Then e.Cancel = True
+    End Sub
+
+    Private Sub BillEvent_AfterCheck1(ByVal sender As Object, ByVal e As Hub.CancelEventArgs) Handles BillEvent.AfterCheck1
+        ' as the program's handler writes its loss bill: inside the check's transaction, on the same connection
+        m_Cnn.Execute("update Bill_StockIn_Base set FClosed=7 where FBillID=" & e.BillID)
+        Seen.Add("AfterCheck1 " & e.TemplateID & " " & e.BillID & " " & e.DataWindow.BaseItemValue("FBillNo"))
+        If Refuse = "AfterCheck1" Then e.Cancel = True
+    End Sub
+
+    Private Sub BillEvent_BeforeUnCheck1(ByVal sender As Object, ByVal e As Hub.BeforeUnCheckEventArgs) Handles BillEvent.BeforeUnCheck1
+        Seen.Add("BeforeUnCheck1 " & e.TemplateID & " " & e.BillID & " " & (e.DataWindow.BaseItemEditor("FPeriod") Is Nothing))
+        If Refuse = "BeforeUnCheck1" Then e.Cancel = True
+    End Sub
+
+    Private Sub BillEvent_GridItemChanged(ByVal sender As Object, ByVal e As Hub.GridItemChangedEventArgs) Handles BillEvent.GridItemChanged
+        ' as the program's count bill: a goods code entered brings its price
+        If e.TemplateID = "StockIn" AndAlso e.Col = e.Grid.Cols.IndexOf("FMaterielID") AndAlso Val(e.NewValue & "") = 99 Then
+            e.Grid.Item(e.Row, "FPrice") = 2.5
+        End If
+    End Sub
+
+    Private Sub BillEvent_CommandClick(ByVal sender As Object, ByVal e As Hub.CommandClickEventArgs) Handles BillEvent.CommandClick
+        Seen.Add("CommandClick " & e.TemplateID & " " & e.CommandName)
+        If Refuse = e.CommandName Then e.UnDoDefault = True
+        ' as the program's "PointStock": lines picked from another bill fill the grid
+        If e.TemplateID = "StockReturn" AndAlso e.CommandName = "cmdPickLines" Then
+            Dim dt As DataTable = MiriBex.SelBillDetail("StockIn", 0, "Bill_StockIn_Detail.FBillID=" & e.DataWindow.BaseItemValue("FSrcBillID"))
+            If dt IsNot Nothing Then
+                MiriBex.StatusBarStatusText(sender) = "正在读取..."
+                MiriBex.FillGrid(e.DataWindow.Grid, dt)
+                MiriBex.StatusBarStatusText(sender) = "就绪"
+            End If
+        End If
+    End Sub
+
+    Private Sub BillEvent_BeforePrint(ByVal sender As Object, ByVal e As Hub.BeforePrintEventArgs) Handles BillEvent.BeforePrint
+        Seen.Add("BeforePrint " & e.TemplateID & " " & e.BillID & " " & e.PrintFormatID)
+    End Sub
+#End Region
+
+#Region "Helpers"
+    Private Function Open(Optional ByVal TemplateID As String = "StockIn", Optional ByVal BillID As Integer = 0) As BillManagerForm
+        Dim f = CType(MiriBex.ShowBill(TemplateID, True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, OperateModeEnum.Brow, BillID), BillManagerForm)
+        Assert.NotNull(f)
+        MiriBex.CommandPrompt(f) = False
+        Return f
+    End Function
+
+    ' A bill entered in its window as a user enters it: the head, then a line per (goods, number, price).
+    Private Function Enter(ByVal f As BillManagerForm, ByVal Remark As String, ByVal ParamArray Lines()() As Double) As BillDataWindow
+        MiriBex.DoCommand(f, "cmdNew")
+        Dim dw = MiriBex.DataWindow(f)
+        dw("FDate").Value = #2024-05-06#
+        dw("FStorageID").Value = 3
+        dw("FRemark").Value = Remark
+        For i As Integer = 0 To Lines.Length - 1
+            If i > 0 Then MiriBex.DoCommand(f, "cmdAddRow")
+            dw.Grid.Item(i, "FMaterielID") = Lines(i)(0)
+            dw.Grid.Item(i, "FNumber") = Lines(i)(1)
+            dw.Grid.Item(i, "FPrice") = Lines(i)(2)
+        Next
+        Return dw
+    End Function
+
+    Private Function NewBill(ByVal Remark As String) As Integer
+        Using d As New FormDriver
+            Dim f = Open()
+            Dim dw = Enter(f, Remark, {11, 2, 1.5})
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Empty(d.Messages)
+            NewBill = dw.CurBillID
+            f.Dispose()
+        End Using
+    End Function
+
+    Private Function Head(ByVal BillID As Integer) As DataRow
+        Return m_Cnn.GetSingleRow("select * from Bill_StockIn_Base where FBillID=" & BillID)
+    End Function
+#End Region
+
+    ' X01: a new bill is entered in the bill window (its head and two lines), saved under the template's next number,
+    ' and its head and lines are in the bill's tables; BeforeSave saw the bill as entered.
+    <Fact>
+    Public Sub ABillEnteredInItsWindowIsSavedWithItsHeadLinesAndNumber()
+        Using d As New FormDriver
+            Dim f = Open()
+            Dim dw = Enter(f, "first", {11, 2, 1.5}, {12, 4, 10})
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Empty(d.Messages)
+            Assert.Equal(OperateModeEnum.Brow, dw.OperateMode)
+            Assert.Contains("BeforeSave StockIn 2024-05-06", Seen)
+            Dim h = Head(dw.CurBillID)
+            Assert.Matches("^RK\d{4}$", CStr(h("FBillNo")))
+            Assert.Equal(dw.BaseItemValue("FBillNo"), h("FBillNo"))
+            Assert.Equal(New Object() {"StockIn", "first", 3}, New Object() {h("FBillType"), h("FRemark"), CInt(h("FStorageID"))})
+            Dim lines = m_Cnn.GetDataTable("select * from Bill_StockIn_Detail where FBillID=" & dw.CurBillID & " order by FOrder")
+            Assert.Equal(New Decimal() {3D, 40D}, lines.Rows.Cast(Of DataRow).Select(Function(r) CDec(r("FMoney"))).ToArray())
+        End Using
+    End Sub
+
+    ' The numbers follow each other; a number typed by hand that another bill has is refused and nothing is saved.
+    <Fact>
+    Public Sub BillNumbersFollowEachOtherAndAUsedNumberIsRefused()
+        Dim a = CStr(Head(NewBill("n1"))("FBillNo"))
+        Dim b = CStr(Head(NewBill("n2"))("FBillNo"))
+        Assert.Equal(CInt(a.Substring(2)) + 1, CInt(b.Substring(2)))
+        Using d As New FormDriver
+            Dim f = Open()
+            Dim dw = Enter(f, "typed", {11, 1, 1})
+            dw("FBillNo").Value = a
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Equal(OperateModeEnum.Add, dw.OperateMode)
+            Assert.Contains(d.Messages, Function(m) m.Contains("已使用"))
+            Assert.Equal(1, CInt(m_Cnn.GetSingleValue("select count(*) from Bill_StockIn_Base where FBillNo='" & a & "'")))
+        End Using
+    End Sub
+
+    ' A handler refusing BeforeSave (as the program refuses a date before the open period) leaves nothing written and
+    ' the bill still being added.
+    <Fact>
+    Public Sub ARefusedBeforeSaveWritesNothing()
+        Refuse = "BeforeSave"
+        Using d As New FormDriver
+            Dim f = Open()
+            Dim dw = Enter(f, "refused", {11, 1, 1})
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Equal(OperateModeEnum.Add, dw.OperateMode)
+            Assert.Equal(0, CInt(m_Cnn.GetSingleValue("select count(*) from Bill_StockIn_Base where FRemark='refused'")))
+        End Using
+    End Sub
+
+    ' A goods code entered in a line raises GridItemChanged with the grid, row, column and new value; what the
+    ' handler writes into the line (a price) is saved with it.
+    <Fact>
+    Public Sub GridItemChangedLetsTheProgramFillTheLine()
+        Using d As New FormDriver
+            Dim f = Open()
+            Dim dw = Enter(f, "price", {11, 4, 1})
+            dw.Grid.Item(0, "FMaterielID") = 99
+            Assert.Equal(2.5, CDbl(dw.Grid.Item(0, "FPrice")))
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Equal(10D, CDec(m_Cnn.GetSingleValue("select FMoney from Bill_StockIn_Detail where FBillID=" & dw.CurBillID)))
+        End Using
+    End Sub
+
+    ' X02: checking level 1 asks for the checker's comment (frmCheckComment) and, as the template's check settings
+    ' say, checks level 2 with it; unchecking level 1 takes level 2 back too. BeforeCheck1/AfterCheck1/BeforeUnCheck1
+    ' see the bill, its head and its lines.
+    <Fact>
+    Public Sub CheckingWithACommentCascadesToLevelTwoAndUncheckingTakesItBack()
+        Dim id = NewBill("check")
+        m_Cnn.Execute("insert into t_m_chkexpand (FTemplateID,FLevel,FCheckCommentSupport,FAutoCheckNext,FAutoCheckNextCondition,FAutoCheckComment,FAutoFinalCheck,FChkCmtBasicTable,FCommandPrompt,FOKCommandText,FReturnCommandText,FReturnSupport,FReturnToLevel) values ('StockIn',1,1,1,'','auto',0,'',0,'','',0,0)")
+        Try
+            Using d As New FormDriver
+                d.On("frmCheckComment", Sub(c, n)
+                                            FormDriver.SetText(c, "txtComment", "looks right")
+                                            FormDriver.Click(c, "btnOK")
+                                        End Sub)
+                Dim f = Open(BillID:=id)
+                MiriBex.DoCommand(f, "cmdCheck1")
+                Dim h = Head(id)
+                Assert.Equal(New Object() {1, 1, 1, "looks right", 7}, New Object() {CInt(h("FCheck1")), CInt(h("FCheck2")), CInt(h("FCheck")), h("FCheckComment1"), CInt(h("FClosed"))})
+                Assert.NotEqual("", h("FChecker1") & "")
+                Assert.Equal(New String() {"BeforeCheck1 StockIn " & id & " check 1", "AfterCheck1 StockIn " & id & " " & h("FBillNo")}, Seen.Where(Function(s) s.StartsWith("BeforeCheck1") OrElse s.StartsWith("AfterCheck1")).ToArray())
+                MiriBex.DoCommand(f, "cmdUnCheck1")
+                h = Head(id)
+                Assert.Equal(New Object() {0, 0, 0}, New Object() {CInt(h("FCheck1")), CInt(h("FCheck2")), CInt(h("FCheck"))})
+                Assert.Contains("BeforeUnCheck1 StockIn " & id & " True", Seen)
+            End Using
+        Finally
+            m_Cnn.Execute("delete from t_m_chkexpand where FTemplateID='StockIn'")
+        End Try
+    End Sub
+
+    ' Level 2 waits for level 1; a refusal in BeforeCheck1 or AfterCheck1 leaves the bill unchecked (what AfterCheck1
+    ' wrote is rolled back), one in BeforeUnCheck1 leaves it checked; a checked bill is not edited.
+    <Fact>
+    Public Sub CheckingFollowsTheLevelsAndTheHandlersRefusals()
+        Dim id = NewBill("levels")
+        Using d As New FormDriver
+            Dim f = Open(BillID:=id)
+            MiriBex.DoCommand(f, "cmdCheck2")
+            Assert.Equal(0, CInt(Head(id)("FCheck2")))
+            For Each r In New String() {"BeforeCheck1", "AfterCheck1"}
+                Refuse = r
+                MiriBex.DoCommand(f, "cmdCheck1")
+                Assert.Equal(New Object() {0, 0}, New Object() {CInt(Head(id)("FCheck1")), CInt(Head(id)("FClosed"))})
+            Next
+            Refuse = "BeforeUnCheck1"
+            MiriBex.DoCommand(f, "cmdCheck1")
+            MiriBex.DoCommand(f, "cmdUnCheck1")
+            Assert.Equal(1, CInt(Head(id)("FCheck1")))
+            d.Messages.Clear()
+            MiriBex.DoCommand(f, "cmdEdit")
+            Assert.Equal(OperateModeEnum.Brow, MiriBex.DataWindow(f).OperateMode)
+            Assert.Contains(d.Messages, Function(m) m.Contains("审核") AndAlso m.Contains("不能修改"))
+        End Using
+    End Sub
+
+    ' X03: a stock-in bill a return bill refers to is voided, restored, voided again, and not deleted while the
+    ' return exists; once the return is voided and deleted, the stock-in bill is deleted with its lines.
+    <Fact>
+    Public Sub AVoidedBillIsDeletedOnlyWhenNoOtherBillRefersToIt()
+        Dim id = NewBill("void")
+        Using d As New FormDriver
+            Dim r = Open("StockReturn")
+            Dim rdw = Enter(r, "return", {11, 1, 1.5})
+            rdw("FSrcBillID").Value = id
+            MiriBex.DoCommand(r, "cmdSave")
+            Dim RelTemplate As String = "", RelName As String = ""
+            Assert.True(MiriBex.IsHaveRelationBill("StockIn", id, RelTemplate, RelName))
+            Assert.Equal("StockReturn 退货单", RelTemplate & " " & RelName)
+
+            Dim f = Open(BillID:=id)
+            MiriBex.DoCommand(f, "cmdDisable")
+            MiriBex.DoCommand(f, "cmdUnDisable")
+            Assert.Equal(0, CInt(Head(id)("FDisabled")))
+            MiriBex.DoCommand(f, "cmdDisable")
+            Assert.Equal(1, CInt(Head(id)("FDisabled")))
+            d.Messages.Clear()
+            d.Answer = Function(m) If(m.Contains("确定删除"), DialogResult.Yes, DialogResult.None)
+            MiriBex.DoCommand(f, "cmdDelete")
+            Assert.NotNull(Head(id))
+            Assert.Contains(d.Messages, Function(m) m.Contains("退货单") AndAlso m.Contains("不能删除"))
+
+            MiriBex.DoCommand(r, "cmdDisable")
+            MiriBex.DoCommand(r, "cmdDelete")
+            MiriBex.DoCommand(f, "cmdDelete")
+            Assert.Null(Head(id))
+            Assert.Equal(0, CInt(m_Cnn.GetSingleValue("select count(*) from Bill_StockIn_Detail where FBillID=" & id)))
+        End Using
+    End Sub
+
+    ' A bill is deleted only after it is voided, and a checked bill is not voided.
+    <Fact>
+    Public Sub OnlyAVoidedBillIsDeletedAndACheckedOneIsNotVoided()
+        Dim id = NewBill("state")
+        Using d As New FormDriver
+            d.Answer = Function(m) If(m.Contains("确定删除"), DialogResult.Yes, DialogResult.None)
+            Dim f = Open(BillID:=id)
+            MiriBex.DoCommand(f, "cmdDelete")
+            Assert.NotNull(Head(id))
+            MiriBex.DoCommand(f, "cmdCheck1")
+            MiriBex.DoCommand(f, "cmdDisable")
+            Assert.Equal(0, CInt(Head(id)("FDisabled")))
+            Assert.Contains(d.Messages, Function(m) m.Contains("还未作废"))
+            Assert.Contains(d.Messages, Function(m) m.Contains("已经审核"))
+        End Using
+    End Sub
+
+    ' X04: the bill management centre shows the template; a new bill added from it is saved; the template's list shows
+    ' the bills and checks the ones selected in it (a batch: the program's handlers are told so, and no more after).
+    <Fact>
+    Public Sub TheManagementCentreAndTheListAddAndCheckBills()
+        Dim id = NewBill("listed")
+        Dim Centre As New List(Of String)
+        Using d As New FormDriver
+            d.On("frmBillManagerCenter", Sub(c, n)
+                                             If n > 0 Then c.Close() : Return
+                                             Dim tv = Ui.Find(Of TreeView)(c, "TreeView1")
+                                             Centre.AddRange(tv.Nodes.Cast(Of TreeNode).Select(Function(x) x.Text))
+                                             tv.SelectedNode = tv.Nodes.Cast(Of TreeNode).First(Function(x) x.Text = "入库单")
+                                             c.BeginInvoke(New MethodInvoker(Sub() c.Controls.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Button)().First(Function(b) b.Text.StartsWith("新增")).PerformClick()))
+                                         End Sub)
+            d.On("BillManagerForm", Sub(c, n)
+                                        If n > 0 Then Return
+                                        Dim b = CType(c, BillManagerForm)
+                                        Dim dw = MiriBex.DataWindow(b)
+                                        dw("FDate").Value = #2024-06-01#
+                                        dw("FRemark").Value = "from centre"
+                                        dw.Grid.Item(0, "FMaterielID") = 13
+                                        MiriBex.DoCommand(b, "cmdSave")
+                                        b.Close()
+                                    End Sub)
+            MiriBex.BillMgrCenter(FormShowConstants.vbModal)
+            Assert.Contains("入库单", Centre)
+            Assert.Equal(1, CInt(m_Cnn.GetSingleValue("select count(*) from Bill_StockIn_Base where FRemark='from centre'")))
+
+            Dim Listed As Integer
+            d.On("BillListForm", Sub(c, n)
+                                     If n > 0 Then c.Close() : Return
+                                     Dim g = Ui.Find(Of EasyGrid)(c, "Grid")
+                                     Listed = g.Rows.Count
+                                     g.Rows(g.FindRow(id, 0, "FBillID", False, True)).Selected = True
+                                     Ui.ClickCommand(c, "cmdCheck1")
+                                 End Sub)
+            MiriBex.BillList(FormShowConstants.vbModal, "StockIn", Nothing, "列表", RetrieveAfterOpenEnum.NotShowFilterDialog)
+            Assert.Equal(CInt(m_Cnn.GetSingleValue("select count(*) from Bill_StockIn_Base where FBillType='StockIn'")), Listed)
+            Assert.Equal(1, CInt(Head(id)("FCheck1")))
+            Assert.False(MiriBex.BatchProcessing)
+        End Using
+    End Sub
+
+    ' X05: a return bill's own command (its handler, as the program's "PointStock") picks lines of the stock-in bill
+    ' it refers to (SelBillDetail) and fills its grid with them (FillGrid); the return is saved with those lines.
+    <Fact>
+    Public Sub LinesPickedFromAnotherBillFillTheGrid()
+        Dim id = NewBill("source")
+        Using d As New FormDriver
+            d.On("frmSelBillDetail", Sub(c, n)
+                                         Ui.ClickCommand(c, "cmdSelAll")
+                                         Ui.ClickCommand(c, "cmdSelect")
+                                     End Sub)
+            Dim r = Open("StockReturn")
+            Dim dw = Enter(r, "picked")
+            dw("FSrcBillID").Value = id
+            MiriBex.DoCommand(r, "cmdPickLines")
+            Assert.Contains("CommandClick StockReturn cmdPickLines", Seen)
+            MiriBex.DoCommand(r, "cmdSave")
+            Assert.Equal("就绪", MiriBex.StatusBarStatusText(r))
+            ' the empty line the new bill began with is not saved
+            Dim lines = m_Cnn.GetDataTable("select FMaterielID,FMoney from Bill_StockIn_Detail where FBillID=" & dw.CurBillID)
+            Assert.Equal(1, lines.Rows.Count)
+            Assert.Equal(New Decimal() {11, 3}, New Decimal() {CDec(lines.Rows(0)(0)), CDec(lines.Rows(0)(1))})
+        End Using
+    End Sub
+
+    ' X05: a bill is picked from the template's bills (SelBill, the selection dialog), with its head fields.
+    <Fact>
+    Public Sub ABillIsPickedFromTheSelectionDialog()
+        Dim id = NewBill("pick me")
+        Using d As New FormDriver
+            d.On("frmSelBill", Sub(c, n)
+                                   Dim g = Ui.Find(Of EasyGrid)(c, "Grid")
+                                   g.Row = g.FindRow(id, 0, "FBillID", False, True)
+                                   Ui.ClickCommand(c, "cmdSelect")
+                               End Sub)
+            Dim dt = MiriBex.SelBill("StockIn")
+            Assert.Equal(1, dt.Rows.Count)
+            Assert.Equal(New Object() {id, "pick me"}, New Object() {CInt(dt.Rows(0)("FBillID")), dt.Rows(0)("FRemark")})
+        End Using
+    End Sub
+
+    ' X06: a bill is exported to PDF through its print format; BeforePrint sees the bill and the format; the format's
+    ' fields are filled from the bill.
+    <Fact>
+    Public Sub ABillIsExportedToPdfThroughItsPrintFormat()
+        Dim id = NewBill("printed")
+        Dim Pdf = Path.Combine(m_Db.DataDir, "bill-" & id & ".pdf")
+        Using d As New FormDriver
+            d.On("FrmAbout", Sub(c, n) c.Close())
+            MiriBex.PrintBill("StockIn", id, Easy.Win.EasyPrint.ExportTypeEnum.PDF, "F1", False, Pdf)
+            Assert.Contains("BeforePrint StockIn " & id & " F1", Seen)
+            Assert.True(File.Exists(Pdf), String.Join("|", d.Messages))
+            Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(File.ReadAllBytes(Pdf), 0, 4))
+            Dim f = Open(BillID:=id)
+            Dim pdw = MiriBex.GetPrintDataWindow(Easy.Win.EasyPrint.PrintTemplateClassEnum.Bill, "StockIn", "F1")
+            MiriBex.SetFormatPrintData(MiriBex.DataWindow(f), pdw)
+            Assert.Equal(New Object() {Head(id)("FBillNo"), "printed"}, New Object() {pdw("FBillNo").Text, pdw("FRemark").Text})
+        End Using
+    End Sub
+
+    ' X07: lines of an Excel sheet are imported into a new bill (ImportData: its window and the import dialog, the
+    ' sheet's columns matched to the grid's by caption) and saved with it.
+    <Fact>
+    Public Sub LinesImportedFromAnExcelSheetAreSavedWithTheBill()
+        Dim Xls = Path.Combine(m_Db.DataDir, "lines.xls")
+        Dim Book As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "C1.C1Excel.dll")).GetType("C1.C1Excel.C1XLBook"))
+        Dim Rows = New Object()() {New Object() {"商品", "数量", "单价"}, New Object() {21, 2, 5}, New Object() {22, 3, 7}}
+        For r As Integer = 0 To 2
+            For c As Integer = 0 To 2
+                Book.Sheets(0)(r, c).Value = Rows(r)(c)
+            Next
+        Next
+        Book.Save(Xls)
+        Using d As New FormDriver
+            d.On("frmImportGridData", Sub(c, n)
+                                          If n = 0 Then FormDriver.Click(c, "btnGetExcelFile") Else FormDriver.Click(c, "btnImport")
+                                      End Sub)
+            d.On("DialogForm", Sub(c, n) Ui.AnswerFileDialog(c, Xls))
+            MiriBex.ImportData("StockIn")
+            Dim f = Application.OpenForms.OfType(Of BillManagerForm)().Last()
+            Dim dw = MiriBex.DataWindow(f)
+            dw("FDate").Value = #2024-05-07#
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Empty(d.Messages)
+            Dim lines = m_Cnn.GetDataTable("select FMaterielID,FMoney from Bill_StockIn_Detail where FBillID=" & dw.CurBillID & " order by FOrder")
+            Assert.Equal(New Decimal() {21, 10, 22, 21}, lines.Rows.Cast(Of DataRow).SelectMany(Function(x) New Decimal() {CDec(x(0)), CDec(x(1))}).ToArray())
+        End Using
+    End Sub
+
+    ' X08: the template's command "cmdMark" (class 6) marks the bill with the user and the time; the hub's CommandClick
+    ' sees it first, and a handler that does the command itself (UnDoDefault) stops the class's work.
+    <Fact>
+    Public Sub ATemplateCommandMarksTheBillUnlessAHandlerDoesIt()
+        Dim id = NewBill("mark")
+        Dim other = NewBill("mark 2")
+        Using d As New FormDriver
+            Dim f = Open(BillID:=id)
+            MiriBex.DoCommand(f, "cmdMark")
+            Assert.Contains("CommandClick StockIn cmdMark", Seen)
+            Dim h = Head(id)
+            Assert.Equal(1, CInt(h("FMarked")))
+            Assert.False(IsDBNull(h("FMarkDate")))
+            Assert.Equal(1, CInt(MiriBex.DataWindow(f).BaseItemValue("FMarked")))
+            Refuse = "cmdMark"
+            Dim g = Open(BillID:=other)
+            MiriBex.DoCommand(g, "cmdMark")
+            Assert.Equal(0, CInt(Head(other)("FMarked")))
+        End Using
+    End Sub
+
+    ' Editing a saved bill writes its changed head and replaces its lines (a line deleted in the grid is gone).
+    <Fact>
+    Public Sub EditingABillRewritesItsHeadAndLines()
+        Using d As New FormDriver
+            Dim f = Open()
+            Dim dw = Enter(f, "before", {11, 2, 1.5}, {12, 4, 10})
+            MiriBex.DoCommand(f, "cmdSave")
+            Dim No = dw.BaseItemValue("FBillNo")
+            MiriBex.DoCommand(f, "cmdEdit")
+            dw("FRemark").Value = "after"
+            dw.Grid.Row = 0
+            MiriBex.DoCommand(f, "cmdDeleteRow")
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Empty(d.Messages)
+            Assert.Equal(New Object() {"after", No}, New Object() {Head(dw.CurBillID)("FRemark"), Head(dw.CurBillID)("FBillNo")})
+            Dim lines = m_Cnn.GetDataTable("select * from Bill_StockIn_Detail where FBillID=" & dw.CurBillID)
+            Assert.Equal(1, lines.Rows.Count)
+            Assert.Equal(12, CInt(lines.Rows(0)("FMaterielID")))
+        End Using
+    End Sub
+End Class

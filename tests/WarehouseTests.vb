@@ -1,0 +1,745 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Easy.Win
+Imports Easy.Win.MiriBex
+Imports Xunit
+
+' The warehouse program (part 001; /work/shared/jobs.md A, W01-W15) run as its users run it: ModMain.Main logs the
+' administrator in through the login form on the server that LogInfo.ini in the program folder names, and shows
+' frmMain; each job is then done in the main window: its menu tree, the bill windows of the program's MiriBex, the
+' program's own forms. The rules of ModMain's bill handlers are seen through real saves and checks of bills.
+Public Class WarehouseTests
+    Implements IClassFixture(Of StockDatabaseFixture), IDisposable
+
+    Private ReadOnly m_Db As StockDatabaseFixture
+    Private ReadOnly Cnn As EasyDBConnection
+
+    ' The program's module (Friend): its fields are the ones Sub Main wires.
+    Private Shared ReadOnly Program As Type = GetType(通用仓库管理系统.frmMain).Assembly.GetType("通用仓库管理系统.ModMain")
+    Private Shared ReadOnly HandlerHubs As String() = {"BillEvent", "ReportEvent", "UserEvent", "BaseEvent", "MenuEvent"}
+
+    Public Sub New(ByVal Db As StockDatabaseFixture)
+        m_Db = Db
+        Cnn = Db.Connect()
+        MakeBasicData()
+        MakeTemplates()
+        For Each t In {"Bill_SaleOutput_Base", "Bill_SaleOutput_Detail", "Bill_Move_Base", "Bill_Move_Detail", "Bill_StorageCheck_Base", "Bill_StorageCheck_Detail",
+                       "Bill_Loss_Base", "Bill_Loss_Detail", "Bill_StorageCheckInput_Base", "Bill_StorageCheckInput_Detail", "t_r_syspara"}
+            Cnn.Execute("Delete from " & t)
+        Next
+        ' The open period starts on the first of the month two months ago; no month is closed.
+        Cnn.Execute("Delete from Period")
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@Start", PeriodStart, SqlDbType.DateTime)
+        Cnn.Execute("Insert into Period(FYear,FMonth,FPeriod,FStartDate) Values(0,0,'000000',@Start)", p)
+        ' The program's handlers listen on the libraries' shared event hubs only while its tests run.
+        Dim Hubs As Object() = {Bills.EventHandler, Reports.EventHandler, Users.EventHandler, Bases.EventHandler, Menus.EventHandler}
+        For i As Integer = 0 To HandlerHubs.Length - 1
+            Program.GetProperty(HandlerHubs(i), BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).SetValue(Nothing, Hubs(i))
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each Name In HandlerHubs
+            Program.GetProperty(Name, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).SetValue(Nothing, Nothing)
+        Next
+        ' What Sub Main and frmMain set in the libraries' shared state, back to where the other tests expect it.
+        Bases.MdiParent = Nothing : Bills.MdiParent = Nothing : Reports.MdiParent = Nothing
+        Bases.StatusBarStatePanel = Nothing : Bills.StatusBarStatePanel = Nothing : Bills.StatusBarHelpPanel = Nothing
+        Reports.StatusBarStatePanel = Nothing : Reports.StatusBarHelpPanel = Nothing
+        Users.TryDays = 0
+        Users.ScriptEnable = False
+        Cnn.Close()
+    End Sub
+
+#Region "the program"
+    Private Shared Function Field(ByVal Name As String) As Object
+        Return Program.GetField(Name).GetValue(Nothing)
+    End Function
+    Private Shared ReadOnly Property Users As Easy.Win.EasyUser.EasyUser
+        Get
+            Return Field("EasyUser")
+        End Get
+    End Property
+    Private Shared ReadOnly Property Bills As Easy.Win.MiriBex.MiriBex
+        Get
+            Return Field("MiriBex")
+        End Get
+    End Property
+    Private Shared ReadOnly Property Bases As Easy.Win.EasyBase.EasyBase
+        Get
+            Return Field("EasyBase")
+        End Get
+    End Property
+    Private Shared ReadOnly Property Reports As Easy.Win.EasyReport.EasyReport
+        Get
+            Return Field("EasyReport")
+        End Get
+    End Property
+    Private Shared ReadOnly Property Menus As Easy.Win.MainMenu.EasyMenu
+        Get
+            Return Field("EasyMenu")
+        End Get
+    End Property
+
+    ' The program folder: LogInfo.ini names the server (as the login form's data-source settings save it).
+    Private Sub WriteLogInfo(ByVal AppDir As String, ByVal Port As Integer)
+        File.WriteAllLines(Path.Combine(AppDir, "LogInfo.ini"), {"DBServer=127.0.0.1," & Port, "DBUser=sa", "DBPwd=" & Easy.ET99MOD.Cryptogram("sa"),
+                                                                 "DBConnectType=1", "DBName=EasyStockMgr"})
+    End Sub
+
+    ' Starts the program (ModMain.Main) as its user does: the administrator logs in through the login form; Work
+    ' runs in the main window once it shows (its navigation window is the last one opened), then the window closes.
+    Private Sub RunProgram(ByVal d As FormDriver, ByVal Work As Action(Of Form), Optional ByVal AppDir As String = Nothing, Optional ByVal Port As Integer = 0)
+        If AppDir Is Nothing Then AppDir = m_Db.AppDir
+        WriteLogInfo(AppDir, If(Port = 0, m_Db.Port, Port))
+        Users.AppPath = AppDir
+        Users.FixedDBInfo = False
+        d.On("FrmLoginSQLCenter", Sub(f, n)
+                                      If n > 0 Then f.Close() : Return
+                                      FormDriver.SetText(f, "CmbLoginUser", "admin")
+                                      FormDriver.SetText(f, "TxtLoginPWD", "admin")
+                                      FormDriver.Click(f, "btnLogin")
+                                  End Sub)
+        ' The libraries' About box that an unregistered copy shows on opening a bill window.
+        d.On("FrmAbout", Sub(f, n) f.Close())
+        Dim Failure As Exception = Nothing, Shown As Boolean
+        d.On("frmNvg", Sub(f, n)
+                           If n > 0 OrElse Shown Then Return
+                           Shown = True
+                           Dim Main As Form = f.MdiParent
+                           ' The work runs after this step (the driver answers no form while a step runs).
+                           Main.BeginInvoke(New MethodInvoker(Sub()
+                                                                  Try
+                                                                      Work(Main)
+                                                                  Catch ex As Exception
+                                                                      Failure = ex
+                                                                  End Try
+                                                                  ' Windows left open (bills) go without asking; then the main window closes.
+                                                                  For Each c In Main.MdiChildren
+                                                                      If c IsNot f Then c.Dispose()
+                                                                  Next
+                                                                  Main.Close()
+                                                              End Sub))
+                       End Sub)
+        Program.GetMethod("Main").Invoke(Nothing, Nothing)
+        If Failure IsNot Nothing Then Throw New InvalidOperationException("the work in the main window failed; messages: " & String.Join(" | ", d.Messages), Failure)
+        Assert.True(Shown, "the main window did not show: " & String.Join("|", d.Messages))
+    End Sub
+
+    Private Shared Function Find(Of T As Control)(ByVal f As Control, ByVal Name As String) As T
+        Return CType(f.Controls.Find(Name, True)(0), T)
+    End Function
+
+    ' Runs a command of the program's menu tree (辅助模块), as a double click on its node does.
+    Private Shared Sub MenuCommand(ByVal Main As Form, ByVal Text As String)
+        Dim tv = Find(Of TreeView)(Main, "TreeView1")
+        Dim Root = tv.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "辅助模块")
+        Root.Expand()
+        tv.SelectedNode = Root.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = Text)
+        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tv, {EventArgs.Empty})
+    End Sub
+
+    ' A bill window of the program's MiriBex (a window of the main window), in browse mode or on a new bill.
+    Private Shared Function OpenBill(ByVal TemplateID As String, Optional ByVal BillID As Integer = 0) As BillManagerForm
+        Dim f = CType(Bills.ShowBill(TemplateID, True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, OperateModeEnum.Brow, BillID), BillManagerForm)
+        If BillID = 0 Then Bills.DoCommand(f, "cmdNew")
+        Return f
+    End Function
+
+    Private Shared Sub SetHead(ByVal f As BillManagerForm, ByVal ParamArray Values() As Object)
+        For i As Integer = 0 To Values.Length - 1 Step 2
+            Bills.DataWindow(f)(CStr(Values(i))).Value = Values(i + 1)
+        Next
+    End Sub
+
+    ' Types a line into the bill's grid (the first line is there on a new bill), column by column.
+    Private Shared Sub AddLine(ByVal f As BillManagerForm, ByVal ParamArray Values() As Object)
+        Dim g = Bills.DataWindow(f).Grid
+        If g.Rows.Count = 0 OrElse Val(g.Item(g.Rows.Count - 1, "FMaterielID") & "") <> 0 Then Bills.DoCommand(f, "cmdAddRow")
+        For i As Integer = 0 To Values.Length - 1 Step 2
+            g.Item(g.Rows.Count - 1, CStr(Values(i))) = Values(i + 1)
+        Next
+    End Sub
+
+    ' Saves (or checks, ...) the bill: True when the window took the command (back in browse mode, the flag set).
+    Private Shared Function Save(ByVal f As BillManagerForm) As Boolean
+        Bills.DoCommand(f, "cmdSave")
+        Return Bills.DataWindow(f).OperateMode = OperateModeEnum.Brow
+    End Function
+
+    ' Clicks a command of a form's menus or toolbars (the item that shows it), and waits for it.
+    Private Shared Sub Press(ByVal f As Control, ByVal CommandName As String)
+        Dim Items As New List(Of ToolStripItem)
+        Dim AddItems As Action(Of ToolStripItemCollection) = Sub(c)
+                                                                 For Each it As ToolStripItem In c
+                                                                     Items.Add(it)
+                                                                     If TypeOf it Is ToolStripDropDownItem Then AddItems(CType(it, ToolStripDropDownItem).DropDownItems)
+                                                                 Next
+                                                             End Sub
+        Dim Walk As Action(Of Control) = Sub(c)
+                                             If TypeOf c Is ToolStrip Then AddItems(CType(c, ToolStrip).Items)
+                                             For Each ch As Control In c.Controls
+                                                 Walk(ch)
+                                             Next
+                                         End Sub
+        Walk(f)
+        Items.First(Function(x) x.Name = CommandName).PerformClick()
+    End Sub
+
+    Private Function Value(ByVal Sql As String) As Object
+        Return Cnn.GetSingleValue(Sql)
+    End Function
+#End Region
+
+#Region "test data: basic data and stock (made in the basic-data screens), templates (made in the designer)"
+    Private Shared ReadOnly PeriodStart As Date = DateSerial(Today.Year, Today.Month - 2, 1)
+    Private Const Store1 As Integer = 1, Store2 As Integer = 2, Screw As Integer = 11, Nail As Integer = 12
+
+    ' Two storages, two goods, and the stock of storage 1: 10 screws (worth 50) and 4 nails (worth 8).
+    Private Sub MakeBasicData()
+        Cnn.Execute("Delete from Base_Storage") : Cnn.Execute("Delete from Base_Materiel") : Cnn.Execute("Delete from Materiel_Stock") : Cnn.Execute("Delete from Materiel_Stock_Check")
+        Cnn.Execute("Insert into Base_Storage(FID,FParentID,FCode,FName,FDisabled) Values(1,0,'01',N'总仓',0)")
+        Cnn.Execute("Insert into Base_Storage(FID,FParentID,FCode,FName,FDisabled) Values(2,0,'02',N'分仓',0)")
+        Cnn.Execute("Insert into Base_Materiel(FID,FParentID,FCode,FName,FDisabled) Values(11,0,'S01',N'螺丝',0)")
+        Cnn.Execute("Insert into Base_Materiel(FID,FParentID,FCode,FName,FDisabled) Values(12,0,'N01',N'钉子',0)")
+        Cnn.Execute("Insert into Materiel_Stock(FStorageID,FMaterielID,FInitNumber,FInitMoney,FStockNumber,FStockMoney) Values(1,11,0,0,10,50)")
+        Cnn.Execute("Insert into Materiel_Stock(FStorageID,FMaterielID,FInitNumber,FInitMoney,FStockNumber,FStockMoney) Values(1,12,0,0,4,8)")
+    End Sub
+
+    ' A row of a designer table: every column empty (text "", numbers 0, flags off), then the given values, as the
+    ' designer's save writes a control (the way MiriBexTests makes its template).
+    Private Sub InsertDesignRow(ByVal Table As String, ByVal ParamArray Values() As Object)
+        Dim Schema As DataTable = Cnn.GetDataTable("select * from " & Table & " where 1=0")
+        Dim Row As DataRow = Schema.NewRow
+        For Each c As DataColumn In Schema.Columns
+            If c.DataType Is GetType(String) Then
+                Row(c) = ""
+            ElseIf c.DataType Is GetType(Boolean) Then
+                Row(c) = False
+            ElseIf c.DataType IsNot GetType(Byte()) AndAlso c.DataType IsNot GetType(Date) AndAlso c.DataType IsNot GetType(Object) Then
+                Row(c) = Convert.ChangeType(0, c.DataType)
+            End If
+        Next
+        For i As Integer = 0 To Values.Length - 1 Step 2
+            Row(CStr(Values(i))) = Values(i + 1)
+        Next
+        Dim Fields As String = "", Paras As String = ""
+        Dim p As New EasyDBConnection.ParameterCollection
+        For Each c As DataColumn In Schema.Columns
+            If IsDBNull(Row(c)) Then Continue For
+            Fields &= IIf(Fields = "", "", ",") & c.ColumnName
+            Paras &= IIf(Paras = "", "", ",") & "@p" & p.Count
+            p.Add("@p" & p.Count, Row(c), If(TypeOf Row(c) Is String, SqlDbType.NVarChar, If(TypeOf Row(c) Is Boolean, SqlDbType.Bit, SqlDbType.Int)))
+        Next
+        Cnn.Execute("insert into " & Table & " (" & Fields & ") values (" & Paras & ")", p)
+    End Sub
+
+    ' A bill template with one check level: head fields "Name[:T|N|D|C][-]" (text, number, date, check box; "-" not
+    ' saved from the window) in HeadTable, line columns "Name[:T][=Expression]" in LinesTable after its keys.
+    Private Sub MakeTemplate(ByVal ID As String, ByVal Name As String, ByVal CodeFormat As String, ByVal HeadTable As String, ByVal Head As String, ByVal LinesTable As String, ByVal Lines As String)
+        If CInt(Value("select count(*) from t_m_form where FTemplateID='" & ID & "'")) > 0 Then Exit Sub
+        Const Font9 As String = "宋体, 9pt"
+        InsertDesignRow("t_m_form", "FTemplateID", ID, "FTemplateName", Name, "FClass", 0, "FUpdateTableName", HeadTable,
+                        "FSourceString", "Select " & HeadTable & ".* From " & HeadTable, "FWidth", 720, "FHeight", 480, "FPageWidth", 700, "FPageHeight", 440,
+                        "FCodeFormat", CodeFormat, "FMultiData", 1, "FFinalCheckLevel", 1, "FVisible", 1, "FIndex", CInt(Value("select count(*) from t_m_form")) + 1,
+                        "FBackColor", Drawing.SystemColors.Control.ToArgb)
+        Dim Top As Integer = 10
+        For Each Spec In ("FBillNo," & Head).Split(","c)
+            Dim Field = Spec.Split(":"c, "-"c)(0)
+            Dim Kind = If(Spec.Contains(":"), Spec.Split(":"c)(1).TrimEnd("-"c), "T")
+            InsertDesignRow("t_m_ctl_base", "FTemplateID", ID, "FCtlClass", If(Kind = "D", "DatePicker", If(Kind = "C", "CheckBox", "TextBox")), "FName", Field, "FFieldName", Field,
+                            "FLabelText", Field, "FShowLabel", True, "FLeft", 10, "FTop", Top, "FWidth", 200, "FHeight", 21, "FFont", Font9, "FLabelFont", Font9,
+                            "FForeColor", Drawing.Color.Black.ToArgb, "FLabelForeColor", Drawing.Color.Black.ToArgb, "FBackColor", -1,
+                            "FDataType", If(Kind = "T", 1, If(Kind = "D", 3, 2)), "FVisible", 1, "FEditable", 1, "FEnabled", 1, "FUpdate", If(Spec.EndsWith("-"), 0, 1),
+                            "FPrint", True, "FDescript", Field, "FValue1", If(Kind = "D" OrElse Kind = "C", "", "32767"), "FValue2", If(Kind = "D" OrElse Kind = "C", "", "0"))
+            Top += 30
+        Next
+        InsertDesignRow("t_m_ctl_grid", "FTemplateID", ID, "FGridID", 0, "FName", "Lines", "FUpdateTableName", LinesTable,
+                        "FSourceString", "Select " & LinesTable & ".* From " & LinesTable & " Where " & LinesTable & ".FBillID=@ Order By " & LinesTable & ".FOrder",
+                        "FLeft", 220, "FTop", 10, "FWidth", 460, "FHeight", 400, "FFont", Font9, "FAllowUpdate", 1, "FAllowEdit", True, "FVisible", 1,
+                        "FShowCaption", True, "FShowRowNumber", True, "FRowNumberColWidth", 30, "FDescript", "明细")
+        Dim Index As Integer = 0
+        For Each Spec In ("FBillID,FOrder," & Lines).Split(","c)
+            Dim Field = Spec.Split(":"c, "="c)(0)
+            Dim Expression = If(Spec.Contains("="), Spec.Split("="c)(1), "")
+            Dim IsKey = Index < 2
+            InsertDesignRow("t_m_ctl_gridcol", "FTemplateID", ID, "FGridID", 0, "FIndex", Index, "FName", Field, "FFieldName", Field, "FCaption", Field,
+                            "FWidth", 80, "FVisible", If(IsKey, 0, 1), "FAllowEdit", Expression = "", "FUpdate", 1, "FDBKey", IsKey, "FFieldType", If(Spec.Contains(":T"), 1, 2),
+                            "FPrint", True, "FBackColor", Drawing.Color.White.ToArgb, "FForeColor", Drawing.Color.Black.ToArgb, "FExpression", Expression, "FTextAlign", 0)
+            Index += 1
+        Next
+    End Sub
+
+    Private Const BillColumns As String = "FBillID int not null primary key, FBillNo nvarchar(50), FBillType nvarchar(50), FDate datetime, FPeriod nvarchar(6) default '000000', " &
+        "FDisabled int default 0, FCheck int default 0, FCheck1 int default 0, FChecker1 nvarchar(50), FCheckDate1 datetime"
+    Private Const BillHead As String = "FDate:D,FPeriod-,FDisabled:C-,FCheck1:C-,FChecker1-"
+
+    ' The warehouse's bill types that ModMain's rules name: a sale (stock out of a storage), a move between two
+    ' storages, the stock count (CheckBill) and the loss/gain bill it produces (LossBill).
+    Private Sub MakeTemplates()
+        If CInt(Value("select count(*) from t_m_form where FTemplateID='SaleOutput'")) > 0 Then Exit Sub
+        Cnn.Execute("create table Bill_SaleOutput_Base (" & BillColumns & ", FStorageID int)")
+        Cnn.Execute("create table Bill_SaleOutput_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FMaterielCode nvarchar(50), FNumber decimal(18,4), primary key (FBillID, FOrder))")
+        MakeTemplate("SaleOutput", "销售出库单", "XS####", "Bill_SaleOutput_Base", BillHead & ",FStorageID:N", "Bill_SaleOutput_Detail", "FMaterielID,FMaterielCode:T,FNumber")
+        Cnn.Execute("create table Bill_Move_Base (" & BillColumns & ", FStorageOutID int, FStorageInID int)")
+        Cnn.Execute("create table Bill_Move_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FNumber decimal(18,4), primary key (FBillID, FOrder))")
+        MakeTemplate("MoveBill", "调拨单", "DB####", "Bill_Move_Base", BillHead & ",FStorageOutID:N,FStorageInID:N", "Bill_Move_Detail", "FMaterielID,FNumber")
+        Cnn.Execute("create table Bill_StorageCheck_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FAccountNumber decimal(18,4), FAccountMoney decimal(18,4), " &
+                    "FStockNumber decimal(18,4), FStockMoney decimal(18,4), FMarginNumber decimal(18,4), FMarginMoney decimal(18,4), FPrice decimal(18,4), primary key (FBillID, FOrder))")
+        MakeTemplate("CheckBill", "盘点单", "PD####", "Bill_StorageCheck_Base", "FDate:D,FStorageID:N,FMakeDate:D,FLossBillID:N-,FDisabled:C-,FCheck1:C-,FChecker1-",
+                     "Bill_StorageCheck_Detail", "FMaterielID,FAccountNumber,FAccountMoney,FStockNumber,FStockMoney,FPrice,FMarginNumber=FStockNumber-FAccountNumber,FMarginMoney=FStockMoney-FAccountMoney")
+        MakeTemplate("LossBill", "损溢单", "SY####", "Bill_Loss_Base", "FDate:D,FStorageID:N,FRemark,FDisabled:C-,FCheck1:C-,FChecker1-", "Bill_Loss_Detail", "FMaterielID,FNumber,FPrice,FMoney")
+    End Sub
+#End Region
+
+    ' W01: the program starts, the administrator logs in through the login form, and the main window shows the menu
+    ' tree, hosts the libraries' windows and names the operator in its status bar.
+    <Fact>
+    Public Sub TheProgramStartsAfterLoginWithItsMenuTreeAndOperator()
+        Dim Roots As New List(Of String), Parent As Object = Nothing, Main As Form = Nothing, OperatorText As String = ""
+        Using d As New FormDriver
+            RunProgram(d, Sub(f)
+                              Main = f
+                              For Each n As TreeNode In Find(Of TreeView)(f, "TreeView1").Nodes
+                                  Roots.Add(n.Text)
+                              Next
+                              Parent = Bills.MdiParent
+                              OperatorText = Find(Of StatusStrip)(f, "StatusStrip1").Items("stbUser").Text
+                          End Sub)
+        End Using
+        Assert.Equal({"我的工作", "我的报表", "基础设置", "管理模块", "辅助模块", "批量处理", "报表查询"}, Roots.Take(7).ToArray())
+        Assert.Same(Main, Parent)
+        Assert.Contains("admin", OperatorText)
+        Assert.Equal(2, CInt(Field("UserID")))
+    End Sub
+
+    ' W03: the main window's menu tree lists the program's own commands under 辅助模块; the navigation window, closed
+    ' and opened again from the window menu, sets the status bar back to ready.
+    <Fact>
+    Public Sub TheMenuTreeListsTheProgramsCommandsAndTheNavigationWindowComesBack()
+        Dim Commands As New List(Of String), State As String = "", Back As Boolean
+        Using d As New FormDriver
+            RunProgram(d, Sub(f)
+                              Dim Root = Find(Of TreeView)(f, "TreeView1").Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "辅助模块")
+                              Root.Expand()
+                              For Each n As TreeNode In Root.Nodes
+                                  Commands.Add(n.Text)
+                              Next
+                              f.MdiChildren.Single(Function(c) TypeOf c Is 通用仓库管理系统.frmNvg).Close()
+                              Dim Status = Find(Of StatusStrip)(f, "StatusStrip1").Items("stbState")
+                              Status.Text = "正在查询..."
+                              Press(f, "cmdNavigation")
+                              State = Status.Text
+                              Back = f.MdiChildren.Any(Function(c) TypeOf c Is 通用仓库管理系统.frmNvg AndAlso c.Visible)
+                          End Sub)
+        End Using
+        Assert.Equal({"系统初始化", "期初数据录入", "期间设置", "月末结账", "年度结转", "下发盘点数据"}, Commands.ToArray())
+        Assert.True(Back)
+        Assert.Equal("就绪", State)
+    End Sub
+
+    ' W05: a stock bill dated in the open period is saved with its lines; the same bill dated before the period's
+    ' start is refused.
+    <Fact>
+    Public Sub AStockBillIsSavedInTheOpenPeriodButNotBeforeIt()
+        Dim Early As Boolean, Saved As Boolean, BillID As Integer
+        Using d As New FormDriver
+            RunProgram(d, Sub(f)
+                              Dim b = OpenBill("SaleOutput")
+                              SetHead(b, "FDate", PeriodStart.AddDays(-1), "FStorageID", Store1)
+                              AddLine(b, "FMaterielID", Screw, "FMaterielCode", "S01", "FNumber", 3)
+                              Early = Save(b)
+                              SetHead(b, "FDate", PeriodStart)
+                              Saved = Save(b)
+                              BillID = Bills.DataWindow(b).CurBillID
+                          End Sub)
+            Assert.False(Early)
+            Assert.Contains(d.Messages, Function(m) m.Contains("日期不能小于本月起始日期"))
+        End Using
+        Assert.True(Saved)
+        Assert.Equal(PeriodStart, CDate(Value("select FDate from Bill_SaleOutput_Base where FBillID=" & BillID)))
+        Assert.Equal(3D, CDec(Value("select FNumber from Bill_SaleOutput_Detail where FBillID=" & BillID)))
+    End Sub
+
+    ' BeforeSave: a date after today is saved only when the user confirms it.
+    <Fact>
+    Public Sub ABillDatedAfterTodayIsSavedOnlyWhenConfirmed()
+        Dim Answer As DialogResult = DialogResult.No, First As Boolean, Second As Boolean
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t.Contains("日期大于当前日期"), Answer, DialogResult.None)
+            RunProgram(d, Sub(f)
+                              Dim b = OpenBill("SaleOutput")
+                              SetHead(b, "FDate", Today.AddDays(3), "FStorageID", Store1)
+                              AddLine(b, "FMaterielID", Screw, "FNumber", 1)
+                              First = Save(b)
+                              Answer = DialogResult.Yes
+                              Second = Save(b)
+                          End Sub)
+            Assert.Equal(2, d.Messages.Where(Function(m) m.Contains("日期大于当前日期")).Count)
+        End Using
+        Assert.False(First)
+        Assert.True(Second)
+        Assert.Equal(1, CInt(Value("select count(*) from Bill_SaleOutput_Base")))
+    End Sub
+
+    ' BeforeSave: a move bill needs two different storages.
+    <Fact>
+    Public Sub AMoveBillWithinOneStorageIsRefused()
+        Dim Same As Boolean, Two As Boolean
+        Using d As New FormDriver
+            RunProgram(d, Sub(f)
+                              Dim b = OpenBill("MoveBill")
+                              SetHead(b, "FDate", PeriodStart, "FStorageOutID", Store1, "FStorageInID", Store1)
+                              AddLine(b, "FMaterielID", Screw, "FNumber", 2)
+                              Same = Save(b)
+                              SetHead(b, "FStorageInID", Store2)
+                              Two = Save(b)
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("调入调出仓库不能相同"))
+        End Using
+        Assert.False(Same)
+        Assert.True(Two)
+        Assert.Equal(Store2, CInt(Value("select FStorageInID from Bill_Move_Base")))
+    End Sub
+
+    ' A saved sale of Number screws from storage 1 (10 in stock), in its window.
+    Private Shared Function SavedSale(ByVal Number As Integer, Optional ByVal BillDate As Date = Nothing) As BillManagerForm
+        Dim b = OpenBill("SaleOutput")
+        SetHead(b, "FDate", If(BillDate = Nothing, PeriodStart.AddDays(5), BillDate), "FStorageID", Store1)
+        AddLine(b, "FMaterielID", Screw, "FMaterielCode", "S01", "FNumber", Number)
+        Assert.True(Save(b))
+        Return b
+    End Function
+
+    Private Shared Function Checked(ByVal b As BillManagerForm) As Integer
+        Return Val(Bills.DataWindow(b)("FCheck1").Value & "")
+    End Function
+
+    ' W06: a sale within the stock is approved and un-approved in its window.
+    <Fact>
+    Public Sub ASaleWithinTheStockIsApprovedAndUnapproved()
+        Dim AfterCheck As Integer, AfterUnCheck As Integer, BillID As Integer
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            RunProgram(d, Sub(f)
+                              Dim b = SavedSale(4)
+                              BillID = Bills.DataWindow(b).CurBillID
+                              Bills.DoCommand(b, "cmdCheck1")
+                              AfterCheck = CInt(Value("select FCheck1 from Bill_SaleOutput_Base where FBillID=" & BillID))
+                              Bills.DoCommand(b, "cmdUnCheck1")
+                              AfterUnCheck = CInt(Value("select FCheck1 from Bill_SaleOutput_Base where FBillID=" & BillID))
+                          End Sub)
+            Assert.DoesNotContain(d.Messages, Function(m) m.Contains("库存量不够"))
+        End Using
+        Assert.Equal(1, AfterCheck)
+        Assert.Equal(0, AfterUnCheck)
+    End Sub
+
+    ' BeforeCheck1: a sale beyond the stock (12 screws of 10) is approved without a word while negative stock is
+    ' allowed and no prompt is set; with the prompt the user decides; when negative stock is not allowed it is refused.
+    <Fact>
+    Public Sub ASaleBeyondTheStockFollowsTheNegativeStockSettings()
+        Dim Silent As Integer, Declined As Integer, Accepted As Integer, Refused As Integer, Prompts As New List(Of Integer)
+        Dim Answer As DialogResult = DialogResult.Yes
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t.Contains("是否忽略"), Answer, DialogResult.Yes)
+            RunProgram(d, Sub(f)
+                              Dim CheckOnce = Function() As Integer
+                                                  Dim b = SavedSale(12)
+                                                  Bills.DoCommand(b, "cmdCheck1")
+                                                  Prompts.Add(d.Messages.Where(Function(m) m.Contains("库存量不够")).Count)
+                                                  Return CInt(Value("select FCheck1 from Bill_SaleOutput_Base where FBillID=" & Bills.DataWindow(b).CurBillID))
+                                              End Function
+                              Silent = CheckOnce()
+                              Users.SavePublicValue("PromptFor负库存", "1")
+                              Answer = DialogResult.No
+                              Declined = CheckOnce()
+                              Answer = DialogResult.Yes
+                              Accepted = CheckOnce()
+                              Users.SavePublicValue("Allow负库存", "0")
+                              Refused = CheckOnce()
+                          End Sub)
+        End Using
+        Assert.Equal({1, 0, 1, 0}, {Silent, Declined, Accepted, Refused})
+        Assert.Equal({0, 1, 2, 3}, Prompts.ToArray())
+    End Sub
+
+    ' BeforeUnCheck1: once its month is closed an approved bill can't be un-approved.
+    <Fact>
+    Public Sub AnApprovedBillOfAClosedMonthCanNotBeUnapproved()
+        Dim StillChecked As Integer
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            d.On("frmSetMonthEnd", Sub(f, n) If n = 0 Then FormDriver.Click(f, "btnOk") Else f.Close())
+            RunProgram(d, Sub(f)
+                              Dim b = SavedSale(2)
+                              Bills.DoCommand(b, "cmdCheck1")
+                              MenuCommand(f, "月末结账")
+                              Bills.DoCommand(b, "cmdRefresh")
+                              Bills.DoCommand(b, "cmdUnCheck1")
+                              StillChecked = CInt(Value("select FCheck1 from Bill_SaleOutput_Base"))
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("已经月结，不能反审核"))
+        End Using
+        Assert.Equal(1, StillChecked)
+    End Sub
+
+    ' W12: the period setting moves the open period's start; a bill dated before it can then not be approved.
+    <Fact>
+    Public Sub ThePeriodSettingMovesTheStartBillsAreApprovedAgainst()
+        Dim NewStart = PeriodStart.AddDays(10), Approved As Integer = -1
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            d.On("frmSetPara", Sub(f, n)
+                                   If n > 0 Then f.Close() : Return
+                                   Find(Of DateTimePicker)(f, "dtpStartDate").Value = NewStart
+                                   FormDriver.Click(f, "btnOk")
+                               End Sub)
+            RunProgram(d, Sub(f)
+                              Dim b = SavedSale(1)
+                              MenuCommand(f, "期间设置")
+                              Bills.DoCommand(b, "cmdCheck1")
+                              Approved = CInt(Value("select FCheck1 from Bill_SaleOutput_Base"))
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("业务日期不能小于本月起始日期"))
+        End Using
+        Assert.Equal(NewStart, CDate(Value("select FStartDate from Period where FYear=0")))
+        Assert.Equal(0, Approved)
+    End Sub
+
+    ' W13: month-end is refused while a bill of the month is not approved; once it is, the month is closed: its bills
+    ' carry the period, the month is kept in Period and the open period starts on the next month's first day.
+    <Fact>
+    Public Sub MonthEndClosesTheMonthOnlyWhenItsBillsAreApproved()
+        Dim RefusedWhileOpen As Integer
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            d.On("frmSetMonthEnd", Sub(f, n) If n = 0 Then FormDriver.Click(f, "btnOk") Else f.Close())
+            RunProgram(d, Sub(f)
+                              Dim b = SavedSale(2)
+                              MenuCommand(f, "月末结账")
+                              RefusedWhileOpen = CInt(Value("select count(*) from Period"))
+                              Bills.DoCommand(b, "cmdCheck1")
+                              MenuCommand(f, "月末结账")
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("本月还有未审核的销售出库单"))
+        End Using
+        Assert.Equal(1, RefusedWhileOpen)
+        Assert.Equal(Format(PeriodStart, "yyyyMM"), CStr(Value("select FPeriod from Bill_SaleOutput_Base")))
+        Assert.Equal(1, CInt(Value("select count(*) from Period where FYear=" & PeriodStart.Year & " and FMonth=" & PeriodStart.Month)))
+        Assert.Equal(PeriodStart.AddMonths(1), CDate(Value("select FStartDate from Period where FYear=0")))
+    End Sub
+
+    ' W07/W08: a stock count (8 screws found of 10 in the book) approved makes a checked loss bill for the margin and
+    ' links it; the generated loss bill can't be deleted by hand; un-approving the count un-approves it.
+    <Fact>
+    Public Sub AnApprovedStockCountMakesAProtectedLossBill()
+        Dim LossID As Integer, Linked As Integer, LossChecked As Integer, AfterUnCheck As Integer = -1, BillNo As String = ""
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            RunProgram(d, Sub(f)
+                              Dim b = OpenBill("CheckBill")
+                              SetHead(b, "FDate", PeriodStart.AddDays(5), "FStorageID", Store1, "FMakeDate", PeriodStart.AddDays(5))
+                              AddLine(b, "FMaterielID", Screw, "FAccountNumber", 10, "FAccountMoney", 50, "FStockNumber", 8, "FStockMoney", 40, "FPrice", 5)
+                              Assert.True(Save(b))
+                              Bills.DoCommand(b, "cmdCheck1")
+                              BillNo = CStr(Bills.DataWindow(b)("FBillNo").Value)
+                              LossID = CInt(Value("select FBillID from Bill_Loss_Base"))
+                              Linked = CInt(Value("select FLossBillID from Bill_StorageCheck_Base"))
+                              LossChecked = CInt(Value("select FCheck1 from Bill_Loss_Base"))
+                              Dim l = OpenBill("LossBill", LossID)
+                              Bills.DoCommand(l, "cmdDelete")
+                              Bills.DoCommand(b, "cmdUnCheck1")
+                              AfterUnCheck = CInt(Value("select FCheck1 from Bill_Loss_Base"))
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("不能删除"))
+        End Using
+        Assert.Equal(LossID, Linked)
+        Assert.Equal(1, LossChecked)
+        Assert.Equal(0, AfterUnCheck)
+        Assert.Equal(BillNo & "-Loss", CStr(Value("select FBillNo from Bill_Loss_Base")))
+        Assert.Equal(-2D, CDec(Value("select FNumber from Bill_Loss_Detail where FBillID=" & LossID)))
+        Assert.Equal(-10D, CDec(Value("select FMoney from Bill_Loss_Detail where FBillID=" & LossID)))
+    End Sub
+
+    ' W09/W07: the stock of storage 1 is pushed out for a count date; a count bill of that date reads it as its book
+    ' figures (cmdReadAccount).
+    <Fact>
+    Public Sub PushedStockIsReadIntoACountBill()
+        Dim CountDate = PeriodStart.AddDays(3), Book As Object = Nothing, BookMoney As Object = Nothing
+        Using d As New FormDriver
+            d.On("frmSavePointStock", Sub(f, n)
+                                          If n > 0 Then f.Close() : Return
+                                          Find(Of ComboBox)(f, "cmbStorage").SelectedValue = Store1
+                                          Find(Of DateTimePicker)(f, "dtpDate").Value = CountDate
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            RunProgram(d, Sub(f)
+                              MenuCommand(f, "下发盘点数据")
+                              Dim b = OpenBill("CheckBill")
+                              SetHead(b, "FDate", CountDate, "FStorageID", Store1)
+                              AddLine(b, "FMaterielID", Nail)
+                              Bills.DoCommand(b, "cmdReadAccount")
+                              Dim g = Bills.DataWindow(b).Grid
+                              Book = g.Item(g.Rows.Count - 1, "FAccountNumber")
+                              BookMoney = g.Item(g.Rows.Count - 1, "FAccountMoney")
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("库存数据2条"))
+        End Using
+        Assert.Equal(2, CInt(Value("select count(*) from Materiel_Stock_Check where FStorageID=1 and FDate='" & Format(CountDate, "yyyy-MM-dd") & "'")))
+        Assert.Equal(4D, CDec(Book))
+        Assert.Equal(8D, CDec(BookMoney))
+    End Sub
+
+    ' W10: system initialisation deletes the bills, sets the stock back to the opening figures, forgets the closed
+    ' months and starts the open period on the given date.
+    <Fact>
+    Public Sub SystemInitialisationStartsTheWarehouseOver()
+        Dim NewStart = PeriodStart.AddDays(7)
+        Cnn.Execute("Update Materiel_Stock set FInitNumber=6 where FMaterielID=11")
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            d.On("frmSysInitialize", Sub(f, n)
+                                         If n > 0 Then f.Close() : Return
+                                         Find(Of DateTimePicker)(f, "dtpStartDate").Value = NewStart
+                                         FormDriver.Click(f, "btnOk")
+                                     End Sub)
+            RunProgram(d, Sub(f)
+                              SavedSale(2)
+                              Cnn.Execute("Insert into Period(FYear,FMonth,FPeriod,FStartDate) Values(2000,1,'200001','2000-01-01')")
+                              MenuCommand(f, "系统初始化")
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("系统初始化完成"))
+        End Using
+        Assert.Equal(0, CInt(Value("select count(*) from Bill_SaleOutput_Base")))
+        Assert.Equal(0, CInt(Value("select count(*) from Bill_SaleOutput_Detail")))
+        Assert.Equal(6D, CDec(Value("select FStockNumber from Materiel_Stock where FStorageID=1 and FMaterielID=11")))
+        Assert.Equal(0, CInt(Value("select count(*) from Period where FYear<>0")))
+        Assert.Equal(NewStart, CDate(Value("select FStartDate from Period where FYear=0")))
+    End Sub
+
+    ' W11: an opening quantity typed for the goods of a storage is saved; the stock moves by the same difference.
+    <Fact>
+    Public Sub AnOpeningStockEnteredMovesTheStock()
+        Using d As New FormDriver
+            d.On("frmMaterielInitInput", Sub(f, n)
+                                             If n > 0 Then f.Close() : Return
+                                             Dim g = Find(Of DataGridView)(f, "grdData")
+                                             Dim Row = g.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells("FCode").Value) = "S01")
+                                             Row.Cells("FInitNumber").Value = 3
+                                             FormDriver.Click(f, "btnSave")
+                                         End Sub)
+            RunProgram(d, Sub(f) MenuCommand(f, "期初数据录入"))
+            Assert.Contains(d.Messages, Function(m) m.Contains("期初数据已保存"))
+        End Using
+        Assert.Equal(3D, CDec(Value("select FInitNumber from Materiel_Stock where FStorageID=1 and FMaterielID=11")))
+        Assert.Equal(13D, CDec(Value("select FStockNumber from Materiel_Stock where FStorageID=1 and FMaterielID=11")))
+    End Sub
+
+    ' W15: About in a bill window shows the program's own About box (the program's name and version), not the library's.
+    <Fact>
+    Public Sub AboutInABillWindowShowsTheProgramsAboutBox()
+        Dim Shown As String = ""
+        Using d As New FormDriver
+            d.On("frmAbout", Sub(f, n)
+                                 Shown = Find(Of Label)(f, "lblProgramName").Text & "|" & Find(Of Label)(f, "lblVersion").Text
+                                 f.Close()
+                             End Sub)
+            RunProgram(d, Sub(f) Bills.DoCommand(OpenBill("SaleOutput"), "cmdAbout"))
+        End Using
+        Assert.Equal(Users.ProgramName & "|版本号：" & Users.ProgramVersion, Shown)
+    End Sub
+    ' W04: a goods item named in the basic-data editor gets its spell code from the program's handler. The goods class
+    ' "04" as the designer writes it: its table, the code's key and five properties.
+    <Fact>
+    Public Sub ANewGoodsItemGetsTheSpellCodeOfItsName()
+        If CInt(Value("select count(*) from t_ItemClass where FItemClassID='04'")) = 0 Then
+            InsertDesignRow("t_ItemClass", "FItemClassID", "04", "FIndex", 1, "FName", "商品", "FSQLTableName", "Base_Materiel", "FVisible", True,
+                            "FRetrieveAtOpen", True, "FAllowGroup", True, "FGroupTableName", "t_ItemGroup", "FNodeKeyLength", 2)
+            Cnn.Execute("Insert into t_DBKey(FTableName,FFieldName,FFieldType,FFormat,FMaxKey) Values('Base_Materiel','FCode',1,'',0)")
+            For Each Prop In {"1,FID,整数,0,,1", "2,FParentID,整数,0,,0", "3,FCode,文本,1,自动,1", "4,FName,文本,1,,1", "5,FName_Spell,文本,1,,0"}
+                Dim a = Prop.Split(","c)
+                InsertDesignRow("t_ItemPropDesc", "FItemClassID", "04", "FIndex", CInt(a(0)), "FName", a(1), "FSQLColumnName", a(1), "FDataType", a(2),
+                                "FSize", If(a(2) = "文本", "255", ""), "FVisible", a(3) = "1", "FEditable", a(3) = "1", "FDefaultValue", a(4),
+                                "FUnique", a(5) = "1" AndAlso a(0) <> "5", "FMustInput", a(5) = "1", "FAllowNull", a(5) <> "1", "FFilter", True,
+                                "FAllowBatchModi", True, "FPageName", "1.基本资料", "FPropType", If(a(0) = "5", 2, 0),
+                                "FSrcTable", If(a(0) = "2", "t_ItemGroup", ""), "FSrcField", If(a(0) = "2", "FID", ""), "FDisplayField", If(a(0) = "2", "FName", ""),
+                                "FFilterField", If(a(0) = "2", "FCode", ""), "FIsCopy", a(0) = "2" OrElse a(0) = "4")
+            Next
+        End If
+        Dim ID As Integer, Culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("zh-CN")
+        Try
+            Using d As New FormDriver
+                d.On("BasicItemEditorForm", Sub(f, n)
+                                                If n > 0 Then f.Close() : Return
+                                                Dim pp As Object = f.Controls.Find("PropPage", True)(0)
+                                                Dim g As EasyGrid = pp.TabPages(0).Tag
+                                                Assert.True(g.FlexGrid.StartEditing(g.FindRow("FName", 0, "SQLColumnName", False, True, True) + g.FlexGrid.Rows.Fixed, g.Cols.IndexOf("Value", True) + 1))
+                                                g.FlexGrid.Editor.Text = "螺丝刀"
+                                                g.FlexGrid.FinishEditing()
+                                                Press(f, "cmdSave")
+                                            End Sub)
+                RunProgram(d, Sub(f) ID = Bases.BasicItemAdd("04", 0))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
+        Assert.Equal("LSD", CStr(Value("select FName_Spell from Base_Materiel where FID=" & ID)))
+    End Sub
+    ' The carry-over form: a history account Code (database EasyStockMgr_Code) and the new start date.
+    Private Shared Sub AnswerCarryOver(ByVal d As FormDriver, ByVal Code As String, ByVal NewStart As Date)
+        d.On("frmActCreate", Sub(f, n)
+                                 If n > 0 Then f.Close() : Return
+                                 FormDriver.SetText(f, "txtCode", Code)
+                                 FormDriver.SetText(f, "txtName", "历史" & Code)
+                                 FormDriver.SetText(f, "txtDBName", "EasyStockMgr_" & Code)
+                                 Find(Of DateTimePicker)(f, "dtpStartDate").Value = NewStart
+                                 FormDriver.Click(f, "btnOK")
+                             End Sub)
+    End Sub
+
+    ' W14: the carry-over to a new start date, once the month before it is closed and its bills approved: the account
+    ' is copied to a history database, the earlier bills leave the working account, and each goods' stock before the
+    ' date (the dated stock row, else the opening figure) becomes the history's closing and the working account's
+    ' opening stock.
+    <Fact>
+    Public Sub CarryOverKeepsTheHistoryAndOpensTheNewPeriodWithTheStockBeforeIt()
+        Dim NewStart = PeriodStart.AddMonths(1)
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@Date", PeriodStart.AddDays(5), SqlDbType.DateTime)
+        Cnn.Execute("Insert into Materiel_Stock_Check(FStorageID,FMaterielID,FDate,FStockNumber,FStockMoney) Values(1,11,@Date,7,35)", p)
+        Cnn.Execute("Insert into Period(FYear,FMonth,FPeriod,FStartDate) Values(" & PeriodStart.Year & "," & PeriodStart.Month & ",'" & Format(PeriodStart, "yyyyMM") & "','" & Format(PeriodStart, "yyyy-MM-dd") & "')")
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            AnswerCarryOver(d, "H1", NewStart)
+            RunProgram(d, Sub(f)
+                              Bills.DoCommand(SavedSale(2), "cmdCheck1")
+                              MenuCommand(f, "年度结转")
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("结转完成"))
+        End Using
+        Dim History = m_Db.Connect("EasyStockMgr_H1")
+        Try
+            Assert.Equal(1, CInt(History.GetSingleValue("select count(*) from Bill_SaleOutput_Base")))
+            Assert.Equal(7D, CDec(History.GetSingleValue("select FStockNumber from Materiel_Stock where FStorageID=1 and FMaterielID=11")))
+        Finally
+            History.Close()
+        End Try
+        Assert.Equal(0, CInt(Value("select count(*) from Bill_SaleOutput_Base")))
+        Assert.Equal(7D, CDec(Value("select FInitNumber from Materiel_Stock where FStorageID=1 and FMaterielID=11")))
+        Assert.Equal(10D, CDec(Value("select FStockNumber from Materiel_Stock where FStorageID=1 and FMaterielID=11")))
+    End Sub
+    ' BeforeCreateAccountDB: no carry-over while the month before the new start date is not closed.
+    <Fact>
+    Public Sub CarryOverIsRefusedWhileTheMonthBeforeIsOpen()
+        Using d As New FormDriver
+            AnswerCarryOver(d, "H2", PeriodStart.AddMonths(1))
+            RunProgram(d, Sub(f) MenuCommand(f, "年度结转"))
+            Assert.Contains(d.Messages, Function(m) m.Contains("月份还没有月结"))
+        End Using
+        Assert.Equal(0, CInt(Value("select count(*) from t_AccountInfo where FCode='H2'")))
+    End Sub
+End Class
