@@ -407,4 +407,35 @@ Public Class DesignerTests
         End Using
     End Sub
 
+    ' D08: a command added in the basic-data class editor (its command grid's "add" dialog) is saved with the class.
+    <Fact>
+    Public Sub ACommandAddedInTheClassEditorIsSavedWithTheClass()
+        Using d As New FormDriver
+            d.On("FrmBasicClassEdit", Sub(f, n)
+                                          If n = 0 Then
+                                              FormDriver.SetText(f, "txtName", "供应商")
+                                              FormDriver.SetText(f, "txtTableName", "t_SupplierX")
+                                              Find(Of TabControl)(f, "TabControl1").SelectedTab = Find(Of TabPage)(f, "TabPage2")
+                                              FormDriver.Click(f, "btnAddCommand")
+                                          Else
+                                              FormDriver.Click(f, "btnOk")
+                                          End If
+                                      End Sub)
+            d.On("frmBasicCommandEdit1", Sub(f, n)
+                                             Member(Of TextBox)(f, "txtCommandName").Text = "cmdAudit"
+                                             Member(Of TextBox)(f, "txtCommandText").Text = "审核"
+                                             Member(Of TextBox)(f, "txtButtonText").Text = "审核"
+                                             Dim Ok = Member(Of Button)(f, "btnOk")
+                                             f.BeginInvoke(New MethodInvoker(AddressOf Ok.PerformClick))
+                                         End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B0")
+                              ClickButton(Root, "btnNew")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Dim ID = CStr(m_Cnn.GetSingleValue("Select FItemClassID from t_ItemClass Where FSQLTableName='t_SupplierX'"))
+        Assert.Equal("审核", m_Cnn.GetSingleValue("Select FButtonText from t_ItemCommand Where FItemClassID='" & ID & "' And FForm=0 And FCommandName='cmdAudit' And FCommandText='审核' And FUsed=1"))
+    End Sub
+
 End Class

@@ -391,4 +391,36 @@ Public Class EasyBaseTests
         Assert.Equal(0, CInt(Cnn.GetSingleValue("select count(*) from Base_Materiel where FID=" & ID)))
     End Sub
 
+    ' B07: a goods item is exported to PDF through the print format the designer gave its class (class 2, no XML
+    ' layout: the data window branch); OnFormatPrint sees the item's values in the format before the output.
+    <Fact>
+    Public Sub AGoodsItemIsExportedToPdfThroughItsPrintFormat()
+        Dim ID = AddGoods("P001", "游标卡尺")
+        Dim Pdf = IO.Path.Combine(m_Db.DataDir, "goods-" & ID & ".pdf")
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@Font", "宋体, 9pt", SqlDbType.NVarChar)
+        Cnn.Execute("Insert into t_pnt_form(FClass,FParentID,FFormatID,FFormatName,FPageWidth,FPageHeight,FMarginLeft,FMarginTop,FMarginRight,FMarginBottom," &
+            "FPageDirection,FFixPrint,FUserSourceString,FXMLDocument,FVisible,FDefault) Values(2,'04','G1',N'商品卡',210,297,1,1,'1','1',N'纵向','0','0','',1,1)")
+        For Each f In New String() {"FCode|20", "FName|50"}
+            Cnn.Execute("Insert into t_pnt_ctl_base(FClass,FParentID,FFormatID,FName,FFieldName,FCtlClass,FTop,FLeft,FWidth,FHeight,FFont,FVisible,FPrint,FDataType," &
+                "FLabelText,FShowLabel) Values(2,'04','G1','" & f.Split("|"c)(0) & "','" & f.Split("|"c)(0) & "','TextBox'," & f.Split("|"c)(1) & ",20,200,24,@Font,1,1,1,'',0)", p)
+        Next
+        Dim Seen As String = ""
+        Dim handler = Sub(s As Object, e As EventHandler.OnFormatPrintEventArgs)
+                          Seen = e.ItemClassID & " " & e.ItemID & " " & e.PrintFormatID & " " & e.PrintDataWindow("FCode").Text & " " & e.PrintDataWindow("FName").Text
+                      End Sub
+        AddHandler Base.EventHandler.OnFormatPrint, handler
+        Try
+            Using d As New FormDriver
+                d.On("FrmAbout", Sub(f, n) CloseForm(f))
+                Base.ExportToPDF("04", ID, "G1", False, Pdf)
+                Assert.Equal("04 " & ID & " G1 P001 游标卡尺", Seen)
+                Assert.True(IO.File.Exists(Pdf), String.Join("|", d.Messages))
+                Assert.True(New IO.FileInfo(Pdf).Length > 0)
+            End Using
+        Finally
+            RemoveHandler Base.EventHandler.OnFormatPrint, handler
+        End Try
+    End Sub
+
 End Class

@@ -32,6 +32,13 @@ Partial Module ModBase
                 Else
                     PrintDataWindow = CType(MiriBex.GetPrintDataWindow(PrintTemplateClassEnum.ExportFormat, ItemClassID, FormatID), MiriBex.DataWindow)
 
+                    ' The format's window reads the item's record from the class's table.
+                    PrintDataWindow.m_SourceString = GetBasicSQL(ItemClassID, False, False, False)
+                    Dim TableCmd = CnnMain.NewCommand("Select FSQLTableName from t_ItemClass Where FItemClassID=@ItemClassID")
+                    TableCmd.Connection = CnnMain.Connection
+                    TableCmd.Parameters.Add(CnnMain.NewParameter("@ItemClassID", ItemClassID, SqlDbType.NVarChar))
+                    PrintDataWindow.m_UpdateTableName = TableCmd.ExecuteScalar()
+                    PrintDataWindow.DBPrimaryKey = "FID"
                     ' Move to the record first, because SetFormatPrintData and the event both
                     ' read the window's current record.
                     PrintDataWindow.MoveToRecord(ItemID)
