@@ -9,74 +9,11 @@ Imports Xunit
 ' root browser and the designers they open, on the warehouse database. The designer's modules are Friend: its
 ' globals (ModMain) are reached by reflection, its forms and their public members directly.
 Public Class DesignerTests
+    Inherits DesignerTestBase
     Implements IClassFixture(Of StockDatabaseFixture)
 
-    Private ReadOnly m_Db As StockDatabaseFixture
-    Private ReadOnly m_Cnn As EasyDBConnection
-    Private Shared ReadOnly ModMain As Type = GetType(frmMain).Assembly.GetType("Easy.Designer.ModMain")
-
-    Private Shared Function [Global](ByVal Name As String) As Object
-        Return ModMain.GetField(Name).GetValue(Nothing)
-    End Function
-
-    Private Shared ReadOnly Property MainWin As frmMain
-        Get
-            Return CType([Global]("MainWin"), frmMain)
-        End Get
-    End Property
-
-    ' The designer's EasyUser pointed at the stand-in's database, as its settings file would point it.
-    Private Sub PointAtDatabase(ByVal eu As EasyUser)
-        eu.AppPath = m_Db.AppDir
-        eu.DBServer = "127.0.0.1," & m_Db.Port
-        eu.DBUser = "sa"
-        eu.DBPWD = "sa"
-        eu.DBName = "EasyStockMgr"
-        eu.DBSQLConnectType = SQLConnectType.SQLServer身份
-        eu.FixedDBInfo = True
-    End Sub
-
-    Private Shared Function Find(Of T As Control)(ByVal f As Control, ByVal Name As String) As T
-        Return CType(f.Controls.Find(Name, True)(0), T)
-    End Function
-
-    ' A control or command of a form by its member name (for controls the form builds without a Name).
-    Private Shared Function Member(Of T)(ByVal f As Object, ByVal Name As String) As T
-        Return CType(f.GetType().GetProperty(Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f), T)
-    End Function
-
-    ' Clicks a command of the command library (a menu item or toolbar button), as a user does.
-    Private Shared Sub Command(ByVal f As Form, ByVal Name As String)
-        Invoke(Member(Of Object)(f, Name))
-    End Sub
-
-    Private Shared Sub Invoke(ByVal c As Object)
-        Dim src = c.GetType().Assembly.GetType("C1.Win.C1Command.ClickSourceEnum")
-        c.GetType().GetMethod("Invoke", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {[Enum].ToObject(src, 0), Nothing})
-    End Sub
-
-    ' Selects the node of the root browser's tree whose tag is Tag (e.g. "T0": the bill templates outside a group).
-    Private Shared Sub SelectNode(ByVal Root As frmRoot, ByVal Tag As String)
-        Dim Tree = Find(Of TreeView)(Root, "TreeView1")
-        Dim All As New List(Of TreeNode)
-        Dim Walk As Action(Of TreeNodeCollection) = Sub(Nodes)
-                                                        For Each n As TreeNode In Nodes
-                                                            All.Add(n)
-                                                            Walk(n.Nodes)
-                                                        Next
-                                                    End Sub
-        Walk(Tree.Nodes)
-        Tree.SelectedNode = All.First(Function(n) CStr(n.Tag) = Tag)
-    End Sub
-
-    ' Selects the row of the root browser's list whose column Field holds Value.
-    Private Shared Sub SelectRow(ByVal Root As frmRoot, ByVal Field As String, ByVal Value As String)
-        Dim Grid = Find(Of EasyGrid)(Root, "Grid")
-        Grid.Row = Enumerable.Range(0, Grid.Rows.Count).First(Function(r) CStr(Grid.Item(r, Field)) = Value)
-    End Sub
-
-    Private Shared Sub ClickButton(ByVal f As Control, ByVal Name As String)
-        Find(Of Button)(f, Name).PerformClick()
+    Public Sub New(ByVal Db As StockDatabaseFixture)
+        MyBase.New(Db)
     End Sub
 
     ' Presses the left button on the grid's point p, moves to q and lets go, as a user drags.
@@ -84,41 +21,6 @@ Public Class DesignerTests
         For Each Stp In {Tuple.Create("OnMouseDown", p), Tuple.Create("OnMouseMove", q), Tuple.Create("OnMouseMove", q), Tuple.Create("OnMouseUp", q)}
             GetType(Control).GetMethod(Stp.Item1, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {New MouseEventArgs(MouseButtons.Left, 1, Stp.Item2.X, Stp.Item2.Y, 0)})
         Next
-    End Sub
-
-    ' Starts the designer as its users do (Sub Main, the login form, administrator), runs Job once the main window
-    ' shows the root browser, then closes the main window (designers left open are closed unsaved).
-    Private Sub InDesigner(ByVal d As FormDriver, ByVal Job As Action(Of frmRoot))
-        PointAtDatabase(CType([Global]("EasyUser"), EasyUser))
-        ModMain.GetField("MainWin").SetValue(Nothing, New frmMain)
-        Dim Failure As Exception = Nothing
-        d.On("FrmLoginSQLCenter", Sub(f, n)
-                                      FormDriver.SetText(f, "CmbLoginUser", "admin")
-                                      FormDriver.SetText(f, "TxtLoginPWD", "admin")
-                                      FormDriver.Click(f, "btnLogin")
-                                  End Sub)
-        d.On("frmRoot", Sub(f, n)
-                            If n > 0 Then Return
-                            ' posted: the job's own dialogs are answered by the driver's next ticks
-                            f.BeginInvoke(New MethodInvoker(Sub()
-                                                                Try
-                                                                    Job(CType(f, frmRoot))
-                                                                Catch ex As Exception
-                                                                    Failure = ex
-                                                                End Try
-                                                                For Each c As Form In f.MdiParent.MdiChildren
-                                                                    If c IsNot f AndAlso c.GetType().GetProperty("Edited") IsNot Nothing Then CObj(c).Edited = False
-                                                                Next
-                                                                f.MdiParent.Close()
-                                                            End Sub))
-                        End Sub)
-        ModMain.GetMethod("main").Invoke(Nothing, New Object() {New String() {}})
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-    End Sub
-
-    Public Sub New(ByVal Db As StockDatabaseFixture)
-        m_Db = Db
-        m_Cnn = Db.Connect()
     End Sub
 
     ' D01: the designer starts with its login form; after the administrator logs in, its main window opens with the

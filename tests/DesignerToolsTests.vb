@@ -9,30 +9,11 @@ Imports Xunit
 ' save-as, event scripts, OA definitions, skins, languages, maintenance, SQL objects, view mappings), driven
 ' through its main window as DesignerTests drives it, on the warehouse database.
 Public Class DesignerToolsTests
+    Inherits DesignerTestBase
     Implements IClassFixture(Of StockDatabaseFixture)
 
-    Private ReadOnly m_Db As StockDatabaseFixture
-    Private ReadOnly m_Cnn As EasyDBConnection
-    Private Shared ReadOnly ModMain As Type = GetType(frmMain).Assembly.GetType("Easy.Designer.ModMain")
-
-    Private Shared ReadOnly Property MainWin As frmMain
-        Get
-            Return CType(ModMain.GetField("MainWin").GetValue(Nothing), frmMain)
-        End Get
-    End Property
-
-    Private Shared Function Find(Of T As Control)(ByVal f As Control, ByVal Name As String) As T
-        Return CType(f.Controls.Find(Name, True)(0), T)
-    End Function
-
-    Private Shared Sub Invoke(ByVal c As Object)
-        Dim src = c.GetType().Assembly.GetType("C1.Win.C1Command.ClickSourceEnum")
-        c.GetType().GetMethod("Invoke", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {[Enum].ToObject(src, 0), Nothing})
-    End Sub
-
-    ' Clicks a command of the command library (a menu item or toolbar button), as a user does.
-    Private Shared Sub Command(ByVal f As Form, ByVal Name As String)
-        Invoke(f.GetType().GetProperty(Name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(f))
+    Public Sub New(ByVal Db As StockDatabaseFixture)
+        MyBase.New(Db)
     End Sub
 
     ' Clicks the item of the main window's Tools menu whose text starts with Text.
@@ -45,88 +26,6 @@ Public Class DesignerToolsTests
             End If
         Next
         Throw New ArgumentException(Text)
-    End Sub
-
-    Private Shared Sub SelectNode(ByVal Root As frmRoot, ByVal Tag As String)
-        Dim Tree = Find(Of TreeView)(Root, "TreeView1")
-        Dim All As New List(Of TreeNode)
-        Dim Walk As Action(Of TreeNodeCollection) = Sub(Nodes)
-                                                        For Each n As TreeNode In Nodes
-                                                            All.Add(n)
-                                                            Walk(n.Nodes)
-                                                        Next
-                                                    End Sub
-        Walk(Tree.Nodes)
-        Tree.SelectedNode = All.First(Function(n) CStr(n.Tag) = Tag)
-    End Sub
-
-    Private Shared Sub SelectRow(ByVal Root As frmRoot, ByVal Field As String, ByVal Value As String)
-        Dim Grid = Find(Of EasyGrid)(Root, "Grid")
-        Grid.Row = Enumerable.Range(0, Grid.Rows.Count).First(Function(r) CStr(Grid.Item(r, Field)) = Value)
-        Grid.Rows(Grid.Row).Selected = True
-    End Sub
-
-    Private Shared Sub ClickButton(ByVal f As Control, ByVal Name As String)
-        Find(Of Button)(f, Name).PerformClick()
-    End Sub
-
-    ' Starts the designer (Sub Main, the login form, administrator), runs Job once the main window shows the root
-    ' browser, then closes the main window (designers left open are closed unsaved).
-    Private Sub InDesigner(ByVal d As FormDriver, ByVal Job As Action(Of frmRoot))
-        Dim eu = CType(ModMain.GetField("EasyUser").GetValue(Nothing), EasyUser)
-        eu.AppPath = m_Db.AppDir
-        eu.DBServer = "127.0.0.1," & m_Db.Port
-        eu.DBUser = "sa"
-        eu.DBPWD = "sa"
-        eu.DBName = "EasyStockMgr"
-        eu.DBSQLConnectType = SQLConnectType.SQLServer身份
-        eu.FixedDBInfo = True
-        ModMain.GetField("MainWin").SetValue(Nothing, New frmMain)
-        Dim Failure As Exception = Nothing
-        d.On("FrmLoginSQLCenter", Sub(f, n)
-                                      FormDriver.SetText(f, "CmbLoginUser", "admin")
-                                      FormDriver.SetText(f, "TxtLoginPWD", "admin")
-                                      FormDriver.Click(f, "btnLogin")
-                                  End Sub)
-        d.On("frmRoot", Sub(f, n)
-                            If n > 0 Then Return
-                            f.BeginInvoke(New MethodInvoker(Sub()
-                                                                Try
-                                                                    Job(CType(f, frmRoot))
-                                                                Catch ex As Exception
-                                                                    Failure = ex
-                                                                End Try
-                                                                For Each c As Form In f.MdiParent.MdiChildren
-                                                                    If c IsNot f AndAlso c.GetType().GetProperty("Edited") IsNot Nothing Then CObj(c).Edited = False
-                                                                Next
-                                                                f.MdiParent.Close()
-                                                            End Sub))
-                        End Sub)
-        ModMain.GetMethod("main").Invoke(Nothing, New Object() {New String() {}})
-        If Failure Is Nothing Then Failure = m_Failure
-        If Failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(Failure).Throw()
-    End Sub
-
-    Private m_Failure As Exception
-
-    ' Runs Act on the modal dialog of class FormName the first time it shows, then closes it.
-    Private Sub OnDialog(ByVal d As FormDriver, ByVal FormName As String, ByVal Act As Action(Of Form))
-        d.On(FormName, Sub(f, n)
-                           If n > 0 Then Return
-                           f.BeginInvoke(New MethodInvoker(Sub()
-                                                               Try
-                                                                   Act(f)
-                                                               Catch ex As Exception
-                                                                   m_Failure = ex
-                                                               End Try
-                                                               f.Close()
-                                                           End Sub))
-                       End Sub)
-    End Sub
-
-    Public Sub New(ByVal Db As StockDatabaseFixture)
-        m_Db = Db
-        m_Cnn = Db.Connect()
     End Sub
 
     Private Sub AddReport(ByVal ReportID As String, ByVal Name As String, ByVal SQL As String)
