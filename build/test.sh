@@ -11,8 +11,13 @@ classes=$(grep -l '<Fact' tests/*.vb | xargs -n1 grep -m1 -oE '^Public Class [A-
 log=$(mktemp)
 T=0; F=0; S=0; missing=0
 for c in $classes; do
-  timeout 900 xvfb-run -a mono "$runner" out/Tests.dll -noshadow -parallel none -class "Tests.$c" 2>&1 | tee "$log"
-  total=$(grep -A 20 '^=== TEST EXECUTION SUMMARY ===' "$log" | grep -E 'Total: *[0-9]+' | tail -1)
+  # Mono's timer thread now and then aborts while the runner exits, before the summary is printed: such a class is
+  # run once more.
+  for try in 1 2; do
+    timeout 900 xvfb-run -a mono "$runner" out/Tests.dll -noshadow -parallel none -class "Tests.$c" 2>&1 | tee "$log"
+    total=$(grep -A 20 '^=== TEST EXECUTION SUMMARY ===' "$log" | grep -E 'Total: *[0-9]+' | tail -1)
+    [ -n "$total" ] && break
+  done
   [ -n "$total" ] || { echo "$c: no summary (hung or crashed)"; missing=$((missing + 1)); }
   t=$(echo "$total" | grep -oE 'Total: *[0-9]+' | grep -oE '[0-9]+'); t=${t:-0}
   e=$(echo "$total" | grep -oE 'Errors: *[0-9]+' | grep -oE '[0-9]+'); e=${e:-0}
