@@ -296,8 +296,9 @@ Partial Public Class EasyGrid
                                  Optional ByVal Buffer As BufferNameEnum = BufferNameEnum.PrimaryBuffer, _
                                  Optional ByVal RaiseItemChanged As Boolean = True) As Object
         Get
-            ' A missing row or column means the current cell.
-            If IsNothing(Row) Then Row = Me.Row
+            ' A missing row or column means the current cell; a single name is a column of the current row.
+            If IsNothing(Col) AndAlso Not IsNumeric(Row) AndAlso CStr(Row) <> "" Then Col = Row : Row = Nothing
+            If Not IsNumeric(Row) Then Row = Me.Row
             If IsNothing(Col) Then
                 Col = Me.Col
             ElseIf Not IsNumeric(Col) Then
@@ -306,7 +307,8 @@ Partial Public Class EasyGrid
             Return Me.Item(CInt(Row), CInt(Col), Buffer, RaiseItemChanged)
         End Get
         Set(ByVal Value As Object)
-            If IsNothing(Row) Then Row = Me.Row
+            If IsNothing(Col) AndAlso Not IsNumeric(Row) AndAlso CStr(Row) <> "" Then Col = Row : Row = Nothing
+            If Not IsNumeric(Row) Then Row = Me.Row
             If IsNothing(Col) Then
                 Col = Me.Col
             ElseIf Not IsNumeric(Col) Then
