@@ -1063,7 +1063,7 @@ CREATE TABLE t_OA_DocInfo (
     FFilterFieldType int,
     FAttachFilter nvarchar(max),
     FIndex int,
-    FType int,
+    FType int DEFAULT 0,
     FFileID nvarchar(50)
 )
 GO
@@ -1138,10 +1138,10 @@ CREATE TABLE t_OA_Func (
     FFuncName nvarchar(255),
     FParentID nvarchar(38),
     FFullName nvarchar(max),
-    FNodeType nvarchar(50),
-    FFuncType int,
+    FNodeType int,
+    FFuncType int DEFAULT 0,
     FIndex int,
-    FType int
+    FType int DEFAULT 0
 )
 GO
 CREATE TABLE t_OA_FuncDocs (

@@ -53,6 +53,13 @@ Partial Module ModDesign
         ok.Text = "确定(&O)"
         cancel.Text = "取消(&C)"
         cancel.DialogResult = DialogResult.Cancel
+        ' The form takes its size before the buttons are placed; the callers' controls, placed for
+        ' that size, keep their places (the resize would move or stretch the anchored ones).
+        Dim Placed As Dictionary(Of Control, Rectangle) = f.Controls.Cast(Of Control)().ToDictionary(Function(c) c, Function(c) c.Bounds)
+        f.ClientSize = New Size(Width, Height)
+        For Each c As Control In Placed.Keys
+            c.Bounds = Placed(c)
+        Next
         ok.SetBounds(Width - 168, Height - 32, 75, 23)
         cancel.SetBounds(Width - 86, Height - 32, 75, 23)
         ok.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
@@ -61,7 +68,6 @@ Partial Module ModDesign
         f.Controls.Add(cancel)
         f.AcceptButton = ok
         f.CancelButton = cancel
-        f.ClientSize = New Size(Width, Height)
         f.FormBorderStyle = FormBorderStyle.FixedDialog
         f.MaximizeBox = False
         f.MinimizeBox = False

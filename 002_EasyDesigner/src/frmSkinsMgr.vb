@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The skin schemes (t_skinproj): their order, which one is the default and which the users may
-''' pick; a scheme can be deleted with its settings (t_skindetail) or exported (.skn). OK writes
-''' the list.
+''' pick; a scheme can be made or changed (frmSkinsSet), deleted with its settings (t_skindetail)
+''' or exported (.skn). OK writes the list.
 ''' </summary>
 Public Class frmSkinsMgr
     Inherits System.Windows.Forms.Form
@@ -20,6 +20,8 @@ Public Class frmSkinsMgr
         ModReportData.AddCol(Me.EasyGrid1, "FIndex", "顺序", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 40, , False)
         Me.btnOk = ModReportData.NewButton("btnOk", "确定", AddressOf btnOk_Click)
         Me.Controls.Add(ModReportData.GridWithButtons(Me.EasyGrid1, Me.btnOk, _
+            ModReportData.NewButton("btnNew", "新建", AddressOf btnNew_Click), _
+            ModReportData.NewButton("btnEdit", "修改", AddressOf btnEdit_Click), _
             ModReportData.NewButton("btnDelete", "删除", AddressOf btnDelete_Click), _
             ModReportData.NewButton("btnExport", "导出", AddressOf btnExport_Click), _
             ModReportData.NewButton("btnClose", "关闭", AddressOf btnClose_Click)))
@@ -46,6 +48,29 @@ Public Class frmSkinsMgr
 
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         If Me.EasyGrid1.Update() Then Me.Close()
+    End Sub
+
+    Private Sub btnNew_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        ShowSkinsSet(Nothing)
+    End Sub
+
+    Private Sub btnEdit_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Me.EasyGrid1.Rows.Count = 0 Then Exit Sub
+        ShowSkinsSet(ModReportData.CellText(Me.EasyGrid1.Item(, "FProjName")))
+    End Sub
+
+    ''' <summary>
+    ''' The scheme's settings (frmSkinsSet): a new scheme is named and saved by its "save as", the
+    ''' selected one is chosen in its list; the list here is read again afterwards.
+    ''' </summary>
+    Private Sub ShowSkinsSet(ByVal ProjName As String)
+        Dim frm As New frmSkinsSet
+        AddHandler frm.Shown, Sub()
+                                  If ProjName Is Nothing Then frm.btnSaveAs.PerformClick() Else frm.cmbSkinProj.Text = ProjName
+                              End Sub
+        frm.ShowDialog(Me)
+        frm.Dispose()
+        Me.EasyGrid1.RefreshData()
     End Sub
 
     Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs)

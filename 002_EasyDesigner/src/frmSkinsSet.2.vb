@@ -103,7 +103,7 @@ Partial Public Class frmSkinsSet
     ''' <summary>
     ''' The result is ignored because SaveSkin already reports its own failure.
     ''' </summary>
-    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
 
         SaveSkin()
     End Sub
@@ -136,7 +136,7 @@ Partial Public Class frmSkinsSet
     ''' For fore colours the chosen colour is still shown in the label's BackColor, because the
     ''' label is the swatch.
     ''' </summary>
-    Private Sub lblGridAlternateForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lblGridAlternateForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblGridAlternateForeColor.Click
 
         Dim dlg As New ColorDialog
         dlg.Color = sender.BackColor
@@ -202,7 +202,7 @@ Partial Public Class frmSkinsSet
         End If
     End Sub
 
-    Private Sub lblGridHighLightForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lblGridHighLightForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblGridHighLightForeColor.Click
 
         Dim dlg As New ColorDialog
         dlg.Color = sender.BackColor
@@ -234,7 +234,7 @@ Partial Public Class frmSkinsSet
         Grid = Nothing
     End Sub
 
-    Private Sub btnGridResetAlternateForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnGridResetAlternateForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGridResetAlternateForeColor.Click
 
         Dim Grid As New EasyGrid
         lblGridAlternateForeColor.BackColor = Grid.AlternateForeColor
@@ -282,7 +282,7 @@ Partial Public Class frmSkinsSet
         Grid = Nothing
     End Sub
 
-    Private Sub btnGridResetHighLightForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnGridResetHighLightForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGridResetHighLightForeColor.Click
 
         Dim Grid As New EasyGrid
         lblGridHighLightForeColor.BackColor = Grid.HighlightForeColor
@@ -298,7 +298,7 @@ Partial Public Class frmSkinsSet
         Grid = Nothing
     End Sub
 
-    Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
         ' ExportSkin receives only the path and the project name, so the theme is saved first.
         ' That way the export matches what is in the database, and nothing is exported when the
         ' save fails.

@@ -12,7 +12,7 @@ Partial Public Class frmSkinsSet
     Friend WithEvents lblGroupBox1Back As System.Windows.Forms.Label
 
     '导入
-    Private Sub btnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImport.Click
         Dim oFile As New OpenFileDialog()
         oFile.Filter = "皮肤(*.skn)|*.skn|所有文件(*.*)|*.*"
         If oFile.ShowDialog = DialogResult.OK Then
@@ -28,7 +28,7 @@ Partial Public Class frmSkinsSet
         oFile = Nothing
     End Sub
     '设置窗体背景色
-    Private Sub btnSetFormBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSetFormBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetFormBackColor.Click
         Dim oColor As New ColorDialog
         ' The dialog starts at the current color, so cancelling leaves it unchanged.
         oColor.Color = lblFormBackColor.BackColor
@@ -77,13 +77,13 @@ Partial Public Class frmSkinsSet
         oColor = Nothing
     End Sub
     '标签栏样式
-    Private Sub cmbTabControlStyle_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbTabControlStyle_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbTabControlStyle.SelectedIndexChanged
         ' The combo's items must follow the TabStyleEnum order, because the selected index is cast
         ' straight to that enum.
         C1DockingTabSample.TabStyle = CType(cmbTabControlStyle.SelectedIndex, C1.Win.C1Command.TabStyleEnum)
     End Sub
     '设置当前有效编辑区的背景色
-    Private Sub btnSetEditorFocusBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSetEditorFocusBackColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetEditorFocusBackColor.Click
         Dim oColor As New ColorDialog
         oColor.Color = lblEditorFocusBackColor.BackColor
         If oColor.ShowDialog = DialogResult.OK Then
@@ -93,38 +93,38 @@ Partial Public Class frmSkinsSet
         oColor = Nothing
     End Sub
     '清除横幅图片
-    Private Sub 清除横幅图片ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 清除横幅图片ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 清除横幅图片ToolStripMenuItem.Click
         MainFormTopImage.BackgroundImage = Nothing
     End Sub
     '清除树型菜单按钮图片
-    Private Sub 清除树型菜单按钮图片ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 清除树型菜单按钮图片ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 清除树型菜单按钮图片ToolStripMenuItem.Click
         MainMenu1.LeftMenuButtonImage = Nothing
     End Sub
     '清除树型菜单右侧图片
-    Private Sub 清除树型菜单右侧图片ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub 清除树型菜单右侧图片ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 清除树型菜单右侧图片ToolStripMenuItem.Click
         MainMenu1.LeftBarImage = Nothing
     End Sub
     '清除按钮上的图片
-    Private Sub btnClearImage_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnClearImage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClearImage.Click
         ' Height is read late-bound from sender, so the menu opens just under the clicked
         ' control's left edge.
         ContextMenuStrip1.Show(CType(sender, Control), 0, sender.Height)
     End Sub
     '鼠标悬空标签高亮（是否）
-    Private Sub chkTabHotTrack_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkTabHotTrack_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkTabHotTrack.CheckedChanged
         ' sender must be a CheckBox because Checked is read late-bound.
         C1DockingTabSample.HotTrack = sender.Checked
     End Sub
     '选定标签加粗（是否）
-    Private Sub chkSelectedTabBold_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkSelectedTabBold_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkSelectedTabBold.CheckedChanged
         C1DockingTabSample.SelectedTabBold = sender.Checked
     End Sub
     '帮助
-    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         EasyUser.Help(Me, "Designer", Me.Name, Me.Text)
     End Sub
     '更改登录窗体背景图片
-    Private Sub btnChgLoginFormBackImg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnChgLoginFormBackImg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChgLoginFormBackImg.Click
         Dim oFile As New OpenFileDialog()
         oFile.Filter = "图片文件(*.jpg;*.bmp;*.png)|*.jpg;*.bmp;*.png|所有文件(*.*)|*.*"
         If oFile.ShowDialog = DialogResult.OK Then
@@ -136,11 +136,11 @@ Partial Public Class frmSkinsSet
         oFile = Nothing
     End Sub
     '清除登录窗体背景图片
-    Private Sub btnClearLoginFormBackImg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnClearLoginFormBackImg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearLoginFormBackImg.Click
         Me.pnlLoginForm.BackgroundImage = Nothing
     End Sub
     '更改登录窗体程序名前景色
-    Private Sub btnSetProgramNameForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSetProgramNameForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetProgramNameForeColor.Click
         Dim oColor As New ColorDialog
         oColor.Color = Me.lblProgramName.ForeColor
         If oColor.ShowDialog = DialogResult.OK Then
@@ -150,17 +150,17 @@ Partial Public Class frmSkinsSet
         oColor = Nothing
     End Sub
     '是否取消LOGO图片
-    Private Sub chkCancelLogoImage_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkCancelLogoImage_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkCancelLogoImage.CheckedChanged
         Me.picFlag.Visible = Not Me.chkCancelLogoImage.Checked
     End Sub
     '程序名位置
-    Private Sub numProgramName_Left_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub numProgramName_Left_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles numProgramName_Left.ValueChanged
         ' Value is a Decimal and is converted implicitly to an Integer pixel offset, so 12.5
         ' becomes 12.
         Me.lblProgramName.Left = Me.numProgramName_Left.Value
     End Sub
     '边缘皮肤选择
-    Private Sub cmbIrisSkin2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbIrisSkin2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbIrisSkin2.SelectedIndexChanged
         ' SelectedIndex is -1 while nothing is selected, for example while the list is being
         ' refilled, so the skin is left as it is.
         If Me.cmbIrisSkin2.SelectedIndex < 0 Then

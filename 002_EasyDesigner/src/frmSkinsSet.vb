@@ -84,11 +84,11 @@ Partial Public Class frmSkinsSet
     FileDialog1 = Nothing
   End Sub
 
-  Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
     Me.Close()
   End Sub
 
-  Private Sub frmSkinSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub frmSkinSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     Dim FileInfo As System.IO.FileInfo()
     Dim i As Integer
     Dim DataRow As DataRow
@@ -136,7 +136,7 @@ Partial Public Class frmSkinsSet
   ''' FTopic and FKey. The early exits below leave all later controls showing the previously loaded
   ''' theme.
   ''' </summary>
-  Private Sub cmbSkinProj_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub cmbSkinProj_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSkinProj.SelectedIndexChanged
     Dim DataRow As DataRow
 
     DataRow = Cnn.GetSingleRow("Select FIsDefault,FVisible from t_skinproj Where FProjName='" & SQLEncode(cmbSkinProj.Text) & "'")
@@ -309,7 +309,7 @@ Partial Public Class frmSkinsSet
   ''' Creates an empty theme that is visible and not default, then saves the current on-screen
   ''' settings into it.
   ''' </summary>
-  Private Sub btnSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub btnSaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveAs.Click
     Dim AValue As String
     AValue = InputBox("皮肤名称：", "新建皮肤")
     ' InputBox returns an empty string on Cancel as well, so cancelling also ends up here.
@@ -331,7 +331,7 @@ Partial Public Class frmSkinsSet
 
   End Sub
 
-  Private Sub btnEditName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub btnEditName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEditName.Click
     Dim AValue As String
     '修改皮肤名
     If cmbSkinProj.SelectedIndex >= 0 Then
@@ -364,7 +364,7 @@ Partial Public Class frmSkinsSet
     End If
   End Sub
 
-  Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub btnDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelete.Click
     If cmbSkinProj.SelectedIndex >= 0 Then
       If MsgBox("确定删除皮肤【" & cmbSkinProj.Text & "】？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "提示") = MsgBoxResult.Yes Then
         ' The theme and its detail rows are deleted as one unit. The list entry is removed only

@@ -423,6 +423,7 @@ Friend Class FrmLoginSQLCenter
             m_CnnAccount = m_Cnn
         End If
 
+        ModEventHandler.CompileScript()
         Dim e2 As New EventHandler.LoginEventArgs
         e2.LoginUserID = UserID
         e2.ConnectionMain = m_Cnn

@@ -346,6 +346,7 @@ Module ModMain
         SetAccountToMain()
         m_LoginUserID = UserID
         m_LoginUserName = UserName
+        ModEventHandler.CompileScript()
         Dim e2 As New EventHandler.LoginEventArgs
         e2.LoginUserID = UserID
         e2.ConnectionMain = m_Cnn
