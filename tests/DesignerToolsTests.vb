@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Easy.Win
@@ -151,11 +152,15 @@ Public Class DesignerToolsTests
         Assert.Equal("原报表", m_Cnn.GetSingleValue("Select FReportName from t_r_main Where FReportID='RptSrc'"))
     End Sub
 
-    ' D17: "rebuild event scripts" of the Tools menu turns a stored user event script into the desktop script module.
+    ' D17: an AfterLogin event script, rebuilt into the desktop script module with "rebuild event scripts" of the Tools
+    ' menu, runs when the warehouse program (its Sub Main, the login form) logs the administrator in.
     <Fact>
-    Public Sub RebuildingEventScriptsWritesTheDesktopScriptModule()
-        m_Cnn.Execute("Insert into t_script_hlp(FClass,FEventName,FEventPara,FIndex) values(0,'Login(ByVal sender As Object, ByVal e As LoginArgs)','',1)")
-        m_Cnn.Execute("Insert into t_script(FClass,FEventName,FIndex,FScript) values(0,'Login(ByVal sender As Object, ByVal e As LoginArgs)',1,'e.Cancel = False')")
+    Public Sub ARebuiltAfterLoginScriptRunsAtTheWarehouseLogin()
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@Event", "AfterLogin(ByVal sender As Object, ByVal e As LoginEventArgs)", SqlDbType.NVarChar)
+        p.Add("@Script", "e.ConnectionMain.Execute(""Insert Into t_DevelopLog(FID,FDevelopLog) Values('"" & Guid.NewGuid().ToString() & ""','AfterLogin "" & e.LoginUserID & ""')"")", SqlDbType.NVarChar)
+        m_Cnn.Execute("Insert into t_script_hlp(FClass,FEventName,FEventPara,FIndex) values(0,@Event,'',1)", p)
+        m_Cnn.Execute("Insert into t_script(FClass,FEventName,FIndex,FScript) values(0,@Event,1,@Script)", p)
         Using d As New FormDriver
             d.Answer = Function(t) DialogResult.Yes
             InDesigner(d, Sub(Root) Tool("重建事件脚本"))
@@ -163,44 +168,113 @@ Public Class DesignerToolsTests
         End Using
         Dim Script = CStr(m_Cnn.GetSingleValue("Select FScript from t_script Where FClass=-1")).Replace(vbCr, "")
         Assert.Contains("Dim WithEvents UserEvent As Easy.Win.EasyUser.EventHandler = EasyUser.EventHandler", Script)
-        Assert.Contains("Private Sub UserEvent_Login(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.LoginArgs) Handles UserEvent.Login" & vbLf & "e.Cancel = False" & vbLf & "End Sub", Script)
-        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_script Where FClass=-2")))
+        Assert.Contains("Private Sub UserEvent_AfterLogin(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.LoginEventArgs) Handles UserEvent.AfterLogin" & vbLf, Script)
+
+        ' The warehouse program, as WarehouseTests starts it; its handlers leave the libraries' hubs afterwards.
+        Dim Program = GetType(通用仓库管理系统.frmMain).Assembly.GetType("通用仓库管理系统.ModMain")
+        Dim Users = CType(Program.GetField("EasyUser").GetValue(Nothing), EasyUser)
+        File.WriteAllLines(Path.Combine(m_Db.AppDir, "LogInfo.ini"), {"DBServer=127.0.0.1," & m_Db.Port, "DBUser=sa", "DBPwd=" & Easy.ET99MOD.Cryptogram("sa"), "DBConnectType=1", "DBName=EasyStockMgr"})
+        Users.AppPath = m_Db.AppDir
+        Users.FixedDBInfo = False
+        Try
+            Using d As New FormDriver
+                d.On("FrmLoginSQLCenter", Sub(f, n)
+                                              If n > 0 Then f.Close() : Return
+                                              FormDriver.SetText(f, "CmbLoginUser", "admin")
+                                              FormDriver.SetText(f, "TxtLoginPWD", "admin")
+                                              FormDriver.Click(f, "btnLogin")
+                                          End Sub)
+                d.On("frmNvg", Sub(f, n) If n = 0 Then f.MdiParent.BeginInvoke(New MethodInvoker(AddressOf f.MdiParent.Close)))
+                Program.GetMethod("Main").Invoke(Nothing, Nothing)
+                Assert.Empty(d.Messages)
+            End Using
+        Finally
+            Users.TryDays = 0
+            Users.ScriptEnable = False
+            For Each Name In {"BillEvent", "ReportEvent", "UserEvent", "BaseEvent", "MenuEvent"}
+                Program.GetProperty(Name, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).SetValue(Nothing, Nothing)
+            Next
+        End Try
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_DevelopLog Where FDevelopLog='AfterLogin 2'")))
     End Sub
 
-    ' D18: in the OA document types (Tools menu) a folder with a document of one approval step is saved.
+    ' D18: in the OA document types (Tools menu) a folder with a document of two approval steps is saved, the first
+    ' step's operator chosen in the operators' dialog (its buttons in view); opened again, the folder lists the
+    ' document, and a click on it shows both steps.
     <Fact>
-    Public Sub AnOADocumentTypeIsSavedInItsFolderWithItsApprovalStep()
+    Public Sub AnOADocumentTypeIsSavedWithItsStepsAndShownAgain()
+        Dim Opened As Integer, Steps As Integer
         Using d As New FormDriver
+            d.On("frmOrgnizeMultiSel", Sub(f, n)
+                                           Dim Ok = Member(Of Button)(f, "btnOk")
+                                           Assert.True(f.ClientRectangle.Contains(Ok.Bounds) AndAlso Ok.Top >= Member(Of TreeView)(f, "TreeView1").Bottom, "OK out of view")
+                                           Member(Of TreeView)(f, "TreeView1").Nodes.Find("G2U2", True)(0).Checked = True
+                                           f.BeginInvoke(New MethodInvoker(AddressOf Ok.PerformClick))
+                                       End Sub)
             OnDialog(d, "frmDocInfo", Sub(f)
-                                          Command(f, "cmdAddFolder")
-                                          Command(f, "cmdAddDoc")
-                                          ClickButton(f, "btnAddStep")
-                                          Command(f, "cmdSave")
+                                          Opened += 1
+                                          If Opened = 1 Then
+                                              Command(f, "cmdAddFolder")
+                                              Command(f, "cmdAddDoc")
+                                              ClickButton(f, "btnAddStep")
+                                              ClickButton(f, "btnAddStep")
+                                              Find(Of TreeView)(f, "tvwStep").SelectedNode = Find(Of TreeView)(f, "tvwStep").Nodes(0)
+                                              ClickButton(f, "btnOperator")
+                                              Command(f, "cmdSave")
+                                          Else
+                                              Dim Tree = Find(Of TreeView)(f, "tvwDocInfo")
+                                              Dim Node = Tree.Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "新卷宗")
+                                              Tree.SelectedNode = Node
+                                              Node.Expand()
+                                              Tree.SelectedNode = Node.Nodes(0)
+                                              Steps = Find(Of TreeView)(f, "tvwStep").Nodes.Count
+                                          End If
                                       End Sub)
-            InDesigner(d, Sub(Root) Tool("OA文档类型"))
+            InDesigner(d, Sub(Root)
+                              Tool("OA文档类型")
+                              Tool("OA文档类型")
+                          End Sub)
             Assert.Empty(d.Messages)
         End Using
+        Assert.Equal(2, Steps)
         Dim Folder = CStr(m_Cnn.GetSingleValue("Select FDocInfoID from t_OA_DocInfo Where FNodeType='folder' And FDocInfoName='新卷宗'"))
         Dim Doc = CStr(m_Cnn.GetSingleValue("Select FDocInfoID from t_OA_DocInfo Where FNodeType='form' And FParentID='" & Folder & "'"))
-        Assert.Equal("步骤1", m_Cnn.GetSingleValue("Select FStepName from t_OA_DocChkStep Where FStep=0 And FDocInfoID='" & Doc & "'"))
+        Assert.Equal("步骤2", m_Cnn.GetSingleValue("Select FStepName from t_OA_DocChkStep Where FStep=1 And FDocInfoID='" & Doc & "'"))
+        Assert.Equal("G2U", m_Cnn.GetSingleValue("Select FOrgnizeType from t_OA_DocChkStepOrg Where FStep=0 And FOrgnizeID=2 And FDocInfoID='" & Doc & "'"))
     End Sub
 
-    ' D19: in the OA functions (Tools menu) a unit made in a new organisation, with a document attached, is saved.
+    ' D19: in the OA functions (Tools menu) a unit made in a new organisation, with a document attached, is saved;
+    ' opened again, a click on the organisation and then on its unit shows the unit's document.
     <Fact>
-    Public Sub AnOAFunctionUnitIsSavedWithItsDocument()
+    Public Sub AnOAFunctionUnitIsSavedWithItsDocumentAndShownAgain()
         m_Cnn.Execute("Insert into t_OA_DocInfo(FDocInfoID,FDocInfoName,FParentID,FNodeType,FSrcType,FSrcID,FFinalIntoDoc,FFinalStateIntoField,FFilterFieldName,FFilterFieldType,FAttachFilter,FType,FIndex) values('{LEAVE}','请假单','','form',0,'',0,'','',0,'',0,1)")
+        Dim Opened As Integer, Docs As String = Nothing
         Using d As New FormDriver
             OnDialog(d, "frmFunction", Sub(f)
-                                           Command(f, "cmdAddFolder")
-                                           Command(f, "cmdAddFunc")
-                                           Dim Apps = Find(Of TreeView)(f, "tvwAppData")
-                                           Apps.SelectedNode = Apps.Nodes.Find("{LEAVE}", True)(0)
-                                           ClickButton(f, "btnAddDoc")
-                                           Command(f, "cmdSave")
+                                           Opened += 1
+                                           Dim Tree = Find(Of TreeView)(f, "tvwFunction")
+                                           If Opened = 1 Then
+                                               Command(f, "cmdAddFolder")
+                                               Command(f, "cmdAddFunc")
+                                               Dim Apps = Find(Of TreeView)(f, "tvwAppData")
+                                               Apps.SelectedNode = Apps.Nodes.Find("{LEAVE}", True)(0)
+                                               ClickButton(f, "btnAddDoc")
+                                               Command(f, "cmdSave")
+                                           Else
+                                               Dim Node = Tree.Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "新业务组织")
+                                               Tree.SelectedNode = Node
+                                               Node.Expand()
+                                               Tree.SelectedNode = Node.Nodes(0)
+                                               Docs = String.Join(",", Find(Of TreeView)(f, "tvwUnit").Nodes.Cast(Of TreeNode)().Select(Function(x) x.Text))
+                                           End If
                                        End Sub)
-            InDesigner(d, Sub(Root) Tool("OA功能"))
+            InDesigner(d, Sub(Root)
+                              Tool("OA功能")
+                              Tool("OA功能")
+                          End Sub)
             Assert.Empty(d.Messages)
         End Using
+        Assert.Equal("请假单", Docs)
         Dim Org = CStr(m_Cnn.GetSingleValue("Select FFuncID from t_OA_Func Where FFuncName='新业务组织'"))
         Dim Unit = CStr(m_Cnn.GetSingleValue("Select FFuncID from t_OA_Func Where FFuncName='新业务单元' And FParentID='" & Org & "'"))
         Assert.Equal("{LEAVE}", m_Cnn.GetSingleValue("Select FDocInfoID from t_OA_FuncDocs Where FFuncID='" & Unit & "'"))
@@ -228,6 +302,86 @@ Public Class DesignerToolsTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_skindetail Where FProjName='蓝色'")))
     End Sub
 
+    ' D20: "new" in the skin manager (Tools menu) opens the skin settings, which ask for the scheme's name; the menu
+    ' colour and the grid's highlight colour picked there are saved, and the manager lists the scheme.
+    <Fact>
+    Public Sub ASkinMadeWithColoursIsListedInTheSkinManager()
+        ' The border skins' folder beside the program, which the settings read.
+        Dim SkinDir = Path.Combine(Application.StartupPath, "skin")
+        Dim Made As Boolean = Not Directory.Exists(SkinDir)
+        Directory.CreateDirectory(SkinDir)
+        Dim Colours As New Queue(Of Color)({Color.LightCyan, Color.Yellow})
+        Dim Listed As Boolean, Failure As Exception = Nothing
+        Try
+            Using d As New FormDriver
+                d.On("Form", Sub(f, n)
+                                 f.Controls.OfType(Of TextBox)().Single().Text = "海蓝"
+                                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                             End Sub)
+                ' the colour dialog: the next colour picked
+                d.On("DialogForm", Sub(f, n)
+                                       CObj(f.GetType().GetField("owner", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f)).Color = Colours.Dequeue()
+                                       f.DialogResult = DialogResult.OK
+                                   End Sub)
+                d.On("frmSkinsSet", Sub(f, n)
+                                        If n > 0 OrElse Find(Of ComboBox)(f, "cmbSkinProj").Text <> "海蓝" Then Return
+                                        f.BeginInvoke(New MethodInvoker(Sub()
+                                                                            Try
+                                                                                ClickButton(f, "btnGetMenuBackColor")
+                                                                                GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Find(Of Label)(f, "lblGridHighLightBackColor"), {EventArgs.Empty})
+                                                                                ClickButton(f, "btnSave")
+                                                                            Catch ex As Exception
+                                                                                Failure = ex
+                                                                            End Try
+                                                                            f.Close()
+                                                                        End Sub))
+                                    End Sub)
+                OnDialog(d, "frmSkinsMgr", Sub(f)
+                                               ClickButton(f, "btnNew")
+                                               Dim Grid = Find(Of EasyGrid)(f, "EasyGrid1")
+                                               Listed = Enumerable.Range(0, Grid.Rows.Count).Any(Function(r) CStr(Grid.Item(r, "FProjName")) = "海蓝")
+                                           End Sub)
+                InDesigner(d, Sub(Root) Tool("皮肤管理"))
+                Assert.Empty(d.Messages)
+            End Using
+        Finally
+            If Made Then Directory.Delete(SkinDir)
+        End Try
+        If Failure IsNot Nothing Then Throw Failure
+        Assert.True(Listed)
+        Assert.Equal(Color.LightCyan.ToArgb(), CInt(m_Cnn.GetSingleValue("Select FIntValue2 from t_skindetail Where FProjName='海蓝' And FKey='MainForm'")))
+        Assert.Equal(Color.Yellow.ToArgb(), CInt(m_Cnn.GetSingleValue("Select FIntValue5 from t_skindetail Where FProjName='海蓝' And FKey='Grid'")))
+    End Sub
+
+    ' D21: two language objects added with "add language object" of the Tools menu are stored in their order; the
+    ' second, moved up in "sort language objects", comes first.
+    <Fact>
+    Public Sub LanguageObjectsAreAddedAndSorted()
+        Dim Keys As New Queue(Of String)({"Msg.Hello", "Msg.Bye"})
+        Using d As New FormDriver
+            d.On("frmLanguageObjectEdit", Sub(f, n)
+                                              If n > 0 Then Return
+                                              Dim Key = Keys.Dequeue()
+                                              FormDriver.SetText(f, "txtKey", Key)
+                                              FormDriver.SetText(f, "txtName", Key & " text")
+                                              FormDriver.Click(f, "btnOK")
+                                          End Sub)
+            OnDialog(d, "frmLanguageObjectSort", Sub(f)
+                                                     Dim Grid = Find(Of EasyGrid)(f, "EasyGrid1")
+                                                     Grid.Row = Enumerable.Range(0, Grid.Rows.Count).First(Function(r) CStr(Grid.Item(r, "FKey")) = "Msg.Bye")
+                                                     ClickButton(f, "btnMoveUp")
+                                                 End Sub)
+            InDesigner(d, Sub(Root)
+                              Tool("添加语言对象")
+                              Tool("添加语言对象")
+                              Tool("语言对象排序")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("Msg.Hello text", m_Cnn.GetSingleValue("Select FName from t_LanguageObject Where FKey='Msg.Hello' And FParent=''"))
+        Assert.Equal({"Msg.Bye", "Msg.Hello"}, m_Cnn.GetDataTable("Select FKey from t_LanguageObject Where FParent='' Order by FIndex").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray())
+    End Sub
+
     ' D22: a system parameter added in the system parameters (Tools menu) is stored visible.
     <Fact>
     Public Sub ASystemParameterAddedInTheToolIsStored()
@@ -243,6 +397,40 @@ Public Class DesignerToolsTests
             Assert.Empty(d.Messages)
         End Using
         Assert.Equal("东方商贸", m_Cnn.GetSingleValue("Select FValue from t_r_syspara Where FKey='CompanyName' And FName='公司名称' And FVisible=1"))
+    End Sub
+
+    ' D22: a line added in the development log (Tools menu) is stored with its text; opened again, the log's "load"
+    ' shows it and its export writes it into the Excel file.
+    <Fact>
+    Public Sub ADevelopmentLogLineIsShownAgainAndExported()
+        Dim Opened As Integer, Shown As Boolean
+        Dim Xls = Path.Combine(m_Db.DataDir, "devlog.xls")
+        Using d As New FormDriver
+            d.On("DialogForm", Sub(f, n) Ui.AnswerFileDialog(f, Xls))
+            OnDialog(d, "frmDevelopLog", Sub(f)
+                                             Opened += 1
+                                             Dim Grid = Find(Of EasyGrid)(f, "EasyGrid1")
+                                             If Opened = 1 Then
+                                                 ClickButton(f, "btnAdd")
+                                                 Grid.Item(Grid.Rows.Count - 1, "FDevelopLog") = "加了开发日志的列"
+                                             Else
+                                                 ClickButton(f, "btnLoad")
+                                                 Shown = Enumerable.Range(0, Grid.Rows.Count).Any(Function(r) CStr(Grid.Item(r, "FDevelopLog")) = "加了开发日志的列")
+                                                 ClickButton(f, "btnExport")
+                                             End If
+                                         End Sub)
+            InDesigner(d, Sub(Root)
+                              Tool("开发日志")
+                              Tool("开发日志")
+                          End Sub)
+            Assert.Equal({"已成功导出到文档" & Xls & "，是否打开该文档？"}, d.Messages.ToArray())
+        End Using
+        Assert.True(Shown)
+        Assert.Equal("Admin", m_Cnn.GetSingleValue("Select FUserName from t_DevelopLog Where FDevelopLog='加了开发日志的列'"))
+        Using s = File.OpenRead(Xls)
+            Dim Sheet = New NPOI.HSSF.UserModel.HSSFWorkbook(s).GetSheetAt(0)
+            Assert.Contains(Enumerable.Range(0, Sheet.LastRowNum + 1).Select(Function(r) Sheet.GetRow(r)).Where(Function(r) r IsNot Nothing).SelectMany(Function(r) r.Cells).Where(Function(c) c.CellType = NPOI.SS.UserModel.CellType.String).Select(Function(c) c.StringCellValue), Function(v) v = "加了开发日志的列")
+        End Using
     End Sub
 
     ' D23: the SQL Server objects tool (Tools menu) drops the view selected on its views page.
