@@ -203,11 +203,11 @@ Public Class DesignerToolsTests
     ' document, and a click on it shows both steps.
     <Fact>
     Public Sub AnOADocumentTypeIsSavedWithItsStepsAndShownAgain()
-        Dim Opened As Integer, Steps As Integer
+        Dim Opened As Integer, Steps As Integer, OkInView As Boolean
         Using d As New FormDriver
             d.On("frmOrgnizeMultiSel", Sub(f, n)
                                            Dim Ok = Member(Of Button)(f, "btnOk")
-                                           Assert.True(f.ClientRectangle.Contains(Ok.Bounds) AndAlso Ok.Top >= Member(Of TreeView)(f, "TreeView1").Bottom, "OK out of view")
+                                           OkInView = f.ClientRectangle.Contains(Ok.Bounds) AndAlso Ok.Top >= Member(Of TreeView)(f, "TreeView1").Bottom
                                            Member(Of TreeView)(f, "TreeView1").Nodes.Find("G2U2", True)(0).Checked = True
                                            f.BeginInvoke(New MethodInvoker(AddressOf Ok.PerformClick))
                                        End Sub)
@@ -236,6 +236,7 @@ Public Class DesignerToolsTests
                           End Sub)
             Assert.Empty(d.Messages)
         End Using
+        Assert.True(OkInView)
         Assert.Equal(2, Steps)
         Dim Folder = CStr(m_Cnn.GetSingleValue("Select FDocInfoID from t_OA_DocInfo Where FNodeType='folder' And FDocInfoName='新卷宗'"))
         Dim Doc = CStr(m_Cnn.GetSingleValue("Select FDocInfoID from t_OA_DocInfo Where FNodeType='form' And FParentID='" & Folder & "'"))
