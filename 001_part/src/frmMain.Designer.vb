@@ -37,6 +37,14 @@ Partial Class frmMain
         Me.cmdHelpMenu = New C1.Win.C1Command.C1CommandMenu
         Me.cmdHelp = New C1.Win.C1Command.C1Command
         Me.cmdAbout = New C1.Win.C1Command.C1Command
+        Me.cmdSkinMenu = New C1.Win.C1Command.C1CommandMenu
+        Me.cmdLanguageMenu = New C1.Win.C1Command.C1CommandMenu
+        Me.cmdNvgSaveSet = New C1.Win.C1Command.C1Command
+        Me.cmdReDownloadNvg = New C1.Win.C1Command.C1Command
+        Me.cmdLockSystem = New C1.Win.C1Command.C1Command
+        Me.cmdRegister = New C1.Win.C1Command.C1Command
+        Me.cmdUpdateOnLine = New C1.Win.C1Command.C1Command
+        Me.cmdUpdateModeSet = New C1.Win.C1Command.C1Command
         Me.C1MainMenu1 = New C1.Win.C1Command.C1MainMenu
         Me.C1CommandLink1 = New C1.Win.C1Command.C1CommandLink
         Me.C1CommandLink2 = New C1.Win.C1Command.C1CommandLink
@@ -56,6 +64,14 @@ Partial Class frmMain
         Me.C1CommandLink15 = New C1.Win.C1Command.C1CommandLink
         Me.C1CommandLink16 = New C1.Win.C1Command.C1CommandLink
         Me.C1CommandLink17 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandLink18 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandLink19 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandLink20 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandLink21 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandLink22 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandLink23 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandLink24 = New C1.Win.C1Command.C1CommandLink
+        Me.C1CommandLink25 = New C1.Win.C1Command.C1CommandLink
         Me.MainMenu1 = New Easy.Win.MainMenu.MainMenu
         Me.Splitter1 = New System.Windows.Forms.Splitter
         Me.StatusStrip1 = New System.Windows.Forms.StatusStrip
@@ -83,11 +99,19 @@ Partial Class frmMain
         Me.C1CommandHolder1.Commands.Add(Me.cmdHelpMenu)
         Me.C1CommandHolder1.Commands.Add(Me.cmdHelp)
         Me.C1CommandHolder1.Commands.Add(Me.cmdAbout)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdSkinMenu)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdLanguageMenu)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdNvgSaveSet)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdReDownloadNvg)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdLockSystem)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdRegister)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdUpdateOnLine)
+        Me.C1CommandHolder1.Commands.Add(Me.cmdUpdateModeSet)
         Me.C1CommandHolder1.Owner = Me
         '
         'cmdSysMenu
         '
-        Me.cmdSysMenu.CommandLinks.AddRange(New C1.Win.C1Command.C1CommandLink() {Me.C1CommandLink4, Me.C1CommandLink5})
+        Me.cmdSysMenu.CommandLinks.AddRange(New C1.Win.C1Command.C1CommandLink() {Me.C1CommandLink4, Me.C1CommandLink18, Me.C1CommandLink19, Me.C1CommandLink20, Me.C1CommandLink21, Me.C1CommandLink22, Me.C1CommandLink5})
         Me.cmdSysMenu.Name = "cmdSysMenu"
         Me.cmdSysMenu.Text = "系统(&S)"
         '
@@ -139,7 +163,7 @@ Partial Class frmMain
         '
         'cmdHelpMenu
         '
-        Me.cmdHelpMenu.CommandLinks.AddRange(New C1.Win.C1Command.C1CommandLink() {Me.C1CommandLink12, Me.C1CommandLink13})
+        Me.cmdHelpMenu.CommandLinks.AddRange(New C1.Win.C1Command.C1CommandLink() {Me.C1CommandLink12, Me.C1CommandLink23, Me.C1CommandLink24, Me.C1CommandLink25, Me.C1CommandLink13})
         Me.cmdHelpMenu.Name = "cmdHelpMenu"
         Me.cmdHelpMenu.Text = "帮助(&H)"
         '
@@ -153,6 +177,46 @@ Partial Class frmMain
         '
         Me.cmdAbout.Name = "cmdAbout"
         Me.cmdAbout.Text = "关于..."
+        '
+        'cmdSkinMenu
+        '
+        Me.cmdSkinMenu.Name = "cmdSkinMenu"
+        Me.cmdSkinMenu.Text = "皮肤"
+        '
+        'cmdLanguageMenu
+        '
+        Me.cmdLanguageMenu.Name = "cmdLanguageMenu"
+        Me.cmdLanguageMenu.Text = "语言"
+        '
+        'cmdNvgSaveSet
+        '
+        Me.cmdNvgSaveSet.Name = "cmdNvgSaveSet"
+        Me.cmdNvgSaveSet.Text = "导航保存设置..."
+        '
+        'cmdReDownloadNvg
+        '
+        Me.cmdReDownloadNvg.Name = "cmdReDownloadNvg"
+        Me.cmdReDownloadNvg.Text = "重新下载导航"
+        '
+        'cmdLockSystem
+        '
+        Me.cmdLockSystem.Name = "cmdLockSystem"
+        Me.cmdLockSystem.Text = "锁定系统"
+        '
+        'cmdRegister
+        '
+        Me.cmdRegister.Name = "cmdRegister"
+        Me.cmdRegister.Text = "注册..."
+        '
+        'cmdUpdateOnLine
+        '
+        Me.cmdUpdateOnLine.Name = "cmdUpdateOnLine"
+        Me.cmdUpdateOnLine.Text = "在线升级"
+        '
+        'cmdUpdateModeSet
+        '
+        Me.cmdUpdateModeSet.Name = "cmdUpdateModeSet"
+        Me.cmdUpdateModeSet.Text = "升级设置..."
         '
         'C1MainMenu1
         '
@@ -185,7 +249,34 @@ Partial Class frmMain
         '
         Me.C1CommandLink5.Command = Me.cmdExit
         Me.C1CommandLink5.Delimiter = True
-        Me.C1CommandLink5.SortOrder = 1
+        Me.C1CommandLink5.SortOrder = 6
+        '
+        'C1CommandLink18
+        '
+        Me.C1CommandLink18.Command = Me.cmdSkinMenu
+        Me.C1CommandLink18.SortOrder = 1
+        '
+        'C1CommandLink19
+        '
+        Me.C1CommandLink19.Command = Me.cmdLanguageMenu
+        Me.C1CommandLink19.SortOrder = 2
+        '
+        'C1CommandLink20
+        '
+        Me.C1CommandLink20.Command = Me.cmdNvgSaveSet
+        Me.C1CommandLink20.Delimiter = True
+        Me.C1CommandLink20.SortOrder = 3
+        '
+        'C1CommandLink21
+        '
+        Me.C1CommandLink21.Command = Me.cmdReDownloadNvg
+        Me.C1CommandLink21.SortOrder = 4
+        '
+        'C1CommandLink22
+        '
+        Me.C1CommandLink22.Command = Me.cmdLockSystem
+        Me.C1CommandLink22.Delimiter = True
+        Me.C1CommandLink22.SortOrder = 5
         '
         'C1CommandLink6
         '
@@ -226,7 +317,23 @@ Partial Class frmMain
         '
         Me.C1CommandLink13.Command = Me.cmdAbout
         Me.C1CommandLink13.Delimiter = True
-        Me.C1CommandLink13.SortOrder = 1
+        Me.C1CommandLink13.SortOrder = 4
+        '
+        'C1CommandLink23
+        '
+        Me.C1CommandLink23.Command = Me.cmdRegister
+        Me.C1CommandLink23.Delimiter = True
+        Me.C1CommandLink23.SortOrder = 1
+        '
+        'C1CommandLink24
+        '
+        Me.C1CommandLink24.Command = Me.cmdUpdateOnLine
+        Me.C1CommandLink24.SortOrder = 2
+        '
+        'C1CommandLink25
+        '
+        Me.C1CommandLink25.Command = Me.cmdUpdateModeSet
+        Me.C1CommandLink25.SortOrder = 3
         '
         'C1ToolBar1
         '
@@ -346,6 +453,14 @@ Partial Class frmMain
     Friend WithEvents cmdHelpMenu As C1.Win.C1Command.C1CommandMenu
     Friend WithEvents cmdHelp As C1.Win.C1Command.C1Command
     Friend WithEvents cmdAbout As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdSkinMenu As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents cmdLanguageMenu As C1.Win.C1Command.C1CommandMenu
+    Friend WithEvents cmdNvgSaveSet As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdReDownloadNvg As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdLockSystem As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdRegister As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdUpdateOnLine As C1.Win.C1Command.C1Command
+    Friend WithEvents cmdUpdateModeSet As C1.Win.C1Command.C1Command
     Friend WithEvents C1MainMenu1 As C1.Win.C1Command.C1MainMenu
     Friend WithEvents C1CommandLink1 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents C1CommandLink2 As C1.Win.C1Command.C1CommandLink
@@ -365,6 +480,14 @@ Partial Class frmMain
     Friend WithEvents C1CommandLink15 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents C1CommandLink16 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents C1CommandLink17 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink18 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink19 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink20 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink21 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink22 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink23 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink24 As C1.Win.C1Command.C1CommandLink
+    Friend WithEvents C1CommandLink25 As C1.Win.C1Command.C1CommandLink
     Friend WithEvents MainMenu1 As Easy.Win.MainMenu.MainMenu
     Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
     Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip

@@ -2,10 +2,13 @@
 ''' The main window that Sub Main opens after login: the program's menu tree (EasyMenu's MainMenu control, whose
 ''' commands reach ModMain.MenuEvent_CommandClick), the navigation panel (frmNvg) as an MDI child, and a status
 ''' bar whose panels the libraries write. The forms EasyBase, MiriBex and EasyReport open become its MDI children.
+''' The 系统 and 帮助 menus hold EasyUser's commands for a main window (skins, languages, lock, registration, update)
+''' and EasyMenu's navigation cache.
 ''' </summary>
 Public Class frmMain
 
     Private m_Nvg As frmNvg
+    Private WithEvents UserEvent As Easy.Win.EasyUser.EventHandler = EasyUser.EventHandler
 
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         EasyBase.MdiParent = Me
@@ -21,6 +24,10 @@ Public Class frmMain
         Me.stbUser.Text = "操作员：" & EasyUser.GetLoginUserRealName
         Me.stbAccount.Text = EasyUser.AccountName
         Me.stbDate.Text = Format(EasyUser.GetServerDate, "yyyy-MM-dd")
+        ' The skin and language kept from the last choice; the menu tree, loaded after this, shows them.
+        EasyUser.LoadSkin()
+        EasyUser.LoadSkinsMenu(Me.cmdSkinMenu)
+        EasyUser.LoadLanguagesMenu(Me.cmdLanguageMenu)
         NewNavigation()
     End Sub
 
@@ -94,6 +101,34 @@ Public Class frmMain
 
     Private Sub cmdHelp_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdHelp.Click
         OpenHelp()
+    End Sub
+
+    Private Sub UserEvent_SkinChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.SkinChangedEventArgs) Handles UserEvent.SkinChanged
+        EasyUser.SetSkin(Me, e.NewSkin)
+    End Sub
+
+    Private Sub cmdNvgSaveSet_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdNvgSaveSet.Click
+        EasyMenu.NavigationSaveSet()
+    End Sub
+
+    Private Sub cmdReDownloadNvg_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdReDownloadNvg.Click
+        EasyMenu.ReDownloadNvgMenu()
+    End Sub
+
+    Private Sub cmdLockSystem_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdLockSystem.Click
+        EasyUser.LockSystem()
+    End Sub
+
+    Private Sub cmdRegister_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdRegister.Click
+        EasyUser.Register()
+    End Sub
+
+    Private Sub cmdUpdateOnLine_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdUpdateOnLine.Click
+        EasyUser.UpdateOnLine()
+    End Sub
+
+    Private Sub cmdUpdateModeSet_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdUpdateModeSet.Click
+        EasyUser.UpdateModeSet()
     End Sub
 
     Private Sub cmdAbout_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdAbout.Click

@@ -54,6 +54,8 @@ Public Class frmMaterielInitInput
         Dim exror As Exception
 
         Me.grdData.EndEdit()
+        ' The row being edited keeps its values pending (RowState unchanged) until its edit ends too.
+        Me.BindingContext(m_Data).EndCurrentEdit()
         dtChanged = m_Data.GetChanges(DataRowState.Modified)
         If dtChanged Is Nothing Then Return True
         If m_StorageID = 0 Then
@@ -86,6 +88,7 @@ Public Class frmMaterielInitInput
     ''' <summary>Asks to save unsaved rows; False when the user cancels or saving failed.</summary>
     Private Function ConfirmSave() As Boolean
         Me.grdData.EndEdit()
+        If m_Data IsNot Nothing Then Me.BindingContext(m_Data).EndCurrentEdit()
         If m_Data Is Nothing OrElse m_Data.GetChanges(DataRowState.Modified) Is Nothing Then Return True
         Select Case MsgBox("期初数据已经修改，是否保存？", MsgBoxStyle.Question + MsgBoxStyle.YesNoCancel, "提示")
             Case MsgBoxResult.Yes

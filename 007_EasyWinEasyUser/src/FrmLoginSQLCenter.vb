@@ -11,13 +11,12 @@ Imports Microsoft.Win32
 Friend Class FrmLoginSQLCenter
     Dim dt_DB As DataTable
     Dim LoginUserName As String = m_LoginUserName
-    Dim dpi As Integer = Registry.CurrentUser.OpenSubKey("Control Panel\Desktop\WindowMetrics")?.GetValue("AppliedDPI")
-    Dim rt As Double = IIf((dpi > 96), dpi, 96) / 96.0
 
     Public Sub New()
         MyBase.New()
         InitializeComponent()
-        Me.Height = 355 * rt
+        ' Folded: the login part only; the heights follow the controls as the form scaled them to its font.
+        Me.ClientSize = New Size(Me.ClientSize.Width, GroupBox1.Bottom + 5)
     End Sub
 
     Private Sub FrmLogin2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -237,11 +236,11 @@ Friend Class FrmLoginSQLCenter
     End Sub
     Private Sub btnSrvSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSrvSet.Click
         If btnSrvSet.Text = "数据源配置(&A) >>" Then
-            Me.Height = 513 * rt
+            Me.ClientSize = New Size(Me.ClientSize.Width, GroupBox2.Bottom + 3)
             btnSrvSet.Text = "<< 数据源配置(&A)"
         Else
             btnSrvSet.Text = "<< 数据源配置(&A)"
-            Me.Height = 355 * rt
+            Me.ClientSize = New Size(Me.ClientSize.Width, GroupBox1.Bottom + 5)
             btnSrvSet.Text = "数据源配置(&A) >>"
         End If
     End Sub

@@ -248,12 +248,10 @@ Module ModSys
 
     ''' <summary>
     ''' Opens the help page of a system, form and topic: the file "系统-窗体-主题.htm" (the parts that are given) in the
-    ''' Help folder beside the program, else the first page found for the system. OnHelpClick may take it over.
+    ''' Help folder beside the program, else the first page found for the system. The forms' help commands raise
+    ''' OnHelpClick before they call it; a handler of OnHelpClick may call it in turn.
     ''' </summary>
     Public Sub Help(ByVal Owner As Form, ByVal SystemName As String, ByVal FormName As String, ByVal TopicName As String, ByVal TopicText As String)
-        Dim e As New EventHandler.CommandClickEventArgs
-        m_EventHandler._OnHelpClick(e)
-        If e.UnDoDefault Then Exit Sub
         Dim Dir As String = m_AppPath & "\Help\"
         Dim Names As New List(Of String)
         For Each s As String In New String() {SystemName, FormName, TopicName}

@@ -47,9 +47,10 @@ Friend Class frmActBackFile
         SetFormLanguage("User.frmActBackFile", LanguageName, Me)
         lblServer.Text = "数据库服务器：" & ServerName
         If txtPath.Text = "" AndAlso CnnMaster IsNot Nothing Then
-            '服务器的默认备份目录
+            '服务器的默认备份目录：master 数据文件所在的文件夹（服务器的路径可用 \ 或 /）
             Try
-                txtPath.Text = IsNullValue(CnnMaster.GetSingleValue("Select left(filename,len(filename)-charindex('\',reverse(filename))+1) from master..sysfiles Where fileid=1"))
+                Dim FileName As String = IsNullValue(CnnMaster.GetSingleValue("Select filename from master..sysfiles Where fileid=1"))
+                txtPath.Text = Microsoft.VisualBasic.Left(FileName, InStrRev(Replace(FileName, "/", "\"), "\"))
             Catch
             End Try
         End If

@@ -615,7 +615,8 @@ Public Class EasyComboBox
     End Function
 
     Protected Overrides Function GetValue() As Object
-        If ValueColumn = "" Then Return m_TextBox.Text
+        ' Without a list the text is the value; a list not read yet has no row picked.
+        If ValueColumn = "" AndAlso Trim(m_SourceString) = "" Then Return m_TextBox.Text
         If m_Fields.ContainsKey(ValueColumn) Then Return m_Fields(ValueColumn)
         Return Nothing
     End Function

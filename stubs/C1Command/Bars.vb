@@ -78,6 +78,17 @@ Namespace C1.Win.C1Command
             GripStyle = ToolStripGripStyle.Hidden
         End Sub
 
+        ''' <summary>Horizontal also when docked at a side (a WinForms toolbar would stand its buttons on end there).</summary>
+        Public Overrides Property Dock() As DockStyle
+            Get
+                Return MyBase.Dock
+            End Get
+            Set(ByVal value As DockStyle)
+                MyBase.Dock = value
+                LayoutStyle = ToolStripLayoutStyle.HorizontalStackWithOverflow
+            End Set
+        End Property
+
         Public ReadOnly Property CommandLinks() As C1CommandLinks
             Get
                 Return m_Links

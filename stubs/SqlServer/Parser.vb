@@ -904,7 +904,7 @@ Namespace SqlServerStandIn
                 Select Case up
                     Case "ISNULL"
                         If args.Count <> 2 Then Throw New SqlError("The isnull function requires 2 argument(s).", 174, 15)
-                        Return New Ex("ifnull(" & args(0).Sql & "," & args(1).Sql & ")", If(args(0).Hint, args(1).Hint)) With {.RefCol = args(0).RefCol, .RefQual = args(0).RefQual, .IsStr = args(0).IsStr}
+                        Return New Ex("ifnull(" & args(0).Sql & "," & args(1).Sql & ")", If(args(0).Hint, If(args(0).RefCol Is Nothing, args(1).Hint, Nothing))) With {.RefCol = args(0).RefCol, .RefQual = args(0).RefQual, .IsStr = args(0).IsStr}
                     Case "COALESCE"
                         Return New Ex("coalesce(" & String.Join(",", args.Select(Function(x) x.Sql)) & If(args.Count = 1, ",NULL", "") & ")", args(0).Hint) With {.RefCol = args(0).RefCol, .RefQual = args(0).RefQual}
                     Case "NULLIF" : Return New Ex("nullif(" & args(0).Sql & "," & args(1).Sql & ")", args(0).Hint) With {.RefCol = args(0).RefCol, .RefQual = args(0).RefQual}
