@@ -1,11 +1,14 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports Easy.Win
 Imports Easy.Win.EasyUser
 Imports Xunit
 
 ' EasyUser (part 007): the administrator's jobs (/work/shared/jobs.md D, U01-U13), each driven through EasyUser and
-' the forms it opens, on the warehouse database. The first start and the first login are in EasyUserTests.
+' the forms it opens, on the warehouse database; the jobs the warehouse program's main window joins (help, skins,
+' languages, lock, registration, update, the navigation cache, opening stock) through the program itself (001
+' ModMain.Main and frmMain). The first start and the first login are in EasyUserTests.
 Public Class EasyUserJobsTests
     Implements IClassFixture(Of StockDatabaseFixture)
 
@@ -37,11 +40,76 @@ Public Class EasyUserJobsTests
         Return Nothing
     End Function
 
-    ' The item of a main menu's submenu, by their texts.
-    Private Shared Function MenuItem(ByVal Menu As MenuStrip, ByVal MenuText As String, ByVal ItemText As String) As ToolStripItem
-        Dim m = Menu.Items.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text = MenuText)
-        Return m.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = ItemText)
+    ' A command of a form's menus or toolbars, clicked and done.
+    Private Shared Sub RunCommand(ByVal f As Form, ByVal CommandName As String)
+        FindItem(f.Controls.Cast(Of Control)().SelectMany(Function(c) AllControls(c)).OfType(Of ToolStrip)().SelectMany(Function(s) s.Items.Cast(Of ToolStripItem)()), CommandName).PerformClick()
+    End Sub
+
+    ' An entry of a submenu of the main window's menu (a skin, a language), by its text.
+    Private Shared Function SubMenuItem(ByVal Main As Form, ByVal MenuName As String, ByVal Text As String) As ToolStripItem
+        Dim m = CType(FindItem(Main.MainMenuStrip.Items.Cast(Of ToolStripItem)(), MenuName), ToolStripMenuItem)
+        Return m.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = Text)
     End Function
+
+    ' The warehouse program's module (Friend): its fields are the libraries Sub Main wires.
+    Private Shared ReadOnly Program As Type = GetType(通用仓库管理系统.frmMain).Assembly.GetType("通用仓库管理系统.ModMain")
+    Private Shared ReadOnly HandlerHubs As String() = {"BillEvent", "ReportEvent", "UserEvent", "BaseEvent", "MenuEvent"}
+
+    Private Shared Function ProgramField(ByVal Name As String) As Object
+        Return Program.GetField(Name).GetValue(Nothing)
+    End Function
+
+    ' Runs the warehouse program as its user does (as WarehouseTests does): LogInfo.ini beside it names the server, the
+    ' user logs in through the login form, Work runs in the main window once it shows, then the window closes. The
+    ' program's handlers listen on the libraries' event hubs only while it runs; what it sets in them is undone after.
+    Private Sub RunProgram(ByVal d As FormDriver, ByVal Work As Action(Of Form))
+        Dim eu As EasyUser = ProgramField("EasyUser")
+        Dim Bases As Easy.Win.EasyBase.EasyBase = ProgramField("EasyBase")
+        Dim Bills As Easy.Win.MiriBex.MiriBex = ProgramField("MiriBex")
+        Dim Reports As Easy.Win.EasyReport.EasyReport = ProgramField("EasyReport")
+        Dim Hubs As Object() = {Bills.EventHandler, Reports.EventHandler, eu.EventHandler, Bases.EventHandler, CType(ProgramField("EasyMenu"), Easy.Win.MainMenu.EasyMenu).EventHandler}
+        For i As Integer = 0 To HandlerHubs.Length - 1
+            Program.GetProperty(HandlerHubs(i), BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).SetValue(Nothing, Hubs(i))
+        Next
+        File.WriteAllLines(Path.Combine(m_Db.AppDir, "LogInfo.ini"), {"DBServer=127.0.0.1," & m_Db.Port, "DBUser=sa", "DBPwd=" & Easy.ET99MOD.Cryptogram("sa"),
+                                                                        "DBConnectType=1", "DBName=EasyStockMgr"})
+        eu.AppPath = m_Db.AppDir
+        eu.FixedDBInfo = False
+        d.On("FrmLoginSQLCenter", Sub(f, n)
+                                      If n > 0 Then f.Close() : Return
+                                      FormDriver.SetText(f, "CmbLoginUser", "admin")
+                                      FormDriver.SetText(f, "TxtLoginPWD", "admin")
+                                      FormDriver.Click(f, "btnLogin")
+                                  End Sub)
+        Dim Failure As Exception = Nothing, Shown As Boolean
+        d.On("frmNvg", Sub(f, n)
+                           If n > 0 OrElse Shown Then Return
+                           Shown = True
+                           Dim Main As Form = f.MdiParent
+                           Main.BeginInvoke(New MethodInvoker(Sub()
+                                                                  Try
+                                                                      Work(Main)
+                                                                  Catch ex As Exception
+                                                                      Failure = ex
+                                                                  End Try
+                                                                  Main.Close()
+                                                              End Sub))
+                       End Sub)
+        Try
+            Program.GetMethod("Main").Invoke(Nothing, Nothing)
+        Finally
+            For Each Name In HandlerHubs
+                Program.GetProperty(Name, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).SetValue(Nothing, Nothing)
+            Next
+            Bases.MdiParent = Nothing : Bills.MdiParent = Nothing : Reports.MdiParent = Nothing
+            Bases.StatusBarStatePanel = Nothing : Bills.StatusBarStatePanel = Nothing : Bills.StatusBarHelpPanel = Nothing
+            Reports.StatusBarStatePanel = Nothing : Reports.StatusBarHelpPanel = Nothing
+            eu.TryDays = 0
+            eu.ScriptEnable = False
+        End Try
+        If Failure IsNot Nothing Then Throw New InvalidOperationException("the work in the main window failed; messages: " & String.Join(" | ", d.Messages), Failure)
+        Assert.True(Shown, "the main window did not show: " & String.Join("|", d.Messages))
+    End Sub
 
     Friend Shared Function Find(Of T As Control)(ByVal f As Form, ByVal Name As String) As T
         Return CType(f.Controls.Find(Name, True)(0), T)
@@ -104,6 +172,27 @@ Public Class EasyUserJobsTests
         Assert.Equal(20, eu.LoginUserID)
     End Sub
 
+    ' U01: the login form unfolds its data-source panel whole (测试连接 inside the form) and folds it away again.
+    <Fact>
+    Public Sub TheLoginFormShowsItsDataSourcePanelWholeWhenUnfolded()
+        Dim eu = m_Db.LoginAsAdmin()
+        Dim Whole As New List(Of Boolean)
+        Using d As New FormDriver
+            d.On("FrmLoginSQLCenter", Sub(f, n)
+                                          Dim Fits = Function(c As Control) f.ClientRectangle.Contains(f.RectangleToClient(c.RectangleToScreen(c.ClientRectangle)))
+                                          Dim SrvSet = Find(Of Button)(f, "btnSrvSet")
+                                          Whole.Add(Fits(Find(Of GroupBox)(f, "GroupBox1")) AndAlso Not Fits(Find(Of Button)(f, "btnTestDB")))
+                                          SrvSet.PerformClick()
+                                          Whole.Add(Fits(Find(Of GroupBox)(f, "GroupBox2")))
+                                          SrvSet.PerformClick()
+                                          Whole.Add(Not Fits(Find(Of Button)(f, "btnTestDB")))
+                                          f.Close()
+                                      End Sub)
+            Assert.False(eu.Login())
+        End Using
+        Assert.Equal({True, True, True}, Whole)
+    End Sub
+
     ' U02: the administrator adds a user in the user list (new user, password twice); that user then logs in.
     <Fact>
     Public Sub AnAdministratorAddsAUserWhoThenLogsInWithHisPassword()
@@ -150,7 +239,44 @@ Public Class EasyUserJobsTests
         Assert.False(eu.CheckEnabledBasicClass("90", Operate1Enum.Add, False, False, Clerk))
     End Sub
 
-    ' U03: a buyer entrusts his rights to a deputy for a month (from now); the deputy may then do what the buyer may.
+    ' U02: in 按功能模块授权 the administrator picks a class's 查看 and grants it to a user with < (his menu then opens the
+    ' class), copies those rights onto 新增, and takes 查看 away again with >.
+    <Fact>
+    Public Sub TheModuleRightsFormGrantsCopiesAndTakesRights()
+        Dim eu = m_Db.LoginAsAdmin()
+        Dim Clerk = AddUser(22, "clerk22", "")
+        AddProtectedClass("92", "")
+        Dim Granted As Boolean
+        Using d As New FormDriver
+            d.On("frmUser", Sub(f, n) If n = 0 Then ClickCommand(f, "cmdFuctionSet2") Else f.Close())
+            d.On("frmFunctionSet2", Sub(f, n)
+                                        If n > 0 Then f.Close() : Return
+                                        Dim Modules = Find(Of TreeView)(f, "tvwModule")
+                                        Modules.Nodes("Basics").Expand()
+                                        Dim ClassNode = Modules.Nodes("Basics").Nodes.Cast(Of TreeNode)().Single(Function(x) CStr(x.Tag) = "92")
+                                        ClassNode.Expand()
+                                        Dim Users = Find(Of TreeView)(f, "tvwUsers")
+                                        Users.SelectedNode = Users.Nodes("Users").Nodes.Cast(Of TreeNode)().Single(Function(x) CStr(x.Tag) = "U" & Clerk)
+                                        Modules.SelectedNode = ClassNode.Nodes("BasicView")
+                                        Find(Of Button)(f, "btnAdd").PerformClick()
+                                        Granted = eu.CheckEnabledBasicClass("92", Operate1Enum.View, False, False, Clerk)
+                                        RunCommand(f, "cmdCopySetUsers")
+                                        Modules.SelectedNode = ClassNode.Nodes("BasicAdd")
+                                        RunCommand(f, "cmdPasteSetUsers")
+                                        Modules.SelectedNode = ClassNode.Nodes("BasicView")
+                                        Find(Of Easy.Win.Input.ListBox)(f, "lstAbleUsers").SelectedIndex = 0
+                                        Find(Of Button)(f, "btnRemoveUser").PerformClick()
+                                        f.Close()
+                                    End Sub)
+            eu.ShowUser(FormShowConstants.vbModal)
+        End Using
+        Assert.True(Granted)
+        Assert.False(eu.CheckEnabledBasicClass("92", Operate1Enum.View, False, False, Clerk))
+        Assert.True(eu.CheckEnabledBasicClass("92", Operate1Enum.Add, False, False, Clerk))
+    End Sub
+
+    ' U03: a buyer entrusts his rights to a deputy for a month (from now), after 确定 without a user is refused; the
+    ' deputy may then do what the buyer may.
     <Fact>
     Public Sub EntrustingRightsLetsTheDeputyDoWhatTheEntrusterMay()
         Dim eu = m_Db.LoginAsAdmin()
@@ -162,11 +288,12 @@ Public Class EasyUserJobsTests
         Using d As New FormDriver
             d.On("frmUserEntrustMgr", Sub(f, n) If n = 0 Then FormDriver.Click(f, "btnNew") Else f.Close())
             d.On("frmUserEntrustEdit", Sub(f, n)
-                                           If n > 0 Then f.Close() : Return
-                                           FormDriver.SetText(f, "cmbUser", "deputy")
+                                           If n > 1 Then f.Close() : Return
+                                           If n = 1 Then FormDriver.SetText(f, "cmbUser", "deputy")
                                            FormDriver.Click(f, "btnOK")
                                        End Sub)
             eu.UserEntrustMgr()
+            Assert.Contains(d.Messages, Function(m) m.Contains("请指定用户"))
         End Using
         Assert.True(eu.CheckEnabledBasicClass("91", Operate1Enum.View, False, False, Deputy))
     End Sub
@@ -282,22 +409,23 @@ Public Class EasyUserJobsTests
         Assert.Equal(1, CInt(m_Db.Connect("Stock2025").GetSingleValue("Select count(*) from t_User Where FUserName='admin'")))
     End Sub
 
-    ' U06: the account database is backed up to a file on the server; the file restores to the same data.
+    ' U06: the account database is backed up to a file in the folder the backup form offers (the server's data folder);
+    ' the file restores to the same data.
     <Fact>
     Public Sub BackingUpTheAccountDatabaseWritesAFileThatRestoresIt()
         Dim eu = m_Db.LoginAsAdmin()
-        Dim Dir = Path.Combine(m_Db.DataDir, "backups")
-        Directory.CreateDirectory(Dir)
+        Dim Dir As String = Nothing
         Using d As New FormDriver
             d.On("frmActBackFile", Sub(f, n)
                                        If n > 0 Then f.Close() : Return
-                                       FormDriver.SetText(f, "txtPath", Dir)
+                                       Dir = Find(Of TextBox)(f, "txtPath").Text
                                        FormDriver.SetText(f, "txtFile", "stock.bak")
                                        FormDriver.Click(f, "btnOK")
                                    End Sub)
             eu.DBBackup()
             Assert.Contains(d.Messages, Function(m) m.Contains("备份成功"))
         End Using
+        Assert.True(Directory.Exists(Dir), Dir)
         Dim p As New EasyDBConnection.ParameterCollection
         p.Add("@File", Path.Combine(Dir, "stock.bak"), SqlDbType.NVarChar)
         m_Db.Connect("master").Execute("restore database StockCopy from disk=@File", p)
@@ -355,32 +483,43 @@ Public Class EasyUserJobsTests
         End Using
     End Sub
 
-    ' U10: the user picks a skin in the skin menu: the open forms take its colours, and the choice is kept.
+    ' U10: with the user list open, the user picks a skin and then a language in the main window's 系统 menu: the main
+    ' window and the list take the skin's colours, the list the language's texts, and both choices are kept.
     <Fact>
-    Public Sub PickingASkinInTheMenuRepaintsTheOpenForms()
+    Public Sub PickingASkinAndALanguageInTheSystemMenuAppliesThem()
         Dim eu = m_Db.LoginAsAdmin()
         Dim Cnn = m_Db.Connect()
         Cnn.Execute("Insert Into t_skinproj(FProjName,FIsDefault,FVisible,FIndex)Values('Sky',0,1,1)")
         Cnn.Execute("Insert Into t_skindetail(FProjName,FTopic,FKey,FIntValue1)Values('Sky','Form','Form'," & Color.LightSkyBlue.ToArgb() & ")")
+        Cnn.Execute("Insert Into t_LanguageType(FIndex,FIsDefault,FLanguageName,FVisible,FMenuText)Values(1,1,'中文',1,'中文')")
+        Cnn.Execute("Insert Into t_LanguageType(FIndex,FIsDefault,FLanguageName,FVisible,FMenuText)Values(2,0,'English',1,'English')")
+        Cnn.Execute("Insert Into t_LanguageData(FKey,FLanguageName,FText,FClass)Values('User.frmUser','English','Users',0)")
         Dim OldSkin = eu.Skin
-        Using Main As New Form, MainMenu As New C1.Win.C1Command.C1MainMenu, mnuSkin As New C1.Win.C1Command.C1CommandMenu
-            mnuSkin.Text = "皮肤"
-            MainMenu.CommandLinks.Add(New C1.Win.C1Command.C1CommandLink(mnuSkin))
-            Main.Controls.Add(MainMenu)
-            Main.Show()
-            Try
-                eu.LoadSkinsMenu(mnuSkin)
-                eu.ShowUser(Main)
-                Dim Users = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "frmUser")
-                MenuItem(MainMenu, "皮肤", "Sky").PerformClick()
-                Assert.Equal(Color.LightSkyBlue.ToArgb(), Users.BackColor.ToArgb())
-                Assert.Equal("Sky", eu.ReadLocalValue("Skin"))
-                Users.Close()
-            Finally
-                eu.DeleteLocalValue("Skin")
-                eu.Skin = OldSkin
-            End Try
-        End Using
+        Dim Colours As New List(Of Integer), Titles As New List(Of String)
+        Try
+            Using d As New FormDriver
+                RunProgram(d, Sub(Main)
+                                  eu.ShowUser(Main)
+                                  Dim Users = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "frmUser")
+                                  Titles.Add(Users.Text)
+                                  SubMenuItem(Main, "cmdSkinMenu", "Sky").PerformClick()
+                                  Colours.AddRange({Main.BackColor.ToArgb(), Users.BackColor.ToArgb()})
+                                  SubMenuItem(Main, "cmdLanguageMenu", "English").PerformClick()
+                                  Titles.Add(Users.Text)
+                                  Users.Close()
+                              End Sub)
+            End Using
+            Assert.Equal({Color.LightSkyBlue.ToArgb(), Color.LightSkyBlue.ToArgb()}, Colours)
+            Assert.Equal({"用户管理", "Users"}, Titles)
+            Assert.Equal("Sky", eu.ReadLocalValue("Skin"))
+            Assert.Equal("English", eu.ReadLocalValue("Language"))
+        Finally
+            eu.DeleteLocalValue("Skin")
+            eu.DeleteLocalValue("Language")
+            eu.Skin = OldSkin
+            eu.Language = Nothing
+            eu.DefaultLanguage = Nothing
+        End Try
     End Sub
 
     ' U10: updating the skins clears the copy of the skin details kept in the local settings.
@@ -396,27 +535,41 @@ Public Class EasyUserJobsTests
         Local.Dispose()
     End Sub
 
-    ' U11: the administrator sets the update mode to local (kept in Start.ini beside the program); updating then
-    ' needs the updater Start.exe, which is not here.
+    ' U11: in the main window's 帮助 menu the administrator sets the update mode to local (kept in Start.ini beside the
+    ' program); 在线升级 then starts the updater beside the program (Start.exe, here the stand-in the build puts in out/)
+    ' with the update server's settings (Upgrade.ini).
     <Fact>
-    Public Sub TheUpdateModeIsKeptBesideTheProgramAndUpdatingNeedsTheUpdater()
-        Dim eu = m_Db.LoginAsAdmin()
-        Dim StartIni = Path.Combine(Application.StartupPath, "Start.ini")
-        Dim Before As String = If(File.Exists(StartIni), File.ReadAllText(StartIni), Nothing)
+    Public Sub OnlineUpdateStartsTheUpdaterInTheModeSetInItsSettings()
+        Dim Dir = Application.StartupPath
+        Dim Files = {"Start.ini", "Upgrade.ini", "Start.exe", "Start.log"}
+        Dim Before = Files.ToDictionary(Function(x) x, Function(x) If(File.Exists(Path.Combine(Dir, x)), File.ReadAllBytes(Path.Combine(Dir, x)), Nothing))
         Try
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Start.exe"), Path.Combine(Dir, "Start.exe"), True)
+            File.WriteAllLines(Path.Combine(Dir, "Upgrade.ini"), {"Server=127.0.0.1", "Dir=/stock/update", "User=upduser"})
+            File.Delete(Path.Combine(Dir, "Start.log"))
             Using d As New FormDriver
                 d.On("frmUpdateModeSet", Sub(f, n)
                                              If n > 0 Then f.Close() : Return
                                              Find(Of RadioButton)(f, "RadioButton1").Checked = True
                                              FormDriver.Click(f, "btnOK")
                                          End Sub)
-                eu.UpdateModeSet()
-                Assert.Contains("UpdateMode=Local", File.ReadAllLines(StartIni))
-                eu.UpdateOnLine()
-                Assert.Contains(d.Messages, Function(m) m.Contains("缺少更新组件"))
+                RunProgram(d, Sub(Main)
+                                  RunCommand(Main, "cmdUpdateModeSet")
+                                  RunCommand(Main, "cmdUpdateOnLine")
+                              End Sub)
             End Using
+            Assert.Contains("UpdateMode=Local", File.ReadAllLines(Path.Combine(Dir, "Start.ini")))
+            Dim Log = Path.Combine(Dir, "Start.log")
+            For i As Integer = 1 To 100
+                If File.Exists(Log) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Threading.Thread.Sleep(300)
+            Assert.Equal({"Server: 127.0.0.1", "User: upduser", "Folder: /stock/update"}, File.ReadAllLines(Log).Skip(1).ToArray())
         Finally
-            If Before Is Nothing Then File.Delete(StartIni) Else File.WriteAllText(StartIni, Before)
+            For Each x In Files
+                If Before(x) Is Nothing Then File.Delete(Path.Combine(Dir, x)) Else File.WriteAllBytes(Path.Combine(Dir, x), Before(x))
+            Next
         End Try
     End Sub
 
@@ -444,10 +597,10 @@ Public Class EasyUserJobsTests
         End Using
     End Sub
 
-    ' U12: the locked system opens again only with the logged-in user's password.
+    ' U12: 锁定系统 in the main window's 系统 menu locks the system until the logged-in user's password is typed, and 注册
+    ' in its 帮助 menu tells that the program is not registered (no USB key).
     <Fact>
-    Public Sub TheLockedSystemOpensOnlyWithTheUsersPassword()
-        Dim eu = m_Db.LoginAsAdmin()
+    Public Sub TheMainWindowLocksTheSystemUntilThePasswordAndShowsTheRegistration()
         Using d As New FormDriver
             d.On("Form", Sub(f, n)
                              If n > 1 Then f.Close() : Return
@@ -455,9 +608,92 @@ Public Class EasyUserJobsTests
                              Dim Unlock = f.Controls.OfType(Of Button)().Single()
                              f.BeginInvoke(New MethodInvoker(Sub() Unlock.PerformClick()))
                          End Sub)
-            eu.LockSystem()
+            RunProgram(d, Sub(Main)
+                              RunCommand(Main, "cmdLockSystem")
+                              RunCommand(Main, "cmdRegister")
+                          End Sub)
             Assert.Equal(1, d.Messages.Where(Function(m) m.Contains("密码错误")).Count())
+            Assert.Contains(d.Messages, Function(m) m.Contains("软件未注册"))
         End Using
+    End Sub
+
+    ' W15/U12: help in the main window (its 帮助 command, also on the toolbar and F1) and in a library's window (whose
+    ' help command raises OnHelpClick, which the program answers) opens the library's help once each, and the program
+    ' goes on (here the help page is missing, which the library says).
+    <Fact>
+    Public Sub HelpOpensTheLibrarysHelpAndTheProgramGoesOn()
+        Using d As New FormDriver
+            RunProgram(d, Sub(Main)
+                              RunCommand(Main, "cmdHelp")
+                              CType(ProgramField("EasyUser"), EasyUser).ShowUser(Main)
+                              Dim Users = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "frmUser")
+                              RunCommand(Users, "cmdHelp")
+                              Users.Close()
+                          End Sub)
+            Assert.Equal(2, d.Messages.Where(Function(m) m.Contains("没有找到帮助文件")).Count())
+        End Using
+    End Sub
+
+    ' M05: in the main window's 系统 menu the user keeps the navigation layers locally (导航保存设置), and 重新下载导航
+    ' drops the local copy, so the layers are read from the server again.
+    <Fact>
+    Public Sub TheSystemMenuKeepsTheNavigationLocallyAndDownloadsItAgain()
+        Dim eu = m_Db.LoginAsAdmin()
+        Dim Local As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysClose)
+        Assert.True(eu.GetLocalConfigConnection(Local))
+        For Each t In {"t_menu_nvg_layer", "t_menu_nvg_layer_ctl", "t_menu_nvg_layer_correlative"}
+            If Not Local.TableExists(t) Then Local.Execute("CREATE TABLE " & t & " (FLayerID varchar(50))")
+        Next
+        Try
+            Using d As New FormDriver
+                d.On("frmNvgSaveSet", Sub(f, n)
+                                          If n > 0 Then f.Close() : Return
+                                          Find(Of RadioButton)(f, "rdoNvgLocal").Checked = True
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+                RunProgram(d, Sub(Main)
+                                  RunCommand(Main, "cmdNvgSaveSet")
+                                  RunCommand(Main, "cmdReDownloadNvg")
+                              End Sub)
+            End Using
+            Assert.Equal(1, CInt(eu.ReadLocalValue("EasyMainMenu-Nvg-Save-2", 0)))
+            Assert.False(Local.TableExists("t_menu_nvg_layer"))
+        Finally
+            eu.SaveLocalValue("EasyMainMenu-Nvg-Save-2", 0)
+            Local.Dispose()
+        End Try
+    End Sub
+
+    ' W11: the administrator types an opening amount with decimals (25.5) into 期初数据录入 (辅助模块 of the main window's
+    ' menu tree) and saves: it is kept, and the storage's stock moves by it.
+    <Fact>
+    Public Sub AnOpeningAmountWithDecimalsIsSaved()
+        Dim Cnn = m_Db.Connect()
+        For Each Statement In {"Delete from Base_Storage", "Delete from Base_Materiel", "Delete from Materiel_Stock", "Delete from Period Where FYear<>0",
+                               "Insert into Base_Storage(FID,FParentID,FCode,FName,FDisabled) Values(1,0,'01',N'总仓',0)",
+                               "Insert into Base_Materiel(FID,FParentID,FCode,FName,FDisabled) Values(11,0,'S01',N'螺丝',0)"}
+            Cnn.Execute(Statement)
+        Next
+        Using d As New FormDriver
+            d.On("frmMaterielInitInput", Sub(f, n)
+                                             Dim g = Find(Of DataGridView)(f, "grdData")
+                                             If n > 0 Then g.CancelEdit() : f.Close() : Return
+                                             g.CurrentCell = g.Rows(0).Cells("FInitMoney")
+                                             g.BeginEdit(True)
+                                             g.EditingControl.Text = "25.5"
+                                             FormDriver.Click(f, "btnSave")
+                                         End Sub)
+            RunProgram(d, Sub(Main)
+                              Dim Tree = Find(Of TreeView)(Main, "TreeView1")
+                              Dim Root = Tree.Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "辅助模块")
+                              Root.Expand()
+                              Tree.SelectedNode = Root.Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "期初数据录入")
+                              GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Tree, {EventArgs.Empty})
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("期初数据已保存"))
+        End Using
+        Assert.Equal(25.5D, CDec(Cnn.GetSingleValue("Select FInitMoney from Materiel_Stock Where FStorageID=1 And FMaterielID=11")))
+        Assert.Equal(25.5D, CDec(Cnn.GetSingleValue("Select FStockMoney from Materiel_Stock Where FStorageID=1 And FMaterielID=11")))
     End Sub
 
     ' U13: the application start script stored in the database runs, with the objects the program hands it.
@@ -475,35 +711,5 @@ Public Class EasyUserJobsTests
             RemoveHandler eu.EventHandler.OnBeforeVBAEngineCompile, AddObjects
         End Try
         Assert.Equal(1, CInt(m_Db.Connect().GetSingleValue("Select count(*) from t_OperateLog Where FDescript='started'")))
-    End Sub
-
-    ' U10: with the open user list, the user picks another language in the language menu: the list is shown in it.
-    <Fact>
-    Public Sub PickingALanguageInTheMenuTranslatesTheOpenForms()
-        Dim eu = m_Db.LoginAsAdmin()
-        Dim Cnn = m_Db.Connect()
-        Cnn.Execute("Insert Into t_LanguageType(FIndex,FIsDefault,FLanguageName,FVisible,FMenuText)Values(1,1,'中文',1,'中文')")
-        Cnn.Execute("Insert Into t_LanguageType(FIndex,FIsDefault,FLanguageName,FVisible,FMenuText)Values(2,0,'English',1,'English')")
-        Cnn.Execute("Insert Into t_LanguageData(FKey,FLanguageName,FText,FClass)Values('User.frmUser','English','Users',0)")
-        Using Main As New Form, MainMenu As New C1.Win.C1Command.C1MainMenu, mnuLanguage As New C1.Win.C1Command.C1CommandMenu
-            mnuLanguage.Text = "语言"
-            MainMenu.CommandLinks.Add(New C1.Win.C1Command.C1CommandLink(mnuLanguage))
-            Main.Controls.Add(MainMenu)
-            Main.Show()
-            Try
-                eu.LoadLanguagesMenu(mnuLanguage)
-                eu.ShowUser(Main)
-                Dim Users = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "frmUser")
-                Assert.Equal("用户管理", Users.Text)
-                MenuItem(MainMenu, "语言", "English").PerformClick()
-                Assert.Equal("Users", Users.Text)
-                Assert.Equal("English", eu.ReadLocalValue("Language"))
-                Users.Close()
-            Finally
-                eu.DeleteLocalValue("Language")
-                eu.Language = Nothing
-                eu.DefaultLanguage = Nothing
-            End Try
-        End Using
     End Sub
 End Class

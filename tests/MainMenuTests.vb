@@ -230,6 +230,26 @@ Public Class MainMenuTests
         GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(m.TreeView, New Object() {EventArgs.Empty})
     End Sub
 
+    ' M05: the menu tree's own toolbar shows its buttons (选项, 刷新, 关闭) on the bar, and 选项 opens the menu's options.
+    <Fact>
+    Public Sub TheMenusToolbarShowsItsButtonsAndItsOptionsOpen()
+        Dim eu = Login(2)
+        Using d As New FormDriver, f As New Form, m As New Easy.Win.MainMenu.MainMenu
+            f.Controls.Add(m)
+            f.Show()
+            EasyWinTests.Pump()
+            Dim Bar = CType(m.Controls.Find("C1ToolBar1", True)(0), ToolStrip)
+            Assert.Equal({"cmdOption", "cmdRefresh", "cmdClose"}, Bar.Items.Cast(Of ToolStripItem)().Where(Function(i) i.Placement = ToolStripItemPlacement.Main).Select(Function(i) i.Name).ToArray())
+            Dim Opened As Boolean
+            d.On("frmOption", Sub(w, n)
+                                  Opened = True
+                                  w.Close()
+                              End Sub)
+            Bar.Items("cmdOption").PerformClick()
+            Assert.True(Opened)
+        End Using
+    End Sub
+
     ' M01: with the rights filter on, the clerk's tree holds the fixed roots, and under "报表查询" only the reports
     ' dbo.OperateAllow lets him view (by his ID or his group) and the groups that hold one; texts in his language.
     <Fact>
