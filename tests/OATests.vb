@@ -79,6 +79,96 @@ Public Class OATests
         Assert.Equal("新子文件夹", Value("Select FFileDesc from t_OA_Files Where FDocPackID='P01' And FParentID='" & Root & "' And FNodeType=1"))
     End Sub
 
+    ' O01/O02: a picture added to a document pack in its window is submitted (提交审批, enabled once the grid holds the
+    ' file) to the approver the administrator chooses, the leader of his group (his own leader column is the shipped
+    ' default); the approver, logged in, opens the pack, where the file awaiting him opens with the approval panel,
+    ' and passes it.
+    <Fact>
+    Public Sub ADocPackFileIsSubmittedToTheChosenApproverWhoPassesIt()
+        m_Cnn.Execute("Insert into t_OA_DocPacks(FDocPackID,FDocPackName,FCreatorID,FCreatorName,FCurOwnerID,FCurOwnerName) Values('P27',N'发文','G2U2','admin','G2U2','admin')")
+        m_Cnn.Execute("Insert into t_OA_Func(FFuncID,FFuncName,FParentID,FNodeType,FIndex) Values('F27',N'发文','','func',2)")
+        Dim Pic = Path.Combine(m_Db.AppDir, "签名.bmp")
+        Using b As New Drawing.Bitmap(8, 8)
+            b.Save(Pic, Drawing.Imaging.ImageFormat.Bmp)
+        End Using
+        m_Cnn.Execute("Update t_UserGroup set FLeaderID='U3' Where FID=2")
+        Try
+            Using d As New FormDriver
+                d.On("DialogForm", Sub(f, n) Ui.AnswerFileDialog(f, Pic))
+                d.On("frmSelExamineLeader", Sub(f, n)
+                                                Dim t = Ui.Find(Of TreeView)(f, "tvwOperator")
+                                                t.SelectedNode = t.Nodes.Find("G3U3", True)(0)
+                                                FormDriver.Click(f, "btnOK")
+                                            End Sub)
+                d.On("frmDocPackProc", Sub(f, n) If n = 0 Then Command(f, "cmdAddPicFile"))
+                ' the added picture shows in its viewer over the pack's window, which the next commands are given to
+                d.On("frmPicShow", Sub(f, n)
+                                       If n = 1 Then Command(f.Owner, "cmdRefer")
+                                       If n = 2 Then Command(f.Owner, "cmdClose")
+                                   End Sub)
+                m_OA.OpenDocPack("P27", "F27")
+                Assert.Empty(d.Messages)
+            End Using
+        Finally
+            m_Cnn.Execute("Update t_UserGroup set FLeaderID='' Where FID=2")
+        End Try
+        Assert.Equal("签名.bmp|Examing|G3U3", Value("Select FFileDesc+'|'+FCheckState+'|'+FCheckerID from t_OA_Files Where FDocPackID='P27'"))
+        Assert.Equal("NotArrive|Examing", Value("Select FMsgState+'|'+FMsgType from t_OA_TaskMsg Where FDocPackID='P27' And FReceiverID='G3U3'"))
+
+        Assert.True(New Easy.Win.EasyUser.EasyUser().Login(3, "127.0.0.1," & m_Db.Port, "sa", "sa", Easy.Win.EasyUser.SQLConnectType.SQLServer身份, "EasyStockMgr", False))
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t = "确定审批通过并返回？", DialogResult.Yes, DialogResult.None)
+            ' the picture awaiting him shows in its viewer over the pack's window, with the approval panel; once passed,
+            ' the window closes by itself
+            Dim StillOpen As Boolean
+            d.On("frmPicShow", Sub(f, n)
+                                   If n = 0 Then
+                                       FormDriver.SetText(f.Owner, "txtComment", "同意")
+                                       FormDriver.Click(f.Owner, "btnOKAndFinish")
+                                   ElseIf n = 5 Then
+                                       StillOpen = True
+                                       f.Owner.Close()
+                                   End If
+                               End Sub)
+            m_OA.OpenDocPack("P27", "F27")
+            Assert.Equal({"确定审批通过并返回？"}, d.Messages.ToArray())
+            Assert.False(StillOpen)
+        End Using
+        Assert.Equal("Passing|", Value("Select FCheckState+'|'+FCheckerID from t_OA_Files Where FDocPackID='P27'"))
+        Assert.Equal("G3U3|同意", Value("Select e.FCheckerID+'|'+e.FCheckComment from t_OA_FileExamines e inner join t_OA_Files f on e.FFileID=f.FFileID Where f.FDocPackID='P27' And e.FCheckResult=1"))
+    End Sub
+
+    ' I02/O01: with the files kept on an FTP server that cannot be reached, a file added to a document pack is refused
+    ' with the connection message and the add error, and its row is rolled back.
+    <Fact>
+    Public Sub WithoutAReachableFileServerAnAddedFileIsRefusedAndRolledBack()
+        m_Cnn.Execute("Insert into t_OA_DocPacks(FDocPackID,FDocPackName,FCreatorID,FCreatorName,FCurOwnerID,FCurOwnerName) Values('P28',N'收文','G2U2','admin','G2U2','admin')")
+        m_Cnn.Execute("Insert into t_OA_Func(FFuncID,FFuncName,FParentID,FNodeType,FIndex) Values('F28',N'收文','','func',3)")
+        m_Cnn.Execute("Insert into t_r_syspara(FKey,FName,FValue,FVisible) Values('@@FileStoreServer',N'文件服务器','127.0.0.1',1)")
+        Dim Txt = Path.Combine(m_Db.AppDir, "收文.txt")
+        IO.File.WriteAllText(Txt, "收文")
+        m_OA.OA_DocPack_File_StoreType = FileStoreTypeEnum.File
+        m_OA.OA_DocPack_File_StorePath = "oa"
+        Try
+            Using d As New FormDriver
+                d.On("DialogForm", Sub(f, n) Ui.AnswerFileDialog(f, Txt))
+                d.On("frmDocPackProc", Sub(f, n)
+                                           If n = 0 Then Command(f, "cmdAddOLEFile")
+                                           If n = 1 Then Command(f, "cmdClose")
+                                       End Sub)
+                m_OA.OpenDocPack("P28", "F28")
+                Assert.Equal(2, d.Messages.Count)
+                Assert.Equal("文件服务器连接失败，请检查文件服务器及文件服务器配置！", d.Messages(0))
+                Assert.StartsWith("添加文件错误，信息：", d.Messages(1))
+                Assert.DoesNotContain("Object reference", d.Messages(1))
+            End Using
+        Finally
+            m_OA.OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary
+            m_Cnn.Execute("Delete from t_r_syspara Where FKey='@@FileStoreServer'")
+        End Try
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_OA_Files Where FDocPackID='P28'")))
+    End Sub
+
     ' O02: a bill is submitted to the approver of its one step, who passes it: the file is passed, the approval is
     ' written into the bill and the approver's message is finished.
     <Fact>
@@ -158,6 +248,83 @@ Public Class OATests
             Assert.Empty(d.Messages)
         End Using
         Assert.Equal("盘点通知", Title)
+    End Sub
+
+    ' O04: in the notices' list a published notice shows as published, its edit form shows 发布 ticked, and after an
+    ' edit it stays published.
+    <Fact>
+    Public Sub APublishedNoticeStaysPublishedAfterAnEdit()
+        Dim States As New List(Of String)
+        Dim Ticked As Boolean
+        Using d As New FormDriver
+            d.On("frmNotifyEdit", Sub(f, n)
+                                      If n > 0 Then Return
+                                      If f.Controls.Find("txtTitle", True)(0).Text = "" Then
+                                          FormDriver.SetText(f, "txtTitle", "放假通知")
+                                          Ui.Find(Of CheckBox)(f, "chkPromulgate").Checked = True
+                                      Else
+                                          Ticked = Ui.Find(Of CheckBox)(f, "chkPromulgate").Checked
+                                          FormDriver.SetText(f, "txtTitle", "放假通知（改）")
+                                      End If
+                                      FormDriver.Click(f, "btnOK")
+                                  End Sub)
+            Dim ID = m_OA.NotifyAdd()
+            d.On("frmNotifyMgr", Sub(f, n)
+                                     Dim l = Ui.Find(Of ListView)(f, "lvwNotify")
+                                     Dim Item = l.Items.Cast(Of ListViewItem)().First(Function(i) CStr(i.Tag) = ID)
+                                     States.Add(Item.Text & "|" & Item.SubItems(4).Text)
+                                     If n = 0 Then
+                                         Item.Selected = True
+                                         FormDriver.Click(f, "btnEdit")
+                                     Else
+                                         FormDriver.Click(f, "btnClose")
+                                     End If
+                                 End Sub)
+            m_OA.NotifyMgr()
+            Assert.Empty(d.Messages)
+            Assert.Equal("1", Value("Select cast(FPromulgate as varchar(1)) from t_OA_Notify Where FNotifyID='" & ID & "'"))
+        End Using
+        Assert.True(Ticked)
+        Assert.Equal({"放假通知|已发布", "放假通知（改）|已发布"}, States.ToArray())
+    End Sub
+
+    ' O03: the task grid a navigation layer holds (refreshing every second as designed) shows the logged-in user's
+    ' received messages, newest first, and a message that comes later without a click; placed as the layer designer
+    ' places it, the grid refreshes every 60 seconds.
+    <Fact>
+    Public Sub TheNavigationPagesTaskGridShowsTheUsersMessagesAndRefreshesByItself()
+        Dim Menu As New Easy.Win.MainMenu.EasyMenu
+        Menu.UserID = 2
+        Menu.Connection = m_Cnn
+        m_Cnn.Execute("Insert into t_menu_nvg_layer(FLayerID,FLayerName,FIndex,FActiveNodeID,FShowCorrelative) Values('oa',N'办公',9,'',0)")
+        InsertDesignRow("t_menu_nvg_layer_ctl", "FLayerID", "oa", "FCtlClass", "TaskMsgGrid", "FName", "TaskGrid1", "FTop", 10, "FLeft", 10, "FWidth", 400, "FHeight", 160,
+                        "FFont", "宋体, 9pt", "FAnchor", 5, "FForeColor", 1)
+        Dim Msg = Sub(ID As String, Receiver As String, State As String, Sent As String)
+                      m_Cnn.Execute("Insert into t_OA_TaskMsg(FTaskMsgID,FMsgType,FMsgState,FDocPackID,FBusinessName,FContent,FSenderID,FSenderName,FSendTime,FReceiverID) Values('" & ID & "','Urge','" & State & "','',N'事项" & ID & "',N'内容','G3U3','lisi','" & Sent & "','" & Receiver & "')")
+                  End Sub
+        Msg("T1", "G2U2", "NotArrive", "2024-01-01 08:00:00")
+        Msg("T2", "G2U2", "Finish", "2024-01-02 08:00:00")
+        Msg("T3", "G3U3", "NotArrive", "2024-01-03 08:00:00")
+        Using d As New FormDriver, f As New Form, Nvg As New Easy.Win.MainMenu.NavigationPanel
+            f.Size = New Drawing.Size(800, 600)
+            Nvg.Dock = DockStyle.Fill
+            f.Controls.Add(Nvg)
+            f.Show()
+            Dim Placed As New TaskMsgGrid
+            f.Controls.Add(Placed)
+            EasyWinTests.Pump()
+            Assert.Equal(60, Placed.RefreshInterval)
+            Nvg.ShowLayer("oa")
+            Dim Grid = Nvg.Controls.Find("Page", True)(0).Controls.OfType(Of TaskMsgGrid)().Single().Grid
+            Dim Shown = Function() String.Join(",", Enumerable.Range(0, Grid.Rows.Count).Select(Function(i) CStr(Grid.Item(i, "FBusinessName"))))
+            Assert.Equal("事项T1", Shown())
+            Msg("T4", "G2U2", "NotArrive", "2024-01-04 08:00:00")
+            For i As Integer = 1 To 150
+                EasyWinTests.Pump()
+            Next
+            Assert.Equal("事项T4,事项T1", Shown())
+            Assert.Empty(d.Messages)
+        End Using
     End Sub
 
     ' O05: the user's own mail account set from the e-mail form is kept (the password not as typed) and used to send.

@@ -1166,7 +1166,7 @@ CREATE TABLE t_OA_Notify (
     FEndDate datetime,
     FKind nvarchar(50),
     FNotifyID nvarchar(50),
-    FPromulgate bit,
+    FPromulgate int,
     FPromulgateDate datetime,
     FPromulgator nvarchar(50),
     FStartDate datetime,
@@ -1671,7 +1671,7 @@ CREATE TABLE t_User (
     FDisabled bit,
     FEmpID int,
     FID int NOT NULL,
-    FLeaderID nvarchar(50),
+    FLeaderID nvarchar(50) DEFAULT '',
     FPwd nvarchar(50),
     FUserName nvarchar(50),
     CONSTRAINT PK_t_User PRIMARY KEY (FID)
@@ -1693,7 +1693,7 @@ CREATE TABLE t_UserGroup (
     FGroupName nvarchar(50),
     FID int NOT NULL,
     FIndex int,
-    FLeaderID nvarchar(50),
+    FLeaderID nvarchar(50) DEFAULT '',
     FParentID int,
     CONSTRAINT PK_t_UserGroup PRIMARY KEY (FID)
 )
@@ -1977,6 +1977,23 @@ INSERT INTO t_User (FID,FUserName,FPwd,FDisabled,FComment) VALUES (2,N'admin',N'
 INSERT INTO t_UserGroupRelation (FUserGroupID,FUserID,FIndex) VALUES (2,2,1)
 -- The open period.
 INSERT INTO Period (FYear,FMonth,FPeriod,FStartDate) VALUES (0,0,'000000','2000-01-01')
+-- The task messages of the navigation page's task grid (OA TaskMsgGrid: MiriBex.ContructGrid("OA_TaskMsg", custom
+-- query), retrieved with the logged-in user's "G<group>U<user>" for '@'): the received messages, newest first.
+INSERT INTO t_r_sql_query (FQueryID,FQueryName,FQueryType,FParentID,FIndex,FComment) VALUES ('OA_TaskMsg',N'OA消息',1,0,1,N'导航页的OA消息表格')
+INSERT INTO t_r_sql_query_table (FQueryID,FQueryType,FIndex,FTableName,FTableAlias) VALUES ('OA_TaskMsg',1,1,'t_OA_TaskMsg','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,1,'','''''','FTaskImage',N'',1,1,1,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,2,'','FBusinessName','',N'事项',1,1,1,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,3,'','FContent','',N'内容',1,1,1,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,4,'','FSenderName','',N'发送人',1,1,1,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,5,'','FSendTime','',N'发送时间',3,1,1,0,0,'','2','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,6,'','FMsgType','',N'消息类型',1,1,0,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,7,'','FTaskMsgID','',N'消息号',1,1,0,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,8,'','FDocPackID','',N'卷宗号',1,1,0,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,9,'','FFuncID','',N'功能号',1,1,0,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,10,'','FFlowID','',N'流水号',1,1,0,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,11,'','FSenderID','',N'发送人号',1,1,0,0,0,'','','','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,12,'','FReceiverID','',N'接收人号',1,0,0,0,0,'','','=''@''','',0,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FProtect,FFilter,FGroup,FSort,FWhereRule,FSrcTable,FSrcEditorType,FVisibleExpress,FViewableUsers) VALUES ('OA_TaskMsg',1,13,'','FMsgState','',N'状态',1,0,0,0,0,'','','=''Receive''','',0,'','')
 -- The warehouse program's own commands (ModMain.MenuEvent_CommandClick), under the main menu's "辅助模块".
 INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('SysInitialize',N'系统初始化','',0,1,1)
 INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('MatInitMgr',N'期初数据录入','',0,2,1)

@@ -99,7 +99,7 @@ Partial Friend Module ModBillList
                     Next
                     Grid.ShowFooter = HasFooter
                     Grid.SourceString = GetBillDetailSQL(QueryID, GridID, True)
-                Case QueryTypeEnum.Report
+                Case QueryTypeEnum.Report, QueryTypeEnum.CustomQuery
                     For Each Dr In CnnMain.GetDataTable("Select FCaption,FFieldName=case FFieldAlias when '' then FFieldName else FFieldAlias end,FDataType,FVisible,FVisibleExpress,FSrcTable,FSrcEditorType from t_r_sql_query_field where FQueryID='" & Replace(QueryID, "'", "''") & "' And FQueryType=1 And FOutPut=1 Order by FIndex").Rows
                         With Grid.Cols.Add
                             .FieldName = Dr.Item("FFieldName")
@@ -138,7 +138,7 @@ Partial Friend Module ModBillList
                             End Select
                         End With
                     Next
-                    ' Report columns come from query fields with FQueryType=1. The condition
+                    ' Report and custom-query columns come from query fields with FQueryType=1. The condition
                     ' branch below uses FQueryType=0 and reads its source from t_r_main.
                     Grid.SourceString = EasyWhere.SetSysPara(GetQuerySQL(CnnMain, QueryID, 1, True))
                 Case QueryTypeEnum.CustomFilter

@@ -36,6 +36,7 @@ Module ModFtpSvr
             FileStoreServerCnn = New FtpConnection(server, CShort(port), username, psw)
         Catch ex As Exception
             MsgBox("请更新支持FTP端口的组件！")
+            Throw
         End Try
     End Sub
 
@@ -50,7 +51,7 @@ Module ModFtpSvr
                     FileStoreServerCnn = New FtpConnection(FileStoreServer, FileStoreServerLoginUser, FileStoreServerLoginPSW)
                 Catch ex As Exception
                     MsgBox("文件服务器连接失败，请检查文件服务器及文件服务器配置！", MsgBoxStyle.Exclamation, "提示")
-                    Exit Sub
+                    Throw
                 End Try
             Else
                 NewFtpSupport(FileStoreServer, CShort(Val(FileStoreServerPort)), FileStoreServerLoginUser, FileStoreServerLoginPSW)

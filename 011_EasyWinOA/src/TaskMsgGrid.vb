@@ -24,7 +24,7 @@ Public Class TaskMsgGrid
         If ModMain.Cnn IsNot Nothing Then
             ModMain.MiriBex.ContructGrid("OA_TaskMsg", Me.GridTaskMsg, Easy.Win.EasyWhere.QueryTypeEnum.CustomQuery)
             ModMain.EasyUser.ReadGridSetting(Me.GridTaskMsg, "EasyOA.GridTaskMsg")
-            Me.RefreshInterval = Val(ModMain.EasyUser.ReadLocalValue("TaskRefreshInterval", 60)) * 1000
+            Me.RefreshInterval = Val(ModMain.EasyUser.ReadLocalValue("TaskRefreshInterval", 60))
         End If
 
 

@@ -337,7 +337,7 @@ L1:         If sOpID <> "" Then
                     End If
                     Cnn.CommitTrans()
                     ' Reloads the row so the grid shows the new Examing state.
-                    GridFiles.RetrieveRow(GridFiles.Row, "FFileID", Nothing)
+                    GridFiles.RetrieveRow(GridFiles.Row, "FFileID")
                 Catch ex As Exception
                     Cnn.RollbackTrans()
                     MsgBox("提交审批出错，信息：" & ex.Message)

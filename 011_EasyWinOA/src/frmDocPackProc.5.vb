@@ -94,6 +94,7 @@ Integer, ByVal wFlags As Integer) As Integer
             gr("FFileDesc") = fn
             Const InsertHeadSQL As String = "Insert Into t_OA_Files(FDocPackID,FFileID,FFileDesc,FFileName,FFileExtension,FFileType,FCheckState,FIntoFolder,FCreatorName,FCreatorID,FIndex,FViewableUsers,FEditableUsers,FDelableUsers"
             Dim sql$ = "Values(@DocPackID,'" & fid & "',@FileName,@FileName,@FileExtension,'file','',0,@CreatorName,@CreatorID," & gr("FIndex") & ",'Level:" & FreeFileShareLevel & "','Level:" & FreeFileShareLevel & "','Level:" & FreeFileShareLevel & "'"
+            Cnn.BeginTrans()
             Try
                 AddTextParameter("@DocPackID", DocPackID)
                 AddTextParameter("@FileName", fn)
@@ -113,9 +114,10 @@ Integer, ByVal wFlags As Integer) As Integer
                     Cnn.Command.Parameters.Clear()
                     EasyFC.UploadServerFile(Cnn, dlg.FileName, OA_DocPack_File_StorePath & "/" & fid & fe)
                 End If
-                ' Here the open call sits inside the Try, so a failure while opening also runs the
-                ' Catch block.
+                ' Here the open call sits inside the Try and the transaction, so a failure while
+                ' opening also runs the Catch block and rolls back the new record.
                 GridFiles_MouseDown(sender, Nothing)
+                Cnn.CommitTrans()
             Catch ex As System.Exception
                 Cnn.Command.Parameters.Clear()
                 Cnn.RollbackTrans()
@@ -315,7 +317,7 @@ Integer, ByVal wFlags As Integer) As Integer
             ' the work area before this form is activated.
             If TypeOf (DocCheckPnl1.Tag) Is MiriBex.BillManagerForm Then
             Else
-                GridFiles_MouseDown(GridFiles, e)
+                GridFiles_MouseDown(GridFiles, Nothing)
             End If
             Activate()
         End If

@@ -13,7 +13,7 @@ Partial Friend Class frmDocPackProc
             ' black.
             Case TypeOf sender.Tag Is Easy.Win.MiriBex.BillManagerForm
             Case Else
-                GridFiles.RetrieveRow(GridFiles.Row, "FFileID", Nothing)
+                GridFiles.RetrieveRow(GridFiles.Row, "FFileID")
                 GridFiles.Rows(GridFiles.Row).Style.ForeColor = Color.Black
         End Select
         ' Checker ids have the form "G<group>U<user>". A bill or report in this dossier still
@@ -32,7 +32,7 @@ Partial Friend Class frmDocPackProc
             If Row >= 0 Then
                 C1DockingTab1.SelectedIndex = 1
                 GridFiles.ScrollToRow(Row)
-                GridFiles_MouseDown(GridFiles, e)
+                GridFiles_MouseDown(GridFiles, Nothing)
             Else
                 ' The task message is marked finished only when it is a review message. The form
                 ' closes whether or not one is set.

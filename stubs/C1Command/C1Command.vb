@@ -264,9 +264,10 @@ Namespace C1.Win.C1Command
         ''' <summary>Asks the CommandStateQuery handlers for the state and takes their Enabled.</summary>
         Friend Sub QueryState()
             If CommandStateQueryEvent Is Nothing Then Return
+            Dim Before As Boolean = m_Enabled
             Dim e As New CommandStateQueryEventArgs(m_Enabled)
             RaiseEvent CommandStateQuery(Me, e)
-            Enabled = e.Enabled
+            If e.Enabled <> Before Then Enabled = e.Enabled
         End Sub
 
         Friend Function HasDropDownHandler() As Boolean
