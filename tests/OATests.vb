@@ -164,6 +164,7 @@ Public Class OATests
             End Using
         Finally
             m_OA.OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary
+            m_OA.OA_DocPack_File_StorePath = Nothing
             m_Cnn.Execute("Delete from t_r_syspara Where FKey='@@FileStoreServer'")
         End Try
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_OA_Files Where FDocPackID='P28'")))
@@ -319,7 +320,7 @@ Public Class OATests
             Dim Shown = Function() String.Join(",", Enumerable.Range(0, Grid.Rows.Count).Select(Function(i) CStr(Grid.Item(i, "FBusinessName"))))
             Assert.Equal("事项T1", Shown())
             Msg("T4", "G2U2", "NotArrive", "2024-01-04 08:00:00")
-            For i As Integer = 1 To 150
+            For i As Integer = 1 To 30
                 EasyWinTests.Pump()
             Next
             Assert.Equal("事项T4,事项T1", Shown())
