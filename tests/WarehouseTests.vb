@@ -22,10 +22,9 @@ Public Class WarehouseTests
     Public Sub New(ByVal Db As StockDatabaseFixture)
         m_Db = Db
         Cnn = Db.Connect()
-        MakeBasicData()
-        MakeTemplates()
+        MakeStock()
         For Each t In {"Bill_SaleOutput_Base", "Bill_SaleOutput_Detail", "Bill_Move_Base", "Bill_Move_Detail", "Bill_StorageCheck_Base", "Bill_StorageCheck_Detail",
-                       "Bill_Loss_Base", "Bill_Loss_Detail", "Bill_StorageCheckInput_Base", "Bill_StorageCheckInput_Detail", "t_r_syspara"}
+                       "Bill_Loss_Base", "Bill_Loss_Detail", "Bill_StorageCheckInput_Base", "Bill_StorageCheckInput_Detail"}
             Cnn.Execute("Delete from " & t)
         Next
         ' The open period starts on the first of the month two months ago; no month is closed.
@@ -89,17 +88,18 @@ Public Class WarehouseTests
                                                                  "DBConnectType=1", "DBName=EasyStockMgr"})
     End Sub
 
-    ' Starts the program (ModMain.Main) as its user does: the administrator logs in through the login form; Work
-    ' runs in the main window once it shows (its navigation window is the last one opened), then the window closes.
-    Private Sub RunProgram(ByVal d As FormDriver, ByVal Work As Action(Of Form), Optional ByVal AppDir As String = Nothing, Optional ByVal Port As Integer = 0)
+    ' Starts the program (ModMain.Main) as its user does: the administrator (or User, whose password is his name) logs
+    ' in through the login form; Work runs in the main window once it shows (its navigation window is the last one
+    ' opened), then the window closes.
+    Private Sub RunProgram(ByVal d As FormDriver, ByVal Work As Action(Of Form), Optional ByVal AppDir As String = Nothing, Optional ByVal Port As Integer = 0, Optional ByVal User As String = "admin")
         If AppDir Is Nothing Then AppDir = m_Db.AppDir
         WriteLogInfo(AppDir, If(Port = 0, m_Db.Port, Port))
         Users.AppPath = AppDir
         Users.FixedDBInfo = False
         d.On("FrmLoginSQLCenter", Sub(f, n)
                                       If n > 0 Then f.Close() : Return
-                                      FormDriver.SetText(f, "CmbLoginUser", "admin")
-                                      FormDriver.SetText(f, "TxtLoginPWD", "admin")
+                                      FormDriver.SetText(f, "CmbLoginUser", User)
+                                      FormDriver.SetText(f, "TxtLoginPWD", User)
                                       FormDriver.Click(f, "btnLogin")
                                   End Sub)
         ' The libraries' About box that an unregistered copy shows on opening a bill window.
@@ -132,12 +132,18 @@ Public Class WarehouseTests
         Return CType(f.Controls.Find(Name, True)(0), T)
     End Function
 
-    ' Runs a command of the program's menu tree (辅助模块), as a double click on its node does.
-    Private Shared Sub MenuCommand(ByVal Main As Form, ByVal Text As String)
+    ' Runs a command of the program's menu tree (辅助模块, or the node at the end of Path), as a double click on its
+    ' node does.
+    Private Shared Sub MenuCommand(ByVal Main As Form, ByVal ParamArray Path() As String)
+        If Path.Length = 1 Then Path = {"辅助模块", Path(0)}
         Dim tv = Find(Of TreeView)(Main, "TreeView1")
-        Dim Root = tv.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "辅助模块")
-        Root.Expand()
-        tv.SelectedNode = Root.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = Text)
+        Dim Nodes = tv.Nodes, Node As TreeNode = Nothing
+        For Each Name In Path
+            Node = Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = Name)
+            Node.Expand()
+            Nodes = Node.Nodes
+        Next
+        tv.SelectedNode = Node
         GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tv, {EventArgs.Empty})
     End Sub
 
@@ -193,12 +199,12 @@ Public Class WarehouseTests
     End Function
 #End Region
 
-#Region "test data: basic data and stock (made in the basic-data screens), templates (made in the designer)"
+#Region "test data: storages, goods and stock (made in the basic-data screens)"
     Private Shared ReadOnly PeriodStart As Date = DateSerial(Today.Year, Today.Month - 2, 1)
     Private Const Store1 As Integer = 1, Store2 As Integer = 2, Screw As Integer = 11, Nail As Integer = 12
 
     ' Two storages, two goods, and the stock of storage 1: 10 screws (worth 50) and 4 nails (worth 8).
-    Private Sub MakeBasicData()
+    Private Sub MakeStock()
         Cnn.Execute("Delete from Base_Storage") : Cnn.Execute("Delete from Base_Materiel") : Cnn.Execute("Delete from Materiel_Stock") : Cnn.Execute("Delete from Materiel_Stock_Check")
         Cnn.Execute("Insert into Base_Storage(FID,FParentID,FCode,FName,FDisabled) Values(1,0,'01',N'总仓',0)")
         Cnn.Execute("Insert into Base_Storage(FID,FParentID,FCode,FName,FDisabled) Values(2,0,'02',N'分仓',0)")
@@ -206,91 +212,6 @@ Public Class WarehouseTests
         Cnn.Execute("Insert into Base_Materiel(FID,FParentID,FCode,FName,FDisabled) Values(12,0,'N01',N'钉子',0)")
         Cnn.Execute("Insert into Materiel_Stock(FStorageID,FMaterielID,FInitNumber,FInitMoney,FStockNumber,FStockMoney) Values(1,11,0,0,10,50)")
         Cnn.Execute("Insert into Materiel_Stock(FStorageID,FMaterielID,FInitNumber,FInitMoney,FStockNumber,FStockMoney) Values(1,12,0,0,4,8)")
-    End Sub
-
-    ' A row of a designer table: every column empty (text "", numbers 0, flags off), then the given values, as the
-    ' designer's save writes a control (the way MiriBexTests makes its template).
-    Private Sub InsertDesignRow(ByVal Table As String, ByVal ParamArray Values() As Object)
-        Dim Schema As DataTable = Cnn.GetDataTable("select * from " & Table & " where 1=0")
-        Dim Row As DataRow = Schema.NewRow
-        For Each c As DataColumn In Schema.Columns
-            If c.DataType Is GetType(String) Then
-                Row(c) = ""
-            ElseIf c.DataType Is GetType(Boolean) Then
-                Row(c) = False
-            ElseIf c.DataType IsNot GetType(Byte()) AndAlso c.DataType IsNot GetType(Date) AndAlso c.DataType IsNot GetType(Object) Then
-                Row(c) = Convert.ChangeType(0, c.DataType)
-            End If
-        Next
-        For i As Integer = 0 To Values.Length - 1 Step 2
-            Row(CStr(Values(i))) = Values(i + 1)
-        Next
-        Dim Fields As String = "", Paras As String = ""
-        Dim p As New EasyDBConnection.ParameterCollection
-        For Each c As DataColumn In Schema.Columns
-            If IsDBNull(Row(c)) Then Continue For
-            Fields &= IIf(Fields = "", "", ",") & c.ColumnName
-            Paras &= IIf(Paras = "", "", ",") & "@p" & p.Count
-            p.Add("@p" & p.Count, Row(c), If(TypeOf Row(c) Is String, SqlDbType.NVarChar, If(TypeOf Row(c) Is Boolean, SqlDbType.Bit, SqlDbType.Int)))
-        Next
-        Cnn.Execute("insert into " & Table & " (" & Fields & ") values (" & Paras & ")", p)
-    End Sub
-
-    ' A bill template with one check level: head fields "Name[:T|N|D|C][-]" (text, number, date, check box; "-" not
-    ' saved from the window) in HeadTable, line columns "Name[:T][=Expression]" in LinesTable after its keys.
-    Private Sub MakeTemplate(ByVal ID As String, ByVal Name As String, ByVal CodeFormat As String, ByVal HeadTable As String, ByVal Head As String, ByVal LinesTable As String, ByVal Lines As String)
-        If CInt(Value("select count(*) from t_m_form where FTemplateID='" & ID & "'")) > 0 Then Exit Sub
-        Const Font9 As String = "宋体, 9pt"
-        InsertDesignRow("t_m_form", "FTemplateID", ID, "FTemplateName", Name, "FClass", 0, "FUpdateTableName", HeadTable,
-                        "FSourceString", "Select " & HeadTable & ".* From " & HeadTable, "FWidth", 720, "FHeight", 480, "FPageWidth", 700, "FPageHeight", 440,
-                        "FCodeFormat", CodeFormat, "FMultiData", 1, "FFinalCheckLevel", 1, "FVisible", 1, "FIndex", CInt(Value("select count(*) from t_m_form")) + 1,
-                        "FBackColor", Drawing.SystemColors.Control.ToArgb)
-        Dim Top As Integer = 10
-        For Each Spec In ("FBillNo," & Head).Split(","c)
-            Dim Field = Spec.Split(":"c, "-"c)(0)
-            Dim Kind = If(Spec.Contains(":"), Spec.Split(":"c)(1).TrimEnd("-"c), "T")
-            InsertDesignRow("t_m_ctl_base", "FTemplateID", ID, "FCtlClass", If(Kind = "D", "DatePicker", If(Kind = "C", "CheckBox", "TextBox")), "FName", Field, "FFieldName", Field,
-                            "FLabelText", Field, "FShowLabel", True, "FLeft", 10, "FTop", Top, "FWidth", 200, "FHeight", 21, "FFont", Font9, "FLabelFont", Font9,
-                            "FForeColor", Drawing.Color.Black.ToArgb, "FLabelForeColor", Drawing.Color.Black.ToArgb, "FBackColor", -1,
-                            "FDataType", If(Kind = "T", 1, If(Kind = "D", 3, 2)), "FVisible", 1, "FEditable", 1, "FEnabled", 1, "FUpdate", If(Spec.EndsWith("-"), 0, 1),
-                            "FPrint", True, "FDescript", Field, "FValue1", If(Kind = "D" OrElse Kind = "C", "", "32767"), "FValue2", If(Kind = "D" OrElse Kind = "C", "", "0"))
-            Top += 30
-        Next
-        InsertDesignRow("t_m_ctl_grid", "FTemplateID", ID, "FGridID", 0, "FName", "Lines", "FUpdateTableName", LinesTable,
-                        "FSourceString", "Select " & LinesTable & ".* From " & LinesTable & " Where " & LinesTable & ".FBillID=@ Order By " & LinesTable & ".FOrder",
-                        "FLeft", 220, "FTop", 10, "FWidth", 460, "FHeight", 400, "FFont", Font9, "FAllowUpdate", 1, "FAllowEdit", True, "FVisible", 1,
-                        "FShowCaption", True, "FShowRowNumber", True, "FRowNumberColWidth", 30, "FDescript", "明细")
-        Dim Index As Integer = 0
-        For Each Spec In ("FBillID,FOrder," & Lines).Split(","c)
-            Dim Field = Spec.Split(":"c, "="c)(0)
-            Dim Expression = If(Spec.Contains("="), Spec.Split("="c)(1), "")
-            Dim IsKey = Index < 2
-            InsertDesignRow("t_m_ctl_gridcol", "FTemplateID", ID, "FGridID", 0, "FIndex", Index, "FName", Field, "FFieldName", Field, "FCaption", Field,
-                            "FWidth", 80, "FVisible", If(IsKey, 0, 1), "FAllowEdit", Expression = "", "FUpdate", 1, "FDBKey", IsKey, "FFieldType", If(Spec.Contains(":T"), 1, 2),
-                            "FPrint", True, "FBackColor", Drawing.Color.White.ToArgb, "FForeColor", Drawing.Color.Black.ToArgb, "FExpression", Expression, "FTextAlign", 0)
-            Index += 1
-        Next
-    End Sub
-
-    Private Const BillColumns As String = "FBillID int not null primary key, FBillNo nvarchar(50), FBillType nvarchar(50), FDate datetime, FPeriod nvarchar(6) default '000000', " &
-        "FDisabled int default 0, FCheck int default 0, FCheck1 int default 0, FChecker1 nvarchar(50), FCheckDate1 datetime"
-    Private Const BillHead As String = "FDate:D,FPeriod-,FDisabled:C-,FCheck1:C-,FChecker1-"
-
-    ' The warehouse's bill types that ModMain's rules name: a sale (stock out of a storage), a move between two
-    ' storages, the stock count (CheckBill) and the loss/gain bill it produces (LossBill).
-    Private Sub MakeTemplates()
-        If CInt(Value("select count(*) from t_m_form where FTemplateID='SaleOutput'")) > 0 Then Exit Sub
-        Cnn.Execute("create table Bill_SaleOutput_Base (" & BillColumns & ", FStorageID int)")
-        Cnn.Execute("create table Bill_SaleOutput_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FMaterielCode nvarchar(50), FNumber decimal(18,4), primary key (FBillID, FOrder))")
-        MakeTemplate("SaleOutput", "销售出库单", "XS####", "Bill_SaleOutput_Base", BillHead & ",FStorageID:N", "Bill_SaleOutput_Detail", "FMaterielID,FMaterielCode:T,FNumber")
-        Cnn.Execute("create table Bill_Move_Base (" & BillColumns & ", FStorageOutID int, FStorageInID int)")
-        Cnn.Execute("create table Bill_Move_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FNumber decimal(18,4), primary key (FBillID, FOrder))")
-        MakeTemplate("MoveBill", "调拨单", "DB####", "Bill_Move_Base", BillHead & ",FStorageOutID:N,FStorageInID:N", "Bill_Move_Detail", "FMaterielID,FNumber")
-        Cnn.Execute("create table Bill_StorageCheck_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FAccountNumber decimal(18,4), FAccountMoney decimal(18,4), " &
-                    "FStockNumber decimal(18,4), FStockMoney decimal(18,4), FMarginNumber decimal(18,4), FMarginMoney decimal(18,4), FPrice decimal(18,4), primary key (FBillID, FOrder))")
-        MakeTemplate("CheckBill", "盘点单", "PD####", "Bill_StorageCheck_Base", "FDate:D,FStorageID:N,FMakeDate:D,FLossBillID:N-,FDisabled:C-,FCheck1:C-,FChecker1-",
-                     "Bill_StorageCheck_Detail", "FMaterielID,FAccountNumber,FAccountMoney,FStockNumber,FStockMoney,FPrice,FMarginNumber=FStockNumber-FAccountNumber,FMarginMoney=FStockMoney-FAccountMoney")
-        MakeTemplate("LossBill", "损溢单", "SY####", "Bill_Loss_Base", "FDate:D,FStorageID:N,FRemark,FDisabled:C-,FCheck1:C-,FChecker1-", "Bill_Loss_Detail", "FMaterielID,FNumber,FPrice,FMoney")
     End Sub
 #End Region
 
@@ -437,8 +358,8 @@ Public Class WarehouseTests
         Assert.Equal(0, AfterUnCheck)
     End Sub
 
-    ' BeforeCheck1: a sale beyond the stock (12 screws of 10) is approved without a word while negative stock is
-    ' allowed and no prompt is set; with the prompt the user decides; when negative stock is not allowed it is refused.
+    ' BeforeCheck1: a sale beyond the stock (12 screws of 10) is approved without a word as shipped (negative stock
+    ' allowed, no prompt); with the prompt the user decides; when negative stock is not allowed it is refused.
     <Fact>
     Public Sub ASaleBeyondTheStockFollowsTheNegativeStockSettings()
         Dim Silent As Integer, Declined As Integer, Accepted As Integer, Refused As Integer, Prompts As New List(Of Integer)
@@ -460,6 +381,8 @@ Public Class WarehouseTests
                               Accepted = CheckOnce()
                               Users.SavePublicValue("Allow负库存", "0")
                               Refused = CheckOnce()
+                              Users.SavePublicValue("Allow负库存", "1")
+                              Users.SavePublicValue("PromptFor负库存", "0")
                           End Sub)
         End Using
         Assert.Equal({1, 0, 1, 0}, {Silent, Declined, Accepted, Refused})
@@ -564,33 +487,62 @@ Public Class WarehouseTests
         Assert.Equal(-10D, CDec(Value("select FMoney from Bill_Loss_Detail where FBillID=" & LossID)))
     End Sub
 
-    ' W09/W07: the stock of storage 1 is pushed out for a count date; a count bill of that date reads it as its book
-    ' figures (cmdReadAccount).
+    ' W09/W07: the stock of storage 1 is pushed out for a count date; a count bill of that date takes the nails from
+    ' the pushed stock (cmdGetPointStock: the custom data PointStock), the screws counted in an approved count-input
+    ' bill (cmdReadInput), and then the book figures of both (cmdReadAccount).
     <Fact>
-    Public Sub PushedStockIsReadIntoACountBill()
-        Dim CountDate = PeriodStart.AddDays(3), Book As Object = Nothing, BookMoney As Object = Nothing
+    Public Sub ACountBillsCommandsFillItsLinesFromThePushedStockTheInputAndTheBook()
+        Dim CountDate = PeriodStart.AddDays(3), Lines As New List(Of String)
         Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
             d.On("frmSavePointStock", Sub(f, n)
                                           If n > 0 Then f.Close() : Return
                                           Find(Of ComboBox)(f, "cmbStorage").SelectedValue = Store1
                                           Find(Of DateTimePicker)(f, "dtpDate").Value = CountDate
                                           FormDriver.Click(f, "btnOk")
                                       End Sub)
+            d.On("frmSelCustomData", Sub(f, n)
+                                         Dim g = Find(Of EasyGrid)(f, "Grid")
+                                         g.Row = g.FindRow("N01", 0, "FCode", False, True)
+                                         Press(f, "cmdSelect")
+                                     End Sub)
             RunProgram(d, Sub(f)
                               MenuCommand(f, "下发盘点数据")
+                              Dim i = OpenBill("CheckInputBill")
+                              SetHead(i, "FDate", CountDate, "FStorageID", Store1)
+                              AddLine(i, "FMaterielID", Screw, "FNumber", 9, "FMoney", 45)
+                              Assert.True(Save(i))
+                              Bills.DoCommand(i, "cmdCheck1")
                               Dim b = OpenBill("CheckBill")
                               SetHead(b, "FDate", CountDate, "FStorageID", Store1)
-                              AddLine(b, "FMaterielID", Nail)
-                              Bills.DoCommand(b, "cmdReadAccount")
+                              For Each c In {"cmdGetPointStock", "cmdReadInput", "cmdReadAccount"}
+                                  Bills.DoCommand(b, c)
+                              Next
                               Dim g = Bills.DataWindow(b).Grid
-                              Book = g.Item(g.Rows.Count - 1, "FAccountNumber")
-                              BookMoney = g.Item(g.Rows.Count - 1, "FAccountMoney")
+                              For r = 0 To g.Rows.Count - 1
+                                  Lines.Add(String.Join(",", From c In {"FMaterielID", "FAccountNumber", "FStockNumber"} Select CStr(Val(g.Item(r, c) & ""))))
+                              Next
                           End Sub)
             Assert.Contains(d.Messages, Function(m) m.Contains("库存数据2条"))
         End Using
         Assert.Equal(2, CInt(Value("select count(*) from Materiel_Stock_Check where FStorageID=1 and FDate='" & Format(CountDate, "yyyy-MM-dd") & "'")))
-        Assert.Equal(4D, CDec(Book))
-        Assert.Equal(8D, CDec(BookMoney))
+        Assert.Equal({Nail & ",4,0", Screw & ",10,9"}, Lines.Where(Function(l) Not l.StartsWith("0,")).ToArray())
+    End Sub
+
+    ' W13: month-end needs the extended right "01"; a user who is not given it can't close a month.
+    <Fact>
+    Public Sub AUserWithoutTheMonthEndRightCanNotCloseAMonth()
+        Cnn.Execute("Insert into t_User(FID,FUserName,FPwd,FEmpID,FComment,FDisabled) Values(7,'clerk','" & Easy.ET99MOD.Cryptogram("clerk") & "',0,'',0)")
+        Dim Shown As Boolean
+        Using d As New FormDriver
+            d.On("frmSetMonthEnd", Sub(f, n)
+                                       Shown = True
+                                       f.Close()
+                                   End Sub)
+            RunProgram(d, Sub(f) MenuCommand(f, "月末结账"), User:="clerk")
+            Assert.Contains(d.Messages, Function(m) m.Contains("没有此操作的权限"))
+        End Using
+        Assert.False(Shown)
     End Sub
 
     ' W10: system initialisation deletes the bills, sets the stock back to the opening figures, forgets the closed
@@ -651,43 +603,28 @@ Public Class WarehouseTests
         End Using
         Assert.Equal(Users.ProgramName & "|版本号：" & Users.ProgramVersion, Shown)
     End Sub
-    ' W04: a goods item named in the basic-data editor gets its spell code from the program's handler. The goods class
-    ' "04" as the designer writes it: its table, the code's key and five properties.
+    ' W04: the goods list opens from the menu tree (基础设置, 基础资料, 商品: the shipped class "04"); a goods item named
+    ' in the editor of its 新增 gets its spell code from the program's handler (Chinese code page of the locale).
     <Fact>
     Public Sub ANewGoodsItemGetsTheSpellCodeOfItsName()
-        If CInt(Value("select count(*) from t_ItemClass where FItemClassID='04'")) = 0 Then
-            InsertDesignRow("t_ItemClass", "FItemClassID", "04", "FIndex", 1, "FName", "商品", "FSQLTableName", "Base_Materiel", "FVisible", True,
-                            "FRetrieveAtOpen", True, "FAllowGroup", True, "FGroupTableName", "t_ItemGroup", "FNodeKeyLength", 2)
-            Cnn.Execute("Insert into t_DBKey(FTableName,FFieldName,FFieldType,FFormat,FMaxKey) Values('Base_Materiel','FCode',1,'',0)")
-            For Each Prop In {"1,FID,整数,0,,1", "2,FParentID,整数,0,,0", "3,FCode,文本,1,自动,1", "4,FName,文本,1,,1", "5,FName_Spell,文本,1,,0"}
-                Dim a = Prop.Split(","c)
-                InsertDesignRow("t_ItemPropDesc", "FItemClassID", "04", "FIndex", CInt(a(0)), "FName", a(1), "FSQLColumnName", a(1), "FDataType", a(2),
-                                "FSize", If(a(2) = "文本", "255", ""), "FVisible", a(3) = "1", "FEditable", a(3) = "1", "FDefaultValue", a(4),
-                                "FUnique", a(5) = "1" AndAlso a(0) <> "5", "FMustInput", a(5) = "1", "FAllowNull", a(5) <> "1", "FFilter", True,
-                                "FAllowBatchModi", True, "FPageName", "1.基本资料", "FPropType", If(a(0) = "5", 2, 0),
-                                "FSrcTable", If(a(0) = "2", "t_ItemGroup", ""), "FSrcField", If(a(0) = "2", "FID", ""), "FDisplayField", If(a(0) = "2", "FName", ""),
-                                "FFilterField", If(a(0) = "2", "FCode", ""), "FIsCopy", a(0) = "2" OrElse a(0) = "4")
-            Next
-        End If
-        Dim ID As Integer, Culture = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("zh-CN")
-        Try
-            Using d As New FormDriver
-                d.On("BasicItemEditorForm", Sub(f, n)
-                                                If n > 0 Then f.Close() : Return
-                                                Dim pp As Object = f.Controls.Find("PropPage", True)(0)
-                                                Dim g As EasyGrid = pp.TabPages(0).Tag
-                                                Assert.True(g.FlexGrid.StartEditing(g.FindRow("FName", 0, "SQLColumnName", False, True, True) + g.FlexGrid.Rows.Fixed, g.Cols.IndexOf("Value", True) + 1))
-                                                g.FlexGrid.Editor.Text = "螺丝刀"
-                                                g.FlexGrid.FinishEditing()
-                                                Press(f, "cmdSave")
-                                            End Sub)
-                RunProgram(d, Sub(f) ID = Bases.BasicItemAdd("04", 0))
-            End Using
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = Culture
-        End Try
-        Assert.Equal("LSD", CStr(Value("select FName_Spell from Base_Materiel where FID=" & ID)))
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            If n > 0 Then f.Close() : Return
+                                            Dim pp As Object = f.Controls.Find("PropPage", True)(0)
+                                            Dim g As EasyGrid = pp.TabPages(0).Tag
+                                            Assert.True(g.FlexGrid.StartEditing(g.FindRow("FName", 0, "SQLColumnName", False, True, True) + g.FlexGrid.Rows.Fixed, g.Cols.IndexOf("Value", True) + 1))
+                                            g.FlexGrid.Editor.Text = "螺丝刀"
+                                            g.FlexGrid.FinishEditing()
+                                            Press(f, "cmdSave")
+                                        End Sub)
+            RunProgram(d, Sub(f)
+                              MenuCommand(f, "基础设置", "基础资料", "商品")
+                              Dim List = Application.OpenForms.Cast(Of Form)().Single(Function(c) c.GetType().Name = "BasicItemManagerForm")
+                              Press(List, "cmdNew")
+                              List.Close()
+                          End Sub)
+        End Using
+        Assert.Equal("LSD", CStr(Value("select FName_Spell from Base_Materiel where FName=N'螺丝刀'")))
     End Sub
     ' The carry-over form: a history account Code (database EasyStockMgr_Code) and the new start date.
     Private Shared Sub AnswerCarryOver(ByVal d As FormDriver, ByVal Code As String, ByVal NewStart As Date)

@@ -1861,23 +1861,157 @@ CREATE TABLE Materiel_Stock_Check (
     CONSTRAINT PK_Materiel_Stock_Check PRIMARY KEY (FStorageID,FMaterielID,FDate)
 )
 GO
--- Bills the program's own code writes or reads (the others come with their templates); FCheck, FChecker1 and
+-- The warehouse's bills (their templates are in the first rows below): a head table and a lines table each. FBillType
+-- is the template; FPeriod is '000000' until month-end writes the month (frmSetMonthEnd); FCheck, FChecker1 and
 -- FCheckDate1 are what the bill window's approval writes (MiriBex ModCheck).
-CREATE TABLE Bill_StorageCheck_Base (
+CREATE TABLE Bill_SaleOutput_Base (
     FBillID int NOT NULL,
     FBillNo nvarchar(50),
     FBillType nvarchar(50),
     FDate datetime,
+    FPeriod nvarchar(6) DEFAULT '000000',
     FStorageID int,
-    FMaker nvarchar(50),
-    FMakeDate datetime,
     FDisabled bit DEFAULT 0,
     FCheck int DEFAULT 0,
     FCheck1 int DEFAULT 0,
     FChecker1 nvarchar(50),
     FCheckDate1 datetime,
+    CONSTRAINT PK_Bill_SaleOutput_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_SaleOutput_Detail (
+    FBillID int NOT NULL,
+    FOrder int NOT NULL,
+    FMaterielID int,
+    FMaterielCode nvarchar(50),
+    FNumber decimal(18,4),
+    CONSTRAINT PK_Bill_SaleOutput_Detail PRIMARY KEY (FBillID,FOrder)
+)
+GO
+CREATE TABLE Bill_YieldOutput_Base (
+    FBillID int NOT NULL,
+    FBillNo nvarchar(50),
+    FBillType nvarchar(50),
+    FDate datetime,
+    FPeriod nvarchar(6) DEFAULT '000000',
+    FStorageID int,
+    FDisabled bit DEFAULT 0,
+    FCheck int DEFAULT 0,
+    FCheck1 int DEFAULT 0,
+    FChecker1 nvarchar(50),
+    FCheckDate1 datetime,
+    CONSTRAINT PK_Bill_YieldOutput_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_YieldOutput_Detail (
+    FBillID int NOT NULL,
+    FOrder int NOT NULL,
+    FMaterielID int,
+    FMaterielCode nvarchar(50),
+    FNumber decimal(18,4),
+    CONSTRAINT PK_Bill_YieldOutput_Detail PRIMARY KEY (FBillID,FOrder)
+)
+GO
+CREATE TABLE Bill_OtherOutput_Base (
+    FBillID int NOT NULL,
+    FBillNo nvarchar(50),
+    FBillType nvarchar(50),
+    FDate datetime,
+    FPeriod nvarchar(6) DEFAULT '000000',
+    FStorageID int,
+    FDisabled bit DEFAULT 0,
+    FCheck int DEFAULT 0,
+    FCheck1 int DEFAULT 0,
+    FChecker1 nvarchar(50),
+    FCheckDate1 datetime,
+    CONSTRAINT PK_Bill_OtherOutput_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_OtherOutput_Detail (
+    FBillID int NOT NULL,
+    FOrder int NOT NULL,
+    FMaterielID int,
+    FMaterielCode nvarchar(50),
+    FNumber decimal(18,4),
+    CONSTRAINT PK_Bill_OtherOutput_Detail PRIMARY KEY (FBillID,FOrder)
+)
+GO
+CREATE TABLE Bill_Move_Base (
+    FBillID int NOT NULL,
+    FBillNo nvarchar(50),
+    FBillType nvarchar(50),
+    FDate datetime,
+    FPeriod nvarchar(6) DEFAULT '000000',
+    FStorageOutID int,
+    FStorageInID int,
+    FDisabled bit DEFAULT 0,
+    FCheck int DEFAULT 0,
+    FCheck1 int DEFAULT 0,
+    FChecker1 nvarchar(50),
+    FCheckDate1 datetime,
+    CONSTRAINT PK_Bill_Move_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_Move_Detail (
+    FBillID int NOT NULL,
+    FOrder int NOT NULL,
+    FMaterielID int,
+    FNumber decimal(18,4),
+    CONSTRAINT PK_Bill_Move_Detail PRIMARY KEY (FBillID,FOrder)
+)
+GO
+CREATE TABLE Bill_TJD_Base (
+    FBillID int NOT NULL,
+    FBillNo nvarchar(50),
+    FBillType nvarchar(50),
+    FDate datetime,
+    FPeriod nvarchar(6) DEFAULT '000000',
+    FStorageID int,
+    FDisabled bit DEFAULT 0,
+    FCheck int DEFAULT 0,
+    FCheck1 int DEFAULT 0,
+    FChecker1 nvarchar(50),
+    FCheckDate1 datetime,
+    CONSTRAINT PK_Bill_TJD_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_TJD_Detail (
+    FBillID int NOT NULL,
+    FOrder int NOT NULL,
+    FMaterielID int,
+    FNumber decimal(18,4),
+    CONSTRAINT PK_Bill_TJD_Detail PRIMARY KEY (FBillID,FOrder)
+)
+GO
+CREATE TABLE Bill_StorageCheck_Base (
+    FBillID int NOT NULL,
+    FBillNo nvarchar(50),
+    FBillType nvarchar(50),
+    FDate datetime,
+    FPeriod nvarchar(6) DEFAULT '000000',
+    FStorageID int,
+    FMakeDate datetime,
     FLossBillID int DEFAULT 0,
+    FDisabled bit DEFAULT 0,
+    FCheck int DEFAULT 0,
+    FCheck1 int DEFAULT 0,
+    FChecker1 nvarchar(50),
+    FCheckDate1 datetime,
     CONSTRAINT PK_Bill_StorageCheck_Base PRIMARY KEY (FBillID)
+)
+GO
+CREATE TABLE Bill_StorageCheck_Detail (
+    FBillID int NOT NULL,
+    FOrder int NOT NULL,
+    FMaterielID int,
+    FAccountNumber decimal(18,4),
+    FAccountMoney decimal(18,4),
+    FStockNumber decimal(18,4),
+    FStockMoney decimal(18,4),
+    FPrice decimal(18,4),
+    FMarginNumber decimal(18,4),
+    FMarginMoney decimal(18,4),
+    CONSTRAINT PK_Bill_StorageCheck_Detail PRIMARY KEY (FBillID,FOrder)
 )
 GO
 CREATE TABLE Bill_StorageCheckInput_Base (
@@ -1885,6 +2019,7 @@ CREATE TABLE Bill_StorageCheckInput_Base (
     FBillNo nvarchar(50),
     FBillType nvarchar(50),
     FDate datetime,
+    FPeriod nvarchar(6) DEFAULT '000000',
     FStorageID int,
     FDisabled bit DEFAULT 0,
     FCheck int DEFAULT 0,
@@ -1908,15 +2043,16 @@ CREATE TABLE Bill_Loss_Base (
     FBillNo nvarchar(50),
     FBillType nvarchar(50),
     FDate datetime,
+    FPeriod nvarchar(6) DEFAULT '000000',
     FStorageID int,
     FMaker nvarchar(50),
     FMakeDate datetime,
+    FRemark nvarchar(255),
     FDisabled bit DEFAULT 0,
     FCheck int DEFAULT 0,
     FCheck1 int DEFAULT 0,
     FChecker1 nvarchar(50),
     FCheckDate1 datetime,
-    FRemark nvarchar(255),
     CONSTRAINT PK_Bill_Loss_Base PRIMARY KEY (FBillID)
 )
 GO
@@ -1984,4 +2120,374 @@ INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FPare
 INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('MonthEnd',N'月末结账','',0,4,1)
 INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('CreateAccountDB',N'年度结转','',0,5,1)
 INSERT INTO t_menu_tvw_udf_command (FCommandName,FCommandText,FNavigateUrl,FParentID,FIndex,FUsed) VALUES ('cmdSavePointStock',N'下发盘点数据','',0,6,1)
+-- ---------------------------------------------------------------- the warehouse program's own definitions
+-- What ModMain and the program's forms name, as the designer writes it. Each group's inserts give the values that
+-- matter; the UPDATE after them leaves the other columns of its table empty (text '', numbers and flags 0), as the
+-- designer's save writes a new row.
+-- Basic-data classes (under 基础设置, 基础资料): 01 departments, 02 employees, 03 storages, 04 goods, 05 suppliers,
+-- 06 clients; the five properties of a new class, the short name and the spell code the program fills
+-- (BaseEvent_BasicItemPropChanged); FCode numbered automatically (t_DBKey).
+INSERT INTO t_ItemClass (FItemClassID,FParentID,FIndex,FName,FSQLTableName,FVisible,FRetrieveAtOpen,FAllowGroup,FGroupTableName,FNodeKeyLength) VALUES ('01',0,1,N'部门','Base_Dept',1,1,1,'t_ItemGroup',2)
+INSERT INTO t_ItemClass (FItemClassID,FParentID,FIndex,FName,FSQLTableName,FVisible,FRetrieveAtOpen,FAllowGroup,FGroupTableName,FNodeKeyLength) VALUES ('02',0,2,N'职员','t_Employee',1,1,1,'t_ItemGroup',2)
+INSERT INTO t_ItemClass (FItemClassID,FParentID,FIndex,FName,FSQLTableName,FVisible,FRetrieveAtOpen,FAllowGroup,FGroupTableName,FNodeKeyLength) VALUES ('03',0,3,N'仓库','Base_Storage',1,1,1,'t_ItemGroup',2)
+INSERT INTO t_ItemClass (FItemClassID,FParentID,FIndex,FName,FSQLTableName,FVisible,FRetrieveAtOpen,FAllowGroup,FGroupTableName,FNodeKeyLength) VALUES ('04',0,4,N'商品','Base_Materiel',1,1,1,'t_ItemGroup',2)
+INSERT INTO t_ItemClass (FItemClassID,FParentID,FIndex,FName,FSQLTableName,FVisible,FRetrieveAtOpen,FAllowGroup,FGroupTableName,FNodeKeyLength) VALUES ('05',0,5,N'供应商','Base_Provider',1,1,1,'t_ItemGroup',2)
+INSERT INTO t_ItemClass (FItemClassID,FParentID,FIndex,FName,FSQLTableName,FVisible,FRetrieveAtOpen,FAllowGroup,FGroupTableName,FNodeKeyLength) VALUES ('06',0,6,N'客户','Base_Client',1,1,1,'t_ItemGroup',2)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('01',1,N'内码','FID',N'整数','',N'1.基本资料',0,1,0,0,1,0,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FSrcTable,FSrcField,FDisplayField,FFilterField) VALUES ('01',2,N'上级组','FParentID',N'整数','',N'1.基本资料',0,1,1,1,1,1,0,1,0,'t_ItemGroup','FID','FName','FCode')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('01',3,N'代码','FCode',N'文本','50',N'1.基本资料',0,1,1,1,1,0,1,0,1,N'自动')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('01',4,N'名称','FName',N'文本','255',N'1.基本资料',0,1,1,1,1,1,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('01',5,N'禁用','FDisabled',N'逻辑','',N'1.基本资料',0,1,0,0,1,0,0,1,0,'0')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('02',1,N'内码','FID',N'整数','',N'1.基本资料',0,1,0,0,1,0,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FSrcTable,FSrcField,FDisplayField,FFilterField) VALUES ('02',2,N'上级组','FParentID',N'整数','',N'1.基本资料',0,1,1,1,1,1,0,1,0,'t_ItemGroup','FID','FName','FCode')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('02',3,N'代码','FCode',N'文本','50',N'1.基本资料',0,1,1,1,1,0,1,0,1,N'自动')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('02',4,N'名称','FName',N'文本','255',N'1.基本资料',0,1,1,1,1,1,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('02',5,N'禁用','FDisabled',N'逻辑','',N'1.基本资料',0,1,0,0,1,0,0,1,0,'0')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('02',6,N'拼音码','FName_Spell',N'文本','255',N'1.基本资料',2,1,1,1,1,0,0,1,0)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('03',1,N'内码','FID',N'整数','',N'1.基本资料',0,1,0,0,1,0,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FSrcTable,FSrcField,FDisplayField,FFilterField) VALUES ('03',2,N'上级组','FParentID',N'整数','',N'1.基本资料',0,1,1,1,1,1,0,1,0,'t_ItemGroup','FID','FName','FCode')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('03',3,N'代码','FCode',N'文本','50',N'1.基本资料',0,1,1,1,1,0,1,0,1,N'自动')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('03',4,N'名称','FName',N'文本','255',N'1.基本资料',0,1,1,1,1,1,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('03',5,N'禁用','FDisabled',N'逻辑','',N'1.基本资料',0,1,0,0,1,0,0,1,0,'0')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('04',1,N'内码','FID',N'整数','',N'1.基本资料',0,1,0,0,1,0,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FSrcTable,FSrcField,FDisplayField,FFilterField) VALUES ('04',2,N'上级组','FParentID',N'整数','',N'1.基本资料',0,1,1,1,1,1,0,1,0,'t_ItemGroup','FID','FName','FCode')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('04',3,N'代码','FCode',N'文本','50',N'1.基本资料',0,1,1,1,1,0,1,0,1,N'自动')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('04',4,N'名称','FName',N'文本','255',N'1.基本资料',0,1,1,1,1,1,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('04',5,N'禁用','FDisabled',N'逻辑','',N'1.基本资料',0,1,0,0,1,0,0,1,0,'0')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('04',6,N'拼音码','FName_Spell',N'文本','255',N'1.基本资料',2,1,1,1,1,0,0,1,0)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('05',1,N'内码','FID',N'整数','',N'1.基本资料',0,1,0,0,1,0,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FSrcTable,FSrcField,FDisplayField,FFilterField) VALUES ('05',2,N'上级组','FParentID',N'整数','',N'1.基本资料',0,1,1,1,1,1,0,1,0,'t_ItemGroup','FID','FName','FCode')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('05',3,N'代码','FCode',N'文本','50',N'1.基本资料',0,1,1,1,1,0,1,0,1,N'自动')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('05',4,N'名称','FName',N'文本','255',N'1.基本资料',0,1,1,1,1,1,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('05',5,N'禁用','FDisabled',N'逻辑','',N'1.基本资料',0,1,0,0,1,0,0,1,0,'0')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('05',6,N'简称','FShortName',N'文本','255',N'1.基本资料',2,1,1,1,1,0,0,1,0)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('05',7,N'拼音码','FName_Spell',N'文本','255',N'1.基本资料',2,1,1,1,1,0,0,1,0)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('06',1,N'内码','FID',N'整数','',N'1.基本资料',0,1,0,0,1,0,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FSrcTable,FSrcField,FDisplayField,FFilterField) VALUES ('06',2,N'上级组','FParentID',N'整数','',N'1.基本资料',0,1,1,1,1,1,0,1,0,'t_ItemGroup','FID','FName','FCode')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('06',3,N'代码','FCode',N'文本','50',N'1.基本资料',0,1,1,1,1,0,1,0,1,N'自动')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('06',4,N'名称','FName',N'文本','255',N'1.基本资料',0,1,1,1,1,1,1,0,1)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput,FDefaultValue) VALUES ('06',5,N'禁用','FDisabled',N'逻辑','',N'1.基本资料',0,1,0,0,1,0,0,1,0,'0')
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('06',6,N'简称','FShortName',N'文本','255',N'1.基本资料',2,1,1,1,1,0,0,1,0)
+INSERT INTO t_ItemPropDesc (FItemClassID,FIndex,FName,FSQLColumnName,FDataType,FSize,FPageName,FPropType,FFilter,FVisible,FEditable,FAllowBatchModi,FIsCopy,FUnique,FAllowNull,FMustInput) VALUES ('06',7,N'拼音码','FName_Spell',N'文本','255',N'1.基本资料',2,1,1,1,1,0,0,1,0)
+INSERT INTO t_DBKey (FTableName,FFieldName,FFieldType,FFormat,FMaxKey) VALUES ('Base_Dept','FCode',1,'','0')
+INSERT INTO t_DBKey (FTableName,FFieldName,FFieldType,FFormat,FMaxKey) VALUES ('t_Employee','FCode',1,'','0')
+INSERT INTO t_DBKey (FTableName,FFieldName,FFieldType,FFormat,FMaxKey) VALUES ('Base_Storage','FCode',1,'','0')
+INSERT INTO t_DBKey (FTableName,FFieldName,FFieldType,FFormat,FMaxKey) VALUES ('Base_Materiel','FCode',1,'','0')
+INSERT INTO t_DBKey (FTableName,FFieldName,FFieldType,FFormat,FMaxKey) VALUES ('Base_Provider','FCode',1,'','0')
+INSERT INTO t_DBKey (FTableName,FFieldName,FFieldType,FFormat,FMaxKey) VALUES ('Base_Client','FCode',1,'','0')
+UPDATE t_ItemClass SET FParentID=isnull(FParentID,0),FItemClassID=isnull(FItemClassID,''),FIndex=isnull(FIndex,0),FName=isnull(FName,''),FComment=isnull(FComment,''),FModifier=isnull(FModifier,''),FSQLTableName=isnull(FSQLTableName,''),FVisible=isnull(FVisible,0),FProtect=isnull(FProtect,0),FType=isnull(FType,0),FUpdateType=isnull(FUpdateType,0),FCodeType=isnull(FCodeType,0),FDataStyle=isnull(FDataStyle,0),FUseFreeEditForm=isnull(FUseFreeEditForm,0),FRetrieveAtOpen=isnull(FRetrieveAtOpen,0),FAllowGroup=isnull(FAllowGroup,0),FGroupTableName=isnull(FGroupTableName,''),FDataMustAtLeaf=isnull(FDataMustAtLeaf,0),FRecordViewProtect=isnull(FRecordViewProtect,0),FFixedAttachFilter=isnull(FFixedAttachFilter,''),FNodeKeyLength=isnull(FNodeKeyLength,0),FGroupLevels=isnull(FGroupLevels,0),FGroupCodeRule=isnull(FGroupCodeRule,''),FGroupNodeFormat=isnull(FGroupNodeFormat,''),FGroupAloneProtect=isnull(FGroupAloneProtect,0),FGroupAddableUsers=isnull(FGroupAddableUsers,''),FGroupEditableUsers=isnull(FGroupEditableUsers,''),FGroupDelableUsers=isnull(FGroupDelableUsers,''),FViewableUsers=isnull(FViewableUsers,''),FAddableUsers=isnull(FAddableUsers,''),FEditableUsers=isnull(FEditableUsers,''),FLogicDelableUsers=isnull(FLogicDelableUsers,''),FDelableUsers=isnull(FDelableUsers,''),FCheckActive=isnull(FCheckActive,0),FCheckableUsers=isnull(FCheckableUsers,''),FUnCheckableUsers=isnull(FUnCheckableUsers,''),FEditableAfterCheck=isnull(FEditableAfterCheck,0),FDelableAfterCheck=isnull(FDelableAfterCheck,0),FCodeFormat=isnull(FCodeFormat,'')
+UPDATE t_ItemPropDesc SET FItemClassID=isnull(FItemClassID,''),FIndex=isnull(FIndex,0),FName=isnull(FName,''),FComment=isnull(FComment,''),FSQLColumnName=isnull(FSQLColumnName,''),FDataType=isnull(FDataType,''),FSize=isnull(FSize,''),FDefault=isnull(FDefault,''),FDefaultValue=isnull(FDefaultValue,''),FEditMask=isnull(FEditMask,''),FFormat=isnull(FFormat,''),FSrcTable=isnull(FSrcTable,''),FSrcField=isnull(FSrcField,''),FSrcFilter=isnull(FSrcFilter,''),FDisplayField=isnull(FDisplayField,''),FFilterField=isnull(FFilterField,''),FPageName=isnull(FPageName,''),FPropType=isnull(FPropType,0),FFilter=isnull(FFilter,0),FVisible=isnull(FVisible,0),FVisibleExpress=isnull(FVisibleExpress,''),FEditable=isnull(FEditable,0),FEditableExpress=isnull(FEditableExpress,''),FAllowBatchModi=isnull(FAllowBatchModi,0),FIsCopy=isnull(FIsCopy,0),FUnique=isnull(FUnique,0),FAllowNull=isnull(FAllowNull,0),FMustInput=isnull(FMustInput,0),FExpress=isnull(FExpress,''),FValidExpress=isnull(FValidExpress,''),FValidMessage=isnull(FValidMessage,''),FDynFixedAttachFilter=isnull(FDynFixedAttachFilter,''),FDynTempAttachFilter=isnull(FDynTempAttachFilter,''),FProtect=isnull(FProtect,0),FRelDataProtectMap=isnull(FRelDataProtectMap,0),FEditorType=isnull(FEditorType,0),FAutoPostBack=isnull(FAutoPostBack,0),FImageStoreType=isnull(FImageStoreType,0),FImageServerStorePath=isnull(FImageServerStorePath,''),FColumnInfo=isnull(FColumnInfo,''),FViewableUsers=isnull(FViewableUsers,''),FEditableUsers=isnull(FEditableUsers,'')
+-- Bill templates (under 管理模块 and 批量处理), one check level, numbered by FCodeFormat. Head: number, date
+-- (today on a new bill), the fields the program reads, and the state fields the commands set (not saved by the
+-- window); lines: the key, then the columns the program reads and writes. The count bill (CheckBill) has the
+-- program's commands cmdGetPointStock, cmdReadAccount and cmdReadInput (BillEvent_CommandClick); its approval
+-- makes the loss bill (LossBill).
+INSERT INTO t_m_form (FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FUpdateTableName,FSourceString,FCodeFormat,FMultiData,FFinalCheckLevel,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) VALUES ('SaleOutput',N'销售出库单',0,0,1,1,'Bill_SaleOutput_Base','Select Bill_SaleOutput_Base.* From Bill_SaleOutput_Base','XS####',1,1,740,480,720,440,-986896)
+INSERT INTO t_m_form (FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FUpdateTableName,FSourceString,FCodeFormat,FMultiData,FFinalCheckLevel,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) VALUES ('YieldOutput',N'生产出库单',0,0,2,1,'Bill_YieldOutput_Base','Select Bill_YieldOutput_Base.* From Bill_YieldOutput_Base','SC####',1,1,740,480,720,440,-986896)
+INSERT INTO t_m_form (FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FUpdateTableName,FSourceString,FCodeFormat,FMultiData,FFinalCheckLevel,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) VALUES ('OtherOutput',N'其他出库单',0,0,3,1,'Bill_OtherOutput_Base','Select Bill_OtherOutput_Base.* From Bill_OtherOutput_Base','QT####',1,1,740,480,720,440,-986896)
+INSERT INTO t_m_form (FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FUpdateTableName,FSourceString,FCodeFormat,FMultiData,FFinalCheckLevel,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) VALUES ('MoveBill',N'调拨单',0,0,4,1,'Bill_Move_Base','Select Bill_Move_Base.* From Bill_Move_Base','DB####',1,1,740,480,720,440,-986896)
+INSERT INTO t_m_form (FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FUpdateTableName,FSourceString,FCodeFormat,FMultiData,FFinalCheckLevel,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) VALUES ('TJD',N'调价单',0,0,5,1,'Bill_TJD_Base','Select Bill_TJD_Base.* From Bill_TJD_Base','TJ####',1,1,740,480,720,440,-986896)
+INSERT INTO t_m_form (FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FUpdateTableName,FSourceString,FCodeFormat,FMultiData,FFinalCheckLevel,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) VALUES ('CheckBill',N'盘点单',0,0,6,1,'Bill_StorageCheck_Base','Select Bill_StorageCheck_Base.* From Bill_StorageCheck_Base','PD####',1,1,740,480,720,440,-986896)
+INSERT INTO t_m_form (FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FUpdateTableName,FSourceString,FCodeFormat,FMultiData,FFinalCheckLevel,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) VALUES ('CheckInputBill',N'盘点录入单',0,0,7,1,'Bill_StorageCheckInput_Base','Select Bill_StorageCheckInput_Base.* From Bill_StorageCheckInput_Base','PL####',1,1,740,480,720,440,-986896)
+INSERT INTO t_m_form (FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FUpdateTableName,FSourceString,FCodeFormat,FMultiData,FFinalCheckLevel,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) VALUES ('LossBill',N'损溢单',0,0,8,1,'Bill_Loss_Base','Select Bill_Loss_Base.* From Bill_Loss_Base','SY####',1,1,740,480,720,440,-986896)
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('SaleOutput','TextBox','FBillNo','FBillNo',N'单号',1,10,10,215,21,0,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'单号','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('SaleOutput','DatePicker','FDate','FDate',N'日期',1,235,10,215,21,1,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('SaleOutput','TextBox','FStorageID','FStorageID',N'仓库',1,460,10,215,21,2,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('SaleOutput','TextBox','FPeriod','FPeriod',N'期间',1,10,40,215,21,3,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'期间','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('SaleOutput','CheckBox','FDisabled','FDisabled',N'作废',1,235,40,215,21,4,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'作废')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('SaleOutput','CheckBox','FCheck1','FCheck1',N'审核',1,460,40,215,21,5,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'审核')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('SaleOutput','TextBox','FChecker1','FChecker1',N'审核人',1,10,70,215,21,6,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'审核人','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('YieldOutput','TextBox','FBillNo','FBillNo',N'单号',1,10,10,215,21,0,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'单号','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('YieldOutput','DatePicker','FDate','FDate',N'日期',1,235,10,215,21,1,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('YieldOutput','TextBox','FStorageID','FStorageID',N'仓库',1,460,10,215,21,2,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('YieldOutput','TextBox','FPeriod','FPeriod',N'期间',1,10,40,215,21,3,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'期间','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('YieldOutput','CheckBox','FDisabled','FDisabled',N'作废',1,235,40,215,21,4,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'作废')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('YieldOutput','CheckBox','FCheck1','FCheck1',N'审核',1,460,40,215,21,5,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'审核')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('YieldOutput','TextBox','FChecker1','FChecker1',N'审核人',1,10,70,215,21,6,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'审核人','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('OtherOutput','TextBox','FBillNo','FBillNo',N'单号',1,10,10,215,21,0,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'单号','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('OtherOutput','DatePicker','FDate','FDate',N'日期',1,235,10,215,21,1,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('OtherOutput','TextBox','FStorageID','FStorageID',N'仓库',1,460,10,215,21,2,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('OtherOutput','TextBox','FPeriod','FPeriod',N'期间',1,10,40,215,21,3,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'期间','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('OtherOutput','CheckBox','FDisabled','FDisabled',N'作废',1,235,40,215,21,4,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'作废')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('OtherOutput','CheckBox','FCheck1','FCheck1',N'审核',1,460,40,215,21,5,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'审核')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('OtherOutput','TextBox','FChecker1','FChecker1',N'审核人',1,10,70,215,21,6,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'审核人','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('MoveBill','TextBox','FBillNo','FBillNo',N'单号',1,10,10,215,21,0,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'单号','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('MoveBill','DatePicker','FDate','FDate',N'日期',1,235,10,215,21,1,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('MoveBill','TextBox','FStorageOutID','FStorageOutID',N'调出仓库',1,460,10,215,21,2,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'调出仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('MoveBill','TextBox','FStorageInID','FStorageInID',N'调入仓库',1,10,40,215,21,3,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'调入仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('MoveBill','TextBox','FPeriod','FPeriod',N'期间',1,235,40,215,21,4,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'期间','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('MoveBill','CheckBox','FDisabled','FDisabled',N'作废',1,460,40,215,21,5,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'作废')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('MoveBill','CheckBox','FCheck1','FCheck1',N'审核',1,10,70,215,21,6,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'审核')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('MoveBill','TextBox','FChecker1','FChecker1',N'审核人',1,235,70,215,21,7,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'审核人','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('TJD','TextBox','FBillNo','FBillNo',N'单号',1,10,10,215,21,0,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'单号','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('TJD','DatePicker','FDate','FDate',N'日期',1,235,10,215,21,1,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('TJD','TextBox','FStorageID','FStorageID',N'仓库',1,460,10,215,21,2,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('TJD','TextBox','FPeriod','FPeriod',N'期间',1,10,40,215,21,3,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'期间','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('TJD','CheckBox','FDisabled','FDisabled',N'作废',1,235,40,215,21,4,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'作废')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('TJD','CheckBox','FCheck1','FCheck1',N'审核',1,460,40,215,21,5,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'审核')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('TJD','TextBox','FChecker1','FChecker1',N'审核人',1,10,70,215,21,6,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'审核人','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckBill','TextBox','FBillNo','FBillNo',N'单号',1,10,10,215,21,0,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'单号','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('CheckBill','DatePicker','FDate','FDate',N'日期',1,235,10,215,21,1,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckBill','TextBox','FStorageID','FStorageID',N'仓库',1,460,10,215,21,2,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('CheckBill','DatePicker','FMakeDate','FMakeDate',N'制单日期',1,10,40,215,21,3,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'制单日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckBill','TextBox','FLossBillID','FLossBillID',N'损溢单',1,235,40,215,21,4,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'损溢单','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckBill','TextBox','FPeriod','FPeriod',N'期间',1,460,40,215,21,5,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'期间','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('CheckBill','CheckBox','FDisabled','FDisabled',N'作废',1,10,70,215,21,6,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'作废')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('CheckBill','CheckBox','FCheck1','FCheck1',N'审核',1,235,70,215,21,7,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'审核')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckBill','TextBox','FChecker1','FChecker1',N'审核人',1,460,70,215,21,8,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'审核人','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckInputBill','TextBox','FBillNo','FBillNo',N'单号',1,10,10,215,21,0,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'单号','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('CheckInputBill','DatePicker','FDate','FDate',N'日期',1,235,10,215,21,1,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckInputBill','TextBox','FStorageID','FStorageID',N'仓库',1,460,10,215,21,2,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckInputBill','TextBox','FPeriod','FPeriod',N'期间',1,10,40,215,21,3,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'期间','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('CheckInputBill','CheckBox','FDisabled','FDisabled',N'作废',1,235,40,215,21,4,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'作废')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('CheckInputBill','CheckBox','FCheck1','FCheck1',N'审核',1,460,40,215,21,5,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'审核')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('CheckInputBill','TextBox','FChecker1','FChecker1',N'审核人',1,10,70,215,21,6,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'审核人','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('LossBill','TextBox','FBillNo','FBillNo',N'单号',1,10,10,215,21,0,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'单号','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('LossBill','DatePicker','FDate','FDate',N'日期',1,235,10,215,21,1,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('LossBill','TextBox','FStorageID','FStorageID',N'仓库',1,460,10,215,21,2,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,1,1,1,1,N'仓库','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('LossBill','TextBox','FMaker','FMaker',N'制单人',1,10,40,215,21,3,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'制单人','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FDefaultValue) VALUES ('LossBill','DatePicker','FMakeDate','FMakeDate',N'制单日期',1,235,40,215,21,4,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,3,1,1,1,1,1,N'制单日期','@Date')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('LossBill','TextBox','FRemark','FRemark',N'备注',1,460,40,215,21,5,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,1,N'备注','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('LossBill','TextBox','FPeriod','FPeriod',N'期间',1,10,70,215,21,6,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'期间','32767','0')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('LossBill','CheckBox','FDisabled','FDisabled',N'作废',1,235,70,215,21,7,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'作废')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript) VALUES ('LossBill','CheckBox','FCheck1','FCheck1',N'审核',1,460,70,215,21,8,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,2,1,0,1,0,1,N'审核')
+INSERT INTO t_m_ctl_base (FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FTabIndex,FFont,FLabelFont,FForeColor,FLabelForeColor,FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FPrint,FDescript,FValue1,FValue2) VALUES ('LossBill','TextBox','FChecker1','FChecker1',N'审核人',1,10,100,215,21,9,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,0,1,0,1,N'审核人','32767','0')
+INSERT INTO t_m_ctl_grid (FTemplateID,FGridID,FName,FUpdateTableName,FSourceString,FLeft,FTop,FWidth,FHeight,FFont,FAllowUpdate,FAllowEdit,FVisible,FShowCaption,FShowRowNumber,FRowNumberColWidth,FDescript) VALUES ('SaleOutput',0,'Lines','Bill_SaleOutput_Detail','Select Bill_SaleOutput_Detail.* From Bill_SaleOutput_Detail Where Bill_SaleOutput_Detail.FBillID=@ Order By Bill_SaleOutput_Detail.FOrder',10,110,665,330,N'宋体, 9pt',1,1,1,1,1,30,N'明细')
+INSERT INTO t_m_ctl_grid (FTemplateID,FGridID,FName,FUpdateTableName,FSourceString,FLeft,FTop,FWidth,FHeight,FFont,FAllowUpdate,FAllowEdit,FVisible,FShowCaption,FShowRowNumber,FRowNumberColWidth,FDescript) VALUES ('YieldOutput',0,'Lines','Bill_YieldOutput_Detail','Select Bill_YieldOutput_Detail.* From Bill_YieldOutput_Detail Where Bill_YieldOutput_Detail.FBillID=@ Order By Bill_YieldOutput_Detail.FOrder',10,110,665,330,N'宋体, 9pt',1,1,1,1,1,30,N'明细')
+INSERT INTO t_m_ctl_grid (FTemplateID,FGridID,FName,FUpdateTableName,FSourceString,FLeft,FTop,FWidth,FHeight,FFont,FAllowUpdate,FAllowEdit,FVisible,FShowCaption,FShowRowNumber,FRowNumberColWidth,FDescript) VALUES ('OtherOutput',0,'Lines','Bill_OtherOutput_Detail','Select Bill_OtherOutput_Detail.* From Bill_OtherOutput_Detail Where Bill_OtherOutput_Detail.FBillID=@ Order By Bill_OtherOutput_Detail.FOrder',10,110,665,330,N'宋体, 9pt',1,1,1,1,1,30,N'明细')
+INSERT INTO t_m_ctl_grid (FTemplateID,FGridID,FName,FUpdateTableName,FSourceString,FLeft,FTop,FWidth,FHeight,FFont,FAllowUpdate,FAllowEdit,FVisible,FShowCaption,FShowRowNumber,FRowNumberColWidth,FDescript) VALUES ('MoveBill',0,'Lines','Bill_Move_Detail','Select Bill_Move_Detail.* From Bill_Move_Detail Where Bill_Move_Detail.FBillID=@ Order By Bill_Move_Detail.FOrder',10,110,665,330,N'宋体, 9pt',1,1,1,1,1,30,N'明细')
+INSERT INTO t_m_ctl_grid (FTemplateID,FGridID,FName,FUpdateTableName,FSourceString,FLeft,FTop,FWidth,FHeight,FFont,FAllowUpdate,FAllowEdit,FVisible,FShowCaption,FShowRowNumber,FRowNumberColWidth,FDescript) VALUES ('TJD',0,'Lines','Bill_TJD_Detail','Select Bill_TJD_Detail.* From Bill_TJD_Detail Where Bill_TJD_Detail.FBillID=@ Order By Bill_TJD_Detail.FOrder',10,110,665,330,N'宋体, 9pt',1,1,1,1,1,30,N'明细')
+INSERT INTO t_m_ctl_grid (FTemplateID,FGridID,FName,FUpdateTableName,FSourceString,FLeft,FTop,FWidth,FHeight,FFont,FAllowUpdate,FAllowEdit,FVisible,FShowCaption,FShowRowNumber,FRowNumberColWidth,FDescript) VALUES ('CheckBill',0,'Lines','Bill_StorageCheck_Detail','Select Bill_StorageCheck_Detail.* From Bill_StorageCheck_Detail Where Bill_StorageCheck_Detail.FBillID=@ Order By Bill_StorageCheck_Detail.FOrder',10,110,665,330,N'宋体, 9pt',1,1,1,1,1,30,N'明细')
+INSERT INTO t_m_ctl_grid (FTemplateID,FGridID,FName,FUpdateTableName,FSourceString,FLeft,FTop,FWidth,FHeight,FFont,FAllowUpdate,FAllowEdit,FVisible,FShowCaption,FShowRowNumber,FRowNumberColWidth,FDescript) VALUES ('CheckInputBill',0,'Lines','Bill_StorageCheckInput_Detail','Select Bill_StorageCheckInput_Detail.* From Bill_StorageCheckInput_Detail Where Bill_StorageCheckInput_Detail.FBillID=@ Order By Bill_StorageCheckInput_Detail.FOrder',10,110,665,330,N'宋体, 9pt',1,1,1,1,1,30,N'明细')
+INSERT INTO t_m_ctl_grid (FTemplateID,FGridID,FName,FUpdateTableName,FSourceString,FLeft,FTop,FWidth,FHeight,FFont,FAllowUpdate,FAllowEdit,FVisible,FShowCaption,FShowRowNumber,FRowNumberColWidth,FDescript) VALUES ('LossBill',0,'Lines','Bill_Loss_Detail','Select Bill_Loss_Detail.* From Bill_Loss_Detail Where Bill_Loss_Detail.FBillID=@ Order By Bill_Loss_Detail.FOrder',10,140,665,300,N'宋体, 9pt',1,1,1,1,1,30,N'明细')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('SaleOutput',0,0,'FBillID','FBillID',N'内码',80,0,1,1,1,2,1,-1,-16777216,'',N'内码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('SaleOutput',0,1,'FOrder','FOrder',N'行号',80,0,1,1,1,2,1,-1,-16777216,'',N'行号')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('SaleOutput',0,2,'FMaterielID','FMaterielID',N'商品',80,1,1,1,0,2,1,-1,-16777216,'',N'商品')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('SaleOutput',0,3,'FMaterielCode','FMaterielCode',N'商品代码',80,1,1,1,0,1,1,-1,-16777216,'',N'商品代码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('SaleOutput',0,4,'FNumber','FNumber',N'数量',80,1,1,1,0,2,1,-1,-16777216,'',N'数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('YieldOutput',0,0,'FBillID','FBillID',N'内码',80,0,1,1,1,2,1,-1,-16777216,'',N'内码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('YieldOutput',0,1,'FOrder','FOrder',N'行号',80,0,1,1,1,2,1,-1,-16777216,'',N'行号')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('YieldOutput',0,2,'FMaterielID','FMaterielID',N'商品',80,1,1,1,0,2,1,-1,-16777216,'',N'商品')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('YieldOutput',0,3,'FMaterielCode','FMaterielCode',N'商品代码',80,1,1,1,0,1,1,-1,-16777216,'',N'商品代码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('YieldOutput',0,4,'FNumber','FNumber',N'数量',80,1,1,1,0,2,1,-1,-16777216,'',N'数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('OtherOutput',0,0,'FBillID','FBillID',N'内码',80,0,1,1,1,2,1,-1,-16777216,'',N'内码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('OtherOutput',0,1,'FOrder','FOrder',N'行号',80,0,1,1,1,2,1,-1,-16777216,'',N'行号')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('OtherOutput',0,2,'FMaterielID','FMaterielID',N'商品',80,1,1,1,0,2,1,-1,-16777216,'',N'商品')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('OtherOutput',0,3,'FMaterielCode','FMaterielCode',N'商品代码',80,1,1,1,0,1,1,-1,-16777216,'',N'商品代码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('OtherOutput',0,4,'FNumber','FNumber',N'数量',80,1,1,1,0,2,1,-1,-16777216,'',N'数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('MoveBill',0,0,'FBillID','FBillID',N'内码',80,0,1,1,1,2,1,-1,-16777216,'',N'内码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('MoveBill',0,1,'FOrder','FOrder',N'行号',80,0,1,1,1,2,1,-1,-16777216,'',N'行号')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('MoveBill',0,2,'FMaterielID','FMaterielID',N'商品',80,1,1,1,0,2,1,-1,-16777216,'',N'商品')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('MoveBill',0,3,'FNumber','FNumber',N'数量',80,1,1,1,0,2,1,-1,-16777216,'',N'数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('TJD',0,0,'FBillID','FBillID',N'内码',80,0,1,1,1,2,1,-1,-16777216,'',N'内码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('TJD',0,1,'FOrder','FOrder',N'行号',80,0,1,1,1,2,1,-1,-16777216,'',N'行号')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('TJD',0,2,'FMaterielID','FMaterielID',N'商品',80,1,1,1,0,2,1,-1,-16777216,'',N'商品')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('TJD',0,3,'FNumber','FNumber',N'数量',80,1,1,1,0,2,1,-1,-16777216,'',N'数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,0,'FBillID','FBillID',N'内码',80,0,1,1,1,2,1,-1,-16777216,'',N'内码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,1,'FOrder','FOrder',N'行号',80,0,1,1,1,2,1,-1,-16777216,'',N'行号')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,2,'FMaterielID','FMaterielID',N'商品',80,1,1,1,0,2,1,-1,-16777216,'',N'商品')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,3,'FAccountNumber','FAccountNumber',N'帐面数量',80,1,1,1,0,2,1,-1,-16777216,'',N'帐面数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,4,'FAccountMoney','FAccountMoney',N'帐面金额',80,1,1,1,0,2,1,-1,-16777216,'',N'帐面金额')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,5,'FStockNumber','FStockNumber',N'实盘数量',80,1,1,1,0,2,1,-1,-16777216,'',N'实盘数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,6,'FStockMoney','FStockMoney',N'实盘金额',80,1,1,1,0,2,1,-1,-16777216,'',N'实盘金额')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,7,'FPrice','FPrice',N'单价',80,1,1,1,0,2,1,-1,-16777216,'',N'单价')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,8,'FMarginNumber','FMarginNumber',N'盈亏数量',80,1,0,1,0,2,1,-1,-16777216,'FStockNumber-FAccountNumber',N'盈亏数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckBill',0,9,'FMarginMoney','FMarginMoney',N'盈亏金额',80,1,0,1,0,2,1,-1,-16777216,'FStockMoney-FAccountMoney',N'盈亏金额')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckInputBill',0,0,'FBillID','FBillID',N'内码',80,0,1,1,1,2,1,-1,-16777216,'',N'内码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckInputBill',0,1,'FOrder','FOrder',N'行号',80,0,1,1,1,2,1,-1,-16777216,'',N'行号')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckInputBill',0,2,'FMaterielID','FMaterielID',N'商品',80,1,1,1,0,2,1,-1,-16777216,'',N'商品')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckInputBill',0,3,'FNumber','FNumber',N'数量',80,1,1,1,0,2,1,-1,-16777216,'',N'数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('CheckInputBill',0,4,'FMoney','FMoney',N'金额',80,1,1,1,0,2,1,-1,-16777216,'',N'金额')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('LossBill',0,0,'FBillID','FBillID',N'内码',80,0,1,1,1,2,1,-1,-16777216,'',N'内码')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('LossBill',0,1,'FOrder','FOrder',N'行号',80,0,1,1,1,2,1,-1,-16777216,'',N'行号')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('LossBill',0,2,'FMaterielID','FMaterielID',N'商品',80,1,1,1,0,2,1,-1,-16777216,'',N'商品')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('LossBill',0,3,'FNumber','FNumber',N'数量',80,1,1,1,0,2,1,-1,-16777216,'',N'数量')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('LossBill',0,4,'FPrice','FPrice',N'单价',80,1,1,1,0,2,1,-1,-16777216,'',N'单价')
+INSERT INTO t_m_ctl_gridcol (FTemplateID,FGridID,FIndex,FName,FFieldName,FCaption,FWidth,FVisible,FAllowEdit,FUpdate,FDBKey,FFieldType,FPrint,FBackColor,FForeColor,FExpression,FDescript) VALUES ('LossBill',0,5,'FMoney','FMoney',N'金额',80,1,1,1,0,2,1,-1,-16777216,'',N'金额')
+INSERT INTO t_m_Command (FTemplateID,FIndex,FCommandName,FCommandText,FMenuText,FButtonText,FToolTipText,FUsed,FCommandClass,FInMenuBar,FMenuIndex,FButtonIndex) VALUES ('CheckBill',1,'cmdGetPointStock',N'读取盘点商品',N'读取盘点商品',N'读盘点商品',N'读取盘点商品',1,0,1,20,30)
+INSERT INTO t_m_Command (FTemplateID,FIndex,FCommandName,FCommandText,FMenuText,FButtonText,FToolTipText,FUsed,FCommandClass,FInMenuBar,FMenuIndex,FButtonIndex) VALUES ('CheckBill',2,'cmdReadAccount',N'读取帐面库存',N'读取帐面库存',N'读帐面数',N'读取帐面库存',1,0,1,21,31)
+INSERT INTO t_m_Command (FTemplateID,FIndex,FCommandName,FCommandText,FMenuText,FButtonText,FToolTipText,FUsed,FCommandClass,FInMenuBar,FMenuIndex,FButtonIndex) VALUES ('CheckBill',3,'cmdReadInput',N'读取盘点录入',N'读取盘点录入',N'读录入数',N'读取盘点录入',1,0,1,22,32)
+UPDATE t_m_form SET FActiveEditorBeginNew=isnull(FActiveEditorBeginNew,''),FBackColor=isnull(FBackColor,0),FClass=isnull(FClass,0),FClosedChkLevel=isnull(FClosedChkLevel,0),FCodeFormat=isnull(FCodeFormat,''),FComment=isnull(FComment,''),FEditableAfterCheck1=isnull(FEditableAfterCheck1,0),FEditableAfterCheck2=isnull(FEditableAfterCheck2,0),FEditableAfterCheck3=isnull(FEditableAfterCheck3,0),FEditableAfterCheck4=isnull(FEditableAfterCheck4,0),FEditableAfterDisabled=isnull(FEditableAfterDisabled,0),FFinalCheckLevel=isnull(FFinalCheckLevel,0),FFixedAttachFilter=isnull(FFixedAttachFilter,''),FFixedWindow=isnull(FFixedWindow,0),FHeight=isnull(FHeight,0),FIndex=isnull(FIndex,0),FListDefOrderBy=isnull(FListDefOrderBy,''),FListRetrieveAfterOpen=isnull(FListRetrieveAfterOpen,0),FMaxKey=isnull(FMaxKey,''),FModel=isnull(FModel,0),FModification=isnull(FModification,0),FMultiData=isnull(FMultiData,0),FPageDirection=isnull(FPageDirection,''),FPageHeight=isnull(FPageHeight,0),FPageName=isnull(FPageName,''),FPageWidth=isnull(FPageWidth,0),FParentID=isnull(FParentID,0),FProtect=isnull(FProtect,0),FScaleControlStyle=isnull(FScaleControlStyle,0),FSourceString=isnull(FSourceString,''),FTempAttachFilter=isnull(FTempAttachFilter,''),FTemplateID=isnull(FTemplateID,''),FTemplateName=isnull(FTemplateName,''),FUpdateTableName=isnull(FUpdateTableName,''),FUserSourceString=isnull(FUserSourceString,''),FViewableUsers=isnull(FViewableUsers,''),FVisible=isnull(FVisible,0),FWidth=isnull(FWidth,0)
+UPDATE t_m_ctl_base SET FAnchor=isnull(FAnchor,0),FAttachFilter=isnull(FAttachFilter,''),FBackColor=isnull(FBackColor,0),FBorderStyle=isnull(FBorderStyle,0),FColumnInfo=isnull(FColumnInfo,''),FComboAutoRowsHeight=isnull(FComboAutoRowsHeight,0),FComboStyle=isnull(FComboStyle,0),FCtlClass=isnull(FCtlClass,''),FDataType=isnull(FDataType,0),FDBKey=isnull(FDBKey,0),FDefaultValue=isnull(FDefaultValue,''),FDescript=isnull(FDescript,''),FDisplayField=isnull(FDisplayField,''),FDynFixedAttachFilter=isnull(FDynFixedAttachFilter,''),FDynTempAttachFilter=isnull(FDynTempAttachFilter,''),FEditable=isnull(FEditable,0),FEditableExpress=isnull(FEditableExpress,''),FEditableUsers=isnull(FEditableUsers,''),FEditMask=isnull(FEditMask,''),FEditorType=isnull(FEditorType,0),FEnabled=isnull(FEnabled,0),FExpression=isnull(FExpression,''),FFieldName=isnull(FFieldName,''),FFilter=isnull(FFilter,0),FFilterAttachFilter=isnull(FFilterAttachFilter,''),FFilterField=isnull(FFilterField,''),FFilterIndex=isnull(FFilterIndex,0),FFilterTempAttachFilter=isnull(FFilterTempAttachFilter,''),FFont=isnull(FFont,''),FForeColor=isnull(FForeColor,0),FFormat=isnull(FFormat,''),FHeight=isnull(FHeight,0),FIsCopy=isnull(FIsCopy,0),FLabelAlign=isnull(FLabelAlign,0),FLabelFont=isnull(FLabelFont,''),FLabelForeColor=isnull(FLabelForeColor,0),FLabelText=isnull(FLabelText,''),FLeft=isnull(FLeft,0),FMultiLine=isnull(FMultiLine,0),FMustInput=isnull(FMustInput,0),FMustInputExpress=isnull(FMustInputExpress,''),FName=isnull(FName,''),FOpenDropDownStyle=isnull(FOpenDropDownStyle,0),FParent=isnull(FParent,''),FPrint=isnull(FPrint,0),FProtect=isnull(FProtect,0),FRelationField=isnull(FRelationField,''),FSelActiveByField=isnull(FSelActiveByField,''),FShowLabel=isnull(FShowLabel,0),FSourceString=isnull(FSourceString,''),FSrcField=isnull(FSrcField,''),FSrcTable=isnull(FSrcTable,''),FTabIndex=isnull(FTabIndex,0),FTempAttachFilter=isnull(FTempAttachFilter,''),FTemplateID=isnull(FTemplateID,''),FTextAlign=isnull(FTextAlign,0),FTextField=isnull(FTextField,''),FTop=isnull(FTop,0),FUpdate=isnull(FUpdate,0),FUserValidationString=isnull(FUserValidationString,''),FValidationMessage=isnull(FValidationMessage,''),FValidationString=isnull(FValidationString,''),FValue1=isnull(FValue1,''),FValue2=isnull(FValue2,''),FViewableUsers=isnull(FViewableUsers,''),FVisible=isnull(FVisible,0),FVisibleExpress=isnull(FVisibleExpress,''),FWidth=isnull(FWidth,0)
+UPDATE t_m_ctl_grid SET FActiveColBeginNew=isnull(FActiveColBeginNew,''),FAllowEdit=isnull(FAllowEdit,0),FAllowEmpty=isnull(FAllowEmpty,0),FAllowUpdate=isnull(FAllowUpdate,0),FAnchor=isnull(FAnchor,0),FAutoSizeRows=isnull(FAutoSizeRows,0),FBorderStyle=isnull(FBorderStyle,0),FDescript=isnull(FDescript,''),FEditableExpress=isnull(FEditableExpress,''),FEditableUsers=isnull(FEditableUsers,''),FEditDefaultRows=isnull(FEditDefaultRows,0),FFilter=isnull(FFilter,0),FFilterField=isnull(FFilterField,''),FFilterIndex=isnull(FFilterIndex,0),FFont=isnull(FFont,''),FGridID=isnull(FGridID,0),FHeight=isnull(FHeight,0),FHideZero=isnull(FHideZero,0),FIsCopy=isnull(FIsCopy,0),FKeyActionEnter=isnull(FKeyActionEnter,0),FLeft=isnull(FLeft,0),FMustInputExpress=isnull(FMustInputExpress,''),FName=isnull(FName,''),FParent=isnull(FParent,''),FProtect=isnull(FProtect,0),FRelField=isnull(FRelField,''),FRowHeight=isnull(FRowHeight,0),FRowNumberColWidth=isnull(FRowNumberColWidth,0),FSelActiveBy=isnull(FSelActiveBy,''),FSelectionMode=isnull(FSelectionMode,0),FSelSourceString=isnull(FSelSourceString,''),FSelSrcAttachFilter=isnull(FSelSrcAttachFilter,''),FSelSrcTempAttachFilter=isnull(FSelSrcTempAttachFilter,''),FShowCaption=isnull(FShowCaption,0),FShowFooter=isnull(FShowFooter,0),FShowRowNumber=isnull(FShowRowNumber,0),FSourceFilter=isnull(FSourceFilter,''),FSourceString=isnull(FSourceString,''),FTabIndex=isnull(FTabIndex,0),FTemplateID=isnull(FTemplateID,''),FTop=isnull(FTop,0),FUpdateTableName=isnull(FUpdateTableName,''),FViewableUsers=isnull(FViewableUsers,''),FVisible=isnull(FVisible,0),FVisibleExpress=isnull(FVisibleExpress,''),FWidth=isnull(FWidth,0),FrozenCols=isnull(FrozenCols,0),FRowNumberCaption=isnull(FRowNumberCaption,''),FFooterText=isnull(FFooterText,''),FFooterMerging=isnull(FFooterMerging,'')
+UPDATE t_m_ctl_gridcol SET FAllowEdit=isnull(FAllowEdit,0),FAttachFilter=isnull(FAttachFilter,''),FAutoReloadData=isnull(FAutoReloadData,0),FBackColor=isnull(FBackColor,0),FCaption=isnull(FCaption,''),FColumnInfo=isnull(FColumnInfo,''),FComboAutoRowsHeight=isnull(FComboAutoRowsHeight,0),FComboStyle=isnull(FComboStyle,0),FDataType=isnull(FDataType,0),FDBKey=isnull(FDBKey,0),FDefaultValue=isnull(FDefaultValue,''),FDescript=isnull(FDescript,''),FDisplayField=isnull(FDisplayField,''),FDynFixedAttachFilter=isnull(FDynFixedAttachFilter,''),FDynTempAttachFilter=isnull(FDynTempAttachFilter,''),FEditableExpress=isnull(FEditableExpress,''),FEditableUsers=isnull(FEditableUsers,''),FEditMask=isnull(FEditMask,''),FEditorType=isnull(FEditorType,0),FExpression=isnull(FExpression,''),FFieldName=isnull(FFieldName,''),FFieldType=isnull(FFieldType,0),FFilter=isnull(FFilter,0),FFilterAttachFilter=isnull(FFilterAttachFilter,''),FFilterField=isnull(FFilterField,''),FFilterIndex=isnull(FFilterIndex,0),FFilterTempAttachFilter=isnull(FFilterTempAttachFilter,''),FFooter1=isnull(FFooter1,''),FFooter2=isnull(FFooter2,''),FFooterMerging=isnull(FFooterMerging,0),FFooterText=isnull(FFooterText,''),FForeColor=isnull(FForeColor,0),FFormat=isnull(FFormat,''),FGridID=isnull(FGridID,0),FHideZero=isnull(FHideZero,0),FIndex=isnull(FIndex,0),FIsCopy=isnull(FIsCopy,0),FMustInput=isnull(FMustInput,0),FMustInputExpress=isnull(FMustInputExpress,''),FName=isnull(FName,''),FOpenDropDownStyle=isnull(FOpenDropDownStyle,0),FParent=isnull(FParent,''),FPrint=isnull(FPrint,0),FProtect=isnull(FProtect,0),FRelationField=isnull(FRelationField,''),FRowNumberCaption=isnull(FRowNumberCaption,''),FrozenCols=isnull(FrozenCols,0),FSelActiveByField=isnull(FSelActiveByField,''),FSourceString=isnull(FSourceString,''),FSrcField=isnull(FSrcField,''),FSrcTable=isnull(FSrcTable,''),FTempAttachFilter=isnull(FTempAttachFilter,''),FTemplateID=isnull(FTemplateID,''),FTextAlign=isnull(FTextAlign,0),FUnique=isnull(FUnique,0),FUpdate=isnull(FUpdate,0),FUserValidationString=isnull(FUserValidationString,''),FValidationExpression=isnull(FValidationExpression,''),FValidationMessage=isnull(FValidationMessage,''),FViewableUsers=isnull(FViewableUsers,''),FVisible=isnull(FVisible,0),FVisibleExpress=isnull(FVisibleExpress,''),FWidth=isnull(FWidth,0)
+UPDATE t_m_Command SET FBatchProcessable=isnull(FBatchProcessable,0),FButtonDelimiter=isnull(FButtonDelimiter,0),FButtonIndex=isnull(FButtonIndex,0),FButtonText=isnull(FButtonText,''),FCommandClass=isnull(FCommandClass,0),FCommandDefined=isnull(FCommandDefined,''),FCommandName=isnull(FCommandName,''),FCommandText=isnull(FCommandText,''),FDisabledPrompt=isnull(FDisabledPrompt,''),FDoableUsers=isnull(FDoableUsers,''),FEnabledExpress=isnull(FEnabledExpress,''),FIndex=isnull(FIndex,0),FInMenuBar=isnull(FInMenuBar,0),FMenuDelimiter=isnull(FMenuDelimiter,0),FMenuIndex=isnull(FMenuIndex,0),FMenuText=isnull(FMenuText,''),FProtect=isnull(FProtect,0),FShortCut=isnull(FShortCut,0),FStateCommandName=isnull(FStateCommandName,''),FTemplateID=isnull(FTemplateID,''),FToolTipText=isnull(FToolTipText,''),FType=isnull(FType,0),FUsed=isnull(FUsed,0),FVisibleExpress=isnull(FVisibleExpress,'')
+-- The bills' tables in the data dictionary (the bill delete and the designer's 生成对象 read it): one group per bill,
+-- the head table first (FOrder 1), then the lines table.
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (11,1,1,111,'Bill_SaleOutput_Base',N'销售出库单')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (11,2,2,112,'Bill_SaleOutput_Detail',N'销售出库单明细')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (12,1,1,121,'Bill_YieldOutput_Base',N'生产出库单')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (12,2,2,122,'Bill_YieldOutput_Detail',N'生产出库单明细')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (13,1,1,131,'Bill_OtherOutput_Base',N'其他出库单')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (13,2,2,132,'Bill_OtherOutput_Detail',N'其他出库单明细')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (14,1,1,141,'Bill_Move_Base',N'调拨单')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (14,2,2,142,'Bill_Move_Detail',N'调拨单明细')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (15,1,1,151,'Bill_TJD_Base',N'调价单')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (15,2,2,152,'Bill_TJD_Detail',N'调价单明细')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (16,1,1,161,'Bill_StorageCheck_Base',N'盘点单')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (16,2,2,162,'Bill_StorageCheck_Detail',N'盘点单明细')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (17,1,1,171,'Bill_StorageCheckInput_Base',N'盘点录入单')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (17,2,2,172,'Bill_StorageCheckInput_Detail',N'盘点录入单明细')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (18,1,1,181,'Bill_Loss_Base',N'损溢单')
+INSERT INTO t_m_DBTable (FGroupID,FIndex,FOrder,FTableID,FSQLTableName,FName) VALUES (18,2,2,182,'Bill_Loss_Detail',N'损溢单明细')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,2,N'单号','FBillNo','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,3,N'日期','FDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,4,N'仓库','FStorageID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,5,N'期间','FPeriod','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,6,N'作废','FDisabled','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,7,N'审核','FCheck1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,8,N'审核人','FChecker1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,9,N'单据类型','FBillType','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,10,N'审核状态','FCheck','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (111,11,N'审核日期','FCheckDate1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (112,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (112,2,N'行号','FOrder','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (112,3,N'商品','FMaterielID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (112,4,N'商品代码','FMaterielCode','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (112,5,N'数量','FNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,2,N'单号','FBillNo','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,3,N'日期','FDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,4,N'仓库','FStorageID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,5,N'期间','FPeriod','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,6,N'作废','FDisabled','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,7,N'审核','FCheck1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,8,N'审核人','FChecker1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,9,N'单据类型','FBillType','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,10,N'审核状态','FCheck','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (121,11,N'审核日期','FCheckDate1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (122,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (122,2,N'行号','FOrder','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (122,3,N'商品','FMaterielID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (122,4,N'商品代码','FMaterielCode','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (122,5,N'数量','FNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,2,N'单号','FBillNo','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,3,N'日期','FDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,4,N'仓库','FStorageID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,5,N'期间','FPeriod','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,6,N'作废','FDisabled','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,7,N'审核','FCheck1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,8,N'审核人','FChecker1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,9,N'单据类型','FBillType','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,10,N'审核状态','FCheck','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (131,11,N'审核日期','FCheckDate1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (132,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (132,2,N'行号','FOrder','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (132,3,N'商品','FMaterielID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (132,4,N'商品代码','FMaterielCode','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (132,5,N'数量','FNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,2,N'单号','FBillNo','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,3,N'日期','FDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,4,N'调出仓库','FStorageOutID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,5,N'调入仓库','FStorageInID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,6,N'期间','FPeriod','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,7,N'作废','FDisabled','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,8,N'审核','FCheck1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,9,N'审核人','FChecker1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,10,N'单据类型','FBillType','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,11,N'审核状态','FCheck','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (141,12,N'审核日期','FCheckDate1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (142,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (142,2,N'行号','FOrder','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (142,3,N'商品','FMaterielID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (142,4,N'数量','FNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,2,N'单号','FBillNo','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,3,N'日期','FDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,4,N'仓库','FStorageID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,5,N'期间','FPeriod','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,6,N'作废','FDisabled','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,7,N'审核','FCheck1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,8,N'审核人','FChecker1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,9,N'单据类型','FBillType','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,10,N'审核状态','FCheck','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (151,11,N'审核日期','FCheckDate1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (152,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (152,2,N'行号','FOrder','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (152,3,N'商品','FMaterielID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (152,4,N'数量','FNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,2,N'单号','FBillNo','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,3,N'日期','FDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,4,N'仓库','FStorageID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,5,N'制单日期','FMakeDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,6,N'损溢单','FLossBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,7,N'期间','FPeriod','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,8,N'作废','FDisabled','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,9,N'审核','FCheck1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,10,N'审核人','FChecker1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,11,N'单据类型','FBillType','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,12,N'审核状态','FCheck','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (161,13,N'审核日期','FCheckDate1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,2,N'行号','FOrder','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,3,N'商品','FMaterielID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,4,N'帐面数量','FAccountNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,5,N'帐面金额','FAccountMoney','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,6,N'实盘数量','FStockNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,7,N'实盘金额','FStockMoney','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,8,N'单价','FPrice','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,9,N'盈亏数量','FMarginNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (162,10,N'盈亏金额','FMarginMoney','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,2,N'单号','FBillNo','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,3,N'日期','FDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,4,N'仓库','FStorageID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,5,N'期间','FPeriod','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,6,N'作废','FDisabled','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,7,N'审核','FCheck1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,8,N'审核人','FChecker1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,9,N'单据类型','FBillType','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,10,N'审核状态','FCheck','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (171,11,N'审核日期','FCheckDate1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (172,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (172,2,N'行号','FOrder','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (172,3,N'商品','FMaterielID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (172,4,N'数量','FNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (172,5,N'金额','FMoney','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,2,N'单号','FBillNo','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,3,N'日期','FDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,4,N'仓库','FStorageID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,5,N'制单人','FMaker','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,6,N'制单日期','FMakeDate','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,7,N'备注','FRemark','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,8,N'期间','FPeriod','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,9,N'作废','FDisabled','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,10,N'审核','FCheck1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,11,N'审核人','FChecker1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,12,N'单据类型','FBillType','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,13,N'审核状态','FCheck','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (181,14,N'审核日期','FCheckDate1','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,1,N'内码','FBillID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,2,N'行号','FOrder','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,3,N'商品','FMaterielID','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,4,N'数量','FNumber','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,5,N'单价','FPrice','')
+INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,6,N'金额','FMoney','')
+-- The custom data "PointStock" the count bill's cmdGetPointStock selects from: the stock pushed out for counting
+-- (Materiel_Stock_Check) of the bill's storage, with the goods' code and name (the two tables joined by the where rule
+-- of FMaterielID); the figures go to the lines' book columns.
+INSERT INTO t_r_sql_query (FQueryID,FQueryType,FQueryName,FParentID,FIndex,FComment) VALUES ('PointStock',1,N'盘点商品',0,1,'')
+INSERT INTO t_r_sql_query_table (FQueryID,FQueryType,FIndex,FTableName,FTableAlias) VALUES ('PointStock',1,1,'Materiel_Stock_Check','a')
+INSERT INTO t_r_sql_query_table (FQueryID,FQueryType,FIndex,FTableName,FTableAlias) VALUES ('PointStock',1,2,'Base_Materiel','m')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FFilter,FSort,FWhereRule) VALUES ('PointStock',1,1,'a','FMaterielID','',N'商品',2,1,0,1,'','=m.FID')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FFilter,FSort,FWhereRule) VALUES ('PointStock',1,2,'m','FCode','',N'商品代码',1,1,1,1,'1','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FFilter,FSort,FWhereRule) VALUES ('PointStock',1,3,'m','FName','',N'商品名称',1,1,1,1,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FFilter,FSort,FWhereRule) VALUES ('PointStock',1,4,'a','FDate','',N'下发日期',3,1,1,1,'2','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FFilter,FSort,FWhereRule) VALUES ('PointStock',1,5,'a','FStockNumber','FAccountNumber',N'帐面数量',2,1,1,1,'','')
+INSERT INTO t_r_sql_query_field (FQueryID,FQueryType,FIndex,FTableAlias,FFieldName,FFieldAlias,FCaption,FDataType,FOutPut,FVisible,FFilter,FSort,FWhereRule) VALUES ('PointStock',1,6,'a','FStockMoney','FAccountMoney',N'帐面金额',2,1,1,1,'','')
+UPDATE t_r_sql_query_field SET FCaption=isnull(FCaption,''),FColumnInfo=isnull(FColumnInfo,''),FDataType=isnull(FDataType,0),FDisplayField=isnull(FDisplayField,''),FEditMask=isnull(FEditMask,''),FFieldAlias=isnull(FFieldAlias,''),FFieldName=isnull(FFieldName,''),FFilter=isnull(FFilter,0),FFilterField=isnull(FFilterField,''),FGroup=isnull(FGroup,''),FIndex=isnull(FIndex,0),FOutPut=isnull(FOutPut,0),FProtect=isnull(FProtect,0),FQueryID=isnull(FQueryID,''),FQueryType=isnull(FQueryType,0),FSort=isnull(FSort,''),FSourceString=isnull(FSourceString,''),FSrcEditorType=isnull(FSrcEditorType,0),FSrcField=isnull(FSrcField,''),FSrcTable=isnull(FSrcTable,''),FTableAlias=isnull(FTableAlias,''),FViewableUsers=isnull(FViewableUsers,''),FVisible=isnull(FVisible,0),FVisibleExpress=isnull(FVisibleExpress,''),FWhereRule=isnull(FWhereRule,'')
+-- Public values (EasyUser.ReadPublicValue) of the approval of stock out bills (BillEvent_BeforeCheck1): negative stock
+-- allowed, without a prompt.
+INSERT INTO t_r_syspara (FKey,FName,FValue,FVisible) VALUES (N'Allow负库存',N'允许负库存','1',0)
+INSERT INTO t_r_syspara (FKey,FName,FValue,FVisible) VALUES (N'PromptFor负库存',N'负库存提示','0',0)
+-- The extended right "01" that month-end needs (MenuEvent_CommandClick "MonthEnd", CheckEnabledExtend); given in the
+-- rights form, the super-user group has it.
+INSERT INTO t_CustomFunctions (FID,FParentID,FCode,FName,FIsFunction,FIndex,FAbleUsers) VALUES (1,0,'01',N'月末结账',1,1,'')
+-- The database's own account set: what restoring or attaching a copy of it reads (frmActRestore, frmActAttachDB).
+INSERT INTO t_AccountInfo (FID,FCode,FName,FDBName,FDisabled,FIndex,FStartDate,FEndDate) VALUES (1,'01',N'工作帐套','EasyStockMgr',0,1,'2000-01-01','2999-12-31')
 GO

@@ -3,7 +3,7 @@ Imports Easy.Win.EasyUser
 
 ''' <summary>
 ''' Saving of the basic-data class editor (btnOk): the class row (t_ItemClass), the data table of
-''' the class, created for a new class and brought in line with the properties for an existing one,
+''' the class, created for a new table and brought in line with the properties for an existing one,
 ''' the code rule of its FCode (t_DBKey), its properties (t_ItemPropDesc) and its commands
 ''' (t_ItemCommand). All of it is written in one transaction.
 ''' </summary>
@@ -36,11 +36,6 @@ Partial Public Class FrmBasicClassEdit
                 txtCode.Focus()
                 Exit Sub
             End If
-            If Cnn.TableExists(TableName) Then
-                MsgBox("数据表" & TableName & "已经存在，请改用其他表名！", MsgBoxStyle.Exclamation, "提示")
-                txtTableName.Focus()
-                Exit Sub
-            End If
         ElseIf LCase(ClassID) <> LCase(OldItemClassID) Then
             If Not EasyUser.IsUnique(Cnn, "t_ItemClass", "FItemClassID", ClassID, Win.EasyUser.DBKeyAddOrEdit.Edit, OldItemClassID, , "代码已经存在，请改用其他代码！") Then
                 txtCode.Focus()
@@ -51,7 +46,7 @@ Partial Public Class FrmBasicClassEdit
         Cnn.BeginTrans()
         Try
             If EditMode = DBKeyAddOrEdit.Add Then
-                CreateClassTable(TableName)
+                If Cnn.TableExists(TableName) Then AlterClassTable(TableName) Else CreateClassTable(TableName)
             Else
                 AlterClassTable(TableName)
                 If ClassID <> OldItemClassID Then
