@@ -36,6 +36,9 @@ fi
 
 cd "$out" || exit 1
 export MONO_IOMAP=all
+# The programs run on a Chinese system: its culture gives Mono the Chinese ANSI code page (936) that the spell codes
+# (EasyFC.GetChineseSpell) read through Asc. The locale zh_CN.UTF-8 must exist (.ci/run generates it).
+export LC_ALL=zh_CN.UTF-8
 if [ -n "${DISPLAY:-}" ]; then
   mono "$out/$exe" "$@"
 else

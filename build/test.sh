@@ -5,6 +5,8 @@ set -u
 cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 build/build.sh --strict-only || exit 1
+# The tests run the programs as on a Chinese system (the Chinese ANSI code page of build/run.sh).
+export LC_ALL=zh_CN.UTF-8
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe)
 # Each test class runs in its own process: the libraries keep the logged-in user and open forms in shared state.
 classes=$(grep -l '<Fact' tests/*.vb | xargs -n1 grep -m1 -oE '^Public Class [A-Za-z0-9_]+' | awk '{print $3}')

@@ -249,7 +249,7 @@ Public Class EasyUserJobsTests
     Public Sub RestoringABackupAsANewAccountSetRegistersAndListsIt()
         Dim eu = m_Db.LoginAsAdmin()
         Dim Cnn = m_Db.Connect()
-        Cnn.Execute("Insert Into t_AccountInfo(FID,FCode,FName,FDBName,FDisabled,FIndex,FStartDate,FEndDate)Values(1,'W','Working','EasyStockMgr',0,1,'2025-01-01','2025-12-31')")
+        Cnn.Execute("Update t_AccountInfo Set FStartDate='2025-01-01',FEndDate='2025-12-31' Where FDBName='EasyStockMgr'")
         Dim BackFile = Path.Combine(m_Db.DataDir, "books2025.bak")
         Dim p As New EasyDBConnection.ParameterCollection
         p.Add("@File", BackFile, SqlDbType.NVarChar)
@@ -309,7 +309,7 @@ Public Class EasyUserJobsTests
     <Fact>
     Public Sub ChangingACodeFormatChangesTheNextAutomaticCode()
         Dim eu = m_Db.LoginAsAdmin()
-        m_Db.Connect().Execute("Insert into t_DBKey(FTableName,FFieldName,FFieldType,FFormat,FMaxKey) Values('Base_Client','FCode',1,'#####','0')")
+        m_Db.Connect().Execute("Update t_DBKey Set FFormat='#####',FMaxKey='0' Where FTableName='Base_Client' And FFieldName='FCode'")
         Assert.Equal("00001", eu.GetDBKey("Base_Client", "FCode"))
         Using d As New FormDriver
             d.On("frmCodeFormatSet", Sub(f, n)

@@ -1,13 +1,13 @@
 Imports Xunit
 
-' The database the programs start on (001_part/Data/EasyStockMgr.sql): rights filters and the stock procedure.
+' The database the programs start on (001_part/Data/EasyStockMgr.sql): rights filters and the stock procedure; the
+' designer keeping its classes up.
 Public Class StockDatabaseTests
+    Inherits DesignerTestBase
     Implements IClassFixture(Of StockDatabaseFixture)
 
-    Private ReadOnly m_Db As StockDatabaseFixture
-
     Public Sub New(ByVal Db As StockDatabaseFixture)
-        m_Db = Db
+        MyBase.New(Db)
     End Sub
 
     <Fact>
@@ -29,6 +29,29 @@ Public Class StockDatabaseTests
         Assert.Equal(1, CInt(Cnn.GetSingleValue("select dbo.OperateAllow('7;', 7)")))
         Assert.Equal(1, CInt(Cnn.GetSingleValue("select dbo.OperateAllow(';9', 7)")))
         Assert.Equal(0, CInt(Cnn.GetSingleValue("select dbo.OperateAllow('3;4', 7)")))
+    End Sub
+
+    ' The designer's class editor keeps a new class on a table that is already in the database (as the shipped classes'
+    ' tables are): the class is stored and the table keeps its rows.
+    <Fact>
+    Public Sub ANewClassIsKeptOnATableThatExists()
+        m_Cnn.Execute("create table Base_Unit (FID int not null primary key, FParentID int, FCode nvarchar(50), FName nvarchar(255), FDisabled bit)")
+        m_Cnn.Execute("insert into Base_Unit (FID, FParentID, FCode, FName, FDisabled) values (1, 0, '01', N'个', 0)")
+        Using d As New FormDriver
+            d.On("FrmBasicClassEdit", Sub(f, n)
+                                          If n > 0 Then f.Close() : Return
+                                          FormDriver.SetText(f, "txtName", "计量单位")
+                                          FormDriver.SetText(f, "txtTableName", "Base_Unit")
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B0")
+                              ClickButton(Root, "btnNew")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("计量单位", m_Cnn.GetSingleValue("Select FName from t_ItemClass Where FSQLTableName='Base_Unit'"))
+        Assert.Equal("个", m_Cnn.GetSingleValue("Select FName from Base_Unit Where FID=1"))
     End Sub
 
 End Class

@@ -3,13 +3,14 @@
 --   1. the tables, views, function, triggers and procedure that the project's files read or write, with the
 --      columns their SQL and their row reads use;
 --   2. the first rows of a fresh database: the administrator user and the super-user group, the open period,
---      and the menu rows of the warehouse program's own commands.
+--      the menu rows of the warehouse program's own commands, and the definitions the program's code names (its
+--      basic-data classes, bills, custom data, public values, month-end right and its own account set).
 -- The build copies this file to <program folder>/Data/EasyStockMgr, the backup file that EasyUser.InstallDB
 -- restores ("restore database EasyStockMgr from disk=...\Data\EasyStockMgr"): the stand-in's RESTORE takes a
 -- backup file that is a SQL script and runs it into the new database.
 -- Administrator of a fresh database: user "admin", password "admin" (stored as Cryptogram("admin") = "injcf").
 -- Permission lists (F...Users columns) hold user IDs before a ';' and group IDs after it, comma-separated.
--- Design data (bill templates, basic-data classes, reports, print formats) is made with the designer.
+-- Further design data (bill templates, basic-data classes, reports, print formats) is made with the designer.
 
 -- ---------------------------------------------------------------- system, design and rights tables
 CREATE TABLE t_AccountInfo (
