@@ -16,7 +16,11 @@ Partial Public Class frmBillTemplateObjectBuilder
         xGrid.UpdateTableName = TableName
         ' Quotes in the table name are doubled so it stays a single SQL literal. The field list is
         ' read from t_m_DBField only.
-        Tbl = Cnn.GetDataTable("Select FSQLColumnName,FSrcTable from t_m_DBField Where FTableID=" & Cnn.GetSingleValue("Select FTableID from t_m_DBTable Where FSQLTableName='" & Replace(TableName, "'", "''") & "'") & " Order by FIndex")
+        If GetTableNameType(TableName) = 3 Then
+            Tbl = Cnn.GetDataTable("Select FSQLColumnName,FSrcTable from t_CustomTableField Where FTableID=" & Cnn.GetSingleValue("Select FTableID from t_CustomTable Where FSQLTableName='" & Replace(TableName, "'", "''") & "' And FSystemID=0") & " Order by FIndex")
+        Else
+            Tbl = Cnn.GetDataTable("Select FSQLColumnName,FSrcTable from t_m_DBField Where FTableID=" & Cnn.GetSingleValue("Select FTableID from t_m_DBTable Where FSQLTableName='" & Replace(TableName, "'", "''") & "'") & " Order by FIndex")
+        End If
         For Each Row In Tbl.Rows
             ' Each field adds one column, plus a code and name column for master data or a
             ' bill-number column for documents.

@@ -13,7 +13,9 @@ Partial Public Class frmBillTemplateObjectBuilder
     Private Function BuildBaseOBj(ByVal FieldName As String)
         Dim strSql As String
         Dim dr As DataRow
-        If DesignForm.TemplateClass = 0 Then
+        If DesignForm.TemplateClass = 0 AndAlso GetTableNameType(DesignForm.UpdateTableName) = 3 Then
+            strSql = "Select * from t_CustomTableField Where FTableID=" & Val(Cnn.GetSingleValue("Select FTableID from t_CustomTable Where FSQLTableName='" & Replace(DesignForm.UpdateTableName, "'", "''") & "' And FSystemID=0") & "") & " And FSQLColumnName='" & Replace(FieldName, "'", "''") & "'"
+        ElseIf DesignForm.TemplateClass = 0 Then
             strSql = "Select * from t_m_DBField Where FTableID=" & Cnn.GetSingleValue("Select FTableID from t_m_DBTable Where FSQLTableName='" & Replace(DesignForm.UpdateTableName, "'", "''") & "'") & " And FSQLColumnName='" & Replace(FieldName, "'", "''") & "'"
         Else
             strSql = "Select b.* from t_ItemClass a Inner Join t_ItemPropDesc b on a.FItemClassID=b.FItemClassID Where a.FSQLTableName='" & Replace(DesignForm.UpdateTableName, "'", "''") & "' And b.FSQLColumnName='" & Replace(FieldName, "'", "''") & "'"

@@ -27,6 +27,9 @@ Partial Public Class frmBillTemplateObjectBuilder
             Case 2
                 TableID = Cnn.GetSingleValue("Select FTableID from t_m_DBTable Where FSQLTableName='" & Replace(DesignForm.UpdateTableName, "'", "''") & "'")
                 SQL = "Select FSQLColumnName,FName,FSrcTable from t_m_DBField Where FTableID=" & TableID & " Order by FIndex"
+            Case 3
+                TableID = Cnn.GetSingleValue("Select FTableID from t_CustomTable Where FSQLTableName='" & Replace(DesignForm.UpdateTableName, "'", "''") & "' And FSystemID=0")
+                SQL = "Select FSQLColumnName,FName,FSrcTable from t_CustomTableField Where FTableID=" & TableID & " Order by FIndex"
         End Select
         If SQL <> "" Then
 
@@ -47,7 +50,7 @@ Partial Public Class frmBillTemplateObjectBuilder
                 End If
             Next
 
-            If DesignForm.TemplateClass = 0 Then
+            If DesignForm.TemplateClass = 0 AndAlso GetTableNameType(DesignForm.UpdateTableName) = 2 Then
                 GroupID = Cnn.GetSingleValue("Select FGroupID from t_m_DBTable Where FTableID=" & TableID)
                 ' Sub-grids come from the other tables in the same group whose FOrder is above 1.
                 Table = Cnn.GetDataTable("Select FSQLTableName,FTableID from t_m_DBTable Where FGroupID=" & GroupID & " And FOrder>1 Order by FIndex")

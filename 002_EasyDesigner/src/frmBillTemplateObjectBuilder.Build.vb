@@ -38,6 +38,10 @@ Partial Public Class frmBillTemplateObjectBuilder
                 Case 2
                     TableID = Val(Cnn.GetSingleValue("Select FTableID from t_m_DBTable Where FSQLTableName='" & Replace(Table, "'", "''") & "'") & "")
                     SQL = "Select FSQLColumnName,FName from t_m_DBField Where FTableID=" & TableID & " Order by FIndex"
+                Case 3
+                    ' A table registered as a custom table (Tools menu): its fields are t_CustomTableField.
+                    TableID = Val(Cnn.GetSingleValue("Select FTableID from t_CustomTable Where FSQLTableName='" & Replace(Table, "'", "''") & "' And FSystemID=0") & "")
+                    SQL = "Select FSQLColumnName,FName from t_CustomTableField Where FTableID=" & TableID & " Order by FIndex"
             End Select
             If SQL <> "" Then
                 For Each dr As DataRow In Cnn.GetDataTable(SQL).Rows
@@ -49,7 +53,10 @@ Partial Public Class frmBillTemplateObjectBuilder
             If DesignForm.TemplateClass = 0 AndAlso TableID <> 0 Then
                 Dim GroupID As Integer = Val(Cnn.GetSingleValue("Select FGroupID from t_m_DBTable Where FTableID=" & TableID) & "")
                 Dim Sub1 As TreeNode = TreeView1.Nodes.Add("明细表")
-                For Each dr As DataRow In Cnn.GetDataTable("Select FSQLTableName,FName from t_m_DBTable Where FGroupID=" & GroupID & " And FOrder>1 Order by FIndex").Rows
+                ' Custom tables form no group: the other custom tables of the database may be the bill's lines.
+                SQL = IIf(GetTableNameType(Table) = 3, "Select FSQLTableName,FComment as FName from t_CustomTable Where FSystemID=0 And FTableID<>" & TableID & " Order by FIndex", _
+                          "Select FSQLTableName,FName from t_m_DBTable Where FGroupID=" & GroupID & " And FOrder>1 Order by FIndex")
+                For Each dr As DataRow In Cnn.GetDataTable(SQL).Rows
                     Dim n As TreeNode = Sub1.Nodes.Add(dr("FName") & " [" & dr("FSQLTableName") & "]")
                     n.Tag = "T:" & dr("FSQLTableName")
                     If GridExists(dr("FSQLTableName") & "") Then n.ForeColor = Color.Gray

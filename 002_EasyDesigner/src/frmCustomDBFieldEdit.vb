@@ -108,6 +108,11 @@ Public Class frmCustomDBFieldEdit
             ' The second part becomes the filter: the sub-message type ID, the template ID, or the
             ' t_Item filter set through btnSetItemSrcFilter.
             Grid.Item(Nothing, "FSrcFilter", BufferNameEnum.PrimaryBuffer, True) = GetSubString(CmbRelData.SelectedValue, "|", 2)
+        Else
+            ' A field without a source keeps an empty one, which the object builder reads.
+            Grid.Item(Nothing, "FSrcTable", BufferNameEnum.PrimaryBuffer, True) = ""
+            Grid.Item(Nothing, "FSrcField", BufferNameEnum.PrimaryBuffer, True) = ""
+            Grid.Item(Nothing, "FSrcFilter", BufferNameEnum.PrimaryBuffer, True) = ""
         End If
 
         If CmbDataType.SelectedItem = "文本" Then

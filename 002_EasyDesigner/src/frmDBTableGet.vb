@@ -20,12 +20,13 @@ Public Class frmDBTableGet
                 Next
                 dtTable.Dispose()
                 dtTable = Nothing
-                Cnn.Close()
+                ' The program's own database (SystemID 0) is the designer's main connection, which stays open.
+                If Cnn IsNot ModMain.Cnn Then Cnn.Close()
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try
         End If
-        Cnn.Dispose()
+        If Cnn IsNot ModMain.Cnn Then Cnn.Dispose()
         Cnn = Nothing
     End Sub
 
@@ -54,11 +55,11 @@ Public Class frmDBTableGet
                 MsgBox("表【" & Me.cmbTable.Text & "】不存在！", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "提示")
                 Me.cmbTable.Focus()
             End If
-            Cnn.Close()
+            If Cnn IsNot ModMain.Cnn Then Cnn.Close()
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
-        Cnn.Dispose()
+        If Cnn IsNot ModMain.Cnn Then Cnn.Dispose()
         Cnn = Nothing
     End Sub
 

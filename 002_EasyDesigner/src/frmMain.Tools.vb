@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The Tools menu of the main window: the design tools that are not objects of the root browser
 ''' (event scripts, OA document types and functions, bill relations, skins, system parameters, the
-''' authentication mode, the development log, SQL Server objects and view mappings).
+''' authentication mode, the development log, SQL Server objects, view mappings and custom tables).
 ''' </summary>
 Partial Public Class frmMain
 
@@ -21,6 +21,7 @@ Partial Public Class frmMain
         AddTool(mnuTools, "开发日志(&L)...", Sub() ShowTool(New frmDevelopLog))
         AddTool(mnuTools, "存储过程、函数、触发器及视图管理(&Q)...", Sub() ShowTool(New frmSQLSPMgr))
         AddTool(mnuTools, "视图映射(&V)...", Sub() ShowTool(New frmViewMappingMgr))
+        AddTool(mnuTools, "自定义表(&U)...", AddressOf ToolCustomTable)
         ' Before the Help menu.
         C1MainMenu1.CommandLinks.Insert(C1MainMenu1.CommandLinks.Count - 1, New C1.Win.C1Command.C1CommandLink(mnuTools))
     End Sub
@@ -42,6 +43,26 @@ Partial Public Class frmMain
     Private Sub ShowTool(ByVal frm As Form)
         frm.StartPosition = FormStartPosition.CenterParent
         frm.ShowDialog(Me)
+        frm.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Registers a table of the program's database as a custom table (t_CustomTable) and opens its
+    ''' fields, which the bill designer's object builder reads.
+    ''' </summary>
+    Private Sub ToolCustomTable()
+        Dim frm As New frmDBTableGet
+        frm.StartPosition = FormStartPosition.CenterParent
+        If frm.ShowDialog(Me) = DialogResult.OK Then
+            Dim TableID As Integer = Cnn.GetSingleValue("Select isnull(max(FTableID),0)+1 from t_CustomTable")
+            Dim Paras As New Easy.Win.EasyDBConnection.ParameterCollection
+            Paras.Add("@ID", TableID, SqlDbType.Int)
+            Paras.Add("@Name", frm.cmbTable.Text, SqlDbType.NVarChar)
+            Cnn.Execute("Insert into t_CustomTable(FTableID,FSystemID,FParentID,FSQLTableName,FIndex,FComment) values(@ID,0,0,@Name,@ID,'')", Paras)
+            Dim Fields As New frmReportCustomDBInfoEdit
+            Fields.TableID = TableID
+            ShowTool(Fields)
+        End If
         frm.Dispose()
     End Sub
 

@@ -198,13 +198,15 @@ Partial Public Class frmRoot
     End Sub
 
     ''' <summary>
-    ''' Dragging rows writes their new order to FIndex of the listed table (Grid_AfterDragRow).
+    ''' Dragging rows writes their new order to FIndex of the listed table (Grid_AfterDragRow); the
+    ''' rows are updated in place, as only their keys and FIndex are loaded for writing.
     ''' </summary>
     Private Sub SetOrder(ByVal TableName As String)
         Grid.UpdateTableName = TableName
         Grid.DataOrderColumn = "FIndex"
         Grid.AllowDragging = C1.Win.C1FlexGrid.AllowDraggingEnum.Both
         Grid.AllowUpdate = True
+        Grid.Modification = EasyGrid.ModificationEnum.Update
         Grid.Cols("FIndex").Update = True
     End Sub
 

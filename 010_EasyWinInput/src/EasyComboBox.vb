@@ -560,6 +560,8 @@ Public Class EasyComboBox
     Private ReadOnly Property ValueColumn() As String
         Get
             If m_ValueField <> "" Then Return m_ValueField
+            ' Without a value field the first column of ColumnInfo holds the value, as the combos' columns are named (value, text, display).
+            If m_Data IsNot Nothing AndAlso m_Cols.Count > 0 AndAlso m_Data.Columns.Contains(m_Cols(0).Name) Then Return m_Cols(0).Name
             If m_Data IsNot Nothing AndAlso m_Data.Columns.Count > 0 Then Return m_Data.Columns(0).ColumnName
             Return ""
         End Get
@@ -568,6 +570,7 @@ Public Class EasyComboBox
     Private ReadOnly Property TextColumn() As String
         Get
             If m_TextField <> "" Then Return m_TextField
+            If m_Data IsNot Nothing AndAlso m_Cols.Count > 1 AndAlso m_Data.Columns.Contains(m_Cols(1).Name) Then Return m_Cols(1).Name
             If m_Data IsNot Nothing AndAlso m_Data.Columns.Count > 1 Then Return m_Data.Columns(1).ColumnName
             Return ValueColumn
         End Get

@@ -278,9 +278,10 @@ Partial Public Class EasyGrid
     End Property
 
     ''' <summary>
-    ''' The column name is resolved through IndexOf and then handled like the integer overload.
+    ''' The column name is resolved through IndexOf and then handled like the integer overload;
+    ''' a row of Nothing is the current row, as in the overload below.
     ''' </summary>
-    Public Property Item(ByVal Row As Integer, ByVal ColName As String, _
+    Public Property Item(ByVal Row As Object, ByVal ColName As String, _
             Optional ByVal Buffer As BufferNameEnum = BufferNameEnum.PrimaryBuffer, _
             Optional ByVal RaiseItemChanged As Boolean = True) As Object
         Get

@@ -52,7 +52,7 @@ Namespace C1.Win.C1FlexGrid
             If m_HighLight = HighLightEnum.WithFocus AndAlso Not ContainsFocus Then Return False
             If row < m_Rows.Fixed OrElse col < m_Cols.Fixed OrElse m_Row < 0 Then Return False
             If m_SelectionMode = SelectionModeEnum.ListBox Then
-                Return m_Rows(row).Selected OrElse row = m_Row
+                Return m_Rows(row).Selected
             End If
             If Not Selection.Contains(row, col) Then Return False
             ' In the default mode the cursor cell itself is not highlighted.
