@@ -340,4 +340,40 @@ Public Class DesignerTests
         Assert.Equal("审核", m_Cnn.GetSingleValue("Select FButtonText from t_ItemCommand Where FItemClassID='" & ID & "' And FForm=0 And FCommandName='cmdAudit' And FCommandText='审核' And FUsed=1"))
     End Sub
 
+    ' D07: 撤消 after a grid's columns were edited (a column added; a column's caption changed in the property window)
+    ' brings back the columns as they were.
+    <Fact>
+    Public Sub UndoAfterEditingGridColumnsKeepsTheGridsColumns()
+        AddBlankTemplate("UndoCol", "撤消单")
+        Dim Fields As String() = Nothing, Caption As String = Nothing
+        Using d As New FormDriver
+            InDesigner(d, Sub(Root)
+                              Dim f = OpenTemplate(Root, "UndoCol")
+                              Command(f, "cmdAddGrid")
+                              Dim Grid = f.Page.Controls.OfType(Of EasyGrid)().Single()
+                              For Each Field In {"FBillID", "FQty"}
+                                  Command(f, "cmdAddGridCol")
+                                  Grid.Cols(Grid.Cols.Count - 1).FieldName = Field
+                              Next
+                              Command(f, "cmdAddGridCol")
+                              Command(f, "cmdUnDo")
+                              Fields = Enumerable.Range(0, Grid.Cols.Count).Select(Function(i) Grid.Cols(i).FieldName).ToArray()
+                              Command(f, "cmdProperty")
+                              Dim Prop = Application.OpenForms.OfType(Of frmBillProperty)().Single()
+                              Dim Col = Grid.Cols(1)
+                              Col.Caption = "数量"
+                              Prop.ReadObjectList(Col)
+                              Dim Row = Enumerable.Range(0, Prop.PropGrid.Rows.Count).First(Function(r) CStr(Prop.PropGrid(r, "PropName")) = "Caption")
+                              Prop.PropGrid.StartEditing(Row, Prop.PropGrid.Cols("PropValue").Index)
+                              Prop.PropGrid.Editor.Text = "重量"
+                              Prop.PropGrid.FinishEditing()
+                              Command(f, "cmdUnDo")
+                              Caption = Grid.Cols(1).Caption
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal({"FBillID", "FQty"}, Fields)
+        Assert.Equal("数量", Caption)
+    End Sub
+
 End Class

@@ -45,7 +45,8 @@ Partial Module ModDesign
                     Case "Cols"
                     Case "HighLight"
                     Case "Parent"
-                        If SetParent Then
+                        ' A grid column's Parent (its grid) is read-only, so it was not recorded.
+                        If SetParent AndAlso ObjInfo.objPropertyInfos.Contains(Prop.Name) Then
                             ' When the parent changes, the object held in Tag is moved to the same
                             ' parent so it stays with its control.
                             Dim o As Object = ObjInfo.objPropertyInfos.Item(Prop.Name)

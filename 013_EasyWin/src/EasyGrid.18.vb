@@ -31,7 +31,8 @@ Partial Public Class EasyGrid
             Dim c As Integer
             Dim lngCols As Integer
 
-            arrCol = Split(ColumnInfo, vbTab)
+            ' A doubled Tab or ";" is part of a value (see ToString), not a separator.
+            arrCol = Split(Replace(ColumnInfo, vbTab & vbTab, ChrW(1)), vbTab)
             ' The list is emptied before parsing, so a conversion that throws part way leaves only
             ' the columns read so far.
             List.Clear() '欄位設定先清空
@@ -41,7 +42,7 @@ Partial Public Class EasyGrid
 
             fontConv = New System.Drawing.FontConverter
             For c = 0 To lngCols - 1
-                arrKey = Split(arrCol(c), ";")
+                arrKey = Split(Replace(arrCol(c), ";;", ChrW(2)), ";")
                 Dim col As New Column
                 ' The column is added before its properties are filled in, so a failed conversion
                 ' below still leaves this half-filled column in the list.
@@ -117,11 +118,53 @@ Partial Public Class EasyGrid
                     .DB_AutoPostBack = IIf(GetKeyValue(arrKey, "DB_AutoPostBack") = "True", True, False)
                     .DB_EditorType = CType(GetKeyValue(arrKey, "DB_EditorType"), Short)
                     .DB_MustInputExpress = UnTranMark(GetKeyValue(arrKey, "DB_MustInputExpress"))
+                    .DB_AllowEditing = IIf(GetKeyValue(arrKey, "DB_AllowEditing") = "True", True, False)
+                    .DB_SourceString = UnTranMark(GetKeyValue(arrKey, "DB_SourceString"))
+                    .DB_ValidationString = UnTranMark(GetKeyValue(arrKey, "DB_ValidationString"))
+                    If GetKeyValue(arrKey, "DB_OpenDropDownStyle") <> "" Then .DB_OpenDropDownStyle = CType(GetKeyValue(arrKey, "DB_OpenDropDownStyle"), Short)
                     '資料庫版欄位設定 End
                 End With
             Next
             fontConv = Nothing
         End Sub
+
+        ''' <summary>
+        ''' The columns as the layout string FromString reads (ColumnInfo); a Tab or ";" inside a
+        ''' value is written doubled.
+        ''' </summary>
+        Public Overrides Function ToString() As String
+            Dim fontConv As New System.Drawing.FontConverter
+            Dim sb As New System.Text.StringBuilder
+            For c As Integer = 0 To List.Count - 1
+                Dim col As Column = List(c)
+                Dim Keys(,) As Object = { _
+                    {"Name", col.Name}, {"FieldName", col.FieldName}, {"Caption", col.Caption}, {"FieldType", CInt(col.FieldType)}, _
+                    {"Update", col.Update}, {"DBKey", col.DBKey}, {"Unique", col.Unique}, {"MustInput", col.MustInput}, _
+                    {"Footer1", col.Footer1}, {"Footer2", col.Footer2}, {"HideZero", col.HideZero}, {"DefaultValue", col.DefaultValue}, _
+                    {"Expression", col.Expression}, {"ValidationExpression", col.ValidationExpression}, {"ValidationMessage", col.ValidationMessage}, _
+                    {"Font", IIf(col.Font Is Nothing, "", fontConv.ConvertToString(col.Font))}, {"BackColor", col.BackColor.ToArgb}, {"ForeColor", col.ForeColor.ToArgb}, _
+                    {"AllowDragging", col.AllowDragging}, {"AllowMerging", col.AllowMerging}, {"AllowResizing", col.AllowResizing}, _
+                    {"AllowSorting", col.AllowSorting}, {"AllowEditing", col.AllowEditing}, {"ComboList", col.ComboList}, {"Visible", col.Visible}, _
+                    {"Visible2", col.Visible2}, {"Width", col.Width}, {"HeaderAlign", CInt(col.HeaderAlign)}, {"TextAlign", CInt(col.TextAlign)}, _
+                    {"Format", col.Format}, {"EditMask", col.EditMask}, {"DB_Print", col.DB_Print}, {"DB_SelActiveByField", col.DB_SelActiveByField}, _
+                    {"DB_SrcTable", col.DB_SrcTable}, {"DB_SrcField", col.DB_SrcField}, {"DB_RelationField", col.DB_RelationField}, _
+                    {"DB_AttachFilter", col.DB_AttachFilter}, {"DB_TempAttachFilter", col.DB_TempAttachFilter}, {"DB_DynFixedAttachFilter", col.DB_DynFixedAttachFilter}, _
+                    {"DB_DynTempAttachFilter", col.DB_DynTempAttachFilter}, {"DB_Filter", col.DB_Filter}, {"DB_FilterIndex", col.DB_FilterIndex}, _
+                    {"DB_FilterAttachFilter", col.DB_FilterAttachFilter}, {"DB_FilterTempAttachFilter", col.DB_FilterTempAttachFilter}, {"DB_Protect", col.DB_Protect}, _
+                    {"DB_Descript", col.DB_Descript}, {"DB_ColumnInfo", col.DB_ColumnInfo}, {"DB_Visible", col.DB_Visible}, {"DB_VisibleExpress", col.DB_VisibleExpress}, _
+                    {"DB_AbleUsers", col.DB_AbleUsers}, {"DB_EditableExpress", col.DB_EditableExpress}, {"DB_IsCopy", col.DB_IsCopy}, _
+                    {"DB_AutoReloadData", col.DB_AutoReloadData}, {"DB_ComboAutoRowsHeight", col.DB_ComboAutoRowsHeight}, {"DB_ComboStyle", col.DB_ComboStyle}, _
+                    {"DB_AutoPostBack", col.DB_AutoPostBack}, {"DB_EditorType", col.DB_EditorType}, {"DB_MustInputExpress", col.DB_MustInputExpress}, _
+                    {"DB_AllowEditing", col.DB_AllowEditing}, {"DB_SourceString", col.DB_SourceString}, {"DB_ValidationString", col.DB_ValidationString}, _
+                    {"DB_OpenDropDownStyle", col.DB_OpenDropDownStyle}}
+                If c > 0 Then sb.Append(vbTab)
+                For k As Integer = 0 To Keys.GetUpperBound(0)
+                    If k > 0 Then sb.Append(";")
+                    sb.Append(Keys(k, 0) & ":" & Replace(Replace(CStr(IIf(Keys(k, 1) Is Nothing, "", Keys(k, 1))), vbTab, vbTab & vbTab), ";", ";;"))
+                Next
+            Next
+            Return sb.ToString
+        End Function
 
         '=========================================================================================
         Public Sub Move(ByVal indexOld As Int32, ByVal indexNew As Int32)

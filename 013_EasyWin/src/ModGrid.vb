@@ -27,6 +27,8 @@ Module ModGrid
     ''' </summary>
     Public Function UnTranMark(ByVal Value As String) As String
         Dim i As Integer
+        ' ColumnCollection.FromString hands the doubled marks over as ChrW(1) (Tab) and ChrW(2) (";").
+        If Value IsNot Nothing Then Value = Replace(Replace(Value, ChrW(1), vbTab & vbTab), ChrW(2), ";;")
         i = InStr(1, Value, vbTab & vbTab)
         Do While i > 0
             Value = Left(Value, i - 1) & vbTab & Mid(Value, i + 2)
