@@ -57,6 +57,9 @@ Public Class DesignerTests
             Assert.Empty(d.Messages)
         End Using
         Assert.True(CInt(m_Cnn.GetSingleValue("Select FIndex from t_m_form Where FTemplateID='Drag2'")) < CInt(m_Cnn.GetSingleValue("Select FIndex from t_m_form Where FTemplateID='Drag1'")))
+        ' The rows stay whole: only FIndex is written.
+        Assert.Equal("甲", m_Cnn.GetSingleValue("Select FTemplateName from t_m_form Where FTemplateID='Drag1'"))
+        Assert.Equal("乙", m_Cnn.GetSingleValue("Select FTemplateName from t_m_form Where FTemplateID='Drag2'"))
     End Sub
 
     ' D03: a group added on the basic-data classes' node is stored as their group and appears in the tree.
@@ -305,6 +308,7 @@ Public Class DesignerTests
             Dim Bill = MiriBex.ShowBill("Ord", True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, 0)
             Assert.Empty(d.Messages)
             Assert.Equal(PageName, MiriBex.DataWindow(Bill)("FNote").Parent.Name)
+            Assert.True(MiriBex.DataWindow(Bill)("FNote").Enabled)
             Bill.Dispose()
         End Using
     End Sub
@@ -338,6 +342,8 @@ Public Class DesignerTests
         End Using
         Dim ID = CStr(m_Cnn.GetSingleValue("Select FItemClassID from t_ItemClass Where FSQLTableName='t_SupplierX'"))
         Assert.Equal("审核", m_Cnn.GetSingleValue("Select FButtonText from t_ItemCommand Where FItemClassID='" & ID & "' And FForm=0 And FCommandName='cmdAudit' And FCommandText='审核' And FUsed=1"))
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FCommandClass from t_ItemCommand Where FItemClassID='" & ID & "' And FCommandName='cmdAudit'")))
+        Assert.Equal("", m_Cnn.GetSingleValue("Select FCommandDefined from t_ItemCommand Where FItemClassID='" & ID & "' And FCommandName='cmdAudit'"))
     End Sub
 
     ' D07: 撤消 after a grid's columns were edited (a column added; a column's caption changed in the property window)
@@ -374,6 +380,167 @@ Public Class DesignerTests
         End Using
         Assert.Equal({"FBillID", "FQty"}, Fields)
         Assert.Equal("数量", Caption)
+    End Sub
+
+    ' D02: 复制代码 on a basic-data class, 描述(E) on a bill template and 测试(T) on the auxiliary data run on the
+    ' picked row of the root browser.
+    <Fact>
+    Public Sub TheRootBrowsersRowActionsRunOnThePickedRow()
+        m_Cnn.Execute("Insert into t_ItemClass(FItemClassID,FName,FParentID,FIndex,FSQLTableName,FType) values('77','仓位',0,1,'t_Place77',2)")
+        AddBlankTemplate("Desc1", "描述单")
+        Dim Described As String = Nothing
+        Using d As New FormDriver
+            OnDialog(d, "frmBillTemplateEdit", Sub(f) Described = Member(Of TextBox)(f, "txtTemplateID").Text)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B0")
+                              SelectRow(Root, "FItemClassID", "77")
+                              ClickButton(Root, "btnCopyCode")
+                              SelectNode(Root, "T0")
+                              SelectRow(Root, "FTemplateID", "Desc1")
+                              ClickButton(Root, "btnEditName")
+                              SelectNode(Root, "A0")
+                              ClickButton(Root, "btnTest")
+                          End Sub)
+            Assert.Contains("已将选定基础资料内码复制到剪贴板！", d.Messages)
+        End Using
+        Assert.Equal("Desc1", Described)
+    End Sub
+
+    ' D15: a row picked by a click on one of its data cells is the row 删除 deletes.
+    <Fact>
+    Public Sub ARowPickedByClickingADataCellIsDeleted()
+        m_Cnn.Execute("Insert into t_SubMesType(FParentID,FTypeID,FIndex,FName,FVisible) values(0,'Keep1',1,'留',1)")
+        m_Cnn.Execute("Insert into t_SubMesType(FParentID,FTypeID,FIndex,FName,FVisible) values(0,'Gone1',2,'删',1)")
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t.StartsWith("确定删除"), DialogResult.Yes, DialogResult.None)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "A0")
+                              Dim Grid = Find(Of EasyGrid)(Root, "Grid")
+                              Dim r = Grid.FlexGrid.GetCellRect(Grid.FlexGrid.Rows.Fixed + Enumerable.Range(0, Grid.Rows.Count).First(Function(i) CStr(Grid.Item(i, "FTypeID")) = "Gone1"), 2)
+                              Dim p As New Drawing.Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)
+                              Drag(Grid.FlexGrid, p, p)
+                              ClickButton(Root, "btnDelete")
+                          End Sub)
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_SubMesType Where FTypeID='Gone1'")))
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_SubMesType Where FTypeID='Keep1'")))
+    End Sub
+
+    ' D06: a group picked from 上级组 in the new-template dialog becomes the template's group.
+    <Fact>
+    Public Sub AGroupPickedInTheNewTemplateDialogIsTheTemplatesGroup()
+        m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Bill',5,'05','采购',0,'005')")
+        Using d As New FormDriver
+            d.On("frmBillTemplateNew", Sub(f, n)
+                                           Find(Of Easy.Win.Input.EasyComboBox)(f, "txtParentCode").Text = "采购"
+                                           FormDriver.SetText(f, "txtTemplateID", "Grp1")
+                                           FormDriver.SetText(f, "txtTemplateName", "采购单")
+                                           FormDriver.Click(f, "btnOk")
+                                       End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "T0")
+                              ClickButton(Root, "btnNew")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(5, CInt(m_Cnn.GetSingleValue("Select FParentID from t_m_form Where FTemplateID='Grp1'")))
+    End Sub
+
+    ' D07/D24: a table of the database is registered as a custom table from the Tools menu (twice: the head and
+    ' the lines table, on the designer's own connection), its fields entered; 生成对象 then builds the bill's field
+    ' and its lines grid from them.
+    <Fact>
+    Public Sub TheObjectBuilderBuildsFromTablesRegisteredInTheToolsMenu()
+        AddBlankTemplate("Reg", "登记单")
+        Dim Tables As New Queue(Of String)({"Bill_Loss_Base", "Bill_Loss_Detail"})
+        Dim Fields As New Queue(Of String)({"FRemark", "FNumber"})
+        Dim Built As String = Nothing, GridFields As String() = Nothing
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t.StartsWith("确定生成"), DialogResult.Yes, DialogResult.None)
+            d.On("frmDBTableGet", Sub(f, n)
+                                      FormDriver.SetText(f, "cmbTable", Tables.Dequeue())
+                                      FormDriver.Click(f, "btnOK")
+                                  End Sub)
+            d.On("frmReportCustomDBInfoEdit", Sub(f, n)
+                                                  FormDriver.Click(f, Choose(n + 1, "btnAdd", "btnSave", "btnClose"))
+                                              End Sub)
+            d.On("frmCustomDBFieldEdit", Sub(f, n)
+                                             Dim Field = Fields.Dequeue()
+                                             FormDriver.SetText(f, "txtName", Field)
+                                             FormDriver.SetText(f, "txtSQLColumnName", Field)
+                                             FormDriver.Click(f, "btnOk")
+                                         End Sub)
+            d.On("frmBillTemplateObjectBuilder", Sub(f, n)
+                                                     Dim Tree = Find(Of TreeView)(f, "TreeView1")
+                                                     If n = 0 Then
+                                                         FormDriver.Click(f, "btnBuildAllObj")
+                                                     ElseIf n = 1 Then
+                                                         Tree.SelectedNode = Tree.Nodes(1).Nodes(0)
+                                                         FormDriver.Click(f, "btnBuildObject")
+                                                     Else
+                                                         FormDriver.Click(f, "btnClose")
+                                                     End If
+                                                 End Sub)
+            InDesigner(d, Sub(Root)
+                              For i = 1 To 2
+                                  For Each c In Member(Of Object)(MainWin, "C1CommandHolder1").Commands
+                                      If CStr(c.Text).StartsWith("自定义表") Then Invoke(c)
+                                  Next
+                              Next
+                              Dim f = OpenTemplate(Root, "Reg")
+                              f.UpdateTableName = "Bill_Loss_Base"
+                              Command(f, "cmdBuilder")
+                              Built = String.Join(",", f.Page.Controls.OfType(Of Easy.Win.Input.EasyTextBox)().Select(Function(c) c.DB_FieldName))
+                              Dim Grid = f.Page.Controls.OfType(Of EasyGrid)().Single()
+                              GridFields = Enumerable.Range(0, Grid.Cols.Count).Select(Function(i) Grid.Cols(i).FieldName).ToArray()
+                          End Sub)
+            Assert.Equal({"保存成功！", "保存成功！", "确定生成所有一级对象？", "对象生成完毕！"}, d.Messages)
+        End Using
+        Assert.Equal("FRemark", Built)
+        Assert.Equal({"FNumber"}, GridFields)
+    End Sub
+
+    ' D08/X08: a command added in the bill designer's 附加命令 window is saved with the template and runs in the
+    ' bill window (class 6 sets the bill's check flag and checker).
+    <Fact>
+    Public Sub ACommandDesignedOnABillRunsInTheBillWindow()
+        AddBlankTemplate("Cmd", "命令单")
+        m_Cnn.Execute("Insert into Bill_Loss_Base(FBillID,FBillNo,FBillType) values(31,'C31','Cmd')")
+        Using d As New FormDriver
+            d.On("frmCommandDefined", Sub(f, n)
+                                          Dim Grid = Find(Of EasyGrid)(f, "Grid")
+                                          Grid.Rows.Insert()
+                                          Grid.Item(0, "FCommandName") = "cmdSign"
+                                          Grid.Item(0, "FCommandText") = "签字"
+                                          Grid.Item(0, "FCommandClass") = 6
+                                          Grid.Item(0, "FCommandDefined") = "0" & vbTab & "FCheck1" & vbTab & "FChecker1"
+                                          Grid.Item(0, "FButtonText") = "签字"
+                                          FormDriver.Click(f, "btnClose")
+                                      End Sub)
+            InDesigner(d, Sub(Root)
+                              Dim f = OpenTemplate(Root, "Cmd")
+                              f.UpdateTableName = "Bill_Loss_Base"
+                              Command(f, "cmdAddTextBox")
+                              With CType(f.Page.Controls(0), Easy.Win.Input.EasyTextBox)
+                                  .DB_FieldName = "FBillID"
+                                  .DB_DBKey = True
+                              End With
+                              Command(f, "cmdCommandMgr")
+                              Command(MainWin, "cmdSave")
+                              Assert.False(f.Edited)
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Dim eu = m_Db.LoginAsAdmin()
+        Dim MiriBex As New Easy.Win.MiriBex.MiriBex With {.ConnectionMain = eu.Connection, .ConnectionAccount = eu.ConnectionAccount, .UserID = eu.LoginUserID, .AppPath = m_Db.AppDir}
+        Using d As New FormDriver
+            Dim Bill = MiriBex.ShowBill("Cmd", True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, 31)
+            MiriBex.DoCommand(Bill, "cmdSign")
+            Bill.Dispose()
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select FCheck1 from Bill_Loss_Base Where FBillID=31")))
+        Assert.Equal("admin", m_Cnn.GetSingleValue("Select FChecker1 from Bill_Loss_Base Where FBillID=31"))
     End Sub
 
 End Class

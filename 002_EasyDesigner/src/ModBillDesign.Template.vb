@@ -30,7 +30,7 @@ Partial Module ModBillDesign
     Private Const MapRadioButton As String = MapBase & ";FValue1=RepeatDirection;FValue2=AllowInitEmpty;FColumnInfo=RadioButtonInfo"
     Private Const MapNumericBox As String = MapBase & ";FEditMask=EditMask;FFormat=Format;FValue1=Increment;FMultiLine=ShowUpDownButtons;FComboAutoRowsHeight=ShowDropDownButton"
     Private Const MapDocument As String = MapBase & ";FEditorType=DB_StoreType;FTempAttachFilter=DB_ServerStorePath;FEditMask=DB_UserFileNameStoreField;" & _
-        "FFilterAttachFilter=Filter;FMultiLine=DB_Encrypt;FComboAutoRowsHeight=DB_EmbeddedEditor;FComboStyle=DB_Compress"
+        "FFilterAttachFilter=Filter;FMultiLine=DB_Encrypt;FComboAutoRowsHeight=DB_EmbeddedEditor;FComboStyle=DB_Compress;FFormat=Format"
     Private Const MapGrid As String = MapPlace & ";FGridID=DB_GridID;FUpdateTableName=UpdateTableName;FSourceString=SourceString;FSourceFilter=DB_SourceFilter;" & _
         "FShowCaption=ShowCaption;FShowFooter=ShowFooter;FShowRowNumber=ShowRowNumber;FRowNumberColWidth=RowNumberWidth;FAutoSizeRows=AutoSizeRowsHeight;" & _
         "FTabIndex=TabIndex;FHideZero=HideZero;FBorderStyle=BorderStyle;FFont=Font;FEditableExpress=DB_EditableExpress;FAllowEmpty=DB_AllowEmpty;" & _
@@ -333,6 +333,8 @@ Partial Module ModBillDesign
             Schemas(LCase(t)) = DB.GetDataTable("Select * from " & t & " Where 1=0")
         Next
         SaveContainer(Form, DB, Schemas, Page, "")
+        ' The commands window, once opened, holds the template's commands (t_m_Command).
+        If Form.frmCmdMgr IsNot Nothing Then ModReportData.SaveGrid(Form.frmCmdMgr.Grid, DB, "FTemplateID=@P0", TemplateID)
     End Sub
 
     Private Sub SaveContainer(ByVal Form As Object, ByVal DB As EasyDBConnection, ByVal Schemas As Hashtable, ByVal Container As Control, ByVal ParentName As String)
@@ -369,6 +371,9 @@ Partial Module ModBillDesign
             Select Case Table
                 Case "t_m_ctl_base"
                     Row("FCtlClass") = GetBaseCtlClass(Obj)
+                    ' The bill window enables the field as FEnabled says; the designer shows no such
+                    ' property, its objects are enabled.
+                    Row("FEnabled") = IIf(Obj.Enabled, 1, 0)
                 Case "t_m_ctl_grid"
                     Dim Grid As Easy.Win.EasyGrid = Obj
                     Row("FAllowUpdate") = IIf(Grid.AllowUpdate, CInt(Grid.Modification) + 1, 0)

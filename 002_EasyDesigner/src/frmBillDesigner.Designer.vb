@@ -34,6 +34,7 @@ Partial Class frmBillDesigner
         Me.cmdProperty = NewCommand("cmdProperty", "属性", System.Windows.Forms.Shortcut.F4)
         Me.cmdBuilder = NewCommand("cmdBuilder", "生成对象", System.Windows.Forms.Shortcut.None)
         Me.cmdViewSQL = NewCommand("cmdViewSQL", "查看SQL", System.Windows.Forms.Shortcut.None)
+        Me.cmdCommandMgr = NewCommand("cmdCommandMgr", "附加命令", System.Windows.Forms.Shortcut.None)
         Me.cmdAlignLeft = NewCommand("cmdAlignLeft", "左对齐", System.Windows.Forms.Shortcut.None)
         Me.cmdAlignRight = NewCommand("cmdAlignRight", "右对齐", System.Windows.Forms.Shortcut.None)
         Me.cmdAlignTop = NewCommand("cmdAlignTop", "顶端对齐", System.Windows.Forms.Shortcut.None)
@@ -84,7 +85,7 @@ Partial Class frmBillDesigner
         Me.tbEdit.ButtonLookHorz = C1.Win.C1Command.ButtonLookFlags.Text
         Me.tbEdit.CommandHolder = Me.C1CommandHolder1
         Me.tbEdit.CommandLinks.AddRange(Links(Me.cmdSave, Me.cmdUnDo, Me.cmdReDo, Me.cmdCut, Me.cmdCopy, Me.cmdPaste, Me.cmdDelObj, Me.cmdSelectAll, _
-            Me.cmdLock, Me.cmdProperty, Me.cmdBuilder, Me.cmdViewSQL, Me.cmdBringToFront, Me.cmdSendToBack))
+            Me.cmdLock, Me.cmdProperty, Me.cmdBuilder, Me.cmdViewSQL, Me.cmdCommandMgr, Me.cmdBringToFront, Me.cmdSendToBack))
         Me.tbEdit.Dock = System.Windows.Forms.DockStyle.Top
         Me.tbEdit.Movable = False
         Me.tbEdit.Name = "tbEdit"
@@ -169,6 +170,7 @@ Partial Class frmBillDesigner
     Public WithEvents cmdProperty As C1.Win.C1Command.C1Command
     Public WithEvents cmdBuilder As C1.Win.C1Command.C1Command
     Public WithEvents cmdViewSQL As C1.Win.C1Command.C1Command
+    Public WithEvents cmdCommandMgr As C1.Win.C1Command.C1Command
     Public WithEvents cmdAlignLeft As C1.Win.C1Command.C1Command
     Public WithEvents cmdAlignRight As C1.Win.C1Command.C1Command
     Public WithEvents cmdAlignTop As C1.Win.C1Command.C1Command

@@ -224,6 +224,18 @@ Public Class frmBillDesigner
         SelectionChanged()
     End Sub
 
+    ''' <summary>
+    ''' The template's commands (frmCommandDefined), read once and saved with the template.
+    ''' </summary>
+    Private Sub cmdCommandMgr_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdCommandMgr.Click
+        If frmCmdMgr Is Nothing Then
+            frmCmdMgr = New frmCommandDefined
+            frmCmdMgr.TemplateID = TemplateID
+            frmCmdMgr.pForm = Me
+        End If
+        frmCmdMgr.ShowDialog(Me)
+    End Sub
+
     Private Sub cmdViewSQL_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdViewSQL.Click
         Dim frm As New frmBillViewSQL
         frm.pForm = Me

@@ -29,7 +29,8 @@ Partial Public Class frmBillTemplateObjectBuilder
         xGrid.ShowRowNumber = True
         xGrid.RowNumberWidth = 32
         xGrid.ShowFooter = True
-        xGrid.AllowEditing = True
+        ' Editable in the bill window (the property window's 可编辑); in the designer the grid stays as placed.
+        xGrid.DB_AllowEditing = True
         xGrid.BorderStyle = C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.FixedSingle
         xGrid.Name = ""
         Call AddObj(DesignForm.ActiveContainer, xGrid, False)
@@ -83,12 +84,12 @@ Partial Public Class frmBillTemplateObjectBuilder
             xColumn.Visible = False
             xColumn.DB_Visible = 0
             xColumn.DBKey = True
-            xColumn.AllowEditing = False
+            xColumn.DB_AllowEditing = False
             ' The same colour value marks every read-only column this sub creates.
             xColumn.BackColor = Color.FromArgb(-31)
             xColumn.DB_Filter = False
         Else
-            xColumn.AllowEditing = True
+            xColumn.DB_AllowEditing = True
         End If
         xColumn.DB_SrcTable = Row("FSrcTable")
         xColumn.DB_SrcField = Row("FSrcField")
@@ -109,7 +110,7 @@ Partial Public Class frmBillTemplateObjectBuilder
                     ' and the hidden base column find this column by that exact string through
                     ' DB_SelActiveByField.
                     xColumn.FieldName = Row("FSQLColumnName") & "_FCode"
-                    xColumn.AllowEditing = True
+                    xColumn.DB_AllowEditing = True
                     xColumn.DB_SrcTable = Row("FSrcTable")
                     xColumn.DB_SrcField = "FCode"
 
@@ -139,7 +140,7 @@ Partial Public Class frmBillTemplateObjectBuilder
                     xColumn = Grid.Cols.Add()
                     xColumn.Caption = Row("FName") & "名称"
                     xColumn.FieldName = Row("FSQLColumnName") & "_FName"
-                    xColumn.AllowEditing = False
+                    xColumn.DB_AllowEditing = False
                     xColumn.BackColor = Color.FromArgb(-31)
                     xColumn.DB_SelActiveByField = Row("FSQLColumnName") & "_FCode" '代码列名称
                     xColumn.DB_RelationField = Row("FSQLColumnName")
@@ -153,7 +154,7 @@ Partial Public Class frmBillTemplateObjectBuilder
                     xColumn1 = Grid.Cols(FieldName)
                     xColumn1.Visible = False
                     xColumn1.DB_Visible = 0
-                    xColumn1.AllowEditing = False
+                    xColumn1.DB_AllowEditing = False
                     xColumn1.BackColor = Color.FromArgb(-31)
                     xColumn1.DB_SelActiveByField = Row("FSQLColumnName") & "_FCode" '代码列名称
                     xColumn1 = Nothing
@@ -163,7 +164,7 @@ Partial Public Class frmBillTemplateObjectBuilder
                     xColumn = Grid.Cols.Add()
                     xColumn.Caption = Row("FName") & "单号"
                     xColumn.FieldName = Row("FSQLColumnName") & "_FBillNo"
-                    xColumn.AllowEditing = True
+                    xColumn.DB_AllowEditing = True
                     xColumn.DB_SrcTable = Row("FSrcTable")
                     xColumn.DB_SrcField = "FBillNo"
                     xColumn.DB_ColumnInfo = "Name:FBillID;Visible:False" & vbTab & "Name:FBillNo;Visible:True" ''显示的列
@@ -179,7 +180,7 @@ Partial Public Class frmBillTemplateObjectBuilder
                     xColumn1 = Grid.Cols(FieldName)
                     xColumn1.Visible = False
                     xColumn1.DB_Visible = 0
-                    xColumn1.AllowEditing = False
+                    xColumn1.DB_AllowEditing = False
                     xColumn1.BackColor = Color.FromArgb(-31)
                     xColumn1.DB_SelActiveByField = Row("FSQLColumnName") & "_FBillNo" '代码列名称
                     xColumn1 = Nothing

@@ -7,8 +7,98 @@ Imports Easy.Win.MainMenu
 Imports Easy.Win.EasyWhere
 
 
+''' <summary>
+''' The commands of a bill template (t_m_Command): the buttons and menu items the bill window adds,
+''' what each runs (FCommandClass, FCommandDefined: its parameters separated by tabs) and their
+''' order (frmCommandSeqMgr). The bill designer keeps it as frmCmdMgr; the rows stay in Grid until
+''' the designer saves the template (ModBillDesign.SaveTemplate).
+''' </summary>
 Partial Public Class frmCommandDefined
     Inherits System.Windows.Forms.Form
+
+    Public WithEvents Grid As Easy.Win.EasyGrid
+    ''' <summary>The template whose commands are edited; save-as switches it.</summary>
+    Public TemplateID As String
+    ''' <summary>The bill designer, marked edited when a row changes.</summary>
+    Public pForm As Object
+    Private Loaded As Boolean
+
+    Public Sub New()
+        Me.Grid = New Easy.Win.EasyGrid
+        Me.Grid.Name = "Grid"
+        ModReportData.SetupGrid(Me.Grid, "t_m_Command", "Select * from t_m_Command Where FTemplateID='@' Order by FIndex")
+        ModReportData.AddCol(Me.Grid, "FTemplateID", "模板代码", , 60, True, False)
+        ModReportData.AddCol(Me.Grid, "FIndex", "顺序", Column.FieldTypeEnum.Numeric, 40, True, False)
+        ModReportData.AddCol(Me.Grid, "FCommandName", "命令名", , 100, True)
+        ModReportData.AddCol(Me.Grid, "FCommandText", "命令文字", , 100)
+        ModReportData.AddCol(Me.Grid, "FCommandClass", "命令类", Column.FieldTypeEnum.Numeric, 50)
+        ModReportData.AddCol(Me.Grid, "FCommandDefined", "命令定义", , 140, , , "|...")
+        ModReportData.AddCol(Me.Grid, "FUsed", "使用", Column.FieldTypeEnum.Boolean, 40).DefaultValue = "1"
+        ModReportData.AddCol(Me.Grid, "FInMenuBar", "菜单栏", Column.FieldTypeEnum.Numeric, 50)
+        ModReportData.AddCol(Me.Grid, "FMenuText", "菜单文字", , 80)
+        ModReportData.AddCol(Me.Grid, "FMenuIndex", "菜单位置", Column.FieldTypeEnum.Numeric, 50)
+        ModReportData.AddCol(Me.Grid, "FMenuDelimiter", "菜单分隔", Column.FieldTypeEnum.Boolean, 50)
+        ModReportData.AddCol(Me.Grid, "FButtonText", "按钮文字", , 80)
+        ModReportData.AddCol(Me.Grid, "FButtonIndex", "按钮位置", Column.FieldTypeEnum.Numeric, 50)
+        ModReportData.AddCol(Me.Grid, "FButtonDelimiter", "按钮分隔", Column.FieldTypeEnum.Boolean, 50)
+        ModReportData.AddCol(Me.Grid, "FToolTipText", "提示", , 80)
+        ModReportData.AddCol(Me.Grid, "FEnabledExpress", "可用条件", , 90)
+        ModReportData.AddCol(Me.Grid, "FDisabledPrompt", "不可用提示", , 90)
+        Me.Controls.Add(ModReportData.GridWithButtons(Me.Grid, _
+            ModReportData.NewButton("btnAdd", "添加", AddressOf btnAdd_Click), _
+            ModReportData.NewButton("btnDelete", "删除", AddressOf btnDelete_Click), _
+            ModReportData.NewButton("btnSeq", "顺序", AddressOf btnSeq_Click), _
+            ModReportData.NewButton("btnClose", "关闭", AddressOf btnClose_Click)))
+        Me.Controls(0).Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ClientSize = New System.Drawing.Size(760, 360)
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.ShowInTaskbar = False
+        Me.Text = "单据命令"
+    End Sub
+
+    Private Sub frmCommandDefined_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.Grid.Cols("FTemplateID").DefaultValue = TemplateID
+        If Loaded Then Exit Sub
+        ' Read once; later openings show the rows as edited so far.
+        Me.Grid.Connection = Cnn
+        Me.Grid.Retrieve(TemplateID)
+        Loaded = True
+    End Sub
+
+    Private Sub Grid_ItemChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.ItemChangedEventArgs) Handles Grid.ItemChanged
+        If pForm IsNot Nothing Then pForm.Edited = True
+    End Sub
+
+    ''' <summary>The command's definition is a text of tab-separated parameters, edited in a text box.</summary>
+    Private Sub Grid_CellButtonClick(ByVal sender As Object, ByVal e As Easy.Win.EasyGrid.RowColEventArgs) Handles Grid.CellButtonClick
+        Dim frm As New frmTextEditor(Me.Grid.Item(e.Row, "FCommandDefined"))
+        If frm.ShowDialog(Me) = DialogResult.OK Then Me.Grid.Item(e.Row, "FCommandDefined") = frm.TextBox1.Text
+        frm.Dispose()
+    End Sub
+
+    Private Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.Grid.Rows.Insert()
+    End Sub
+
+    Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Me.Grid.Rows.Count > 0 Then
+            Me.Grid.Rows.Delete()
+            If pForm IsNot Nothing Then pForm.Edited = True
+        End If
+    End Sub
+
+    Private Sub btnSeq_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.Grid.FinishEditing()
+        Dim frm As New frmCommandSeqMgr
+        frm.pForm = Me
+        frm.ShowDialog(Me)
+        frm.Dispose()
+    End Sub
+
+    Private Sub btnClose_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.Grid.FinishEditing()
+        Me.Close()
+    End Sub
 
     '增加单据参数及脚本定义
     Private Sub btnAddBillPara_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
