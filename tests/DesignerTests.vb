@@ -452,7 +452,10 @@ Public Class DesignerTests
     <Fact>
     Public Sub TheObjectBuilderBuildsFromTablesRegisteredInTheToolsMenu()
         AddBlankTemplate("Reg", "登记单")
-        Dim Tables As New Queue(Of String)({"Bill_Loss_Base", "Bill_Loss_Detail"})
+        ' Two tables the shipped database holds but has not registered.
+        m_Cnn.Execute("Create table Bill_Reg_Base(FBillID int, FRemark nvarchar(50))")
+        m_Cnn.Execute("Create table Bill_Reg_Detail(FBillID int, FNumber decimal(18,2))")
+        Dim Tables As New Queue(Of String)({"Bill_Reg_Base", "Bill_Reg_Detail"})
         Dim Fields As New Queue(Of String)({"FRemark", "FNumber"})
         Dim Built As String = Nothing, GridFields As String() = Nothing
         Using d As New FormDriver
@@ -488,7 +491,7 @@ Public Class DesignerTests
                                   Next
                               Next
                               Dim f = OpenTemplate(Root, "Reg")
-                              f.UpdateTableName = "Bill_Loss_Base"
+                              f.UpdateTableName = "Bill_Reg_Base"
                               Command(f, "cmdBuilder")
                               Built = String.Join(",", f.Page.Controls.OfType(Of Easy.Win.Input.EasyTextBox)().Select(Function(c) c.DB_FieldName))
                               Dim Grid = f.Page.Controls.OfType(Of EasyGrid)().Single()
