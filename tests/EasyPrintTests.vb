@@ -122,6 +122,95 @@ Public Class EasyPrintTests
         Assert.True(LandscapeAgain)
         Assert.Equal(Landscape, Again)
     End Sub
+    ' The text of the PDF the PDF printer (cups-pdf) writes for a job, once a file holding Marker shows up.
+    Private Shared Function PrintedText(ByVal Marker As String, ByVal Since As Date) As String
+        For i As Integer = 1 To 60
+            For Each Folder In {Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF"), "/var/spool/cups-pdf"}
+                If Not Directory.Exists(Folder) Then Continue For
+                For Each f In Directory.GetFiles(Folder, "*.pdf", SearchOption.AllDirectories).Where(Function(x) File.GetLastWriteTime(x) >= Since.AddSeconds(-1))
+                    Dim p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("pdftotext", """" & f & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                    Dim Text = p.StandardOutput.ReadToEnd()
+                    p.WaitForExit()
+                    If Text.Contains(Marker) Then Return Text
+                Next
+            Next
+            Threading.Thread.Sleep(1000)
+        Next
+        Return Nothing
+    End Function
+
+    ' P01: a grid printed on the (PDF) printer comes out with its title and cells as text, not only its lines.
+    <Fact>
+    Public Sub APrintedGridHasItsTextOnThePage()
+        Dim Marker = "Stock" & (Now.Ticks Mod 100000000).ToString()
+        Dim Since = Now
+        Using Host As New Form
+            Dim g = StockGrid(Host)
+            Host.Show()
+            Using d As New FormDriver
+                d.On("FrmAbout", Sub(f, n) f.Close())
+                m_Print.Print("P01D", g, Marker, ShowPrinterSettingsDialog:=False)
+                Assert.Empty(d.Messages)
+            End Using
+        End Using
+        Dim Text = PrintedText(Marker, Since)
+        Assert.NotNull(Text)
+        Assert.Contains("A001", Text)
+    End Sub
+
+    ' P01: a print scheme saved as shared (in the server's database) is chosen with 选定 in the next preview, whose
+    ' page then takes its settings; page setup works on a grid whose filter row was shown and hidden.
+    <Fact>
+    Public Sub ASharedPrintSchemeIsSavedAndChosenInTheNextPreview()
+        Dim Landscape As Boolean
+        Using Host As New Form
+            Dim g = StockGrid(Host)
+            Host.Show()
+            g.ShowFilterRow = True
+            g.ShowFilterRow = False
+            Using d As New FormDriver
+                d.On("FrmAbout", Sub(f, n) f.Close())
+                d.On("frmPageSetting", Sub(f, n)
+                                           Ui.Find(Of RadioButton)(f, "RadioButton2").Checked = True
+                                           FormDriver.Click(f, "btnOk")
+                                       End Sub)
+                d.On("frmSaveAsProj", Sub(f, n)
+                                          FormDriver.SetText(f, "txtProjName", "共享横向")
+                                          Ui.Find(Of RadioButton)(f, "RadioButton2").Checked = True
+                                          FormDriver.Click(f, "btnOK")
+                                      End Sub)
+                d.On("frmProjMgr", Sub(f, n) If n = 0 Then Ui.ClickCommand(f, "cmdSaveAsProj") Else FormDriver.Click(f, "btnCancel"))
+                d.On("frmPreview", Sub(f, n)
+                                       Select Case n
+                                           Case 0 : Ui.ClickPreviewButton(f, "c1pBtnPageSetup1")
+                                           Case 1 : Ui.ClickPreviewButton(f, "c1pBtnProjMgr")
+                                           Case Else : Ui.ClickPreviewButton(f, "c1pBtnClose")
+                                       End Select
+                                   End Sub)
+                m_Print.Preview("P01C", g, "物料清单")
+                d.On("frmProjMgr", Sub(f, n)
+                                       Dim Tree = Ui.Find(Of TreeView)(f, "TreeView1")
+                                       Tree.Nodes(1).Expand()
+                                       Tree.SelectedNode = Tree.Nodes(1).Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "共享横向")
+                                       FormDriver.Click(f, "btnOk")
+                                   End Sub)
+                d.On("frmPreview", Sub(f, n)
+                                       If n = 0 Then
+                                           Assert.False(m_Print.PrintDocument.PageSettings.Landscape)
+                                           Ui.ClickPreviewButton(f, "c1pBtnProjMgr")
+                                       Else
+                                           Landscape = m_Print.PrintDocument.PageSettings.Landscape
+                                           Ui.ClickPreviewButton(f, "c1pBtnClose")
+                                       End If
+                                   End Sub)
+                m_Print.Preview("P01C", g, "物料清单")
+                Assert.Empty(d.Messages)
+            End Using
+        End Using
+        Assert.True(Landscape)
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_print_proj Where FPrintID='P01C' And FProjName=N'共享横向'")))
+    End Sub
+
     <Fact>
     Public Sub AChosenPrintFormatIsRememberedAsDefaultAndRendersTheRecordsPaddedToItsRows()
         Dim Xml = "<Reports><Report><Name>入库单</Name><Section><Name>Header</Name><Field><Name>T</Name><Text>入库单</Text><Left>0</Left><Top>0</Top><Width>2880</Width><Height>400</Height></Field></Section>" &

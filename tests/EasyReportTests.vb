@@ -347,4 +347,35 @@ Public Class EasyReportTests
         Assert.Equal("M01", Header)
     End Sub
 
+    ' Q03: 刷新 reads the value typed into the quick filter bar (the rows of storage 2, then none of storage 3, with
+    ' the chart of a new report's row shown).
+    <Fact>
+    Public Sub RefreshTakesTheQuickFilterValue()
+        ReportDefinitions.AddStockReport(m_Cnn, "R06")
+        ReportDefinitions.AddParameter(m_Cnn, "R06", 0, 1, "s.FStorageID", "仓库", 2, "等于", "1")
+        m_Cnn.Execute("Update t_r_main Set FChartLoad=2 Where FReportID='R06'")
+        Dim Storage1, Storage2, Storage3 As String()
+        Using d As New FormDriver
+            Assert.Empty(Run("R06", d, Sub(f, n)
+                                           Dim Value = Ui.Find(Of Control)(f, "FastFilter1").Controls.OfType(Of Easy.Win.Input.EasyTextBox)().Single()
+                                           Select Case n
+                                               Case 0
+                                                   Storage1 = Codes(f)
+                                                   Value.Value = "2"
+                                                   Ui.ClickCommand(f, "cmdRefresh")
+                                               Case 1
+                                                   Storage2 = Codes(f)
+                                                   Value.Value = "3"
+                                                   Ui.ClickCommand(f, "cmdRefresh")
+                                               Case Else
+                                                   Storage3 = Codes(f)
+                                                   f.Close()
+                                           End Select
+                                       End Sub))
+        End Using
+        Assert.Equal(New String() {"M01", "M02", "M03"}, Storage1)
+        Assert.Equal(New String() {"M01"}, Storage2)
+        Assert.Empty(Storage3)
+    End Sub
+
 End Class

@@ -1289,6 +1289,131 @@ CREATE TABLE t_pnt_form (
     FXmlReportName nvarchar(255)
 )
 GO
+CREATE TABLE t_print_grid (
+    FPrintID nvarchar(255) NOT NULL,
+    FProjName nvarchar(255) NOT NULL,
+    FGridID nvarchar(255) NOT NULL,
+    FSpecifyHeaderFont bit,
+    FHeaderFont nvarchar(255) NOT NULL,
+    FHeaderRowHeight int,
+    FSpecifyBodyFont bit,
+    FBodyFont nvarchar(255),
+    FBodyRowHeight int,
+    FSpecifyBodyLines bit,
+    FBodyLines int,
+    FBodyWrap bit,
+    FPageSummary bit,
+    FFullWidth bit,
+    FSeperateHeight int,
+    FSeperateLine bit,
+    FRepeatHeaderDoc bit,
+    FRepeatFooterDoc bit,
+    FField1 nvarchar(250),
+    FField2 nvarchar(250),
+    FField3 nvarchar(250),
+    FField4 nvarchar(250),
+    FField5 nvarchar(250),
+    CONSTRAINT PK_t_print_grid PRIMARY KEY (FPrintID,FProjName,FGridID)
+)
+GO
+CREATE TABLE t_print_gridcolInfo (
+    FPrintID nvarchar(255) NOT NULL,
+    FProjName nvarchar(255) NOT NULL,
+    FGridID nvarchar(255) NOT NULL,
+    FColIndex int NOT NULL,
+    FColWidth int,
+    FColVisible bit,
+    FColFormat nvarchar(255),
+    FColFont nvarchar(255),
+    FColAlign int,
+    FColFixedAlign int,
+    FColBackColor nvarchar(100),
+    FColForeColor nvarchar(100),
+    FColTag nvarchar(255),
+    FField1 nvarchar(250),
+    FField2 nvarchar(250),
+    FField3 nvarchar(250),
+    FField4 nvarchar(250),
+    FField5 nvarchar(250),
+    CONSTRAINT PK_t_print_gridcolInfo PRIMARY KEY (FPrintID,FProjName,FGridID,FColIndex)
+)
+GO
+CREATE TABLE t_print_item (
+    FPrintID nvarchar(255) NOT NULL,
+    FProjName nvarchar(255) NOT NULL,
+    FItemKey nvarchar(255) NOT NULL,
+    FItemDesc nvarchar(100),
+    FPropType int,
+    FText nvarchar(max),
+    FFont nvarchar(100),
+    FColor nvarchar(100),
+    FAlign int,
+    FFixed bit,
+    FVisible bit,
+    FField1 nvarchar(250),
+    FField2 nvarchar(250),
+    FField3 nvarchar(250),
+    FField4 nvarchar(250),
+    FField5 nvarchar(250),
+    CONSTRAINT PK_t_print_item PRIMARY KEY (FPrintID,FProjName,FItemKey)
+)
+GO
+CREATE TABLE t_print_option (
+    FPrintID nvarchar(255) NOT NULL,
+    FProjName nvarchar(255) NOT NULL,
+    FCoverPrint bit,
+    FOrderColPrint bit,
+    FColorPrint bit,
+    FExportDateShow bit,
+    FExportDateFormat nvarchar(255),
+    FPageNumberShow bit,
+    FPageNumberFormat nvarchar(250),
+    FExporterShow bit,
+    FisListPrint bit,
+    FHeaderSpace int,
+    FBodySpace int,
+    FRedirect bit,
+    FField1 nvarchar(250),
+    FField2 nvarchar(250),
+    FField3 nvarchar(250),
+    FField4 nvarchar(250),
+    FField5 nvarchar(250),
+    CONSTRAINT PK_t_print_option PRIMARY KEY (FPrintID,FProjName)
+)
+GO
+CREATE TABLE t_print_printerlist (
+    FPrintID nvarchar(255) NOT NULL,
+    FProjName nvarchar(255) NOT NULL,
+    FIndex int,
+    FPrinterName nvarchar(200),
+    FField1 nvarchar(250),
+    FField2 nvarchar(250),
+    FField3 nvarchar(250),
+    FField4 nvarchar(250),
+    FField5 nvarchar(250)
+)
+GO
+CREATE TABLE t_print_proj (
+    FPrintID nvarchar(255) NOT NULL,
+    FProjName nvarchar(255) NOT NULL,
+    FIndex int,
+    FPrinterName nvarchar(255),
+    FPaperName nvarchar(255),
+    FPaperWidth int,
+    FPaperHeight int,
+    FMarginLeft int,
+    FMarginTop int,
+    FMarginRight int,
+    FMarginBottom int,
+    FLandscape bit,
+    FField1 nvarchar(250),
+    FField2 nvarchar(250),
+    FField3 nvarchar(250),
+    FField4 nvarchar(250),
+    FField5 nvarchar(250),
+    CONSTRAINT PK_t_print_proj PRIMARY KEY (FPrintID,FProjName)
+)
+GO
 CREATE TABLE t_private_para (
     FKey nvarchar(255),
     FUserID int,
@@ -1350,6 +1475,7 @@ CREATE TABLE t_r_command (
     FButtonIndex int,
     FButtonText nvarchar(255),
     FCommandClass int,
+    FCommandDefined nvarchar(max),
     FCommandName nvarchar(255),
     FCommandText nvarchar(255),
     FContextMenuDelimiter bit,
@@ -1369,14 +1495,14 @@ CREATE TABLE t_r_command (
 )
 GO
 CREATE TABLE t_r_main (
-    FChartColsCaption nvarchar(255),
-    FChartColsName nvarchar(255),
-    FChartDataBindType int,
-    FChartTitle nvarchar(255),
-    FChartTypeDefault nvarchar(255),
-    FChartView3D nvarchar(255),
-    FChartXText nvarchar(max),
-    FChartYText nvarchar(max),
+    FChartColsCaption nvarchar(255) DEFAULT '',
+    FChartColsName nvarchar(255) DEFAULT '',
+    FChartDataBindType int DEFAULT 1,
+    FChartTitle nvarchar(255) DEFAULT '',
+    FChartTypeDefault nvarchar(255) DEFAULT '0',
+    FChartView3D nvarchar(255) DEFAULT '0',
+    FChartXText nvarchar(max) DEFAULT '',
+    FChartYText nvarchar(max) DEFAULT '',
     FComment nvarchar(max),
     FFilterBasicDisplayFields nvarchar(max),
     FFilterBasicTableName nvarchar(max),
@@ -1436,28 +1562,30 @@ CREATE TABLE t_r_sql_para (
 )
 GO
 CREATE TABLE t_r_sql_para_field (
-    FCaption nvarchar(255),
-    FColumnInfo nvarchar(max),
-    FComment nvarchar(max),
+    FCaption nvarchar(255) DEFAULT '',
+    FColumnInfo nvarchar(max) DEFAULT '',
+    FComment nvarchar(max) DEFAULT '',
     FDataType int,
-    FDefaultValue nvarchar(255),
-    FDisplayField nvarchar(255),
-    FDynFixedAttachFilter nvarchar(max),
-    FDynTempAttachFilter nvarchar(max),
-    FEditMask nvarchar(255),
-    FFilterField nvarchar(max),
+    FDefaultValue nvarchar(255) DEFAULT '',
+    FDisplayField nvarchar(255) DEFAULT '',
+    FDynFixedAttachFilter nvarchar(max) DEFAULT '',
+    FDynTempAttachFilter nvarchar(max) DEFAULT '',
+    FEditMask nvarchar(255) DEFAULT '',
+    FFilterField nvarchar(max) DEFAULT '',
     FIndex int,
     FMustInput bit,
-    FOperator nvarchar(50),
-    FOperatorFixed nvarchar(255),
-    FParaName nvarchar(255),
+    FOperator nvarchar(50) DEFAULT '',
+    FOperatorFixed bit DEFAULT 0,
+    FParaName nvarchar(255) DEFAULT '',
     FQueryID nvarchar(50),
     FQueryType int,
-    FSourceString nvarchar(max),
-    FSrcField nvarchar(255),
-    FSrcTable nvarchar(255),
-    FStyle int,
-    FVisible bit
+    FSourceString nvarchar(max) DEFAULT '',
+    FSrcField nvarchar(255) DEFAULT '',
+    FSrcTable nvarchar(255) DEFAULT '',
+    FStyle nvarchar(max) DEFAULT '',
+    FVisible bit,
+    FFastFilter bit DEFAULT 0,
+    FFastStyle nvarchar(max) DEFAULT ''
 )
 GO
 CREATE TABLE t_r_sql_query (
@@ -1471,49 +1599,49 @@ CREATE TABLE t_r_sql_query (
 )
 GO
 CREATE TABLE t_r_sql_query_field (
-    FCaption nvarchar(255),
-    FColumnInfo nvarchar(max),
+    FCaption nvarchar(255) DEFAULT '',
+    FColumnInfo nvarchar(max) DEFAULT '',
     FDataType int,
-    FDisplayField nvarchar(255),
-    FEditMask nvarchar(255),
-    FFieldAlias nvarchar(255),
-    FFieldName nvarchar(255),
+    FDisplayField nvarchar(255) DEFAULT '',
+    FEditMask nvarchar(255) DEFAULT '',
+    FFieldAlias nvarchar(255) DEFAULT '',
+    FFieldName nvarchar(255) DEFAULT '',
     FFilter bit,
-    FFilterField nvarchar(max),
-    FGroup nvarchar(50),
+    FFilterField nvarchar(max) DEFAULT '',
+    FGroup nvarchar(50) DEFAULT '',
     FIndex int,
     FOutPut bit,
     FProtect bit,
     FQueryID nvarchar(50),
     FQueryType int,
-    FSort nvarchar(10),
-    FSourceString nvarchar(max),
+    FSort nvarchar(10) DEFAULT '',
+    FSourceString nvarchar(max) DEFAULT '',
     FSrcEditorType int,
-    FSrcField nvarchar(255),
-    FSrcTable nvarchar(255),
-    FTableAlias nvarchar(255),
-    FViewableUsers nvarchar(1000),
+    FSrcField nvarchar(255) DEFAULT '',
+    FSrcTable nvarchar(255) DEFAULT '',
+    FTableAlias nvarchar(255) DEFAULT '',
+    FViewableUsers nvarchar(1000) DEFAULT '',
     FVisible bit,
-    FVisibleExpress nvarchar(max),
-    FWhereRule nvarchar(max)
+    FVisibleExpress nvarchar(max) DEFAULT '',
+    FWhereRule nvarchar(max) DEFAULT ''
 )
 GO
 CREATE TABLE t_r_sql_query_relation (
-    FFieldName1 nvarchar(255),
-    FFieldName2 nvarchar(255),
+    FFieldName1 nvarchar(255) DEFAULT '',
+    FFieldName2 nvarchar(255) DEFAULT '',
     FIndex int,
     FQueryID nvarchar(50),
     FQueryType int,
-    FRelation nvarchar(255),
-    FTableAlias1 nvarchar(255),
-    FTableAlias2 nvarchar(255)
+    FRelation nvarchar(255) DEFAULT '',
+    FTableAlias1 nvarchar(255) DEFAULT '',
+    FTableAlias2 nvarchar(255) DEFAULT ''
 )
 GO
 CREATE TABLE t_r_sql_query_table (
     FIndex int,
     FQueryID nvarchar(50),
     FQueryType int,
-    FTableAlias nvarchar(255),
+    FTableAlias nvarchar(255) DEFAULT '',
     FTableName nvarchar(255)
 )
 GO

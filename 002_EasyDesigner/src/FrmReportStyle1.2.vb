@@ -122,7 +122,6 @@ Partial Public Class FrmReportStyle1
         Me.GridRelation.Retrieve(Me.ReportID)
         Me.GridField.Retrieve(Me.ReportID)
         Me.GridParas.Retrieve(Me.ReportID)
-        Me.cmbTable.Fill(GetSysTables(Me.SystemID))
         Me.GridTable.Cols("FTableName").Editor = cmbTable
         Me.GridRelation.Cols("FFieldName1").Editor = cmbRelField
         Me.GridRelation.Cols("FFieldName2").Editor = cmbRelField
@@ -131,6 +130,8 @@ Partial Public Class FrmReportStyle1
         Me.GridField.Cols("FFieldName").Editor = Me.cmbField
         Me.cmbField.Connection = ModMain.Cnn
         Me.cmbTable.Connection = ModMain.Cnn
+        ' Filled after its connection is set: setting the connection drops the rows read before.
+        Me.cmbTable.Fill(GetSysTables(Me.SystemID))
         Me.cmbRelField.Connection = ModMain.Cnn
         ' Keep trailing spaces in the field combo's text instead of trimming them.
         CType(Me.cmbField.TextBox, C1.Win.C1Input.C1TextBox).TrimEnd = False

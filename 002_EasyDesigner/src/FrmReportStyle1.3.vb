@@ -101,7 +101,7 @@ Partial Public Class FrmReportStyle1
     ''' <summary>
     ''' When the second tab opens with auto-build on and the definition edited, the grids are saved
     ''' inside a transaction so GetQuerySQL reads the edited definition. The rollback afterwards
-    ''' keeps any of it from being stored.
+    ''' keeps any of it from being stored; the grids keep their rows' states (Update(False)) for the save.
     ''' </summary>
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim SQL As String
@@ -114,9 +114,9 @@ Partial Public Class FrmReportStyle1
                 GridTable.Connection = Cnn
                 GridRelation.Connection = Cnn
                 GridField.Connection = Cnn
-                GridTable.Update()
-                GridRelation.Update()
-                GridField.Update()
+                GridTable.Update(False)
+                GridRelation.Update(False)
+                GridField.Update(False)
             Catch ex As Exception
                 Cnn.RollbackTrans()
                 MsgBox("保存查询定义失败，错误信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")

@@ -90,12 +90,14 @@ Module ModReportData
         AddCol(Grid, "FParaName", "参数名", , 110)
         AddCol(Grid, "FCaption", "标题", , 100)
         AddCol(Grid, "FDataType", "数据类型", Column.FieldTypeEnum.Numeric, 60, , , "1|2|3|4|5").DefaultValue = "1"
-        AddCol(Grid, "FOperator", "运算符", , 60, , , "|=|>|<|>=|<=|<>|like|in|between")
-        AddCol(Grid, "FOperatorFixed", "固定运算符", , 70)
+        AddCol(Grid, "FOperator", "运算符", , 60, , , "|等于|大于|大于等于|小于|小于等于|不等于|相似|不相似|包括|不包括")
+        AddCol(Grid, "FOperatorFixed", "固定运算符", Column.FieldTypeEnum.Boolean, 70)
         AddCol(Grid, "FDefaultValue", "缺省值", , 90)
         AddCol(Grid, "FMustInput", "必输", Column.FieldTypeEnum.Boolean, 40)
         AddCol(Grid, "FVisible", "显示", Column.FieldTypeEnum.Boolean, 40).DefaultValue = "1"
-        AddCol(Grid, "FStyle", "风格", Column.FieldTypeEnum.Numeric, 40)
+        AddCol(Grid, "FStyle", "风格", , 40)
+        AddCol(Grid, "FFastFilter", "快速过滤", Column.FieldTypeEnum.Boolean, 60)
+        AddCol(Grid, "FFastStyle", "快速过滤样式", , 90)
         AddCol(Grid, "FEditMask", "格式", , 70)
         AddCol(Grid, "FSrcTable", "来源表", , 90)
         AddCol(Grid, "FSrcField", "来源字段", , 70)

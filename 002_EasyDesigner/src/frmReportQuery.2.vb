@@ -133,9 +133,9 @@ Partial Public Class frmReportQuery
             Me.GridRelation.Connection = Cnn
             Me.GridField.Connection = Cnn
 
-            Me.GridTable.Update()
-            Me.GridRelation.Update()
-            Me.GridField.Update()
+            Me.GridTable.Update(False)
+            Me.GridRelation.Update(False)
+            Me.GridField.Update(False)
 
 
         Catch ex As Exception
@@ -152,7 +152,8 @@ Partial Public Class frmReportQuery
         oQuery = Nothing
 
         ' The grid updates above only exist to let the SQL be generated from the saved definition.
-        ' Rolling back here means testing never persists the definition.
+        ' Rolling back here means testing never persists the definition; the grids keep their rows'
+        ' states (Update(False)), so the next check and the save write them again.
         Cnn.RollbackTrans()
 
         If strSQL <> "" Then
@@ -203,9 +204,9 @@ Partial Public Class frmReportQuery
                 Me.GridRelation.Connection = Cnn
                 Me.GridField.Connection = Cnn
 
-                Me.GridTable.Update()
-                Me.GridRelation.Update()
-                Me.GridField.Update()
+                Me.GridTable.Update(False)
+                Me.GridRelation.Update(False)
+                Me.GridField.Update(False)
 
             Catch ex As Exception
                 Cnn.RollbackTrans()

@@ -86,7 +86,7 @@ Partial Friend Class frmPageSetting
         Next
         Dim udale As New Unit()
         If Grd.ShowCaption Then
-            For RowIndex = 0 To Grd.FlexGrid.Rows.Fixed - 1
+            For RowIndex = 0 To grdSimulation.FlexGrid.Rows.Fixed - 1
                 If GridInfo.SpecifyHeaderFont Then
                     ' Val reads the leading number and gives 0 for non-numeric text. The
                     ' millimetre value is converted to twips for HeightDisplay.
@@ -98,19 +98,20 @@ Partial Friend Class frmPageSetting
         End If
         If grdSimulation.Cols.Count > 0 Then
             ' Always five sample rows. iRow shifts past the source's fixed rows so heights come
-            ' from the matching source body row.
+            ' from the matching source body row; the sample's own rows sit past its fixed rows, as the
+            ' source may also hold its filter row (shown or hidden) among its fixed rows.
             For RowIndex = 0 To 4
                 grdSimulation.Rows.Add()
                 iRow = RowIndex + Grd.FlexGrid.Rows.Fixed
                 If GridInfo.SpecifyBodyFont Then
-                    grdSimulation.FlexGrid.Rows(iRow).HeightDisplay = udale.ConvertUnit(Val(txtGrdBodyRowHeight.Text), UnitTypeEnum.Mm, UnitTypeEnum.Twip)
+                    grdSimulation.FlexGrid.Rows(RowIndex + grdSimulation.FlexGrid.Rows.Fixed).HeightDisplay = udale.ConvertUnit(Val(txtGrdBodyRowHeight.Text), UnitTypeEnum.Mm, UnitTypeEnum.Twip)
                 ElseIf Grd.Rows.Count > 0 And RowIndex < Grd.Rows.Count Then
-                    grdSimulation.FlexGrid.Rows(iRow).HeightDisplay = Grd.FlexGrid.Rows(iRow).HeightDisplay + 1
-                    RowHeight = grdSimulation.FlexGrid.Rows(iRow).HeightDisplay
+                    grdSimulation.FlexGrid.Rows(RowIndex + grdSimulation.FlexGrid.Rows.Fixed).HeightDisplay = Grd.FlexGrid.Rows(iRow).HeightDisplay + 1
+                    RowHeight = grdSimulation.FlexGrid.Rows(RowIndex + grdSimulation.FlexGrid.Rows.Fixed).HeightDisplay
                 Else
                     ' Rows past the end of the source reuse the last copied height. If the source
                     ' has no rows, RowHeight keeps its initial 0.
-                    grdSimulation.FlexGrid.Rows(iRow).HeightDisplay = RowHeight
+                    grdSimulation.FlexGrid.Rows(RowIndex + grdSimulation.FlexGrid.Rows.Fixed).HeightDisplay = RowHeight
                 End If
                 If RowIndex <= Grd.Rows.Count - 1 Then
                     For x = 0 To grdSimulation.Cols.Count - 1

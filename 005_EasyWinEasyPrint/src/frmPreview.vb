@@ -162,11 +162,14 @@ Friend Class frmPreview
             If C1PrintPreview1.Busy Then Exit Sub
             Dim frm As New frmProjMgr
             frm.C1Prev = C1PrintPreview1
+            ' The chosen scheme is taken while the dialog closes: once closed, its tree has no selection.
+            Dim Chosen As TreeNode = Nothing
+            AddHandler frm.FormClosing, Sub(s, a) Chosen = frm.TreeView1.SelectedNode
             If frm.ShowDialog = DialogResult.OK Then
-                Dim strProjName As String = frm.TreeView1.SelectedNode.Text
+                Dim strProjName As String = Chosen.Text
                 ' Children of the first root are read from the local config connection, and
                 ' children of the second from CnnMain. Any other node loads nothing.
-                If frm.TreeView1.SelectedNode.Parent Is frm.TreeView1.Nodes(0) Then
+                If Chosen.Parent Is frm.TreeView1.Nodes(0) Then
                     Dim cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
                     ' If the local config connection cannot be opened, nothing is read and the
                     ' document is not regenerated.
@@ -182,7 +185,7 @@ Friend Class frmPreview
                         ModPrint.GenerateDocument(ModPrint.PrintObject, 0, 0, 0, 0)
                     End If
 
-                ElseIf frm.TreeView1.SelectedNode.Parent Is frm.TreeView1.Nodes(1) Then
+                ElseIf Chosen.Parent Is frm.TreeView1.Nodes(1) Then
                     ModPrint.ReadProjSetting(ModPrint.doc, ModMain.CnnMain, strProjName, "", "")
                     ModPrint.ReadPrintOption(ModMain.CnnMain, strProjName)
                     ModPrint.ReadItemInfo(ModMain.CnnMain, strProjName)

@@ -139,6 +139,8 @@ Partial Friend Module ModRefreshData
             Chart.ChartLabels.LabelsCollection.Clear()
             Select Case r.Item("FChartDataBindType")
                 Case 1 '以行为单位
+                    ' A refresh that finds no rows leaves no current row to chart.
+                    If Footer = -1 AndAlso Grid.Row < 0 Then Exit Sub
                     If r.Item("FChartTitle") <> "" Then
                         mTempScreen = EasyWhere.ExplainParameterInDescString(r.Item("FChartTitle"), Form.Parameters, True) '标题可以含有参数，将参数提出
                         ' Each "[Name]" in the title is replaced by the current row's value of

@@ -228,6 +228,8 @@ Partial Public Class ReportForm
                 Dim C1Command As New C1Command
                 C1Command.Text = dtrelrow("FRelReportName")
                 C1Command.Category = "RelReport:" & dtrelrow("FRelReportID") & vbTab & dtrelrow("FActiveCondition")
+                ' Rows come by FIndex descending: the first related report marked for it wins.
+                If EasyFC.IsNull(dtrelrow("FDblClickActive"), False) Then DblClickRelReport = C1Command
                 If Not IsDBNull(dtrelrow("FCommandIcon")) Then
                     Dim bytes As Byte()
                     bytes = dtrelrow("FCommandIcon")

@@ -24,6 +24,18 @@ Partial Public Class ReportForm
 
     Private Sub cmdRefresh_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdRefresh.Click
         If UnDoDefault("cmdRefresh") Then Exit Sub
+        ' The quick filter bar's values are read first, as the basic-data list reads them; the fixed
+        ' initial filter stays, as in CmdSearch.
+        If FastFilter1.Visible Then
+            If Not FastFilter1.GetValues() Then Exit Sub
+            AttachFilterSQL = EasyWhere.WhereString
+            AttachFilterSQLHaving = EasyWhere.HavingString
+            AttachFilterDescribe = EasyWhere.WhereDepiction
+            If FilterSQLInitFixed <> "" Then
+                AttachFilterSQL = AttachFilterSQL & IIf(AttachFilterSQL <> "", " And ", "") & FilterSQLInitFixed
+                AttachFilterDescribe = AttachFilterDescribe & IIf(AttachFilterDescribe <> "" And FilterDescInitFixed <> "", " 并且 ", "") & FilterDescInitFixed
+            End If
+        End If
         RefreshData()
     End Sub
 
@@ -242,8 +254,15 @@ Partial Public Class ReportForm
         Args._ReportGrid = Grid
         IEventHandler._GridDoubleClick(Me, Args)
         If Args.UnDoDefault Then Exit Sub
+        If DblClickRelReport IsNot Nothing Then
+            OpenRelReport(DblClickRelReport)
+            Exit Sub
+        End If
         cmdOpenData_Click(cmdOpenData, Nothing)
     End Sub
+
+    ''' <summary>The related report a double-click on a row opens (t_r_relreports.FDblClickActive).</summary>
+    Private DblClickRelReport As C1Command
 
     ''' <summary>
     ''' 查看单据: the bill (FBillType, FBillID) or basic item (FItemClassID, FID) of the current row,
@@ -252,11 +271,11 @@ Partial Public Class ReportForm
     Private Sub cmdOpenData_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdOpenData.Click
         If Grid.Row < 0 Then Exit Sub
         If UnDoDefault("cmdOpenData") Then Exit Sub
-        If Grid.Cols.IndexOf("FBillType") >= 0 AndAlso Grid.Item(Nothing, "FBillType") & "" <> "" AndAlso _
-            Grid.Cols.IndexOf("FBillID") >= 0 AndAlso Val(Grid.Item(Nothing, "FBillID") & "") > 0 Then
+        If Grid.Cols.IndexOf("FBillType", False) >= 0 AndAlso Grid.Item(Nothing, "FBillType") & "" <> "" AndAlso _
+            Grid.Cols.IndexOf("FBillID", False) >= 0 AndAlso Val(Grid.Item(Nothing, "FBillID") & "") > 0 Then
             MiriBex.ShowBill(Grid.Item(Nothing, "FBillType"), Easy.Win.MiriBex.FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, CInt(Val(Grid.Item(Nothing, "FBillID"))))
-        ElseIf Grid.Cols.IndexOf("FItemClassID") >= 0 AndAlso Grid.Item(Nothing, "FItemClassID") & "" <> "" AndAlso _
-            Grid.Cols.IndexOf("FID") >= 0 AndAlso Val(Grid.Item(Nothing, "FID") & "") > 0 Then
+        ElseIf Grid.Cols.IndexOf("FItemClassID", False) >= 0 AndAlso Grid.Item(Nothing, "FItemClassID") & "" <> "" AndAlso _
+            Grid.Cols.IndexOf("FID", False) >= 0 AndAlso Val(Grid.Item(Nothing, "FID") & "") > 0 Then
             EasyBase.BasicItemEdit(Grid.Item(Nothing, "FItemClassID"), CInt(Val(Grid.Item(Nothing, "FID"))), , False)
         End If
     End Sub

@@ -343,6 +343,12 @@ Namespace C1.Win.C1FlexGrid
             Return MyBase.IsInputKey(keyData)
         End Function
 
+        ' Typed characters start editing the cell (OnKeyPress); without this, Mono hands them to the form's menu
+        ' mnemonics first.
+        Protected Overrides Function IsInputChar(ByVal charCode As Char) As Boolean
+            Return Not Char.IsControl(charCode) OrElse MyBase.IsInputChar(charCode)
+        End Function
+
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
             MyBase.OnKeyDown(e)
             If e.Handled Then Return

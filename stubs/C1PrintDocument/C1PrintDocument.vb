@@ -439,10 +439,7 @@ Namespace C1.C1PrintDocument
             g.TranslateTransform(originX + m.Left, originY + m.Top)
             Dim ctx As New PageContext With {.PageNo = index + 1, .PageCount = m_Pages.Count}
             For Each it As DrawItem In Bands().Concat(m_Pages(index))
-                Try
-                    it.Draw(g, ctx)
-                Catch ex As Exception
-                End Try
+                it.Draw(g, ctx)
             Next
             g.Restore(state)
         End Sub
@@ -565,7 +562,12 @@ Namespace C1.C1PrintDocument
                 End If
                 ' Drawn in hundredths of an inch; the origin is moved back to the paper's corner.
                 e.Graphics.PageUnit = GraphicsUnit.Display
-                DrawPage(e.Graphics, m_PrintIndex, -hx, -hy)
+                TextLayout.Printing = True
+                Try
+                    DrawPage(e.Graphics, m_PrintIndex, -hx, -hy)
+                Finally
+                    TextLayout.Printing = False
+                End Try
             End If
             m_PrintIndex += 1
             e.HasMorePages = m_PrintIndex <= m_PrintLast AndAlso m_PrintIndex < m_Pages.Count

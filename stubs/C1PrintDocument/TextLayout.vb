@@ -149,6 +149,11 @@ Namespace C1.C1PrintDocument
             End Using
         End Sub
 
+        ''' <summary>Set while a page goes to a printer (OnPrintPage): Mono's printer graphics place and size text in
+        ''' points where lines are in device pixels, and drop text drawn inside a clip: texts are scaled to points and not
+        ''' clipped to their boxes there.</summary>
+        Friend Shared Printing As Boolean
+
         Private Shared Sub DrawText(ByVal g As Graphics, ByVal box As RectangleF, ByVal text As String, ByVal st As ResolvedStyle)
             Dim state As GraphicsState = g.Save()
             Dim w As Single = box.Width, h As Single = box.Height
@@ -160,9 +165,10 @@ Namespace C1.C1PrintDocument
                     w = box.Height : h = box.Width
                 End If
                 box = New RectangleF(-w / 2, -h / 2, w, h)
-            Else
+            ElseIf Not Printing Then
                 g.SetClip(New RectangleF(box.X - 1, box.Y - 1, box.Width + 2, box.Height + 2), CombineMode.Intersect)
             End If
+            If Printing Then g.ScaleTransform(72.0F / g.DpiX, 72.0F / g.DpiY)
             Dim lines As List(Of String) = TextLayout.Lines(text, st.Font, w, st.WordWrap)
             Dim lh As Single = LineHeight(st.Font)
             Dim adv As Single = CSng(lh * If(st.LineSpacing > 0, st.LineSpacing, 100) / 100)

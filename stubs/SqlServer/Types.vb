@@ -291,6 +291,8 @@ Namespace SqlServerStandIn
                     Dim v = row(i)
                     If v Is Nothing Then Continue For
                     Try
+                        ' A fraction in a column declared int (a union of an int column and int+0.5): numeric, as SQL Server types it.
+                        If c.Kind = ColKind.Int AndAlso TypeOf v Is Double AndAlso CDbl(v) <> Math.Truncate(CDbl(v)) Then c.Kind = ColKind.Float : c.Size = 8 : c.TypeName = "float"
                         Dim cv = ToColumn(c, v)
                         If c.Kind = ColKind.Int AndAlso c.Size < 8 Then
                             Dim l = CLng(cv)
