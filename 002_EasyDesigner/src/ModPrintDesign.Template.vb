@@ -127,7 +127,8 @@ Partial Module ModPrintDesign
                         item = g
                 End Select
                 If item Is Nothing Then Continue For
-                If row.Table.Columns.Contains("FBackColor") AndAlso Not IsDBNull(row("FBackColor")) AndAlso Val(row("FBackColor") & "") <> -1 Then
+                ' Save writes the colour only for labels and panels; the other objects keep their own.
+                If (TypeOf item Is EasyLabel OrElse TypeOf item Is Easy.Win.Input.Panel) AndAlso row.Table.Columns.Contains("FBackColor") AndAlso Not IsDBNull(row("FBackColor")) AndAlso Val(row("FBackColor") & "") <> -1 Then
                     item.BackColor = Color.FromArgb(row("FBackColor"))
                 End If
                 Form.CtlRows(item) = row

@@ -52,7 +52,7 @@ Partial Public Class frmPrintProperty
         If obj Is DesignerForm Then
             ModDesign.FillPropertyGrid(PropGrid, obj, PageDefs)
         Else
-            ModDesign.FillPropertyGrid(PropGrid, obj, ObjectDefs, Function(Name As String) IIf(TypeOf obj Is Easy.Win.Input.EasyLabel OrElse TypeOf obj Is Easy.Win.Input.EasyCheckBox, obj.Text, Nothing))
+            ModDesign.FillPropertyGrid(PropGrid, obj, ObjectDefs, Function(Name As String) If(TypeOf obj Is Easy.Win.Input.EasyLabel OrElse TypeOf obj Is Easy.Win.Input.EasyCheckBox, obj.Text, Nothing))
         End If
     End Sub
 
