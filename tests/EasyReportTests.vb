@@ -347,6 +347,41 @@ Public Class EasyReportTests
         Assert.Equal("M01", Header)
     End Sub
 
+    ' R03: a double-click on a row opens the related report marked for it, with no prompts about the bill and
+    ' basic-data columns the row lacks; a command designed for the report (class 8) opens its report.
+    <Fact>
+    Public Sub ADoubleClickOpensTheMarkedRelatedReportAndADesignedCommandItsReport()
+        ReportDefinitions.AddStockReport(m_Cnn, "R07", "Select s.FStorageID,sum(s.FStockNumber) as FQty from Materiel_Stock s @ Group by s.FStorageID Order by s.FStorageID")
+        ReportDefinitions.AddStockReport(m_Cnn, "R07D")
+        m_Cnn.Execute("Update t_r_main Set FReportName=N'库存明细' Where FReportID='R07D'")
+        m_Cnn.Execute("Insert into t_r_relreports(FReportID,FRelReportID,FIndex,FMenuText,FButtonText,FActiveCondition,FDblClickActive,FToFilterSQL,FToFilterDesc,FToParas) Values('R07','R07D',1,'','','',1,'s.FStorageID=[FStorageID]','','')")
+        m_Cnn.Execute("Insert into t_r_command(FReportID,FIndex,FCommandName,FCommandText,FCommandClass,FCommandDefined,FUsed,FInMenuBar,FMenuText,FMenuIndex,FMenuDelimiter,FButtonText,FButtonIndex,FButtonDelimiter,FToolTipText,FContextMenuText,FContextMenuIndex,FContextMenuDelimiter,FEnabledExpress,FDisabledPrompt) Values('R07',1,'cmdAll',N'全部',8,'R07D',1,0,'',0,0,N'全部',0,0,'','',0,0,'','')")
+        Dim Detail As String() = Nothing, Opened As New List(Of String)
+        Using d As New FormDriver
+            Assert.Empty(Run("R07", d, Sub(f, n)
+                                           If f.Text = "报表-库存明细" Then
+                                               If Detail Is Nothing Then Detail = Codes(f)
+                                               Opened.Add(f.Text)
+                                               f.Close()
+                                           ElseIf n = 0 Then
+                                               ' the user double-clicks the row of storage 2
+                                               Dim g = Ui.Find(Of EasyGrid)(f, "Grid")
+                                               g.Col = 0
+                                               g.Row = 1
+                                               Dim r = g.FlexGrid.GetCellRect(g.FlexGrid.Rows.Fixed + 1, 1)
+                                               Cursor.Position = g.FlexGrid.PointToScreen(New Drawing.Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
+                                               GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(g.FlexGrid, New Object() {EventArgs.Empty})
+                                           ElseIf n = 1 Then
+                                               Ui.ClickCommand(f, "cmdAll")
+                                           Else
+                                               f.Close()
+                                           End If
+                                       End Sub))
+        End Using
+        Assert.Equal(New String() {"M01"}, Detail)
+        Assert.Equal(2, Opened.Count)
+    End Sub
+
     ' Q03: 刷新 reads the value typed into the quick filter bar (the rows of storage 2, then none of storage 3, with
     ' the chart of a new report's row shown).
     <Fact>

@@ -1,0 +1,209 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Easy.Win
+Imports Easy.Designer
+Imports Xunit
+
+' The designer's report, query, parameter, bill-relation and print-template screens (issue 24), driven as
+' DesignerTests drives the designer, on the warehouse database.
+Public Class ReportDesignerTests
+    Inherits DesignerTestBase
+    Implements IClassFixture(Of StockDatabaseFixture)
+
+    Public Sub New(ByVal Db As StockDatabaseFixture)
+        MyBase.New(Db)
+    End Sub
+
+    ' Picks the row showing Text in the drop-down list of a grid cell's editor, as a user opens the list and
+    ' clicks the row.
+    Private Shared Sub Pick(ByVal Grid As EasyGrid, ByVal Row As Integer, ByVal Col As String, ByVal Text As String)
+        Grid.Row = Row
+        Grid.Col = Grid.Cols.IndexOf(Col)
+        Assert.True(Grid.StartEditing(Row, Grid.Col))
+        Dim Combo As Object = Grid.Cols(Col).Editor
+        Combo.OpenDropDown()
+        Dim List = Application.OpenForms.Cast(Of Form)().Last(Function(x) x.GetType().Name = "EasyComboBoxDropDownForm" AndAlso x.Visible)
+        Dim Flex = List.Controls.OfType(Of C1.Win.C1FlexGrid.C1FlexGrid)().Single()
+        Flex.Row = Enumerable.Range(1, Flex.Rows.Count - 1).First(Function(r) Enumerable.Range(0, Flex.Cols.Count).Any(Function(c) CStr(Flex(r, c)) = Text))
+        List.Hide()
+        Grid.FinishEditing()
+    End Sub
+
+    ' D12: a SQL report made in the report designer, its tables and fields picked from the lists, shows its SQL with
+    ' the join on the SQL tab, is saved with a parameter and test-run from the root browser; its row takes the
+    ' chart's default binding.
+    <Fact>
+    Public Sub AReportMadeWithThePickersIsSavedAndTestRun()
+        Dim SQL As String = Nothing, TestWindow As String = Nothing
+        Using d As New FormDriver
+            d.On("FrmReportNew", Sub(f, n)
+                                     FormDriver.SetText(f, "txtReportID", "RS1")
+                                     FormDriver.SetText(f, "txtReportName", "库存")
+                                     FormDriver.Click(f, "btnOk")
+                                 End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "R0")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of FrmReportStyle1)().Single()
+                              Dim Tables = Find(Of EasyGrid)(f, "GridTable"), Relations = Find(Of EasyGrid)(f, "GridRelation"), Fields = Find(Of EasyGrid)(f, "GridField")
+                              For Each t In {"Materiel_Stock|s", "Base_Materiel|m"}
+                                  ClickButton(f, "btnTableAdd")
+                                  Pick(Tables, Tables.Rows.Count - 1, "FTableName", t.Split("|"c)(0))
+                                  Tables.Item(Tables.Rows.Count - 1, "FTableAlias") = t.Split("|"c)(1)
+                              Next
+                              ClickButton(f, "btnRelationAdd")
+                              Relations.Item(0, "FTableAlias1") = "s"
+                              Pick(Relations, 0, "FFieldName1", "FMaterielID")
+                              Relations.Item(0, "FTableAlias2") = "m"
+                              Pick(Relations, 0, "FFieldName2", "FID")
+                              For Each fl In {"m|FCode", "s|FStockNumber"}
+                                  ClickButton(f, "btnFieldAdd")
+                                  Fields.Item(Fields.Rows.Count - 1, "FTableAlias") = fl.Split("|"c)(0)
+                                  Pick(Fields, Fields.Rows.Count - 1, "FFieldName", fl.Split("|"c)(1))
+                              Next
+                              Find(Of TabControl)(f, "TabControl1").SelectedIndex = 1
+                              SQL = Find(Of TextBox)(f, "txtSQL").Text
+                              Find(Of TabControl)(f, "TabControl1").SelectedIndex = 2
+                              Dim Paras = Find(Of EasyGrid)(f, "GridParas")
+                              ClickButton(f, "btnParaAdd")
+                              Paras.Item(0, "FParaName") = "s.FStorageID"
+                              Paras.Item(0, "FCaption") = "仓库"
+                              Paras.Item(0, "FDataType") = 2
+                              Paras.Item(0, "FOperator") = "等于"
+                              Paras.Item(0, "FDefaultValue") = "1"
+                              Command(MainWin, "cmdSave")
+                              Assert.False(f.Edited)
+                              SelectNode(Root, "R0")
+                              SelectRow(Root, "FReportID", "RS1")
+                              ClickButton(Root, "btnTest")
+                              Dim Report = Application.OpenForms.Cast(Of Form)().Single(Function(x) TypeOf x Is Easy.Win.EasyReport.ReportForm)
+                              TestWindow = Report.Text
+                              Report.Close()
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("Select m.FCode,s.FStockNumber From Materiel_Stock s Inner Join Base_Materiel m On s.FMaterielID=m.FID @", SQL)
+        Assert.Equal("报表-库存", TestWindow)
+        Assert.Equal(SQL, m_Cnn.GetSingleValue("Select FSourceString from t_r_main Where FReportID='RS1'"))
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select FChartDataBindType from t_r_main Where FReportID='RS1'")))
+    End Sub
+
+    ' D10: the query designer checks an unsaved query again after a first check (the check's rolled-back save
+    ' leaves the rows to be written again).
+    <Fact>
+    Public Sub AnUnsavedQueryIsCheckedTwice()
+        Using d As New FormDriver
+            d.On("frmReportQueryEdit", Sub(f, n)
+                                           FormDriver.SetText(f, "txtQueryID", "QC1")
+                                           FormDriver.SetText(f, "txtQueryName", "物料查询")
+                                           FormDriver.Click(f, "btnOk")
+                                       End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "Q0")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of frmReportQuery)().Single()
+                              ClickButton(f, "btnTableAdd")
+                              Find(Of EasyGrid)(f, "GridTable").Item(0, "FTableName") = "Base_Materiel"
+                              ClickButton(f, "btnFieldAdd")
+                              Find(Of EasyGrid)(f, "GridField").Item(0, "FFieldName") = "FCode"
+                              Command(f, "cmdTestQuery")
+                              Command(f, "cmdTestQuery")
+                          End Sub)
+            Assert.Equal(New String() {"查询定义正确！", "查询定义正确！"}, d.Messages.ToArray())
+        End Using
+    End Sub
+
+    ' D11: editing a parameter's name and hiding it in the parameter-table designer asks nothing and keeps the
+    ' designer open (its grid has the quick-filter columns the designer's rules read).
+    <Fact>
+    Public Sub AParameterCellIsEditedAndHidden()
+        Using d As New FormDriver
+            d.On("frmReportParameterNew", Sub(f, n)
+                                              FormDriver.SetText(f, "txtQueryID", "PC1")
+                                              FormDriver.SetText(f, "txtQueryName", "仓库参数")
+                                              FormDriver.Click(f, "btnOk")
+                                          End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "P0")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of frmReportParameter)().Single()
+                              ClickButton(f, "btnFieldAdd")
+                              Dim Grid = Find(Of EasyGrid)(f, "GridField")
+                              Assert.True(Grid.StartEditing(0, Grid.Cols.IndexOf("FParaName")))
+                              Grid.FlexGrid.Editor.Text = "FStorageID"
+                              Grid.FinishEditing()
+                              Grid.Item(0, "FVisible") = 0
+                              Command(MainWin, "cmdSave")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='PC1' And FParaName='FStorageID' And FVisible=1")))
+    End Sub
+
+    ' D09: picking a bill in the project relation settings lists its related items.
+    <Fact>
+    Public Sub PickingABillListsItsRelatedItems()
+        m_Cnn.Execute("Insert into t_m_form(FTemplateID,FTemplateName,FComment,FClass,FParentID,FWidth,FHeight,FPageName,FPageDirection,FPageWidth,FPageHeight,FScaleControlStyle,FModel,FMultiData,FCodeFormat,FModification,FViewableUsers,FVisible,FProtect,FIndex,FModiDate)" &
+                      "values('Ord2','订单','',0,0,800,500,'自定义','纵向',790,490,0,0,0,'',0,'2',1,1,1,getdate())")
+        m_Cnn.Execute("Insert into t_r_main(FIndex,FReportID,FReportName,FComment,FReportStyle,FParentID,FVisible,FProtect,FRetrieveAtSelectedBasicNode,FViewableUsers,FSystemID) Values(1,'RB1',N'订单统计','',0,0,1,1,1,'2',0)")
+        m_Cnn.Execute("Insert into t_m_Rel_BillSet(FTemplateID,FRelTemplateID,FRelFieldName,FGridID,FText,FDispGridID,FOrder,FComment,FClass,FRemoveComFilter,FFilter,FType,FVisible) Values('Ord2','RB1','',-1,N'订单统计',-1,1,'',N'报表',0,'',0,1)")
+        Dim Items As String = Nothing
+        Using d As New FormDriver
+            d.Answer = Function(Text) If(Text.StartsWith("确定要退出"), DialogResult.Yes, DialogResult.None)
+            OnDialog(d, "frmBillRelationSet", Sub(f)
+                                                  Find(Of Easy.Win.Input.EasyComboBox)(f, "cmbTemplate").Value(True) = "Ord2"
+                                                  Dim Grid = Find(Of EasyGrid)(f, "Grid")
+                                                  Items = String.Join(",", Enumerable.Range(0, Grid.Rows.Count).Select(Function(r) Grid.Item(r, "FClass") & ":" & Grid.Item(r, "FRelTemplateName")))
+                                              End Sub)
+            InDesigner(d, Sub(Root)
+                              For Each c In Member(Of Object)(MainWin, "C1CommandHolder1").Commands
+                                  If CStr(c.Text).StartsWith("项目关联项设置") Then Invoke(c)
+                              Next
+                          End Sub)
+            Assert.Equal(New String() {"确定要退出关联项设置程序吗？"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal("报表:订单统计", Items)
+    End Sub
+
+    ' D13: a report's print template with a text box, a bar code and a grid column bound to a field in the
+    ' property window is saved and opens again.
+    <Fact>
+    Public Sub APrintTemplateWithATextBoxBarCodeAndBoundColumnOpensAgain()
+        m_Cnn.Execute("Insert into t_r_main(FIndex,FReportID,FReportName,FComment,FReportStyle,FParentID,FVisible,FProtect,FRetrieveAtSelectedBasicNode,FViewableUsers,FSystemID) Values(1,'RP1',N'库存打印','',0,0,1,1,1,'2',0)")
+        Dim Reopened As String = Nothing
+        Using d As New FormDriver
+            d.On("frmPrintFormatNew", Sub(f, n)
+                                          FormDriver.SetText(f, "txtFormatID", "PT1")
+                                          FormDriver.SetText(f, "txtFormatName", "库存格式")
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "M1,|RP1")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of frmPrintDesigner)().Single()
+                              Command(f, "cmdAddTextBox")
+                              Command(f, "cmdAddBarCode")
+                              Command(f, "cmdAddGrid")
+                              f.ShowPropertyWindow()
+                              Command(f, "cmdAddGridCol")
+                              Dim Props As C1.Win.C1FlexGrid.C1FlexGrid = Member(Of Object)(Application.OpenForms.OfType(Of frmPrintProperty)().Single(), "PropGrid")
+                              Dim Row = Enumerable.Range(Props.Rows.Fixed, Props.Rows.Count - Props.Rows.Fixed).First(Function(r) CStr(Props(r, "PropName")) = "FieldName")
+                              Props.StartEditing(Row, Props.Cols("PropValue").Index)
+                              Props.Editor.Text = "FCode"
+                              Props.FinishEditing()
+                              Command(MainWin, "cmdSave")
+                              f.Close()
+                              SelectNode(Root, "M1,|RP1")
+                              SelectRow(Root, "FFormatID", "PT1")
+                              ClickButton(Root, "btnOpen")
+                              Dim g = Root.MdiParent.MdiChildren.OfType(Of frmPrintDesigner)().Single()
+                              Dim Page = Find(Of Control)(g, "Page")
+                              Reopened = String.Join(",", Page.Controls.Cast(Of Control)().Select(Function(c) c.Name).OrderBy(Function(x) x)) & "|" & Page.Controls.OfType(Of EasyGrid)().Single().Cols(0).FieldName
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("BarCode1,Grid1,TextBox1|FCode", Reopened)
+        Assert.Equal("FCode", m_Cnn.GetSingleValue("Select FFieldName from t_pnt_ctl_gridcol Where FClass=1 And FParentID='RP1' And FFormatID='PT1'"))
+    End Sub
+
+End Class
