@@ -151,7 +151,9 @@ Partial Public Class FrmBasicClassEdit
             Paras.Add("@DataStyle", DataStyle, SqlDbType.Int)
             Paras.Add("@UpdateType", UpdateType, SqlDbType.Int)
             Paras.Add("@Index", CInt(Cnn.GetSingleValue("Select isnull(max(FIndex),0)+1 from t_ItemClass")), SqlDbType.Int)
-            Cnn.Execute("Insert into t_ItemClass(FItemClassID,FSQLTableName,FDataStyle,FUpdateType,FIndex,FType,FNodeKeyLength) Values(@ID,@Table,@DataStyle,@UpdateType,@Index,0,0)", Paras)
+            ' Each level's node key is as wide as the widest level of the group code rule (2, its default, at least).
+            Paras.Add("@NodeKeyLength", Math.Max(2, Split(txtGroupCodeRule.Text, ">").Max(Function(x) Len(Trim(x)))), SqlDbType.Int)
+            Cnn.Execute("Insert into t_ItemClass(FItemClassID,FSQLTableName,FDataStyle,FUpdateType,FIndex,FType,FNodeKeyLength) Values(@ID,@Table,@DataStyle,@UpdateType,@Index,0,@NodeKeyLength)", Paras)
             Dim Keys As New Easy.Win.EasyDBConnection.ParameterCollection
             Keys.Add("@Table", TableName, SqlDbType.NVarChar)
             Keys.Add("@Format", txtNumFormat.Text, SqlDbType.NVarChar)

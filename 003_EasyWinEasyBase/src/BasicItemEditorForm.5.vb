@@ -96,6 +96,7 @@ Partial Public Class BasicItemEditorForm
         End If
 
         intRow = GridX.FindRow("FCode", 0, "SQLColumnName", False, True, True)
+        Dim strTypedCode As String = GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
         If (Me.DataStyle = 0) Then
             If (Me.CodeType = 0) Then
                 strCode = EasyUser.GetDBKey(SQLTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.String, IIf(Trim(GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "", "自动", GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), Format, "", False, True, EditMode, IIf(Trim(GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer)) <> "", GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer), GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "", "", "此代码已使用！")
@@ -161,7 +162,8 @@ Partial Public Class BasicItemEditorForm
                                     If CnnMain.TransBegined Then CnnMain.RollbackTrans()
                                     MsgBox(.Item(intRowIndex, "Name", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt4", "不可空！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                     .SetCellFocus(intRowIndex, "Value")
-                                    If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动" Then
+                                    ' An automatic code goes back to "自动"; a typed one stays.
+                                    If GridX.Item(intRow, "DefaultValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动" AndAlso strCode <> strTypedCode Then
                                         GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "自动"
                                     End If
                                     If Not RowItemIDGrid Is Nothing Then
@@ -452,7 +454,8 @@ Partial Public Class BasicItemEditorForm
                     If EditMode = OperateModeEnum.Add Then
                         EasyUser.WriteOperateLog("新增" & ClassName & "：" & strName & "，内码：" & ItemID, 0)
                         If Not Me.RecLocateGrid Is Nothing Then
-                            Me.RecLocateGrid.RetrieveRow(Me.RecLocateGrid.Rows.Insert, SQLTableName & ".FID", ItemID)
+                            ' The new row becomes the list's current one, which later saves refresh.
+                            Me.RecLocateGrid.Row = Me.RecLocateGrid.RetrieveRow(Me.RecLocateGrid.Rows.Insert, SQLTableName & ".FID", ItemID).Index
                         End If
                         EditMode = OperateModeEnum.Edit
                     Else

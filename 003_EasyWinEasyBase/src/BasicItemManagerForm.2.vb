@@ -397,9 +397,11 @@ Partial Public Class BasicItemManagerForm
             ' parent is passed.
             EditItemID = BasicItemAdd(ItemClassID, 0, Grid, True, Nothing)
         End If
-        ' The edit menu is updated only when the add returned a new positive ID.
+        ' The edit menu and the count of records are updated only when the add returned a new
+        ' positive ID.
         If EditItemID > 0 Then
             SetEditMenu()
+            Me.lblRight.Text = "[" & IIf(Me.AttachFilterDesc <> "" AndAlso Me.TreeView1.SelectedNode.Parent Is Nothing, Me.AttachFilterDesc, Me.TreeView1.SelectedNode.Text & IIf(Me.AttachFilterDesc = "", "", " 并且 " & Me.AttachFilterDesc)) & "]" & EasyUser.GetLanguageText("Basic.frmBase.String1", "的内容——共计： ") & Me.Grid.Rows.Count & EasyUser.GetLanguageText("Basic.frmBase.String2", " 条记录")
         End If
     End Sub
 

@@ -637,9 +637,9 @@ Public Class XlsBook
             ' written back to the file.
             Book.Saved = True
             Book.Close()
-            ' Releases the COM wrapper so the workbook object is not held until garbage
-            ' collection.
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Book)
+            ' Releases the COM wrapper (when it is one) so the workbook object is not held until
+            ' garbage collection.
+            If System.Runtime.InteropServices.Marshal.IsComObject(Book) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Book)
         End If
         ' A C1XLBook needs no close, so dropping the reference is its only cleanup.
         Book = Nothing

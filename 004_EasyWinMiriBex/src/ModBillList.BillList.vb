@@ -110,7 +110,8 @@ Partial Module ModBillList
                 Owner = MdiParent
             End If
         End If
-        If Owner Is Nothing Then
+        ' An MDI child is shown in its parent, never as an owned window.
+        If Owner Is Nothing OrElse f.IsMdiChild Then
             f.Show()
         Else
             f.ShowInTaskbar = False

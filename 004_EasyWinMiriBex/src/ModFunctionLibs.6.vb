@@ -165,13 +165,23 @@ Partial Module ModFunctionLibs
             End If
             Try
                 ' Deletes the FBillID rows from every table in the same FGroupID as
-                ' UpdateTableName, in FIndex order.
-                Dim dt2 As DataTable = CnnMain.GetDataTable("Select FSQLTableName from t_m_DBTable Where FGroupID=" & CnnMain.GetSingleValue("Select FGroupID from t_m_DBTable Where FSQLTableName='" & Replace(Form.DataWindow1.UpdateTableName, "'", "''") & "'") & " Order By FIndex")
-                For Each dr As DataRow In dt2.Rows
-                    CnnAccount.Execute("Delete from " & dr("FSQLTableName") & " Where FBillID=" & Form.DataWindow1.CurDataID)
-                Next
-                dt2.Dispose()
-                dt2 = Nothing
+                ' UpdateTableName, in FIndex order; when the tables are not registered, from the
+                ' tables the bill saves to (its updating grids' and its own).
+                Dim GroupID As Object = CnnMain.GetSingleValue("Select FGroupID from t_m_DBTable Where FSQLTableName='" & Replace(Form.DataWindow1.UpdateTableName, "'", "''") & "'")
+                Dim dt2 As DataTable
+                If GroupID Is Nothing Then
+                    For Each G As EasyGrid In Form.DataWindow1.Grids
+                        If G.AllowUpdate AndAlso G.UpdateTableName <> "" Then CnnAccount.Execute("Delete from " & G.UpdateTableName & " Where FBillID=" & Form.DataWindow1.CurDataID)
+                    Next
+                    CnnAccount.Execute("Delete from " & Form.DataWindow1.UpdateTableName & " Where FBillID=" & Form.DataWindow1.CurDataID)
+                Else
+                    dt2 = CnnMain.GetDataTable("Select FSQLTableName from t_m_DBTable Where FGroupID=" & GroupID & " Order By FIndex")
+                    For Each dr As DataRow In dt2.Rows
+                        CnnAccount.Execute("Delete from " & dr("FSQLTableName") & " Where FBillID=" & Form.DataWindow1.CurDataID)
+                    Next
+                    dt2.Dispose()
+                    dt2 = Nothing
+                End If
 
                 MyErrInfo2 = New EventHandler.CancelEventArgs
                 MyErrInfo2._DataWindow = Form.DataWindow1
