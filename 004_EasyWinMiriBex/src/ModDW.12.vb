@@ -33,6 +33,10 @@ Partial Module ModDW
                                     ' tests ignore case. Otherwise only the bound value is set.
                                     If LCase(ctlEasyComboBox.TextField) <> LCase(ctlEasyComboBox.ValueField) Then
                                         If Left(LCase(ctlEasyComboBox.DB_AttachFilter), 5) <> "list:" Then
+                                            ' The bound value comes first, so the box shows the
+                                            ' record's value (its text from the list) also when no
+                                            ' query column brings it.
+                                            ctlEasyComboBox.Value(False) = IsNull(dr.Item(ctlEasyComboBox.DB_FieldName), "", "")
                                             For i As Integer = 0 To ctlEasyComboBox.Cols.Count - 1
                                                 If ctlEasyComboBox.Cols(i).Query Then
                                                     ' The alias is read for every query column except

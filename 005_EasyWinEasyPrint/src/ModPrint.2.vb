@@ -273,7 +273,7 @@ Partial Module ModPrint
                     DocStyle.TextColor = oo.ForeColor
                     DocStyle.TextAlignHorz = oo.TextAlign
                     DocStyle.TextAngle = oo.DB_FilterIndex
-                    DocStyle.LineSpacing = oo.DB_DefaultValue
+                    DocStyle.LineSpacing = Val(oo.DB_DefaultValue)
                     LastTop = CInt(ParentA + oo.TextBox.Top / rt + OffsetTop - PageOffset)
                     LastLeft = ParentL + oo.TextBox.Left / rt + OffsetLeft
                     If Not PrintInfo.CoverPrint Then

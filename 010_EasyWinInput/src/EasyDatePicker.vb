@@ -186,6 +186,8 @@ Public Class EasyDatePicker
             m_DropDown.StartPosition = FormStartPosition.Manual
             m_Calendar = New MonthCalendar
             m_Calendar.MaxSelectionCount = 1
+            ' Mono draws no days in its cells in the 8.25pt default font; 8pt lines fit them.
+            m_Calendar.Font = New Font(m_Calendar.Font.FontFamily, 8)
             m_DropDown.Controls.Add(m_Calendar)
             m_DropDown.ClientSize = m_Calendar.Size
         End If
@@ -246,6 +248,11 @@ Public Class EasyDatePicker
     Private Sub m_TextBox_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles m_TextBox.Enter
         m_EnterValue = m_Value
         m_Editing = True
+    End Sub
+
+    Private Sub m_TextBox_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_TextBox.TextChanged
+        ' Typing closes the calendar: the typed text is the value, not a day clicked in it later.
+        If Not m_SettingText AndAlso m_DropDown IsNot Nothing Then m_DropDown.Hide()
     End Sub
 
     Private Sub m_TextBox_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles m_TextBox.Leave

@@ -141,6 +141,8 @@ Namespace C1.Win.C1Input
 
             Public Sub New()
                 Calendar.MaxSelectionCount = 1
+                ' Mono draws no days in its cells in the 8.25pt default font; 8pt lines fit them.
+                Calendar.Font = New Font(Calendar.Font.FontFamily, 8)
                 Calendar.Location = Point.Empty
                 Controls.Add(Calendar)
                 ClientSize = Calendar.Size

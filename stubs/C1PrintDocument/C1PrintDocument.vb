@@ -432,9 +432,11 @@ Namespace C1.C1PrintDocument
 
 #Region "Drawing pages"
         ''' <summary>Draws one page (from 0) with its top-left paper corner at the graphics' origin.</summary>
-        Friend Sub DrawPage(ByVal g As Graphics, ByVal index As Integer, ByVal originX As Single, ByVal originY As Single)
+        Friend Sub DrawPage(ByVal g As Graphics, ByVal index As Integer, ByVal originX As Single, ByVal originY As Single, Optional ByVal Printing As Boolean = False)
             Dim state As Drawing2D.GraphicsState = g.Save()
-            TextLayout.Prepare(g)
+            ' A printer's graphics are in hundredths of an inch already; scaled again, Mono draws text
+            ' three times too large and clips it away.
+            If Not Printing Then TextLayout.Prepare(g)
             Dim m As Margins = MarginsDoc()
             g.TranslateTransform(originX + m.Left, originY + m.Top)
             Dim ctx As New PageContext With {.PageNo = index + 1, .PageCount = m_Pages.Count}
@@ -565,7 +567,7 @@ Namespace C1.C1PrintDocument
                 End If
                 ' Drawn in hundredths of an inch; the origin is moved back to the paper's corner.
                 e.Graphics.PageUnit = GraphicsUnit.Display
-                DrawPage(e.Graphics, m_PrintIndex, -hx, -hy)
+                DrawPage(e.Graphics, m_PrintIndex, -hx, -hy, True)
             End If
             m_PrintIndex += 1
             e.HasMorePages = m_PrintIndex <= m_PrintLast AndAlso m_PrintIndex < m_Pages.Count

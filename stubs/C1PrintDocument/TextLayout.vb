@@ -160,7 +160,8 @@ Namespace C1.C1PrintDocument
                     w = box.Height : h = box.Width
                 End If
                 box = New RectangleF(-w / 2, -h / 2, w, h)
-            Else
+            ElseIf g.VisibleClipBounds.Width > 0 Then
+                ' Mono's printer graphics show no visible area and clip text wrongly: there it is drawn unclipped.
                 g.SetClip(New RectangleF(box.X - 1, box.Y - 1, box.Width + 2, box.Height + 2), CombineMode.Intersect)
             End If
             Dim lines As List(Of String) = TextLayout.Lines(text, st.Font, w, st.WordWrap)

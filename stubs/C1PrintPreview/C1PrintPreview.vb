@@ -123,14 +123,28 @@ Namespace C1.Win.C1PrintPreview
         Public Property ImageSet As ToolBarImageSetEnum
         Public Property MergeZoomButtons As Boolean
 
-        ''' <summary>Buttons without a picture show their tooltip as text, so every command can be found.</summary>
+        ''' <summary>
+        ''' Buttons without a picture show their tooltip as text, so every command can be found; a
+        ''' picture of one colour (an image list's blank placeholder) counts as none.
+        ''' </summary>
         Friend Sub LabelButtons()
             For Each b As ToolBarButton In Buttons
                 If b.Style = ToolBarButtonStyle.Separator Then Continue For
-                If b.ImageIndex >= m_Images.Images.Count Then b.ImageIndex = -1
+                If b.ImageIndex >= m_Images.Images.Count OrElse (b.ImageIndex >= 0 AndAlso IsBlank(m_Images.Images(b.ImageIndex))) Then b.ImageIndex = -1
                 If b.ImageIndex < 0 AndAlso b.Text = "" Then b.Text = b.ToolTipText
             Next
         End Sub
+
+        Private Shared Function IsBlank(ByVal Picture As Image) As Boolean
+            Using bmp As New Bitmap(Picture)
+                For x As Integer = 0 To bmp.Width - 1
+                    For y As Integer = 0 To bmp.Height - 1
+                        If bmp.GetPixel(x, y) <> bmp.GetPixel(0, 0) Then Return False
+                    Next
+                Next
+            End Using
+            Return True
+        End Function
     End Class
 
     ''' <summary>The page outline (a tree, kept empty: the documents here have no outline).</summary>
