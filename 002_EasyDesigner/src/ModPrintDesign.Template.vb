@@ -177,7 +177,12 @@ Partial Module ModPrintDesign
     Public Sub SaveTemplate(ByVal Form As Object, ByVal DB As EasyDBConnection)
         Dim KeyFields() As String = Nothing, KeyValues() As Object = Nothing
         FormatKeys(Form.FormatClass, Form.ParentID, Form.FormatID, KeyFields, KeyValues)
-        Dim FormRow As DataRow = CopyRow(Form.FormRow, DB.GetDataTable("Select * from t_pnt_form Where 1=0"))
+        ' A format opened straight from 新建 has no FormRow yet: its columns (FVisible=1, FDefault)
+        ' are read from the row 新建 inserted, so saving does not write them back as 0 and hide it.
+        Dim Existing As DataTable = GetTableKeys(DB, "Select * from t_pnt_form", KeyFields, KeyValues)
+        Dim Source As DataRow = Form.FormRow
+        If Source Is Nothing AndAlso Existing.Rows.Count > 0 Then Source = Existing.Rows(0)
+        Dim FormRow As DataRow = CopyRow(Source, DB.GetDataTable("Select * from t_pnt_form Where 1=0"))
         SetIf(FormRow, "FClass", Form.FormatClass)
         SetIf(FormRow, "FFormatID", Form.FormatID)
         If Form.FormatClass <> 3 Then SetIf(FormRow, "FParentID", Form.ParentID)
@@ -191,7 +196,7 @@ Partial Module ModPrintDesign
         SetIf(FormRow, "FMarginRight", Form.MarginRight)
         SetIf(FormRow, "FMarginTop", Form.MarginTop)
         SetIf(FormRow, "FMarginBottom", Form.MarginBottom)
-        If GetTableKeys(DB, "Select FFormatID from t_pnt_form", KeyFields, KeyValues).Rows.Count > 0 Then
+        If Existing.Rows.Count > 0 Then
             UpdateRowKeys(DB, "t_pnt_form", FormRow, KeyFields, KeyValues)
         Else
             InsertRow(DB, "t_pnt_form", FormRow)

@@ -91,6 +91,20 @@ Module ModMain
         For i = 0 To PaperSizes.Count - 1
             If String.Compare(PaperSizes(i).PaperName, DefaultName, True) = 0 Then Return i
         Next
+        ' A paper the printer does not list (a template's own page such as 凭证(210×140)) becomes the
+        ' printer's default paper: the first entry can be one without a size (Mono lists "Custom"
+        ' 0×0 first), and a page of no size prints nothing.
+        Dim PrinterDefault As String = Nothing
+        Try
+            PrinterDefault = New System.Drawing.Printing.PrinterSettings().DefaultPageSettings.PaperSize.PaperName
+        Catch ex As Exception
+        End Try
+        For i = 0 To PaperSizes.Count - 1
+            If PrinterDefault IsNot Nothing AndAlso String.Compare(PaperSizes(i).PaperName, PrinterDefault, True) = 0 Then Return i
+        Next
+        For i = 0 To PaperSizes.Count - 1
+            If PaperSizes(i).Width > 0 AndAlso PaperSizes(i).Height > 0 Then Return i
+        Next
         Return 0
     End Function
 

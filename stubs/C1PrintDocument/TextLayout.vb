@@ -177,7 +177,11 @@ Namespace C1.C1PrintDocument
                         Dim lw As Single = TextWidth(l, st.Font)
                         x += If(st.AlignHorz = AlignHorzEnum.Center, (w - lw) / 2, w - lw)
                     End If
-                    g.DrawString(l, st.Font, b, x, y, sf)
+                    ' Mono's printer graphics drop text drawn at a point far left of or above the origin
+                    ' (a page's items sit at minus its margins): the origin is moved to the text instead.
+                    g.TranslateTransform(x, y)
+                    g.DrawString(l, st.Font, b, 0, 0, sf)
+                    g.TranslateTransform(-x, -y)
                     y += adv
                 Next
             End Using
