@@ -1,6 +1,7 @@
 Imports System.Windows.Forms
 Imports Easy.Win
 Imports Easy.Win.EasyBase
+Imports Easy.Designer
 Imports Xunit
 
 ' EasyBase (part 003): basic data of the warehouse program. The goods class "04" (Base_Materiel) is given as the
@@ -157,6 +158,32 @@ Public Class EasyBaseTests
         fg.Editor.Text = Value
         fg.FinishEditing()
     End Sub
+#End Region
+
+#Region "the designer (part 002), for what it makes"
+    ' The designer started as its users start it (DesignerTestBase), for classes and print formats made on its screens.
+    Private Class Designer
+        Inherits DesignerTestBase
+
+        Public Sub New(ByVal Db As StockDatabaseFixture)
+            MyBase.New(Db)
+        End Sub
+
+        ' Runs Job on the root browser after selecting the tree node tagged Tag and pressing its 新建.
+        Public Sub NewOn(ByVal d As FormDriver, ByVal Tag As String, Optional ByVal Job As Action(Of frmRoot) = Nothing)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, Tag)
+                              ClickButton(Root, "btnNew")
+                              If Job IsNot Nothing Then Job(Root)
+                          End Sub)
+        End Sub
+
+        ' Saves a designer window with its 保存, as the user does; a saved window is no longer edited.
+        Public Shared Sub Save(ByVal f As Form)
+            Command(f, "cmdSave")
+            Assert.False(CBool(CObj(f).Edited))
+        End Sub
+    End Class
 #End Region
 
     ' B03: a new goods item typed into the editor is saved with the next code, its spell code filled by the
@@ -421,6 +448,161 @@ Public Class EasyBaseTests
         Finally
             RemoveHandler Base.EventHandler.OnFormatPrint, handler
         End Try
+    End Sub
+
+    ' Issue 25 B05: a class made in the designer with the group code rule "##>###" gets node keys three wide: its
+    ' categories are added in the warehouse program (the node key length was written as 0, which ended the program).
+    <Fact>
+    Public Sub ACategoryOfAClassMadeInTheDesignerGetsTheNodeKeyLengthOfItsRule()
+        Using d As New FormDriver
+            d.On("FrmBasicClassEdit", Sub(f, n)
+                                          FormDriver.SetText(f, "txtName", "工具B05")
+                                          FormDriver.SetText(f, "txtTableName", "Base_ToolB05")
+                                          FormDriver.SetText(f, "txtGroupCodeRule", "##>###")
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            Call New Designer(m_Db).NewOn(d, "B0")
+            Assert.Empty(d.Messages)
+        End Using
+        Dim ID = CStr(Cnn.GetSingleValue("select FItemClassID from t_ItemClass where FSQLTableName='Base_ToolB05'"))
+        Assert.Equal(3, CInt(Cnn.GetSingleValue("select FNodeKeyLength from t_ItemClass where FItemClassID='" & ID & "'")))
+        Dim Name As String = "手工具"
+        Using d As New FormDriver
+            d.On("FrmBasicClassNodeEdit", Sub(f, n)
+                                              If n > 0 Then CloseForm(f) : Return
+                                              FormDriver.SetText(f, "txtName", Name)
+                                              FormDriver.Click(f, "btnOk")
+                                          End Sub)
+            Dim Top = Base.BasicNodeAdd(ID, 0)
+            Name = "锤类"
+            Dim Child = Base.BasicNodeAdd(ID, Top)
+            Assert.True(Top > 0 AndAlso Child > 0, String.Join("|", d.Messages))
+            Dim Groups = CStr(Cnn.GetSingleValue("select FGroupTableName from t_ItemClass where FItemClassID='" & ID & "'"))
+            Assert.Equal("001", CStr(Cnn.GetSingleValue("select FNodeKey from " & Groups & " where FID=" & Top)))
+            Assert.Equal("001001", CStr(Cnn.GetSingleValue("select FNodeKey from " & Groups & " where FID=" & Child)))
+        End Using
+    End Sub
+
+    ' Issue 25 B03: a code typed into a new item stays when an empty name is refused, and the item is saved with it
+    ' once named (it was saved with the next automatic code).
+    <Fact>
+    Public Sub ATypedCodeStaysWhenAnEmptyNameIsRefused()
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            If n = 0 Then
+                                                SetProp(f, "FCode", "T0301")
+                                                Press(f, "cmdSave")
+                                            ElseIf n = 1 Then
+                                                SetProp(f, "FName", "凿子")
+                                                Press(f, "cmdSave")
+                                            Else
+                                                CloseForm(f)
+                                            End If
+                                        End Sub)
+            Dim ID = Base.BasicItemAdd("04", 0)
+            Assert.Contains(d.Messages, Function(m) m.Contains("不可空"))
+            Assert.Equal("T0301", CStr(Goods(ID, "FCode")))
+        End Using
+    End Sub
+
+    ' Issue 25 B02: items added one after another in the editor opened from the list join the list and its count, and
+    ' an item edited right after being added changes its own row, not the list's first one.
+    <Fact>
+    Public Sub ItemsAddedFromTheListJoinItAndKeepItsFirstRow()
+        AddGoods("B0211", "扁锉")
+        Dim Before, After As Integer, First As String = "", FirstAfter As String = "", Caption As String = ""
+        Dim Names As New List(Of String)
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            Select Case n
+                                                Case 0 : SetProp(f, "FName", "B02甲") : Press(f, "cmdSave")
+                                                Case 1 : Press(f, "cmdNew")
+                                                Case 2 : SetProp(f, "FName", "B02乙") : Press(f, "cmdSave")
+                                                Case 3 : SetProp(f, "FName", "B02丙") : Press(f, "cmdSave")
+                                                Case Else : CloseForm(f)
+                                            End Select
+                                        End Sub)
+            d.On("BasicItemManagerForm", Sub(f, n)
+                                             Dim g = Find(Of EasyGrid)(f, "Grid")
+                                             If n = 0 Then
+                                                 Press(f, "cmdRefresh")
+                                             ElseIf n = 1 Then
+                                                 Before = g.Rows.Count
+                                                 First = CStr(g.Item(0, "FName"))
+                                                 Press(f, "cmdNew")
+                                             Else
+                                                 After = g.Rows.Count
+                                                 FirstAfter = CStr(g.Item(0, "FName"))
+                                                 Caption = Find(Of Control)(f, "lblRight").Text
+                                                 For r As Integer = 0 To g.Rows.Count - 1
+                                                     Names.Add(CStr(g.Item(r, "FName")))
+                                                 Next
+                                                 CloseForm(f)
+                                             End If
+                                         End Sub)
+            Base.BaseManager("Base_Materiel", FormModal:=FormShowConstants.vbModal)
+        End Using
+        Assert.Equal(Before + 2, After)
+        Assert.Equal(First, FirstAfter)
+        Assert.Contains("共计： " & After & " 条记录", Caption)
+        Assert.Contains("B02甲", Names)
+        Assert.Contains("B02丙", Names)
+        Assert.DoesNotContain("B02乙", Names)
+    End Sub
+
+    ' Issue 25 B07: a print format of the goods class made with the designer's 新建 and saved in its print designer is
+    ' offered when an item is printed from its editor (the save wrote it hidden), and the item printed through it
+    ' reaches the printer with its text (the template's own page is not one the printer lists).
+    <Fact>
+    Public Sub AGoodsItemIsPrintedThroughAFormatMadeInThePrintDesigner()
+        Using d As New FormDriver
+            d.On("frmPrintFormatNew", Sub(f, n)
+                                          FormDriver.SetText(f, "txtFormatID", "B07")
+                                          FormDriver.SetText(f, "txtFormatName", "商品签")
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            Call New Designer(m_Db).NewOn(d, "M2,|04", Sub(Root) Designer.Save(Root.MdiParent.MdiChildren.First(Function(c) c.GetType().Name = "frmPrintDesigner")))
+            Assert.Empty(d.Messages)
+        End Using
+        Cnn.Execute("Insert into t_pnt_ctl_base(FClass,FParentID,FFormatID,FName,FFieldName,FCtlClass,FTop,FLeft,FWidth,FHeight,FFont,FVisible,FPrint,FDataType," &
+            "FLabelText,FShowLabel) Values(2,'04','B07','FName','FName','TextBox',20,20,200,24,'DejaVu Sans, 9pt',1,1,1,'',0)")
+        Dim Item = "Caliper" & New Random().Next(100000, 999999)
+        Dim ID = AddGoods("B07", Item)
+        Dim Printer = System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().Contains("PDF")
+        Dim Offered As New List(Of String)
+        Dim Started = Now
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            If n = 0 Then Press(f, "cmdPrint") Else CloseForm(f)
+                                        End Sub)
+            d.On("frmPrintFormatSel", Sub(f, n)
+                                          Dim l = Find(Of ListView)(f, "ListView1")
+                                          Offered.AddRange(l.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+                                          If Not Printer Then FormDriver.Click(f, "btnCancel") : Return
+                                          l.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "商品签").Selected = True
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            d.On("FrmAbout", Sub(f, n) CloseForm(f))
+            d.On("DialogForm", Sub(f, n) f.BeginInvoke(New MethodInvoker(Sub() CType(f.AcceptButton, Button).PerformClick())))
+            Base.BasicItemEdit("04", ID)
+            Assert.Contains("商品签", Offered)
+        End Using
+        If Not Printer Then Return
+        ' cups-pdf writes the job under the user's PDF folder
+        Dim Printed = False
+        Dim Folder = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        For Wait As Integer = 1 To 60
+            If IO.Directory.Exists(Folder) Then
+                For Each f In IO.Directory.GetFiles(Folder, "*.pdf").Where(Function(x) IO.File.GetLastWriteTime(x) >= Started.AddSeconds(-1))
+                    Dim p = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("pdftotext", """" & f & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                    Printed = Printed OrElse p.StandardOutput.ReadToEnd().Contains(Item)
+                    p.WaitForExit()
+                Next
+            End If
+            If Printed Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.True(Printed, "no printed page shows " & Item)
     End Sub
 
 End Class

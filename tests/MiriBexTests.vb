@@ -583,4 +583,180 @@ Public Class MiriBexTests
             Assert.Equal(12, CInt(lines.Rows(0)("FMaterielID")))
         End Using
     End Sub
+
+#Region "Issue 25"
+    ' StockPick: StockIn's design with its store (FStorageID) a list of Base_StoreB06 shown by name, as a basic-data
+    ' field the designer binds to its table (value FID, text FName, no list columns).
+    Private Sub MakePickTemplate()
+        If CInt(m_Cnn.GetSingleValue("select count(*) from t_m_form where FTemplateID='StockPick'")) > 0 Then Return
+        m_Cnn.Execute("create table Base_StoreB06 (FID int not null primary key, FCode nvarchar(50), FName nvarchar(50))")
+        m_Cnn.Execute("insert into Base_StoreB06 values (1, 'S01', N'东库')")
+        m_Cnn.Execute("insert into Base_StoreB06 values (2, 'S02', N'西库')")
+        For Each t In New String() {"t_m_form", "t_m_ctl_base", "t_m_ctl_grid", "t_m_ctl_gridcol", "t_m_Command"}
+            For Each r As DataRow In m_Cnn.GetDataTable("select * from " & t & " where FTemplateID='StockIn'").Rows
+                Dim Values As New List(Of Object)
+                For Each c As DataColumn In r.Table.Columns
+                    If IsDBNull(r(c)) Then Continue For
+                    Values.Add(c.ColumnName)
+                    Values.Add(If(c.ColumnName = "FTemplateID", "StockPick", If(c.ColumnName = "FCodeFormat", "PK####", r(c))))
+                Next
+                If t = "t_m_ctl_base" AndAlso CStr(r("FFieldName")) = "FStorageID" Then
+                    Values.AddRange(New Object() {"FCtlClass", "ComboBox", "FSrcTable", "Base_StoreB06", "FSrcField", "FID", "FTextField", "FName", "FValue2", "0",
+                                                  "FSourceString", "Select FID,FCode,FName From Base_StoreB06"})
+                End If
+                InsertDesignRow(t, Values.ToArray())
+            Next
+        Next
+    End Sub
+
+    ' X04: 批量处理 opens a bill list modeless with the program's window as owner and MDI parent: it opens in that window
+    ' (an MDI child shown as an owned window ended the program).
+    <Fact>
+    Public Sub ABillListOpensInTheProgramsWindow()
+        Dim id = NewBill("in list")
+        Dim Main As New Form With {.IsMdiContainer = True}
+        Main.Show()
+        MiriBex.MdiParent = Main
+        Try
+            MiriBex.BillList(CObj(Main), "StockIn", Nothing, "列表", RetrieveAfterOpenEnum.NotShowFilterDialog)
+            Dim l = Main.MdiChildren.OfType(Of BillListForm)().Single()
+            Dim g = Ui.Find(Of EasyGrid)(l, "Grid")
+            Assert.True(g.FindRow(id, 0, "FBillID", False, True) >= 0)
+        Finally
+            MiriBex.MdiParent = Nothing
+            Main.Dispose()
+        End Try
+    End Sub
+
+    ' X07: lines of an .xlsx workbook (read through the Excel stand-in) are imported into a new bill and saved with it
+    ' (releasing the stand-in's workbook as a COM object ended the program).
+    <Fact>
+    Public Sub LinesImportedFromAnXlsxWorkbookAreSavedWithTheBill()
+        Dim Xlsx = Path.Combine(m_Db.DataDir, "lines.xlsx")
+        Dim Excel As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Microsoft.Office.Interop.dll")).GetType("Microsoft.Office.Interop.Excel.Application"))
+        Dim Sheet As Object = Excel.Workbooks.Add().Sheets(1)
+        Dim Rows = New Object()() {New Object() {"商品", "数量", "单价"}, New Object() {31, 2, 4}}
+        For r As Integer = 0 To 1
+            For c As Integer = 0 To 2
+                Sheet.Cells(r + 1, c + 1).Value = Rows(r)(c)
+            Next
+        Next
+        Sheet.SaveAs(Xlsx)
+        Using d As New FormDriver
+            d.On("frmImportGridData", Sub(c, n)
+                                          If n = 0 Then FormDriver.Click(c, "btnGetExcelFile") Else FormDriver.Click(c, "btnImport")
+                                      End Sub)
+            d.On("DialogForm", Sub(c, n) Ui.AnswerFileDialog(c, Xlsx))
+            MiriBex.ImportData("StockIn")
+            Dim f = Application.OpenForms.OfType(Of BillManagerForm)().Last()
+            Dim dw = MiriBex.DataWindow(f)
+            dw("FDate").Value = #2024-05-09#
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Empty(d.Messages)
+            Dim lines = m_Cnn.GetDataTable("select FMaterielID,FMoney from Bill_StockIn_Detail where FBillID=" & dw.CurBillID)
+            Assert.Equal(New Decimal() {31, 8}, lines.Rows.Cast(Of DataRow).SelectMany(Function(x) New Decimal() {CDec(x(0)), CDec(x(1))}).ToArray())
+        End Using
+    End Sub
+
+    ' X03: a voided bill whose tables are not registered in t_m_DBTable (the designer registers none) is deleted from
+    ' the tables it saves to, head and lines (the delete's query had no group and failed).
+    <Fact>
+    Public Sub AVoidedBillWhoseTablesAreNotRegisteredIsDeleted()
+        Dim id = NewBill("unregistered")
+        Dim Registered = m_Cnn.GetDataTable("select * from t_m_DBTable where FSQLTableName like 'Bill_StockIn%'")
+        m_Cnn.Execute("delete from t_m_DBTable where FSQLTableName like 'Bill_StockIn%'")
+        Try
+            Using d As New FormDriver
+                d.Answer = Function(m) If(m.Contains("确定删除"), DialogResult.Yes, DialogResult.None)
+                Dim f = Open(BillID:=id)
+                MiriBex.DoCommand(f, "cmdDisable")
+                MiriBex.DoCommand(f, "cmdDelete")
+                Assert.DoesNotContain(d.Messages, Function(m) m.Contains("syntax"))
+                Assert.Null(Head(id))
+                Assert.Equal(0, CInt(m_Cnn.GetSingleValue("select count(*) from Bill_StockIn_Detail where FBillID=" & id)))
+            End Using
+        Finally
+            For Each r As DataRow In Registered.Rows
+                InsertDesignRow("t_m_DBTable", r.Table.Columns.Cast(Of DataColumn).Where(Function(c) Not IsDBNull(r(c))).SelectMany(Function(c) New Object() {c.ColumnName, r(c)}).ToArray())
+            Next
+        End Try
+    End Sub
+
+    ' X06: a bill previews with the default template (its head text boxes have no line spacing: "" read as a number
+    ' failed), and the preview window's close button is labelled and closes it.
+    <Fact>
+    Public Sub ABillPreviewsWithTheDefaultTemplateAndItsPreviewCloses()
+        Dim id = NewBill("preview")
+        Dim Closer As String = Nothing, Pages As Integer
+        Using d As New FormDriver
+            d.On("frmPrintFormatSel", Sub(c, n)
+                                          Ui.Find(Of ListView)(c, "ListView1").Items.Cast(Of ListViewItem)().First(Function(i) CStr(i.Tag) = "").Selected = True
+                                          FormDriver.Click(c, "btnOk")
+                                      End Sub)
+            d.On("FrmAbout", Sub(c, n) c.Close())
+            d.On("frmPreview", Sub(c, n)
+                                   Dim p As Object = c.Controls.Find("C1PrintPreview1", True)(0)
+                                   Pages = p.PageCount
+                                   Closer = CType(p.ToolBar, ToolBar).Buttons.Cast(Of ToolBarButton)().First(Function(b) b.Name = "c1pBtnClose").Text
+                                   Ui.ClickPreviewButton(c, "c1pBtnClose")
+                               End Sub)
+            Dim f = Open(BillID:=id)
+            MiriBex.DoCommand(f, "cmdPreview")
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.True(Pages >= 1)
+        Assert.Equal("关闭", Closer)
+        Assert.False(Application.OpenForms.Cast(Of Form)().Any(Function(x) x.GetType().Name = "frmPreview" AndAlso x.Visible))
+    End Sub
+
+    ' B06: a store picked into a bill's basic-data field (value FID, text FName) is shown again by name when the saved
+    ' bill is opened (the field was blank).
+    <Fact>
+    Public Sub ABasicDataValuePickedIntoABillIsShownAgain()
+        MakePickTemplate()
+        Dim id As Integer
+        Using d As New FormDriver
+            Dim f = Open("StockPick")
+            MiriBex.DoCommand(f, "cmdNew")
+            Dim dw = MiriBex.DataWindow(f)
+            dw("FDate").Value = #2024-05-10#
+            dw("FStorageID").Value = 2
+            dw.Grid.Item(0, "FMaterielID") = 11
+            MiriBex.DoCommand(f, "cmdSave")
+            Assert.Empty(d.Messages)
+            id = dw.CurBillID
+            f.Dispose()
+        End Using
+        Assert.Equal(2, CInt(Head(id)("FStorageID")))
+        Dim g = Open("StockPick", id)
+        Assert.Equal(New Object() {2, "西库"}, New Object() {CInt(MiriBex.DataWindow(g)("FStorageID").Value), MiriBex.DataWindow(g)("FStorageID").Text})
+    End Sub
+
+    ' The bill's date box: its calendar draws its days, and a date typed while it is open closes it and is the value
+    ' (the calendar stayed open and a later click in it chose another day).
+    <Fact>
+    Public Sub ADateTypedIntoTheDateBoxIsItsValue()
+        Dim f = Open()
+        MiriBex.DoCommand(f, "cmdNew")
+        Dim Box = CType(MiriBex.DataWindow(f)("FDate"), Easy.Win.Input.EasyDatePicker)
+        Box.TextBox.Focus()
+        Box.OpenDropDown()
+        Dim Calendar = Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible).SelectMany(Function(x) x.Controls.OfType(Of MonthCalendar)()).Single()
+        Using Picture As New Drawing.Bitmap(Calendar.Width, Calendar.Height)
+            Calendar.DrawToBitmap(Picture, New Drawing.Rectangle(0, 0, Picture.Width, Picture.Height))
+            ' the lower half holds the weeks: their day numbers are dark
+            Dim Dark = 0
+            For x As Integer = 0 To Picture.Width - 1
+                For y As Integer = Picture.Height \ 2 To Picture.Height - 1
+                    If Picture.GetPixel(x, y).GetBrightness() < 0.4 Then Dark += 1
+                Next
+            Next
+            Assert.True(Dark > 100, "days drawn: " & Dark)
+        End Using
+        Box.TextBox.Text = "2026-12-15"
+        Assert.False(Calendar.FindForm().Visible)
+        Box.FinishEditing()
+        Assert.Equal(#2026-12-15#, CDate(Box.Value))
+    End Sub
+#End Region
 End Class

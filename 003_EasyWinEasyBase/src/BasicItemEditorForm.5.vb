@@ -455,7 +455,11 @@ Partial Public Class BasicItemEditorForm
                         EasyUser.WriteOperateLog("新增" & ClassName & "：" & strName & "，内码：" & ItemID, 0)
                         If Not Me.RecLocateGrid Is Nothing Then
                             ' The new row becomes the list's current one, which later saves refresh.
-                            Me.RecLocateGrid.Row = Me.RecLocateGrid.RetrieveRow(Me.RecLocateGrid.Rows.Insert, SQLTableName & ".FID", ItemID).Index
+                            Dim NewRow As Integer = Me.RecLocateGrid.RetrieveRow(Me.RecLocateGrid.Rows.Insert, SQLTableName & ".FID", ItemID).Index
+                            ' The cursor moves only within data columns: a list never clicked has it on the
+                            ' row-number column, so it is put on the first data column first.
+                            If Me.RecLocateGrid.Col < 0 Then Me.RecLocateGrid.Col = 0
+                            Me.RecLocateGrid.Row = NewRow
                         End If
                         EditMode = OperateModeEnum.Edit
                     Else

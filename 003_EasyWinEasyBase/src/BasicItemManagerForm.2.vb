@@ -401,7 +401,11 @@ Partial Public Class BasicItemManagerForm
         ' positive ID.
         If EditItemID > 0 Then
             SetEditMenu()
-            Me.lblRight.Text = "[" & IIf(Me.AttachFilterDesc <> "" AndAlso Me.TreeView1.SelectedNode.Parent Is Nothing, Me.AttachFilterDesc, Me.TreeView1.SelectedNode.Text & IIf(Me.AttachFilterDesc = "", "", " 并且 " & Me.AttachFilterDesc)) & "]" & EasyUser.GetLanguageText("Basic.frmBase.String1", "的内容——共计： ") & Me.Grid.Rows.Count & EasyUser.GetLanguageText("Basic.frmBase.String2", " 条记录")
+            ' As after a retrieve; with no tree node chosen the class is named.
+            Dim Node As System.Windows.Forms.TreeNode = Me.TreeView1.SelectedNode
+            Dim Desc As String = Me.ItemClassName
+            If Node IsNot Nothing Then Desc = IIf(Me.AttachFilterDesc <> "" AndAlso Node.Parent Is Nothing, Me.AttachFilterDesc, Node.Text & IIf(Me.AttachFilterDesc = "", "", " 并且 " & Me.AttachFilterDesc))
+            Me.lblRight.Text = "[" & Desc & "]" & EasyUser.GetLanguageText("Basic.frmBase.String1", "的内容——共计： ") & Me.Grid.Rows.Count & EasyUser.GetLanguageText("Basic.frmBase.String2", " 条记录")
         End If
     End Sub
 
