@@ -578,8 +578,9 @@ Public Class EasyBaseTests
             d.On("frmPrintFormatSel", Sub(f, n)
                                           Dim l = Find(Of ListView)(f, "ListView1")
                                           Offered.AddRange(l.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
-                                          If Not Printer Then FormDriver.Click(f, "btnCancel") : Return
-                                          l.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "商品签").Selected = True
+                                          Dim Format = l.Items.Cast(Of ListViewItem)().FirstOrDefault(Function(i) i.Text = "商品签")
+                                          If Not Printer OrElse Format Is Nothing Then FormDriver.Click(f, "btnCancel") : Return
+                                          Format.Selected = True
                                           FormDriver.Click(f, "btnOk")
                                       End Sub)
             d.On("FrmAbout", Sub(f, n) CloseForm(f))

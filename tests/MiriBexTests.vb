@@ -642,6 +642,10 @@ Public Class MiriBexTests
             Next
         Next
         Sheet.SaveAs(Xlsx)
+        ' the import dialog's reader reads the workbook and lets it go (an exception in the dialog's clicks would not reach the test)
+        Dim Book As New Easy.Win.EasyBase.XlsBook(Xlsx)
+        Assert.Equal("商品", CStr(Book.CellText(0, 0, 0)))
+        Book.Dispose()
         Using d As New FormDriver
             d.On("frmImportGridData", Sub(c, n)
                                           If n = 0 Then FormDriver.Click(c, "btnGetExcelFile") Else FormDriver.Click(c, "btnImport")
@@ -744,14 +748,15 @@ Public Class MiriBexTests
         Dim Calendar = Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible).SelectMany(Function(x) x.Controls.OfType(Of MonthCalendar)()).Single()
         Using Picture As New Drawing.Bitmap(Calendar.Width, Calendar.Height)
             Calendar.DrawToBitmap(Picture, New Drawing.Rectangle(0, 0, Picture.Width, Picture.Height))
-            ' the lower half holds the weeks: their day numbers are dark
+            ' the lower half holds the weeks: their day numbers are dark (without them about 330 pixels are, with them
+            ' about 870)
             Dim Dark = 0
             For x As Integer = 0 To Picture.Width - 1
                 For y As Integer = Picture.Height \ 2 To Picture.Height - 1
                     If Picture.GetPixel(x, y).GetBrightness() < 0.4 Then Dark += 1
                 Next
             Next
-            Assert.True(Dark > 100, "days drawn: " & Dark)
+            Assert.True(Dark > 600, "days drawn: " & Dark)
         End Using
         Box.TextBox.Text = "2026-12-15"
         Assert.False(Calendar.FindForm().Visible)
