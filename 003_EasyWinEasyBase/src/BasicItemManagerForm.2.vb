@@ -397,9 +397,15 @@ Partial Public Class BasicItemManagerForm
             ' parent is passed.
             EditItemID = BasicItemAdd(ItemClassID, 0, Grid, True, Nothing)
         End If
-        ' The edit menu is updated only when the add returned a new positive ID.
+        ' The edit menu and the count of records are updated only when the add returned a new
+        ' positive ID.
         If EditItemID > 0 Then
             SetEditMenu()
+            ' As after a retrieve; with no tree node chosen the class is named.
+            Dim Node As System.Windows.Forms.TreeNode = Me.TreeView1.SelectedNode
+            Dim Desc As String = Me.ItemClassName
+            If Node IsNot Nothing Then Desc = IIf(Me.AttachFilterDesc <> "" AndAlso Node.Parent Is Nothing, Me.AttachFilterDesc, Node.Text & IIf(Me.AttachFilterDesc = "", "", " 并且 " & Me.AttachFilterDesc))
+            Me.lblRight.Text = "[" & Desc & "]" & EasyUser.GetLanguageText("Basic.frmBase.String1", "的内容——共计： ") & Me.Grid.Rows.Count & EasyUser.GetLanguageText("Basic.frmBase.String2", " 条记录")
         End If
     End Sub
 
