@@ -68,9 +68,7 @@ Public Class frmPrintFormatNew
                     cmbParent.SelectedIndex = 0
                     If ParentID <> "" Then
                         For i = 0 To cmbParent.Items.Count - 1
-                            ' Base-data classes match the whole ParentID, not a part of it as
-                            ' bills and reports do.
-                            If CStr(cmbParent.ItemValue(i)) = ParentID Then
+                            If CStr(cmbParent.ItemValue(i)) = Easy.Win.EasyFC.GetSubString(ParentID, "|", 2) Then
                                 cmbParent.SelectedIndex = i
                             End If
                         Next
