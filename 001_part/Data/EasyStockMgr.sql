@@ -889,7 +889,7 @@ CREATE TABLE t_m_form (
     FTempAttachFilter nvarchar(max),
     FTemplateID nvarchar(50) NOT NULL,
     FTemplateName nvarchar(255),
-    FUpdateTableName nvarchar(255),
+    FUpdateTableName nvarchar(255) DEFAULT '',
     FUserSourceString nvarchar(max),
     FViewableUsers nvarchar(1000),
     FVisible int,
