@@ -16,7 +16,7 @@ for c in $classes; do
   # Mono's timer thread now and then aborts while the runner exits, before the summary is printed: such a class is
   # run once more.
   for try in 1 2; do
-    timeout -k 30 900 xvfb-run -a mono "$runner" out/Tests.dll -noshadow -parallel none -class "Tests.$c" 2>&1 | tee "$log"
+    timeout -k 30 300 xvfb-run -a mono "$runner" out/Tests.dll -noshadow -parallel none -class "Tests.$c" 2>&1 | tee "$log"
     total=$(grep -A 20 '^=== TEST EXECUTION SUMMARY ===' "$log" | grep -E 'Total: *[0-9]+' | tail -1)
     [ -n "$total" ] && break
   done

@@ -144,6 +144,8 @@ Namespace C1.Win.C1Command
             End If
             Dim text As String = link.Text
             Dim img As Image = cmd.GetImage()
+            ' A picture of one colour (an image list's blank placeholder) counts as none: the text shows instead.
+            If img IsNot Nothing AndAlso IsBlank(img) Then img = Nothing
             Dim mi As ToolStripMenuItem = TryCast(it, ToolStripMenuItem)
             it.AutoToolTip = False
             If mi IsNot Nothing Then
@@ -195,6 +197,17 @@ Namespace C1.Win.C1Command
             End If
             FixSeparators(it.Owner)
         End Sub
+
+        Private Function IsBlank(ByVal Picture As Image) As Boolean
+            Using bmp As New Bitmap(Picture)
+                For x As Integer = 0 To bmp.Width - 1
+                    For y As Integer = 0 To bmp.Height - 1
+                        If bmp.GetPixel(x, y) <> bmp.GetPixel(0, 0) Then Return False
+                    Next
+                Next
+            End Using
+            Return True
+        End Function
 
         ''' <summary>A separator shows when its link shows and some item shows before it.</summary>
         Friend Sub FixSeparators(ByVal strip As ToolStrip)
