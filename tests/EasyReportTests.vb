@@ -347,6 +347,17 @@ Public Class EasyReportTests
         Assert.Equal("M01", Header)
     End Sub
 
+    ' R02: a chart over a column of every row, with two columns to choose from, opens on the grid's first data cell
+    ' (the current column is a data column, not the row-number column) and no error is shown.
+    <Fact>
+    Public Sub AColumnChartWithTwoColumnsOpensWithoutAnError()
+        ReportDefinitions.AddStockReport(m_Cnn, "R08")
+        m_Cnn.Execute("Update t_r_main Set FChartLoad=2,FChartTypeDefault='2',FChartView3D='0',FChartDataBindType=2,FChartColsName='FStockNumber|FStockMoney',FChartColsCaption='',FChartXText='',FChartYText='',FChartTitle='' Where FReportID='R08'")
+        Using d As New FormDriver
+            Assert.Empty(Run("R08", d, Sub(f, n) f.Close()))
+        End Using
+    End Sub
+
     ' R03: a double-click on a row opens the related report marked for it, with no prompts about the bill and
     ' basic-data columns the row lacks; a command designed for the report (class 8) opens its report.
     <Fact>

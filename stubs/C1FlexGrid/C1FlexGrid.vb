@@ -921,7 +921,8 @@ Namespace C1.Win.C1FlexGrid
             ClampCursor()
             If m_Row < 0 AndAlso m_Rows.Count > m_Rows.Fixed AndAlso m_Cols.Count > 0 Then
                 m_Row = m_Rows.Fixed : m_RowSel = m_Row
-                If m_Col < 0 Then m_Col = Math.Min(m_Cols.Fixed, m_Cols.Count - 1) : m_ColSel = m_Col
+                ' The first data row brings the cursor to the first data column, also from the row-number column.
+                If m_Col < m_Cols.Fixed Then m_Col = Math.Min(m_Cols.Fixed, m_Cols.Count - 1) : m_ColSel = m_Col
             End If
             LayoutChanged()
         End Sub
