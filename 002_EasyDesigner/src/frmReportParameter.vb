@@ -337,7 +337,7 @@ Public Class frmReportParameter
                         Dim iRow As Integer
                         iRow = ModMain.MainWin.frmRoot.Grid.FindRow(QueryID, 0, "FQueryID", False, True, True)
                         If iRow >= 0 Then
-                            ModMain.MainWin.frmRoot.Grid.RetrieveRow(iRow, "FQueryID", Nothing)
+                            ModMain.MainWin.frmRoot.Grid.RetrieveRow(iRow, "FQueryID")
                         End If
                     End If
                     ModMain.MainWin.stbState.Text = "就绪"

@@ -439,7 +439,7 @@ Partial Friend Module ModBase
                             Try
                                 CnnMain.Execute(sFieldListName)
                                 CnnMain.CommitTrans()
-                                .RetrieveRow(.Row, "FID,FOrder", Nothing)
+                                .RetrieveRow(.Row, "FID,FOrder")
                             Catch ex As Exception
                                 CnnMain.RollbackTrans()
                                 MsgBox(ex.Message, MsgBoxStyle.Exclamation, "提示")
@@ -529,7 +529,7 @@ Partial Friend Module ModBase
                             Try
                                 CnnMain.Execute(sFieldListName)
                                 CnnMain.CommitTrans()
-                                .RetrieveRow(.Row, "FID,FOrder", Nothing)
+                                .RetrieveRow(.Row, "FID,FOrder")
                             Catch ex As Exception
                                 CnnMain.RollbackTrans()
                                 MsgBox(ex.Message, MsgBoxStyle.Exclamation, "提示")
