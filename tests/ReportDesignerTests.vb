@@ -140,6 +140,34 @@ Public Class ReportDesignerTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='PC1' And FParaName='FStorageID' And FVisible=1")))
     End Sub
 
+    ' A parameter table saved on closing (yes to the question) while the list shows 查询参数 has its list row re-read
+    ' by its code (the code was taken as the row's SQL, which failed and ended the designer).
+    <Fact>
+    Public Sub AParameterTableSavedOnClosingHasItsListRowReread()
+        Dim Listed As String = Nothing
+        Using d As New FormDriver
+            d.Answer = Function(Text) If(Text.StartsWith("是否保存"), DialogResult.Yes, DialogResult.None)
+            d.On("frmReportParameterNew", Sub(f, n)
+                                              FormDriver.SetText(f, "txtQueryID", "PC2")
+                                              FormDriver.SetText(f, "txtQueryName", "库存参数")
+                                              FormDriver.Click(f, "btnOk")
+                                          End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "P0")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of frmReportParameter)().Single()
+                              ClickButton(f, "btnFieldAdd")
+                              Find(Of EasyGrid)(f, "GridField").Item(0, "FParaName") = "FStorageID"
+                              f.Close()
+                              SelectRow(Root, "FQueryID", "PC2")
+                              Listed = Find(Of EasyGrid)(Root, "Grid").Item(, "FQueryName")
+                          End Sub)
+            Assert.Equal(New String() {"是否保存当前查询参数表？"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal("库存参数", Listed)
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='PC2' And FParaName='FStorageID'")))
+    End Sub
+
     ' D09: picking a bill in the project relation settings lists its related items.
     <Fact>
     Public Sub PickingABillListsItsRelatedItems()
