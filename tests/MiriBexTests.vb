@@ -103,7 +103,7 @@ Public Class MiriBexTests
                       "FChecker1 nvarchar(50), FChecker2 nvarchar(50), FChecker3 nvarchar(50), FChecker4 nvarchar(50), FCheckDate1 datetime, FCheckDate2 datetime, FCheckDate3 datetime, FCheckDate4 datetime, " &
                       "FReturn1 int default 0, FReturn2 int default 0, FReturn3 int default 0, FReturn4 int default 0, FCheckComment1 nvarchar(255), FCheckComment2 nvarchar(255), FCheckComment3 nvarchar(255), FCheckComment4 nvarchar(255), " &
                       "FSrcBillID int default 0, FMarked int default 0, FMarker nvarchar(50), FMarkDate datetime)")
-        m_Cnn.Execute("create table Bill_StockIn_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FNumber decimal(18,4), FPrice decimal(18,4), FMoney decimal(18,4), primary key (FBillID, FOrder))")
+        m_Cnn.Execute("create table Bill_StockIn_Detail (FBillID int not null, FOrder int not null, FMaterielID int, FNumber decimal(18,4), FPrice decimal(18,4), FMoney decimal(18,4), FMarked int default 0, primary key (FBillID, FOrder))")
         InsertDesignRow("t_m_DBTable", "FGroupID", 1, "FIndex", 1, "FTableID", 1, "FSQLTableName", "Bill_StockIn_Base", "FName", "入库单")
         InsertDesignRow("t_m_DBTable", "FGroupID", 1, "FIndex", 2, "FTableID", 2, "FSQLTableName", "Bill_StockIn_Detail", "FName", "入库单明细")
         For Each t In New String() {"StockIn", "StockReturn"}
@@ -141,6 +141,7 @@ Public Class MiriBexTests
             Next
         Next
         Command("StockIn", 10, "cmdMark", "标记", 6, "0" & vbTab & "FMarked" & vbTab & "FMarker" & vbTab & "FMarkDate")
+        Command("StockIn", 11, "cmdMarkLine", "标记行", 6, "0" & vbTab & "Bill_StockIn_Detail.FMarked")
         Command("StockReturn", 10, "cmdPickLines", "选入库明细")
         ' The print format "F1" of StockIn: its number, date and lines.
         InsertDesignRow("t_pnt_form", "FClass", 0, "FParentID", "StockIn", "FFormatID", "F1", "FFormatName", "入库单格式", "FPageWidth", 210, "FPageHeight", 297,
@@ -542,7 +543,8 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-    ' X08: the template's command "cmdMark" (class 6) marks the bill with the user and the time; the hub's CommandClick
+    ' X08: the template's command "cmdMark" (class 6) marks the bill with the user and the time (and "cmdMarkLine" a
+    ' line); the hub's CommandClick
     ' sees it first, and a handler that does the command itself (UnDoDefault) stops the class's work.
     <Fact>
     Public Sub ATemplateCommandMarksTheBillUnlessAHandlerDoesIt()
@@ -556,6 +558,11 @@ Public Class MiriBexTests
             Assert.Equal(1, CInt(h("FMarked")))
             Assert.False(IsDBNull(h("FMarkDate")))
             Assert.Equal(1, CInt(MiriBex.DataWindow(f).BaseItemValue("FMarked")))
+            ' defined on a line field, it marks the selected line, which is read again
+            MiriBex.DataWindow(f).Grid.Rows(0).Selected = True
+            MiriBex.DoCommand(f, "cmdMarkLine")
+            Assert.Empty(d.Messages)
+            Assert.Equal(1, CInt(m_Cnn.GetSingleValue("select FMarked from Bill_StockIn_Detail where FBillID=" & id)))
             Refuse = "cmdMark"
             Dim g = Open(BillID:=other)
             MiriBex.DoCommand(g, "cmdMark")

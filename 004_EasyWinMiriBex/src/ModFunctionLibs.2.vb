@@ -544,12 +544,12 @@ Partial Module ModFunctionLibs
                                     For iSelRow = 0 To gd.Rows.Count - 1
                                         If gd.Rows(iSelRow).Selected Then
                                             CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(iSelRow, "FOrder", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
-                                            gd.RetrieveRow(iSelRow, sSql & ".FBillID," & sSql & ".FOrder", Nothing)
+                                            gd.RetrieveRow(iSelRow, sSql & ".FBillID," & sSql & ".FOrder")
                                         End If
                                     Next
                                 Else
                                     CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(gd.Row, "FOrder", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
-                                    gd.RetrieveRow(gd.Row, sSql & ".FBillID," & sSql & ".FOrder", Nothing)
+                                    gd.RetrieveRow(gd.Row, sSql & ".FBillID," & sSql & ".FOrder")
                                 End If
                                 gd = Nothing
                                 CnnMain.CommitTrans()
@@ -643,12 +643,12 @@ Partial Module ModFunctionLibs
                                     For iSelRow = 0 To gd.Rows.Count - 1
                                         If gd.Rows(iSelRow).Selected Then
                                             CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(iSelRow, "FOrder", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
-                                            gd.RetrieveRow(iSelRow, strTemp & ".FBillID," & strTemp & ".FOrder", Nothing)
+                                            gd.RetrieveRow(iSelRow, strTemp & ".FBillID," & strTemp & ".FOrder")
                                         End If
                                     Next
                                 Else
                                     CnnMain.Execute(strWhereAdd & " Where FBillID=" & dw.CurDataID & " And FOrder=" & gd.Item(gd.Row, "FOrder", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
-                                    gd.RetrieveRow(gd.Row, strTemp & ".FBillID," & strTemp & ".FOrder", Nothing)
+                                    gd.RetrieveRow(gd.Row, strTemp & ".FBillID," & strTemp & ".FOrder")
                                 End If
                                 gd = Nothing
                                 CnnMain.CommitTrans()
