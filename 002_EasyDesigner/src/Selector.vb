@@ -62,7 +62,7 @@ Public Class Selector
         End Set
     End Property
 
-    Friend Sub SetMainOnly(ByVal Value As Boolean)
+    Public Sub SetMainOnly(ByVal Value As Boolean)
         m_Main = Value
         Me.Invalidate()
     End Sub
