@@ -503,6 +503,50 @@ Public Class DesignerTests
         Assert.Equal({"FNumber"}, GridFields)
     End Sub
 
+    ' D07: 全选 in a reopened bill design (nothing selected) selects every placed control, one of them main.
+    <Fact>
+    Public Sub SelectAllSelectsEveryControl()
+        AddBlankTemplate("Sel", "选择单")
+        Dim Selected As Integer
+        Using d As New FormDriver
+            InDesigner(d, Sub(Root)
+                              Dim f = OpenTemplate(Root, "Sel")
+                              Command(f, "cmdAddTextBox")
+                              Command(f, "cmdAddTextBox")
+                              Command(MainWin, "cmdSave")
+                              f.Close()
+                              f = OpenTemplate(Root, "Sel")
+                              Command(f, "cmdSelectAll")
+                              Selected = f.Page.Controls.Cast(Of Control)().Count(Function(c) TypeOf c.Tag Is Easy.Designer.Selector)
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(2, Selected)
+    End Sub
+
+    ' D07: 生成对象 on the shipped loss bill's tables (registered in t_m_DBTable) builds each head field as its type
+    ' gives it, and the lines grid with them.
+    <Fact>
+    Public Sub TheObjectBuilderBuildsFromTheShippedBillTables()
+        AddBlankTemplate("LossY", "损溢单二")
+        Dim Dates As String = Nothing, GridFields As String() = Nothing
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t.StartsWith("确定生成"), DialogResult.Yes, DialogResult.None)
+            d.On("frmBillTemplateObjectBuilder", Sub(f, n) FormDriver.Click(f, If(n = 0, "btnBuildAllObj", "btnClose")))
+            InDesigner(d, Sub(Root)
+                              Dim f = OpenTemplate(Root, "LossY")
+                              f.UpdateTableName = "Bill_Loss_Base"
+                              Command(f, "cmdBuilder")
+                              Dates = String.Join(",", f.Page.Controls.OfType(Of Easy.Win.Input.EasyDatePicker)().Select(Function(c) c.DB_FieldName).OrderBy(Function(x) x))
+                              Dim Grid = f.Page.Controls.OfType(Of EasyGrid)().Single()
+                              GridFields = Enumerable.Range(0, Grid.Cols.Count).Select(Function(i) Grid.Cols(i).FieldName).ToArray()
+                          End Sub)
+            Assert.Equal({"确定生成所有一级对象？", "对象生成完毕！"}, d.Messages)
+        End Using
+        Assert.Equal("FDate", Dates)
+        Assert.Contains("FNumber", GridFields)
+    End Sub
+
     ' D08/X08: a command added in the bill designer's 附加命令 window is saved with the template and runs in the
     ' bill window (class 6 sets the bill's check flag and checker).
     <Fact>

@@ -821,9 +821,11 @@ CREATE TABLE t_m_ctl_tabControl (
 )
 GO
 CREATE TABLE t_m_DBField (
+    FDataType nvarchar(50) DEFAULT N'文本',
     FIndex int,
     FName nvarchar(255),
     FSQLColumnName nvarchar(255),
+    FSrcField nvarchar(50) DEFAULT '',
     FSrcFilter nvarchar(max),
     FSrcTable nvarchar(255),
     FTableID int
@@ -2614,6 +2616,11 @@ INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES 
 INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,4,N'数量','FNumber','')
 INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,5,N'单价','FPrice','')
 INSERT INTO t_m_DBField (FTableID,FIndex,FName,FSQLColumnName,FSrcTable) VALUES (182,6,N'金额','FMoney','')
+-- The field types the designer's object builder reads (文本 unless set here).
+UPDATE t_m_DBField SET FDataType=N'整数' WHERE FSQLColumnName IN ('FBillID','FOrder','FCheck','FMaterielID','FStorageID','FStorageOutID','FStorageInID','FLossBillID')
+UPDATE t_m_DBField SET FDataType=N'实数' WHERE FSQLColumnName IN ('FNumber','FPrice','FMoney','FStockNumber','FStockMoney','FAccountNumber','FAccountMoney','FMarginNumber','FMarginMoney')
+UPDATE t_m_DBField SET FDataType=N'日期' WHERE FSQLColumnName IN ('FDate','FMakeDate','FCheckDate1')
+UPDATE t_m_DBField SET FDataType=N'逻辑' WHERE FSQLColumnName IN ('FDisabled','FCheck1')
 -- The custom data "PointStock" the count bill's cmdGetPointStock selects from: the stock pushed out for counting
 -- (Materiel_Stock_Check) of the bill's storage, with the goods' code and name (the two tables joined by the where rule
 -- of FMaterielID); the figures go to the lines' book columns.
