@@ -61,6 +61,10 @@ Public Class ReportDesignerTests
                                   Fields.Item(Fields.Rows.Count - 1, "FTableAlias") = fl.Split("|"c)(0)
                                   Pick(Fields, Fields.Rows.Count - 1, "FFieldName", fl.Split("|"c)(1))
                               Next
+                              ' the alias cell opens, as a click opens it, on the tables' aliases, listed as it opens
+                              Assert.True(Fields.FlexGrid.StartEditing(1, Fields.Cols.IndexOf("FTableAlias") + 1))
+                              Assert.Equal({"s", "m"}, CType(Fields.FlexGrid.Editor, ComboBox).Items.Cast(Of String)().ToArray())
+                              Fields.FinishEditing()
                               Find(Of TabControl)(f, "TabControl1").SelectedIndex = 1
                               SQL = Find(Of TextBox)(f, "txtSQL").Text
                               Find(Of TabControl)(f, "TabControl1").SelectedIndex = 2

@@ -61,6 +61,8 @@ Namespace C1.Win.C1FlexGrid
             Dim be As New RowColEventArgs(row, col)
             RaiseEvent BeforeEdit(Me, be)
             If be.Cancel Then Return False
+            ' BeforeEdit may set the column's list (a picker filled as the cell opens).
+            list = ComboListOf(row, col)
             If GetCellCheck(row, col) <> CheckEnum.None AndAlso m_Cols(col).Editor Is Nothing Then
                 ToggleCheck(row, col)
                 RaiseEvent AfterEdit(Me, New RowColEventArgs(row, col))
