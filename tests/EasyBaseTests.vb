@@ -552,7 +552,8 @@ Public Class EasyBaseTests
 
     ' Issue 25 B07: a print format of the goods class made with the designer's 新建 and saved in its print designer is
     ' offered when an item is printed from its editor (the save wrote it hidden), and the item printed through it
-    ' reaches the printer with its text (the template's own page is not one the printer lists).
+    ' reaches the printer with its text and its field's label (the template's own page is not one the printer lists; the
+    ' label's colour is left unset).
     <Fact>
     Public Sub AGoodsItemIsPrintedThroughAFormatMadeInThePrintDesigner()
         Using d As New FormDriver
@@ -565,7 +566,7 @@ Public Class EasyBaseTests
             Assert.Empty(d.Messages)
         End Using
         Cnn.Execute("Insert into t_pnt_ctl_base(FClass,FParentID,FFormatID,FName,FFieldName,FCtlClass,FTop,FLeft,FWidth,FHeight,FFont,FVisible,FPrint,FDataType," &
-            "FLabelText,FShowLabel) Values(2,'04','B07','FName','FName','TextBox',20,20,200,24,'DejaVu Sans, 9pt',1,1,1,'',0)")
+            "FLabelText,FShowLabel) Values(2,'04','B07','FName','FName','TextBox',20,20,200,24,'DejaVu Sans, 9pt',1,1,1,N'字段：',1)")
         Dim Item = "Caliper" & New Random().Next(100000, 999999)
         Dim ID = AddGoods("B07", Item)
         Dim Printer = System.Drawing.Printing.PrinterSettings.InstalledPrinters.Cast(Of String)().Contains("PDF")
@@ -596,14 +597,15 @@ Public Class EasyBaseTests
             If IO.Directory.Exists(Folder) Then
                 For Each f In IO.Directory.GetFiles(Folder, "*.pdf").Where(Function(x) IO.File.GetLastWriteTime(x) >= Started.AddSeconds(-1))
                     Dim p = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("pdftotext", """" & f & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                    Printed = Printed OrElse p.StandardOutput.ReadToEnd().Contains(Item)
+                    Dim Text = p.StandardOutput.ReadToEnd()
+                    Printed = Printed OrElse Text.Contains(Item) AndAlso Text.Contains("字段：")
                     p.WaitForExit()
                 Next
             End If
             If Printed Then Exit For
             Threading.Thread.Sleep(500)
         Next
-        Assert.True(Printed, "no printed page shows " & Item)
+        Assert.True(Printed, "no printed page shows " & Item & " with its label")
     End Sub
 
 End Class

@@ -324,7 +324,8 @@ Namespace C1.C1PrintDocument
                 Return CType(If(GetValue("TextColor"), Color.Black), Color)
             End Get
             Set(ByVal v As Color)
-                SetValue("TextColor", v)
+                ' An empty colour leaves the text colour unset (inherited, black by default).
+                If Not v.IsEmpty Then SetValue("TextColor", v)
             End Set
         End Property
 
