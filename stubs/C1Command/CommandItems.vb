@@ -198,17 +198,6 @@ Namespace C1.Win.C1Command
             FixSeparators(it.Owner)
         End Sub
 
-        Private Function IsBlank(ByVal Picture As Image) As Boolean
-            Using bmp As New Bitmap(Picture)
-                For x As Integer = 0 To bmp.Width - 1
-                    For y As Integer = 0 To bmp.Height - 1
-                        If bmp.GetPixel(x, y) <> bmp.GetPixel(0, 0) Then Return False
-                    Next
-                Next
-            End Using
-            Return True
-        End Function
-
         ''' <summary>A separator shows when its link shows and some item shows before it.</summary>
         Friend Sub FixSeparators(ByVal strip As ToolStrip)
             If strip Is Nothing Then Return

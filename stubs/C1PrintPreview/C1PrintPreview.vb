@@ -134,17 +134,6 @@ Namespace C1.Win.C1PrintPreview
                 If b.ImageIndex < 0 AndAlso b.Text = "" Then b.Text = b.ToolTipText
             Next
         End Sub
-
-        Private Shared Function IsBlank(ByVal Picture As Image) As Boolean
-            Using bmp As New Bitmap(Picture)
-                For x As Integer = 0 To bmp.Width - 1
-                    For y As Integer = 0 To bmp.Height - 1
-                        If bmp.GetPixel(x, y) <> bmp.GetPixel(0, 0) Then Return False
-                    Next
-                Next
-            End Using
-            Return True
-        End Function
     End Class
 
     ''' <summary>The page outline (a tree, kept empty: the documents here have no outline).</summary>
