@@ -154,6 +154,14 @@ Module ModReportData
             SetupGrid(Grid, "t_r_command", "Select * from t_r_command Where FReportID='@' Order by FIndex")
             AddCol(Grid, "FReportID", "报表代码", , 60, True, False)
         End If
+        AddCommandCols(Grid, True)
+    End Sub
+
+    ''' <summary>
+    ''' The columns every command grid shows (t_query_command, t_r_command, t_m_Command); the right-click menu's
+    ''' columns only where the table has them.
+    ''' </summary>
+    Friend Sub AddCommandCols(ByVal Grid As EasyGrid, ByVal ContextMenu As Boolean)
         AddCol(Grid, "FIndex", "顺序", Column.FieldTypeEnum.Numeric, 40, True, False)
         AddCol(Grid, "FCommandName", "命令名", , 100)
         AddCol(Grid, "FCommandText", "命令文字", , 100)
@@ -168,9 +176,11 @@ Module ModReportData
         AddCol(Grid, "FButtonIndex", "按钮位置", Column.FieldTypeEnum.Numeric, 50)
         AddCol(Grid, "FButtonDelimiter", "按钮分隔", Column.FieldTypeEnum.Boolean, 50)
         AddCol(Grid, "FToolTipText", "提示", , 80)
-        AddCol(Grid, "FContextMenuText", "右键菜单文字", , 80)
-        AddCol(Grid, "FContextMenuIndex", "右键菜单位置", Column.FieldTypeEnum.Numeric, 50)
-        AddCol(Grid, "FContextMenuDelimiter", "右键菜单分隔", Column.FieldTypeEnum.Boolean, 50)
+        If ContextMenu Then
+            AddCol(Grid, "FContextMenuText", "右键菜单文字", , 80)
+            AddCol(Grid, "FContextMenuIndex", "右键菜单位置", Column.FieldTypeEnum.Numeric, 50)
+            AddCol(Grid, "FContextMenuDelimiter", "右键菜单分隔", Column.FieldTypeEnum.Boolean, 50)
+        End If
         AddCol(Grid, "FEnabledExpress", "可用条件", , 90)
         AddCol(Grid, "FDisabledPrompt", "不可用提示", , 90)
     End Sub

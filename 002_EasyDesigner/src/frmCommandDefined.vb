@@ -28,22 +28,11 @@ Partial Public Class frmCommandDefined
         Me.Grid.Name = "Grid"
         ModReportData.SetupGrid(Me.Grid, "t_m_Command", "Select * from t_m_Command Where FTemplateID='@' Order by FIndex")
         ModReportData.AddCol(Me.Grid, "FTemplateID", "模板代码", , 60, True, False)
-        ModReportData.AddCol(Me.Grid, "FIndex", "顺序", Column.FieldTypeEnum.Numeric, 40, True, False)
-        ModReportData.AddCol(Me.Grid, "FCommandName", "命令名", , 100, True)
-        ModReportData.AddCol(Me.Grid, "FCommandText", "命令文字", , 100)
-        ModReportData.AddCol(Me.Grid, "FCommandClass", "命令类", Column.FieldTypeEnum.Numeric, 50)
-        ModReportData.AddCol(Me.Grid, "FCommandDefined", "命令定义", , 140, , , "|...")
-        ModReportData.AddCol(Me.Grid, "FUsed", "使用", Column.FieldTypeEnum.Boolean, 40).DefaultValue = "1"
-        ModReportData.AddCol(Me.Grid, "FInMenuBar", "菜单栏", Column.FieldTypeEnum.Numeric, 50)
-        ModReportData.AddCol(Me.Grid, "FMenuText", "菜单文字", , 80)
-        ModReportData.AddCol(Me.Grid, "FMenuIndex", "菜单位置", Column.FieldTypeEnum.Numeric, 50)
-        ModReportData.AddCol(Me.Grid, "FMenuDelimiter", "菜单分隔", Column.FieldTypeEnum.Boolean, 50)
-        ModReportData.AddCol(Me.Grid, "FButtonText", "按钮文字", , 80)
-        ModReportData.AddCol(Me.Grid, "FButtonIndex", "按钮位置", Column.FieldTypeEnum.Numeric, 50)
-        ModReportData.AddCol(Me.Grid, "FButtonDelimiter", "按钮分隔", Column.FieldTypeEnum.Boolean, 50)
-        ModReportData.AddCol(Me.Grid, "FToolTipText", "提示", , 80)
-        ModReportData.AddCol(Me.Grid, "FEnabledExpress", "可用条件", , 90)
-        ModReportData.AddCol(Me.Grid, "FDisabledPrompt", "不可用提示", , 90)
+        ModReportData.AddCommandCols(Me.Grid, False)
+        ' A template's commands are keyed by name; the definition is edited in a text box behind the cell's button.
+        Me.Grid.Cols("FCommandName").DBKey = True
+        Me.Grid.Cols("FCommandDefined").Width = 140
+        Me.Grid.Cols("FCommandDefined").ComboList = "|..."
         Me.Controls.Add(ModReportData.GridWithButtons(Me.Grid, _
             ModReportData.NewButton("btnAdd", "添加", AddressOf btnAdd_Click), _
             ModReportData.NewButton("btnDelete", "删除", AddressOf btnDelete_Click), _
