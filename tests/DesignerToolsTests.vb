@@ -304,7 +304,8 @@ Public Class DesignerToolsTests
     End Sub
 
     ' D20: "new" in the skin manager (Tools menu) opens the skin settings, which ask for the scheme's name; the menu
-    ' colour and the grid's highlight colour picked there are saved, and the manager lists the scheme.
+    ' colour and the grid's highlight colour picked there are saved with the default editor border, and the manager
+    ' lists the scheme.
     <Fact>
     Public Sub ASkinMadeWithColoursIsListedInTheSkinManager()
         ' The border skins' folder beside the program, which the settings read.
@@ -352,6 +353,7 @@ Public Class DesignerToolsTests
         Assert.True(Listed)
         Assert.Equal(Color.LightCyan.ToArgb(), CInt(m_Cnn.GetSingleValue("Select FIntValue2 from t_skindetail Where FProjName='海蓝' And FKey='MainForm'")))
         Assert.Equal(Color.Yellow.ToArgb(), CInt(m_Cnn.GetSingleValue("Select FIntValue5 from t_skindetail Where FProjName='海蓝' And FKey='Grid'")))
+        Assert.Equal(CInt(BorderStyle.Fixed3D), CInt(m_Cnn.GetSingleValue("Select FIntValue1 from t_skindetail Where FProjName='海蓝' And FKey='ControlStyle'")))
     End Sub
 
     ' D21: two language objects added with "add language object" of the Tools menu are stored in their order; the

@@ -537,7 +537,7 @@ Public Class EasyUserJobsTests
 
     ' U11: in the main window's 帮助 menu the administrator sets the update mode to local (kept in Start.ini beside the
     ' program); 在线升级 then starts the updater beside the program (Start.exe, here the stand-in the build puts in out/)
-    ' with the update server's settings (Upgrade.ini).
+    ' with the update server's settings (Upgrade.ini), and the update mode is saved again after it.
     <Fact>
     Public Sub OnlineUpdateStartsTheUpdaterInTheModeSetInItsSettings()
         Dim Dir = Application.StartupPath
@@ -556,6 +556,7 @@ Public Class EasyUserJobsTests
                 RunProgram(d, Sub(Main)
                                   RunCommand(Main, "cmdUpdateModeSet")
                                   RunCommand(Main, "cmdUpdateOnLine")
+                                  RunCommand(Main, "cmdUpdateModeSet")
                               End Sub)
             End Using
             Assert.Contains("UpdateMode=Local", File.ReadAllLines(Path.Combine(Dir, "Start.ini")))

@@ -109,6 +109,7 @@ Partial Public Class frmSkinsSet
     cmbToolLookAndFeel.SelectedIndex = 0
     cmbButtonFlatStyle.SelectedIndex = 2
     cmbTabControlStyle.SelectedIndex = 0
+    cmbBorderStyle.SelectedIndex = 2
 
     cmbSkinProj.Items.Clear()
     Table = Cnn.GetDataTable("Select * from t_skinproj Order by FIndex")

@@ -35,7 +35,7 @@ Public Module ModUpdate
                     Keyword = LCase(Left(StrRead, CharPos - 1))
                     If Keyword = "updatemode" Then
                         UpdateMode = LCase(Trim(Mid(StrRead, CharPos + 1)))
-                        GoTo Cnt0
+                        Exit Do
                     End If
                     StrRead = SR.ReadLine()
                 Loop
