@@ -197,6 +197,46 @@ Public Class ReportDesignerTests
         Assert.Equal("报表:订单统计", Items)
     End Sub
 
+    ' R01/D12: a grid report (复杂自定义) of one column, one row (nothing typed) and one cell with its text at the row
+    ' and column numbers the designer shows, saved and test-run, shows the text in its cell, in black.
+    <Fact>
+    Public Sub AGridReportShowsItsCellText()
+        Dim Shown As String = Nothing
+        Using d As New FormDriver
+            d.On("FrmReportNew", Sub(f, n)
+                                     FormDriver.SetText(f, "txtReportID", "RG1")
+                                     FormDriver.SetText(f, "txtReportName", "网格")
+                                     Find(Of Easy.Win.Input.EasyRadioButton)(f, "EasyRadioButton1").Value(True) = 2
+                                     FormDriver.Click(f, "btnOk")
+                                 End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "R0")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of FrmReportStyle3)().Single()
+                              Dim Cols = Find(Of EasyGrid)(f, "GridCol"), Cell = Find(Of EasyGrid)(f, "GridCell")
+                              For Each g In {Cols, Find(Of EasyGrid)(f, "GridRow"), Cell}
+                                  Dim Page = CType(g.Parent.Parent, TabPage)
+                                  CType(Page.Parent, TabControl).SelectedTab = Page
+                                  ClickButton(Page, "btnAdd")
+                              Next
+                              Cols.Item(0, "FCaption") = "A"
+                              Cell.Item(0, "FRowIndex") = 1
+                              Cell.Item(0, "FColIndex") = 1
+                              Cell.Item(0, "FText") = "Hello"
+                              Command(MainWin, "cmdSave")
+                              SelectNode(Root, "R0")
+                              SelectRow(Root, "FReportID", "RG1")
+                              ClickButton(Root, "btnTest")
+                              Dim Report = Application.OpenForms.OfType(Of Easy.Win.EasyReport.ReportForm)().Single()
+                              Dim Grid = Find(Of EasyGrid)(Report, "Grid")
+                              Shown = Grid.Item(0, 0) & "|" & Grid.Cols(0).ForeColor.Name
+                              Report.Close()
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("Hello|ff000000", Shown)
+    End Sub
+
     ' D13: a report's print template with a text box, a bar code and a grid column bound to a field in the
     ' property window is saved and opens again.
     <Fact>

@@ -1672,7 +1672,7 @@ CREATE TABLE t_r_ud_grid_cell (
     FReportID nvarchar(50),
     FRowIndex int,
     FSourceString nvarchar(max),
-    FStyle int,
+    FStyle nvarchar(max),
     FText nvarchar(max)
 )
 GO
@@ -1708,7 +1708,7 @@ CREATE TABLE t_r_ud_grid_row (
     FIndex int,
     FReportID nvarchar(50),
     FSourceString nvarchar(max),
-    FStyle int
+    FStyle nvarchar(max)
 )
 GO
 CREATE TABLE t_script (

@@ -95,8 +95,8 @@ Public Class FrmReportStyle3
         ModReportData.AddCol(Me.GridCol, "FDynamicCaptionField", "动态标题字段", , 80)
         ModReportData.AddCol(Me.GridCol, "FDynamicValueField", "动态值字段", , 80)
         ModReportData.AddCol(Me.GridCol, "FDynamicTextField", "动态文本字段", , 80)
-        ModReportData.AddCol(Me.GridCol, "FBackColor", "背景色", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 60)
-        ModReportData.AddCol(Me.GridCol, "FForeColor", "前景色", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 60)
+        ModReportData.AddCol(Me.GridCol, "FBackColor", "背景色", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 60).DefaultValue = "-1"
+        ModReportData.AddCol(Me.GridCol, "FForeColor", "前景色", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 60).DefaultValue = "-16777216"
         ModReportData.AddCol(Me.GridCol, "FVisibleExpress", "显示条件", , 90)
         ModReportData.AddCol(Me.GridCol, "FViewableUsers", "可见用户", , 90)
 
@@ -105,14 +105,14 @@ Public Class FrmReportStyle3
         ModReportData.SetupGrid(Me.GridRow, "t_r_ud_grid_row", "Select * from t_r_ud_grid_row Where FReportID='@' Order by FIndex")
         ModReportData.AddCol(Me.GridRow, "FReportID", "报表代码", , 60, True, False)
         ModReportData.AddCol(Me.GridRow, "FIndex", "行号", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 40, True)
-        ModReportData.AddCol(Me.GridRow, "FHeight", "行高", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 50)
-        ModReportData.AddCol(Me.GridRow, "FStyle", "风格", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 50)
+        ModReportData.AddCol(Me.GridRow, "FHeight", "行高", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 50).DefaultValue = "22"
+        ModReportData.AddCol(Me.GridRow, "FStyle", "风格", , 50)
         ModReportData.AddCol(Me.GridRow, "FSourceString", "来源语句", , 200)
         ModReportData.AddCol(Me.GridRow, "FDynamicSourceString", "动态行来源", , 200)
 
         Me.GridCell = New Easy.Win.EasyGrid
         Me.GridCell.Name = "GridCell"
-        ModReportData.SetupGrid(Me.GridCell, "t_r_ud_grid_cell", "Select * from t_r_ud_grid_cell Where FReportID='@' Order by FRowIndex,FColIndex")
+        ModReportData.SetupGrid(Me.GridCell, "t_r_ud_grid_cell", "Select FReportID,FRowIndex+1 as FRowIndex,FColIndex+1 as FColIndex,FText,FExpress,FSourceString,FColSrc_ValueField,FStyle from t_r_ud_grid_cell Where FReportID='@' Order by FRowIndex,FColIndex")
         Me.GridCell.DataOrderColumn = ""
         ModReportData.AddCol(Me.GridCell, "FReportID", "报表代码", , 60, True, False)
         ModReportData.AddCol(Me.GridCell, "FRowIndex", "行号", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 40, True)
@@ -121,7 +121,7 @@ Public Class FrmReportStyle3
         ModReportData.AddCol(Me.GridCell, "FExpress", "表达式", , 200)
         ModReportData.AddCol(Me.GridCell, "FSourceString", "来源语句", , 150)
         ModReportData.AddCol(Me.GridCell, "FColSrc_ValueField", "列来源值字段", , 90)
-        ModReportData.AddCol(Me.GridCell, "FStyle", "风格", Easy.Win.EasyGrid.Column.FieldTypeEnum.Numeric, 50)
+        ModReportData.AddCol(Me.GridCell, "FStyle", "风格", , 50)
 
         Me.TabControl1 = New System.Windows.Forms.TabControl
         Me.TabControl1.Dock = System.Windows.Forms.DockStyle.Fill

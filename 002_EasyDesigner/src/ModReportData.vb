@@ -475,8 +475,10 @@ Module ModReportData
                     Cnn.Execute("Update t_r_main Set FSourceString=@S Where FReportID=@ID", Paras)
                     SaveGrid(.GridField, Cnn, "FQueryType=0 And FQueryID=@P0", ReportID)
                     SaveGrid(.GridCol, Cnn, "FReportID=@P0", ReportID)
+                    For I As Integer = 0 To .GridRow.Rows.Count - 1 : .GridRow.ItemState(I) = ModifiedStateEnum.NewModified : Next
                     SaveGrid(.GridRow, Cnn, "FReportID=@P0", ReportID)
                     SaveGrid(.GridCell, Cnn, "FReportID=@P0", ReportID)
+                    Cnn.Execute("Update t_r_ud_grid_cell Set FRowIndex=FRowIndex-1,FColIndex=FColIndex-1 Where FReportID=@ID", Paras)
                 End With
         End Select
         If DesignerForm.frmRelReportsMgr IsNot Nothing Then

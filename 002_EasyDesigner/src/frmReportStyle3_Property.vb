@@ -63,7 +63,6 @@ Public Class frmReportStyle3_Property
         If ReportForm Is Nothing OrElse ReportForm.GridCell.Rows.Count = 0 OrElse e.Row < Me.PropGrid.Rows.Fixed Then Exit Sub
         Dim Field As String = CStr(Me.PropGrid(e.Row, "PropKey"))
         Dim Value As Object = Me.PropGrid(e.Row, "PropValue")
-        If Field = "FStyle" Then Value = CInt(Val(ModReportData.CellText(Value)))
         ReportForm.GridCell.Item(, Field) = Value
         ReportForm.Edited = True
     End Sub
