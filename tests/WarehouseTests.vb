@@ -358,6 +358,25 @@ Public Class WarehouseTests
         Assert.Equal(0, AfterUnCheck)
     End Sub
 
+    ' X04: 查询列表 of the shipped sale bill, 重取 and 确定: the list shows the saved sale and moves the bill to it by
+    ' its key (the list's columns are the bill's head fields; the key was not one of them: "无效的列：FBillID").
+    <Fact>
+    Public Sub TheSaleBillsSearchListFindsTheSavedSale()
+        Dim Listed As Integer
+        Using d As New FormDriver
+            d.On("FrmGetWhere", Sub(f, n) FormDriver.Click(f, "btnOk"))
+            RunProgram(d, Sub(f)
+                              Dim b = SavedSale(4)
+                              Bills.DoCommand(b, "cmdList")
+                              Dim List = Application.OpenForms.Cast(Of Form)().Single(Function(x) x.GetType().Name = "frmRetrieveList")
+                              Press(List, "cmdSearch")
+                              Listed = Find(Of EasyGrid)(List, "Grid1").Rows.Count
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(1, Listed)
+    End Sub
+
     ' BeforeCheck1: a sale beyond the stock (12 screws of 10) is approved without a word as shipped (negative stock
     ' allowed, no prompt); with the prompt the user decides; when negative stock is not allowed it is refused.
     <Fact>
