@@ -590,4 +590,45 @@ Public Class DesignerTests
         Assert.Equal("admin", m_Cnn.GetSingleValue("Select FChecker1 from Bill_Loss_Base Where FBillID=31"))
     End Sub
 
+    ' B06/D07: on the shipped sale bill the storage box becomes a 下拉框 on Base_Storage whose 下拉列 are typed in the
+    ' property window's text editor; it saves without a question, and the bill window shows a saved sale's storage by
+    ' the name from the list.
+    <Fact>
+    Public Sub ADropDownMadeInThePropertyWindowListsItsRowsInTheBill()
+        m_Cnn.Execute("Insert into Base_Storage(FID,FParentID,FCode,FName,FDisabled) Values(72,0,'72',N'西库',0)")
+        m_Cnn.Execute("Insert into Bill_SaleOutput_Base(FBillID,FBillNo,FBillType,FPeriod,FStorageID,FDisabled,FCheck1) values(41,'XS41','SaleOutput','000000',72,0,0)")
+        Using d As New FormDriver
+            d.On("frmTextEditor", Sub(f, n)
+                                      FormDriver.SetText(f, "TextBox1", "Name:FID;Alias:FStorageID;Visible:False;Query:True" & vbTab & "Name:FName;Alias:FStorageID_FName;Query:True")
+                                      FormDriver.Click(f, "btnOk")
+                                  End Sub)
+            InDesigner(d, Sub(Root)
+                              Dim f = OpenTemplate(Root, "SaleOutput")
+                              Drag(f.Page.Controls.OfType(Of Easy.Win.Input.EasyTextBox)().Single(Function(c) c.DB_FieldName = "FStorageID"), Drawing.Point.Empty, Drawing.Point.Empty)
+                              Command(f, "cmdDelObj")
+                              Command(f, "cmdAddComboBox")
+                              Dim Combo = f.Page.Controls.OfType(Of Easy.Win.Input.EasyComboBox)().Single()
+                              Combo.DB_FieldName = "FStorageID" : Combo.DB_SrcTable = "Base_Storage" : Combo.DB_SrcField = "FID" : Combo.TextField = "FName"
+                              Combo.DB_AttachFilter = "Select FID,FName from Base_Storage"
+                              Command(f, "cmdProperty")
+                              Dim g = Application.OpenForms.OfType(Of frmBillProperty)().Single().PropGrid
+                              Dim Row = Enumerable.Range(0, g.Rows.Count).First(Function(r) CStr(g(r, "PropName")) = "ColumnInfo")
+                              g.TopRow = Row : g.Row = Row : g.Col = g.Cols("PropValue").Index
+                              Dim Cell = g.GetCellRect(g.Row, g.Col)
+                              Drag(g, New Drawing.Point(Cell.Right - 3, Cell.Top + 3), New Drawing.Point(Cell.Right - 3, Cell.Top + 3))
+                              Command(MainWin, "cmdSave")
+                              Assert.False(f.Edited)
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Dim eu = m_Db.LoginAsAdmin()
+        Dim MiriBex As New Easy.Win.MiriBex.MiriBex With {.ConnectionMain = eu.Connection, .ConnectionAccount = eu.ConnectionAccount, .UserID = eu.LoginUserID, .AppPath = m_Db.AppDir}
+        Using d As New FormDriver
+            Dim Bill = MiriBex.ShowBill("SaleOutput", True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, 41)
+            Assert.Equal("西库", MiriBex.DataWindow(Bill)("FStorageID").Text)
+            Bill.Dispose()
+            Assert.Empty(d.Messages)
+        End Using
+    End Sub
+
 End Class

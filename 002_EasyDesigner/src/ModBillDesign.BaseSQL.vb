@@ -39,6 +39,10 @@ Partial Module ModBillDesign
                 If TypeOf Obj Is EasyComboBox AndAlso Trim(Obj.DB_SrcTable) <> "" AndAlso Trim(Obj.DB_SrcField) <> "" Then
                     If Base_MustJoin(Form, Obj) Then
                         SQL2 = SQL2 & GetRelation(UpdateTable, Trim(Obj.DB_FieldName), Trim(Obj.DB_SrcTable), Trim(Obj.DB_SrcField))
+                        ' The list's query columns come with the record under their aliases (the bill window reads them, ModDW ReadData).
+                        For Each Col As Object In Obj.Cols
+                            If Col.Query AndAlso Trim(Col.Alias) <> "" AndAlso LCase(Trim(Col.Alias)) <> LCase(Trim(Obj.DB_FieldName)) Then SQL = SQL & GetAlias(UpdateTable, Trim(Obj.DB_FieldName), Trim(Obj.DB_SrcTable), Trim(Obj.DB_SrcField), "") & "." & Trim(Col.Name) & " As " & Trim(Col.Alias) & ","
+                        Next
                     End If
                 End If
             ElseIf Not (TypeOf Obj Is EasyImage OrElse TypeOf Obj Is EasyDocument) Then
@@ -51,6 +55,9 @@ Partial Module ModBillDesign
                     Else
                         SQL = SQL & Mid(Obj.DB_Expression, nPos + 4, nPos1 - nPos - 4) & " As " & Trim(Obj.DB_FieldName) & ","
                     End If
+                ElseIf Trim(Obj.DB_SrcTable) = "" AndAlso InStr(LCase(Obj.DB_Expression & ""), "local:") = 0 Then
+                    ' A field of the table that the bill shows but does not write (its period, check marks) is read as it stands.
+                    SQL = SQL & UpdateTable & "." & Trim(Obj.DB_FieldName) & ","
                 End If
             End If
         Next

@@ -40,7 +40,8 @@ Partial Module ModDesign
                     PropType = PropertyTypeOf(Obj, Prop)
                 End If
                 If PropEnum = "" AndAlso PropType IsNot Nothing Then PropEnum = EnumForType(PropType)
-                Grid.AddItem(Group & vbTab & Caption & vbTab & Prop & vbTab & PropValueText(Value) & vbTab & PropEnum & vbTab & Desc)
+                ' The value is set apart: it may hold tabs (a combo's 下拉列), which AddItem takes as cell breaks.
+                Grid.AddItem(Group & vbTab & Caption & vbTab & Prop & vbTab & vbTab & PropEnum & vbTab & Desc).Item("PropValue") = PropValueText(Value)
             Next
             If Grid.Rows.Count > 0 Then
                 Grid.Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Clear)
