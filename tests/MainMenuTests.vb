@@ -198,6 +198,37 @@ Public Class MainMenuTests
         End Using
     End Sub
 
+    ' W03/M04: the program's navigation window closed and opened again from its toolbar: a node of the menu tree shows
+    ' its layer, with the task grid, in the new window only (the closed one, whose grid is never loaded, shows none).
+    <Fact>
+    Public Sub AfterTheNavigationWindowIsOpenedAgainTheTreeShowsItsLayerThere()
+        Login(2)
+        Cnn.Execute("Insert Into t_menu_nvg_layer(FLayerID,FLayerName,FIndex,FActiveNodeID,FShowCorrelative)Values('tasks',N'任务',4,'辅助模块',0)")
+        NvgControl("tasks", "TaskMsgGrid", "FName", "grdTasks", "FForeColor", 60)
+        Try
+            Using d As New FormDriver, Main As New 通用仓库管理系统.frmMain
+                Main.Show()
+                EasyWinTests.Pump()
+                Main.MdiChildren.Single().Close()
+                RunCommand(Main, "cmdNavigation")
+                Dim m = CType(Main.Controls.Find("MainMenu1", True)(0), Easy.Win.MainMenu.MainMenu)
+                m.TreeView.SelectedNode = Child(m.TreeView.Nodes, "辅助模块")
+                EasyWinTests.Pump()
+                Assert.Empty(d.Messages)
+                Assert.Single(Main.MdiChildren.Single().Controls.Find("Page", True)(0).Controls.OfType(Of Easy.Win.OA.TaskMsgGrid)())
+            End Using
+        Finally
+            ' The program's handlers and main window (its module, started by the window) leave the libraries to the other tests.
+            Dim Program = GetType(通用仓库管理系统.frmMain).Assembly.GetType("通用仓库管理系统.ModMain")
+            For Each Hub In {"BillEvent", "ReportEvent", "UserEvent", "BaseEvent", "MenuEvent"}
+                Program.GetProperty(Hub, Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, Nothing)
+            Next
+            For Each Part In {"EasyBase", "MiriBex", "EasyReport"}
+                Program.GetField(Part).GetValue(Nothing).MdiParent = Nothing
+            Next
+        End Try
+    End Sub
+
     ' A control of a navigation layer as the layer designer saves it: every column empty or 0 (black text in the
     ' default font, anchored top-left, no parent container), then the given values.
     Private Sub NvgControl(ByVal LayerID As String, ByVal CtlClass As String, ByVal ParamArray Values() As Object)

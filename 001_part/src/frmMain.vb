@@ -37,6 +37,7 @@ Public Class frmMain
 
     ''' <summary>The navigation window, linked both ways with the menu tree.</summary>
     Private Sub NewNavigation()
+        If m_Nvg IsNot Nothing Then m_Nvg.NavigationPanel1.MainMenu = Nothing
         m_Nvg = New frmNvg
         m_Nvg.MdiParent = Me
         m_Nvg.NavigationPanel1.MainMenu = Me.MainMenu1
