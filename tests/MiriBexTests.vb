@@ -771,4 +771,16 @@ Public Class MiriBexTests
         Assert.Equal(#2026-12-15#, CDate(Box.Value))
     End Sub
 #End Region
+
+    ' D08: two of the template's own commands put in order (顺序) with no place given (the designer writes 0) show in
+    ' that order on the bill's toolbar and in its menu.
+    <Fact>
+    Public Sub TheTemplatesOwnCommandsShowInTheirOrder()
+        InsertDesignRow("t_m_Command", "FTemplateID", "StockReturn", "FIndex", 21, "FCommandName", "cmdRunC", "FMenuText", "RunC", "FButtonText", "RunC", "FUsed", True)
+        InsertDesignRow("t_m_Command", "FTemplateID", "StockReturn", "FIndex", 22, "FCommandName", "cmdRunB", "FMenuText", "RunB", "FButtonText", "RunB", "FUsed", True)
+        Dim f = Open("StockReturn")
+        Dim Menu = CType(f.Controls.Find("C1MainMenu1", True)(0), MenuStrip).Items(0)
+        Assert.Equal({"RunC", "RunB"}, CType(Menu, ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text).Take(2).ToArray())
+        Assert.Equal({"RunC", "RunB"}, CType(f.Controls.Find("C1ToolBar1", True)(0), ToolStrip).Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).Take(2).ToArray())
+    End Sub
 End Class

@@ -47,6 +47,7 @@ Module ModMain
         Dim Cmd As C1Command
         Dim Commands As New Commands
         Commands.Form = Form
+        Dim Added As New List(Of C1Command)
         For Each dr In dt.Rows
             Dim CommandName As String = EasyFC.IsNull(dr("FCommandName"), "", "")
             If CommandName = "" Then Continue For
@@ -64,10 +65,18 @@ Module ModMain
                 Dim InMenu As C1CommandMenu = CType(Form.C1MainMenu1.CommandLinks(MenuIndex).Command, C1CommandMenu)
                 Dim MenuPos As Integer = Math.Max(0, Math.Min(CInt(EasyFC.IsNull(dr("FMenuIndex"), 0, "")), InMenu.CommandLinks.Count))
                 Dim ButtonPos As Integer = Math.Max(0, Math.Min(CInt(EasyFC.IsNull(dr("FButtonIndex"), 0, "")), Form.C1ToolBar1.CommandLinks.Count))
+                ' Commands given the same place keep their order (FIndex): each goes after those put there before it.
+                Do While MenuPos < InMenu.CommandLinks.Count AndAlso Added.Contains(InMenu.CommandLinks(MenuPos).Command)
+                    MenuPos += 1
+                Loop
+                Do While ButtonPos < Form.C1ToolBar1.CommandLinks.Count AndAlso Added.Contains(Form.C1ToolBar1.CommandLinks(ButtonPos).Command)
+                    ButtonPos += 1
+                Loop
                 Commands.AddCommand(InMenu, CommandName, IIf(MenuText <> "", MenuText, CommandText), MenuPos, CBool(EasyFC.IsNull(dr("FMenuDelimiter"), False, "")), _
                     IIf(ButtonText <> "", ButtonText, Nothing), EasyFC.IsNull(dr("FToolTipText"), "", ""), ButtonPos, CBool(EasyFC.IsNull(dr("FButtonDelimiter"), False, "")), _
                     Nothing, CInt(EasyFC.IsNull(dr("FShortCut"), 0, "")), Nothing, EasyFC.IsNull(dr("FStateCommandName"), "", ""))
                 Cmd = ModCommand.C1Command(Form, CommandName)
+                Added.Add(Cmd)
             Else
                 If CommandText <> "" Then Cmd.Text = CommandText
                 If CInt(EasyFC.IsNull(dr("FShortCut"), 0, "")) <> 0 Then Cmd.Shortcut = CInt(dr("FShortCut"))
