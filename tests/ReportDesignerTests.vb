@@ -238,4 +238,46 @@ Public Class ReportDesignerTests
         Assert.Equal("FCode", m_Cnn.GetSingleValue("Select FFieldName from t_pnt_ctl_gridcol Where FClass=1 And FParentID='RP1' And FFormatID='PT1'"))
     End Sub
 
+    ' D12: a table name typed into the report editor's 数据表 cell lands in the cell (the key that opens the cell's
+    ' table picker is sent to it) and the picker's button shows its arrow. Keys go as the message loop hands them
+    ' to the control with the focus.
+    <Fact>
+    Public Sub ATableNameTypedIntoTheTableCellLandsInIt()
+        Dim Typed As String = Nothing, Arrow As Integer
+        Using d As New FormDriver
+            d.On("FrmReportNew", Sub(f, n)
+                                     FormDriver.SetText(f, "txtReportID", "RT1")
+                                     FormDriver.SetText(f, "txtReportName", "用户")
+                                     FormDriver.Click(f, "btnOk")
+                                 End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "R0")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of FrmReportStyle1)().Single()
+                              Dim Tables = Find(Of EasyGrid)(f, "GridTable")
+                              ClickButton(f, "btnTableAdd")
+                              Tables.Col = Tables.Cols.IndexOf("FTableName")
+                              Tables.FlexGrid.Focus()
+                              For Each ch In "t_User"
+                                  Dim c = FocusedIn(f), m = Message.Create(c.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)
+                                  If Not c.PreProcessMessage(m) Then GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {m})
+                              Next
+                              Dim Btn = CType(Tables.Cols("FTableName").Editor, Control).Controls.OfType(Of Button)().First()
+                              Using Bmp As New Drawing.Bitmap(Btn.Width, Btn.Height)
+                                  Btn.DrawToBitmap(Bmp, Btn.ClientRectangle)
+                                  Arrow = Enumerable.Range(0, Bmp.Width * Bmp.Height).Count(Function(i) Bmp.GetPixel(i Mod Bmp.Width, i \ Bmp.Width).GetBrightness() < 0.3)
+                              End Using
+                              Tables.FinishEditing()
+                              Typed = Tables.Item(0, "FTableName")
+                          End Sub)
+        End Using
+        Assert.Equal("t_User", Typed)
+        Assert.True(Arrow > 0)
+    End Sub
+
+    Private Shared Function FocusedIn(ByVal c As Control) As Control
+        If c.Focused Then Return c
+        Return c.Controls.Cast(Of Control)().Select(Function(x) FocusedIn(x)).FirstOrDefault(Function(x) x IsNot Nothing)
+    End Function
+
 End Class

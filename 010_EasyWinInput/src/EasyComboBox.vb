@@ -910,6 +910,13 @@ Public Class EasyComboBox
         If m_DroppedDown Then CloseDropDown() Else OpenDropDown()
     End Sub
 
+    ''' <summary>
+    ''' The arrow is drawn as a combo's: Mono leaves the "▼" text out of a button this narrow.
+    ''' </summary>
+    Private Sub m_Button_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles m_Button.Paint
+        ControlPaint.DrawComboButton(e.Graphics, m_Button.ClientRectangle, ButtonState.Flat)
+    End Sub
+
     Private Sub m_TextBox_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_TextBox.Click
         If m_OpenDropDownStyle <> OpenDropDownStyleEnum.NeverAutoDropDown Then OpenDropDown()
     End Sub

@@ -169,6 +169,10 @@ Namespace C1.Win.C1FlexGrid
                 Else
                     m_TextEditor.SelectAll()
                 End If
+            ElseIf firstChar IsNot Nothing AndAlso ed IsNot m_ComboEditor Then
+                ' The typed key is sent to a column's own editor: it lands in the text box the editor has focused.
+                Dim tb As TextBoxBase = TryCast(If(TypeOf ed Is ContainerControl, CType(ed, ContainerControl).ActiveControl, ed), TextBoxBase)
+                If tb IsNot Nothing Then tb.SelectedText = firstChar
             End If
             Invalidate()
             Return True
