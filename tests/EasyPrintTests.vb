@@ -253,4 +253,29 @@ Public Class EasyPrintTests
         Assert.True(Pages >= 1)
         Assert.Equal(5, Bill.Rows.Count)
     End Sub
+
+    ' X06: a form printed on the default template (its controls where they stand) puts a field's label on the line of
+    ' its value: on the page the label (same text and font as the value) has its ink as high as the value's.
+    <Fact>
+    Public Sub AFieldsLabelIsPrintedOnTheLineOfItsValue()
+        Dim Page As Drawing.Bitmap = Nothing
+        Using Host As New Form
+            Dim f As New Drawing.Font("宋体", 9)
+            Host.Controls.Add(New Input.EasyTextBox With {.LabelText = "单号", .LabelFont = f, .Font = f, .Text = "单号", .Bounds = New Drawing.Rectangle(10, 10, 215, 21)})
+            Host.Show()
+            Using d As New FormDriver
+                d.On("FrmAbout", Sub(x, n) x.Close())
+                d.On("frmPreview", Sub(x, n)
+                                       Page = m_Print.PrintDocument.PageAsMetafile(1, True)
+                                       Ui.ClickPreviewButton(x, "c1pBtnClose")
+                                   End Sub)
+                m_Print.Preview("X06", Host)
+            End Using
+        End Using
+        Dim Ink = Function(x As Integer, y As Integer) Page.GetPixel(x, y).GetBrightness() < 0.5
+        Dim Left = Enumerable.Range(0, Page.Width).First(Function(x) Enumerable.Range(0, Page.Height).Any(Function(y) Ink(x, y)))
+        ' the label takes the first 35 pixels of the screen (52 at the page's 150 dpi), the value the rest
+        Dim Top = Function(x0 As Integer, x1 As Integer) Enumerable.Range(0, Page.Height).First(Function(y) Enumerable.Range(x0, x1 - x0).Any(Function(x) Ink(x, y)))
+        Assert.InRange(Top(Left, Left + 45) - Top(Left + 55, Left + 120), -3, 3)
+    End Sub
 End Class

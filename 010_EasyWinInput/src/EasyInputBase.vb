@@ -445,16 +445,17 @@ Public MustInherit Class EasyInputBase
         If m_Layouting OrElse m_Editor Is Nothing Then Exit Sub
         m_Layouting = True
         Try
+            LayoutEditor(EditorArea())
             Dim ext As Integer = LabelExtent()
             m_Label.Visible = ext > 0
             If ext > 0 Then
                 If m_LabelAlign = LabelAlignEnum.Top Then
                     m_Label.SetBounds(0, 0, Me.ClientSize.Width, ext)
                 Else
-                    m_Label.SetBounds(0, 0, ext, Me.ClientSize.Height)
+                    ' One line high beside the editor's first line: a print sets the caption on the bottom of its box.
+                    m_Label.SetBounds(0, m_Editor.Top, ext, System.Windows.Forms.TextRenderer.MeasureText(m_LabelText, m_Label.Font).Height)
                 End If
             End If
-            LayoutEditor(EditorArea())
         Finally
             m_Layouting = False
         End Try
