@@ -547,6 +547,26 @@ Public Class DesignerTests
         Assert.Contains("FNumber", GridFields)
     End Sub
 
+    ' D07: 生成全部 on a bill template whose update table is a basic-data class's table (goods) builds the fields the
+    ' builder lists from the class's properties (they were looked up among the registered bill tables).
+    <Fact>
+    Public Sub TheObjectBuilderBuildsFromAClassTable()
+        AddBlankTemplate("GoodsT", "商品单")
+        Dim Built As String = Nothing
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t.StartsWith("确定生成"), DialogResult.Yes, DialogResult.None)
+            d.On("frmBillTemplateObjectBuilder", Sub(f, n) FormDriver.Click(f, If(n = 0, "btnBuildAllObj", "btnClose")))
+            InDesigner(d, Sub(Root)
+                              Dim f = OpenTemplate(Root, "GoodsT")
+                              f.UpdateTableName = "Base_Materiel"
+                              Command(f, "cmdBuilder")
+                              Built = String.Join(",", f.Page.Controls.Cast(Of Object)().Select(Function(c) CStr(c.DB_FieldName)).OrderBy(Function(x) x))
+                          End Sub)
+            Assert.Equal({"确定生成所有一级对象？", "对象生成完毕！"}, d.Messages)
+        End Using
+        Assert.Equal("FCode,FDisabled,FID,FName,FName_Spell,FParentID", Built)
+    End Sub
+
     ' D08/X08: a command added in the bill designer's 附加命令 window is saved with the template and runs in the
     ' bill window (class 6 sets the bill's check flag and checker).
     <Fact>

@@ -15,7 +15,7 @@ Partial Public Class frmBillTemplateObjectBuilder
         Dim dr As DataRow
         If DesignForm.TemplateClass = 0 AndAlso GetTableNameType(DesignForm.UpdateTableName) = 3 Then
             strSql = "Select * from t_CustomTableField Where FTableID=" & Val(Cnn.GetSingleValue("Select FTableID from t_CustomTable Where FSQLTableName='" & Replace(DesignForm.UpdateTableName, "'", "''") & "' And FSystemID=0") & "") & " And FSQLColumnName='" & Replace(FieldName, "'", "''") & "'"
-        ElseIf DesignForm.TemplateClass = 0 Then
+        ElseIf DesignForm.TemplateClass = 0 AndAlso GetTableNameType(DesignForm.UpdateTableName) <> 1 Then
             strSql = "Select * from t_m_DBField Where FTableID=" & Cnn.GetSingleValue("Select FTableID from t_m_DBTable Where FSQLTableName='" & Replace(DesignForm.UpdateTableName, "'", "''") & "'") & " And FSQLColumnName='" & Replace(FieldName, "'", "''") & "'"
         Else
             strSql = "Select b.* from t_ItemClass a Inner Join t_ItemPropDesc b on a.FItemClassID=b.FItemClassID Where a.FSQLTableName='" & Replace(DesignForm.UpdateTableName, "'", "''") & "' And b.FSQLColumnName='" & Replace(FieldName, "'", "''") & "'"
