@@ -567,6 +567,45 @@ Public Class DesignerTests
         Assert.Equal("FCode,FDisabled,FID,FName,FName_Spell,FParentID", Built)
     End Sub
 
+    ' D04: a second class on the departments' table is saved (the table's code rule row, which it has, was added again).
+    <Fact>
+    Public Sub ASecondClassOnATableIsSaved()
+        Using d As New FormDriver
+            d.On("FrmBasicClassEdit", Sub(f, n)
+                                          FormDriver.SetText(f, "txtName", "部门二")
+                                          FormDriver.SetText(f, "txtTableName", "Base_Dept")
+                                          FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
+                                      End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B0")
+                              ClickButton(Root, "btnNew")
+                          End Sub)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(2, CInt(m_Cnn.GetSingleValue("Select count(*) from t_ItemClass Where FSQLTableName='Base_Dept'")))
+    End Sub
+
+    ' D04: a class made in the designer is deleted from the root browser (it was stored as a preset class).
+    <Fact>
+    Public Sub AClassMadeInTheDesignerIsDeleted()
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t.StartsWith("确定删除"), DialogResult.Yes, DialogResult.None)
+            d.On("FrmBasicClassEdit", Sub(f, n)
+                                          FormDriver.SetText(f, "txtName", "商品二")
+                                          FormDriver.SetText(f, "txtTableName", "Base_GoodsV2")
+                                          FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
+                                      End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B0")
+                              ClickButton(Root, "btnNew")
+                              SelectRow(Root, "FName", "商品二")
+                              ClickButton(Root, "btnDelete")
+                          End Sub)
+            Assert.Equal({"确定删除选定的基础资料类别？"}, d.Messages)
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_ItemClass Where FSQLTableName='Base_GoodsV2'")))
+    End Sub
+
     ' D08/X08: a command added in the bill designer's 附加命令 window is saved with the template and runs in the
     ' bill window (class 6 sets the bill's check flag and checker).
     <Fact>

@@ -148,11 +148,11 @@ Partial Public Class FrmBasicClassEdit
             Paras.Add("@Index", CInt(Cnn.GetSingleValue("Select isnull(max(FIndex),0)+1 from t_ItemClass")), SqlDbType.Int)
             ' Each level's node key is as wide as the widest level of the group code rule (2, its default, at least).
             Paras.Add("@NodeKeyLength", Math.Max(2, Split(txtGroupCodeRule.Text, ">").Max(Function(x) Len(Trim(x)))), SqlDbType.Int)
-            Cnn.Execute("Insert into t_ItemClass(FItemClassID,FSQLTableName,FDataStyle,FUpdateType,FIndex,FType,FNodeKeyLength) Values(@ID,@Table,@DataStyle,@UpdateType,@Index,0,@NodeKeyLength)", Paras)
+            Cnn.Execute("Insert into t_ItemClass(FItemClassID,FSQLTableName,FDataStyle,FUpdateType,FIndex,FType,FNodeKeyLength) Values(@ID,@Table,@DataStyle,@UpdateType,@Index,2,@NodeKeyLength)", Paras)
             Dim Keys As New Easy.Win.EasyDBConnection.ParameterCollection
             Keys.Add("@Table", TableName, SqlDbType.NVarChar)
             Keys.Add("@Format", txtNumFormat.Text, SqlDbType.NVarChar)
-            Cnn.Execute("Insert into t_DBKey(FTableName,FFieldName,FFieldType,FFormat,FMaxKey) Values(@Table,'FCode',1,@Format,'0')", Keys)
+            Cnn.Execute("Insert into t_DBKey(FTableName,FFieldName,FFieldType,FFormat,FMaxKey) Select @Table,'FCode',1,@Format,'0' Where Not Exists(Select * from t_DBKey Where FTableName=@Table And FFieldName='FCode')", Keys)
         Else
             Dim Keys As New Easy.Win.EasyDBConnection.ParameterCollection
             Keys.Add("@Format", txtNumFormat.Text, SqlDbType.NVarChar)
