@@ -608,4 +608,38 @@ Public Class EasyBaseTests
         Assert.True(Printed, "no printed page shows " & Item & " with its label")
     End Sub
 
+    ' B02: two goods imported from an .xlsx workbook (导入) are enabled (the shipped table gave FDisabled no default and
+    ' the import leaves it out) and show in the list on 刷新 (the tree read again chose no node, so the list stayed).
+    <Fact>
+    Public Sub ImportedGoodsShowInTheRefreshedList()
+        Dim Xlsx = IO.Path.Combine(m_Db.DataDir, "goods.xlsx")
+        Dim Excel As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Microsoft.Office.Interop.dll")).GetType("Microsoft.Office.Interop.Excel.Application"))
+        Dim Sheet As Object = Excel.Workbooks.Add().Sheets(1)
+        Sheet.Cells(1, 1).Value = "名称"
+        Sheet.Cells(2, 1).Value = "导入甲"
+        Sheet.Cells(3, 1).Value = "导入乙"
+        Sheet.SaveAs(Xlsx)
+        ' one connection, as the program hands EasyUser's to EasyBase (the import's codes are drawn inside its transaction)
+        Base.ConnectionMain = m_Db.LoginAsAdmin().Connection
+        Dim Names As New List(Of String)
+        Using d As New FormDriver
+            d.Answer = Function(t) If(t.StartsWith("确定导入"), DialogResult.Yes, DialogResult.None)
+            d.On("frmDataImport", Sub(f, n)
+                                      If n < 2 Then FormDriver.Click(f, If(n = 0, "btnGetExcelFile", "btnImport"))
+                                  End Sub)
+            d.On("DialogForm", Sub(f, n) Ui.AnswerFileDialog(f, Xlsx))
+            d.On("BasicItemManagerForm", Sub(f, n)
+                                             If n < 2 Then Press(f, If(n = 0, "cmdImport", "cmdRefresh")) : Return
+                                             Dim g = Find(Of EasyGrid)(f, "Grid")
+                                             Names.AddRange(Enumerable.Range(0, g.Rows.Count).Select(Function(r) CStr(g.Item(r, "FName"))))
+                                             CloseForm(f)
+                                         End Sub)
+            Base.BaseManager("Base_Materiel", FormModal:=FormShowConstants.vbModal)
+            Assert.Contains("成功导入2条记录！是否查看导入报告？", d.Messages)
+        End Using
+        Assert.Contains("导入甲", Names)
+        Assert.Contains("导入乙", Names)
+        Assert.Equal(2, CInt(Cnn.GetSingleValue("select count(*) from Base_Materiel where FName in (N'导入甲',N'导入乙') and FDisabled=0")))
+    End Sub
+
 End Class

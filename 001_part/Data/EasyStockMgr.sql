@@ -1909,7 +1909,7 @@ CREATE TABLE t_Employee (
     FCode nvarchar(50),
     FName nvarchar(255),
     FName_Spell nvarchar(255),
-    FDisabled bit,
+    FDisabled bit DEFAULT 0,
     CONSTRAINT PK_t_Employee PRIMARY KEY (FID)
 )
 GO
@@ -1919,7 +1919,7 @@ CREATE TABLE Base_Materiel (
     FCode nvarchar(50),
     FName nvarchar(255),
     FName_Spell nvarchar(255),
-    FDisabled bit,
+    FDisabled bit DEFAULT 0,
     CONSTRAINT PK_Base_Materiel PRIMARY KEY (FID)
 )
 GO
@@ -1930,7 +1930,7 @@ CREATE TABLE Base_Provider (
     FName nvarchar(255),
     FShortName nvarchar(255),
     FName_Spell nvarchar(255),
-    FDisabled bit,
+    FDisabled bit DEFAULT 0,
     CONSTRAINT PK_Base_Provider PRIMARY KEY (FID)
 )
 GO
@@ -1941,7 +1941,7 @@ CREATE TABLE Base_Client (
     FName nvarchar(255),
     FShortName nvarchar(255),
     FName_Spell nvarchar(255),
-    FDisabled bit,
+    FDisabled bit DEFAULT 0,
     CONSTRAINT PK_Base_Client PRIMARY KEY (FID)
 )
 GO
@@ -1950,7 +1950,7 @@ CREATE TABLE Base_Storage (
     FParentID int,
     FCode nvarchar(50),
     FName nvarchar(255),
-    FDisabled bit,
+    FDisabled bit DEFAULT 0,
     CONSTRAINT PK_Base_Storage PRIMARY KEY (FID)
 )
 GO
@@ -1959,7 +1959,7 @@ CREATE TABLE Base_Dept (
     FParentID int,
     FCode nvarchar(50),
     FName nvarchar(255),
-    FDisabled bit,
+    FDisabled bit DEFAULT 0,
     CONSTRAINT PK_Base_Dept PRIMARY KEY (FID)
 )
 GO

@@ -164,6 +164,8 @@ Public Class BasicNodeTreeView
     ''' </summary>
     Public Sub RefreshTree()
         Dim Root As TreeNode, dr As DataRow
+        ' A chosen node is chosen again (its group, else the root), so the list beside the tree is read again (刷新).
+        Dim Chosen As TreeNode = Me.SelectedNode, ID As Integer = SelectedItemID
         Me.BeginUpdate()
         Me.Nodes.Clear()
         Classes.Clear()
@@ -183,6 +185,8 @@ Public Class BasicNodeTreeView
             Root.Expand()
         End If
         Me.EndUpdate()
+        If Chosen Is Nothing OrElse Me.Nodes.Count = 0 Then Return
+        If ID > 0 Then SelectNode(ID) Else Me.SelectedNode = Me.Nodes(0)
     End Sub
 
     Protected Function AddClassNode(ByVal Nodes As TreeNodeCollection, ByVal dr As DataRow) As TreeNode
