@@ -83,6 +83,24 @@ Public MustInherit Class DesignerTestBase
         Find(Of Button)(f, Name).PerformClick()
     End Sub
 
+    ' Answers the class editor that "new" on the basic-data node opens: the class's name and table, then OK.
+    Protected Shared Sub OnNewClass(ByVal d As FormDriver, ByVal Name As String, ByVal Table As String)
+        d.On("FrmBasicClassEdit", Sub(f, n)
+                                      FormDriver.SetText(f, "txtName", Name)
+                                      FormDriver.SetText(f, "txtTableName", Table)
+                                      FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
+                                  End Sub)
+    End Sub
+
+    ' Answers the dialog that "new" on the reports' node opens: the report's code and name, then OK.
+    Protected Shared Sub OnNewReport(ByVal d As FormDriver, ByVal ID As String, ByVal Name As String)
+        d.On("FrmReportNew", Sub(f, n)
+                                 FormDriver.SetText(f, "txtReportID", ID)
+                                 FormDriver.SetText(f, "txtReportName", Name)
+                                 FormDriver.Click(f, "btnOk")
+                             End Sub)
+    End Sub
+
     ' Starts the designer as its users do (Sub Main, the login form, administrator), runs Job once the main window
     ' shows the root browser, then closes the main window (designers left open are closed unsaved).
     Protected Sub InDesigner(ByVal d As FormDriver, ByVal Job As Action(Of frmRoot))

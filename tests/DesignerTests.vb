@@ -102,11 +102,7 @@ Public Class DesignerTests
     <Fact>
     Public Sub ANewBasicDataClassIsStoredWithItsDataTable()
         Using d As New FormDriver
-            d.On("FrmBasicClassEdit", Sub(f, n)
-                                          FormDriver.SetText(f, "txtName", "客户")
-                                          FormDriver.SetText(f, "txtTableName", "t_CustomerX")
-                                          FormDriver.Click(f, "btnOk")
-                                      End Sub)
+            OnNewClass(d, "客户", "t_CustomerX")
             InDesigner(d, Sub(Root)
                               SelectNode(Root, "B0")
                               ClickButton(Root, "btnNew")
@@ -571,11 +567,7 @@ Public Class DesignerTests
     <Fact>
     Public Sub ASecondClassOnATableIsSaved()
         Using d As New FormDriver
-            d.On("FrmBasicClassEdit", Sub(f, n)
-                                          FormDriver.SetText(f, "txtName", "部门二")
-                                          FormDriver.SetText(f, "txtTableName", "Base_Dept")
-                                          FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
-                                      End Sub)
+            OnNewClass(d, "部门二", "Base_Dept")
             InDesigner(d, Sub(Root)
                               SelectNode(Root, "B0")
                               ClickButton(Root, "btnNew")
@@ -590,11 +582,7 @@ Public Class DesignerTests
     Public Sub AClassMadeInTheDesignerIsDeleted()
         Using d As New FormDriver
             d.Answer = Function(t) If(t.StartsWith("确定删除"), DialogResult.Yes, DialogResult.None)
-            d.On("FrmBasicClassEdit", Sub(f, n)
-                                          FormDriver.SetText(f, "txtName", "商品二")
-                                          FormDriver.SetText(f, "txtTableName", "Base_GoodsV2")
-                                          FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
-                                      End Sub)
+            OnNewClass(d, "商品二", "Base_GoodsV2")
             InDesigner(d, Sub(Root)
                               SelectNode(Root, "B0")
                               ClickButton(Root, "btnNew")

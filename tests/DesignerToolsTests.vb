@@ -42,11 +42,7 @@ Public Class DesignerToolsTests
     <Fact>
     Public Sub ANewReportOpensInTheReportDesignerAndSavesItsSQL()
         Using d As New FormDriver
-            d.On("FrmReportNew", Sub(f, n)
-                                     FormDriver.SetText(f, "txtReportID", "Rpt1")
-                                     FormDriver.SetText(f, "txtReportName", "库存表")
-                                     FormDriver.Click(f, "btnOk")
-                                 End Sub)
+            OnNewReport(d, "Rpt1", "库存表")
             InDesigner(d, Sub(Root)
                               SelectNode(Root, "R0")
                               ClickButton(Root, "btnNew")

@@ -36,11 +36,7 @@ Public Class ReportDesignerTests
     Public Sub AReportMadeWithThePickersIsSavedAndTestRun()
         Dim SQL As String = Nothing, TestWindow As String = Nothing
         Using d As New FormDriver
-            d.On("FrmReportNew", Sub(f, n)
-                                     FormDriver.SetText(f, "txtReportID", "RS1")
-                                     FormDriver.SetText(f, "txtReportName", "库存")
-                                     FormDriver.Click(f, "btnOk")
-                                 End Sub)
+            OnNewReport(d, "RS1", "库存")
             InDesigner(d, Sub(Root)
                               SelectNode(Root, "R0")
                               ClickButton(Root, "btnNew")
@@ -285,11 +281,7 @@ Public Class ReportDesignerTests
     Public Sub ATableNameTypedIntoTheTableCellLandsInIt()
         Dim Typed As String = Nothing, Arrow As Integer
         Using d As New FormDriver
-            d.On("FrmReportNew", Sub(f, n)
-                                     FormDriver.SetText(f, "txtReportID", "RT1")
-                                     FormDriver.SetText(f, "txtReportName", "用户")
-                                     FormDriver.Click(f, "btnOk")
-                                 End Sub)
+            OnNewReport(d, "RT1", "用户")
             InDesigner(d, Sub(Root)
                               SelectNode(Root, "R0")
                               ClickButton(Root, "btnNew")
