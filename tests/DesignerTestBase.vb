@@ -92,6 +92,18 @@ Public MustInherit Class DesignerTestBase
                                   End Sub)
     End Sub
 
+    ' Makes a class with "new" on the basic-data node, as a user does; the designer says nothing.
+    Protected Sub NewClass(ByVal Name As String, ByVal Table As String)
+        Using d As New FormDriver
+            OnNewClass(d, Name, Table)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B0")
+                              ClickButton(Root, "btnNew")
+                          End Sub)
+            Xunit.Assert.Empty(d.Messages)
+        End Using
+    End Sub
+
     ' Answers the dialog that "new" on the reports' node opens: the report's code and name, then OK.
     Protected Shared Sub OnNewReport(ByVal d As FormDriver, ByVal ID As String, ByVal Name As String)
         d.On("FrmReportNew", Sub(f, n)

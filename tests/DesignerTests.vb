@@ -101,14 +101,7 @@ Public Class DesignerTests
     ' D04: a new basic-data class is stored with its standard properties and its data table is created.
     <Fact>
     Public Sub ANewBasicDataClassIsStoredWithItsDataTable()
-        Using d As New FormDriver
-            OnNewClass(d, "客户", "t_CustomerX")
-            InDesigner(d, Sub(Root)
-                              SelectNode(Root, "B0")
-                              ClickButton(Root, "btnNew")
-                          End Sub)
-            Assert.Empty(d.Messages)
-        End Using
+        NewClass("客户", "t_CustomerX")
         Dim ID = CStr(m_Cnn.GetSingleValue("Select FItemClassID from t_ItemClass Where FSQLTableName='t_CustomerX'"))
         Assert.Equal("客户", m_Cnn.GetSingleValue("Select FName from t_ItemClass Where FItemClassID='" & ID & "'"))
         Assert.Equal(5, CInt(m_Cnn.GetSingleValue("Select count(*) from t_ItemPropDesc Where FItemClassID='" & ID & "'")))
@@ -566,14 +559,7 @@ Public Class DesignerTests
     ' D04: a second class on the departments' table is saved (the table's code rule row, which it has, was added again).
     <Fact>
     Public Sub ASecondClassOnATableIsSaved()
-        Using d As New FormDriver
-            OnNewClass(d, "部门二", "Base_Dept")
-            InDesigner(d, Sub(Root)
-                              SelectNode(Root, "B0")
-                              ClickButton(Root, "btnNew")
-                          End Sub)
-            Assert.Empty(d.Messages)
-        End Using
+        NewClass("部门二", "Base_Dept")
         Assert.Equal(2, CInt(m_Cnn.GetSingleValue("Select count(*) from t_ItemClass Where FSQLTableName='Base_Dept'")))
     End Sub
 

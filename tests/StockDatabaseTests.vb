@@ -37,19 +37,7 @@ Public Class StockDatabaseTests
     Public Sub ANewClassIsKeptOnATableThatExists()
         m_Cnn.Execute("create table Base_Unit (FID int not null primary key, FParentID int, FCode nvarchar(50), FName nvarchar(255), FDisabled bit)")
         m_Cnn.Execute("insert into Base_Unit (FID, FParentID, FCode, FName, FDisabled) values (1, 0, '01', N'个', 0)")
-        Using d As New FormDriver
-            d.On("FrmBasicClassEdit", Sub(f, n)
-                                          If n > 0 Then f.Close() : Return
-                                          FormDriver.SetText(f, "txtName", "计量单位")
-                                          FormDriver.SetText(f, "txtTableName", "Base_Unit")
-                                          FormDriver.Click(f, "btnOk")
-                                      End Sub)
-            InDesigner(d, Sub(Root)
-                              SelectNode(Root, "B0")
-                              ClickButton(Root, "btnNew")
-                          End Sub)
-            Assert.Empty(d.Messages)
-        End Using
+        NewClass("计量单位", "Base_Unit")
         Assert.Equal("计量单位", m_Cnn.GetSingleValue("Select FName from t_ItemClass Where FSQLTableName='Base_Unit'"))
         Assert.Equal("个", m_Cnn.GetSingleValue("Select FName from Base_Unit Where FID=1"))
     End Sub
