@@ -193,8 +193,9 @@ Public Class ReportDesignerTests
         Assert.Equal("报表:订单统计", Items)
     End Sub
 
-    ' R01/D12: a grid report (复杂自定义) of one column, one row (nothing typed) and one cell with its text at the row
-    ' and column numbers the designer shows, saved and test-run, shows the text in its cell, in black.
+    ' R01/D12: a grid report (复杂自定义) of two named columns without 字段, one row (nothing typed) and a cell in each
+    ' column with its text at the row and column numbers the designer shows, saved and test-run, shows the texts in
+    ' their cells, in black, and the same texts after 刷新.
     <Fact>
     Public Sub AGridReportShowsItsCellText()
         Dim Shown As String = Nothing
@@ -210,27 +211,34 @@ Public Class ReportDesignerTests
                               ClickButton(Root, "btnNew")
                               Dim f = Root.MdiParent.MdiChildren.OfType(Of FrmReportStyle3)().Single()
                               Dim Cols = Find(Of EasyGrid)(f, "GridCol"), Cell = Find(Of EasyGrid)(f, "GridCell")
-                              For Each g In {Cols, Find(Of EasyGrid)(f, "GridRow"), Cell}
+                              For Each g In {Cols, Cols, Find(Of EasyGrid)(f, "GridRow"), Cell, Cell}
                                   Dim Page = CType(g.Parent.Parent, TabPage)
                                   CType(Page.Parent, TabControl).SelectedTab = Page
                                   ClickButton(Page, "btnAdd")
                               Next
                               Cols.Item(0, "FCaption") = "A"
+                              Cols.Item(0, "FName") = "c1"
+                              Cols.Item(1, "FName") = "c2"
                               Cell.Item(0, "FRowIndex") = 1
                               Cell.Item(0, "FColIndex") = 1
                               Cell.Item(0, "FText") = "Hello"
+                              Cell.Item(1, "FRowIndex") = 1
+                              Cell.Item(1, "FColIndex") = 2
+                              Cell.Item(1, "FText") = "World"
                               Command(MainWin, "cmdSave")
                               SelectNode(Root, "R0")
                               SelectRow(Root, "FReportID", "RG1")
                               ClickButton(Root, "btnTest")
                               Dim Report = Application.OpenForms.OfType(Of Easy.Win.EasyReport.ReportForm)().Single()
                               Dim Grid = Find(Of EasyGrid)(Report, "Grid")
-                              Shown = Grid.Item(0, 0) & "|" & Grid.Cols(0).ForeColor.Name
+                              Shown = Grid.Item(0, 0) & "|" & Grid.Item(0, 1) & "|" & Grid.Cols(0).ForeColor.Name
+                              Command(Report, "cmdRefresh")
+                              Shown &= "|" & Grid.Item(0, 0) & "|" & Grid.Item(0, 1)
                               Report.Close()
                           End Sub)
             Assert.Empty(d.Messages)
         End Using
-        Assert.Equal("Hello|ff000000", Shown)
+        Assert.Equal("Hello|World|ff000000|Hello|World", Shown)
     End Sub
 
     ' D13: a report's print template with a text box, a bar code and a grid column bound to a field in the

@@ -312,15 +312,14 @@ Partial Module ModRefreshData
         Next
         DtData.Dispose()
         DtData = Nothing
-        ' This records each row's original values, keyed by field name. If two columns share a
-        ' field name, only the first one is kept, because adding a key that already exists would
-        ' fail.
+        ' This records each row's original values, keyed by column name (the field name when the
+        ' column has no name), so that columns without a field keep their own texts.
         For I As Integer = 0 To Grid.Rows.Count - 1
             With CType(Grid.Rows.Item(I).Tag, RowInfo)
                 For J As Integer = 0 To Grid.Cols.Count - 1
 
-                    If Not .OriginalItemValue.Contains(Grid.Cols.Item(J).FieldName) Then
-                        .OriginalItemValue.Add(Grid.Item(I, J, EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cols.Item(J).FieldName)
+                    If Not .OriginalItemValue.Contains(Grid.Cols.Item(J).Name) Then
+                        .OriginalItemValue.Add(Grid.Item(I, J, EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cols.Item(J).Name)
                     End If
 
                 Next

@@ -59,8 +59,8 @@ Partial Module ModRefreshData
                             I = I - 1
                         Else
                             For J = 0 To Grid.Cols.Count - 1
-                                If CType(Grid.Rows(I).Tag, RowInfo).OriginalItemValue.Contains(Grid.Cols(J).FieldName) Then
-                                    Grid.Item(I, J) = Grid.Rows(I).Tag.OriginalItemValue(Grid.Cols(J).FieldName)
+                                If CType(Grid.Rows(I).Tag, RowInfo).OriginalItemValue.Contains(Grid.Cols(J).Name) Then
+                                    Grid.Item(I, J) = Grid.Rows(I).Tag.OriginalItemValue(Grid.Cols(J).Name)
                                 End If
                             Next
                         End If
