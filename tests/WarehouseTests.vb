@@ -358,6 +358,29 @@ Public Class WarehouseTests
         Assert.Equal(0, AfterUnCheck)
     End Sub
 
+    ' X01: 删除行 under 修改 of the shipped sale bill removes the current line (the shipped grids select by row), and the
+    ' saved bill no longer has it.
+    <Fact>
+    Public Sub DeleteRowRemovesTheCurrentLineOfAShippedBill()
+        Dim BillID As Integer
+        Using d As New FormDriver
+            RunProgram(d, Sub(f)
+                              Dim b = OpenBill("SaleOutput")
+                              SetHead(b, "FDate", PeriodStart.AddDays(5), "FStorageID", Store1)
+                              AddLine(b, "FMaterielID", Screw, "FMaterielCode", "S01", "FNumber", 1)
+                              AddLine(b, "FMaterielID", Nail, "FMaterielCode", "N01", "FNumber", 2)
+                              Assert.True(Save(b))
+                              Bills.DoCommand(b, "cmdEdit")
+                              Bills.DataWindow(b).Grid.Row = 0
+                              Bills.DoCommand(b, "cmdDeleteRow")
+                              Assert.True(Save(b))
+                              BillID = Bills.DataWindow(b).CurBillID
+                          End Sub)
+        End Using
+        Assert.Equal(Nail, CInt(Value("select FMaterielID from Bill_SaleOutput_Detail where FBillID=" & BillID)))
+        Assert.Equal(1, CInt(Value("select count(*) from Bill_SaleOutput_Detail where FBillID=" & BillID)))
+    End Sub
+
     ' X04: 查询列表 of the shipped sale bill, 重取 and 确定: the list shows the saved sale and moves the bill to it by
     ' its key (the list's columns are the bill's head fields; the key was not one of them: "无效的列：FBillID").
     <Fact>
