@@ -94,6 +94,21 @@ Public Class EasyWhereTests
     End Sub
 
     <Fact>
+    Public Sub AConditionOnAnIntegerFieldTypedAsTextFindsItsRows()
+        ReportDefinitions.AddStockReport(m_Cnn, "Q01E")
+        m_Cnn.Execute("Update t_r_sql_query_field Set FDataType=1 Where FQueryID='Q01E' And FFieldName='FStorageID'")
+        Using d As New FormDriver
+            d.On("FrmGetWhere", Sub(f, n)
+                                    SetCondition(Grid(f, "GridWhere"), 0, "", "003-FStorageID", "等于", "2")
+                                    FormDriver.Click(f, "btnOk")
+                                End Sub)
+            Assert.True(m_Where.GetWhere("Q01E", QueryTypeEnum.Report))
+        End Using
+        Assert.Equal("(IsNull(s.FStorageID,'')='2')", m_Where.WhereString)
+        Assert.Equal(New String() {"M01"}, Rows("Select m.FCode from Materiel_Stock s inner join Base_Materiel m on m.FID=s.FMaterielID Where " & m_Where.WhereString).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub AValueThatDoesNotFitItsFieldIsRefusedAndTheDialogStaysOpen()
         ReportDefinitions.AddStockReport(m_Cnn, "Q01C")
         Using d As New FormDriver

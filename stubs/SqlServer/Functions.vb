@@ -69,6 +69,7 @@ Namespace SqlServerStandIn
             Def("tsql_app_name", 0, Function(a) Engine.Current.Session.AppName)
             Def("tsql_udf", -1, Function(a) Engine.Current.CallFunction(ToText(a(0)), a.Skip(1).ToArray()))
             Def("tsql_regexp_like", 3, AddressOf LikeBracket)
+            Def("tsql_astypeof", 2, AddressOf AsTypeOf)
         End Sub
 
         Public Sub Register(ByVal db As SqliteDb)
@@ -122,6 +123,15 @@ Namespace SqlServerStandIn
             Dim da = ParseDate(a), db = ParseDate(b)
             If da.HasValue AndAlso db.HasValue Then Return da.Value.CompareTo(db.Value)
             Return String.CompareOrdinal(a, b)
+        End Function
+
+        ''' <summary>A text compared with a number is converted to a number (int outranks varchar); other values stay.</summary>
+        Private Function AsTypeOf(ByVal a As Object()) As Object
+            If Not TypeOf a(0) Is String OrElse Not (TypeOf a(1) Is Long OrElse TypeOf a(1) Is Double) Then Return a(0)
+            Dim ok As Boolean
+            Dim d = ToDouble(a(0), ok)
+            If Not ok Then Throw New Exception(If(TypeOf a(1) Is Long, "Conversion failed when converting the varchar value '" & CStr(a(0)) & "' to data type int.", "Error converting data type varchar to numeric."))
+            Return d
         End Function
 
         Public Function Num(ByVal v As Object) As Integer

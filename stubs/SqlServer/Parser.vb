@@ -599,6 +599,10 @@ Namespace SqlServerStandIn
                         End If
                         Dim r = Additive()
                         Dim so = If(o = "!=", "<>", If(o = "!<", ">=", If(o = "!>", "<=", o)))
+                        ' A text against a number is converted to the number (T-SQL type precedence); an expression on a column
+                        ' (isnull(intcol,'')) has no column affinity in SQLite, so the text is converted by the value's type.
+                        If r.IsStr AndAlso l.RefCol IsNot Nothing AndAlso Not l.IsColumn AndAlso Not l.IsStr Then r = New Ex("tsql_astypeof(" & r.Sql & "," & l.Sql & ")")
+                        If l.IsStr AndAlso r.RefCol IsNot Nothing AndAlso Not r.IsColumn AndAlso Not r.IsStr Then l = New Ex("tsql_astypeof(" & l.Sql & "," & r.Sql & ")")
                         Return New Ex("(" & l.Sql & " " & so & " " & r.Sql & ")", "bit")
                 End Select
             End If
