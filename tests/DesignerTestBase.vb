@@ -104,11 +104,13 @@ Public MustInherit Class DesignerTestBase
         End Using
     End Sub
 
-    ' Answers the dialog that "new" on the reports' node opens: the report's code and name, then OK.
-    Protected Shared Sub OnNewReport(ByVal d As FormDriver, ByVal ID As String, ByVal Name As String)
+    ' Answers the dialog that "new" on the reports' node opens: the report's code, name and kind (0, as the dialog
+    ' starts; 2: 复杂自定义), then OK.
+    Protected Shared Sub OnNewReport(ByVal d As FormDriver, ByVal ID As String, ByVal Name As String, Optional ByVal Kind As Integer = 0)
         d.On("FrmReportNew", Sub(f, n)
                                  FormDriver.SetText(f, "txtReportID", ID)
                                  FormDriver.SetText(f, "txtReportName", Name)
+                                 Find(Of Easy.Win.Input.EasyRadioButton)(f, "EasyRadioButton1").Value(True) = Kind
                                  FormDriver.Click(f, "btnOk")
                              End Sub)
     End Sub

@@ -247,6 +247,17 @@ Public Class DesignerTests
         Return Root.MdiParent.MdiChildren.OfType(Of frmBillDesigner)().Single(Function(x) x.TemplateID = TemplateID)
     End Function
 
+    ' The bill library on the administrator's login (its connections and user), as the warehouse program opens bills.
+    Private Function WarehouseBills() As Easy.Win.MiriBex.MiriBex
+        Dim eu = m_Db.LoginAsAdmin()
+        Return New Easy.Win.MiriBex.MiriBex With {.ConnectionMain = eu.Connection, .ConnectionAccount = eu.ConnectionAccount, .UserID = eu.LoginUserID, .AppPath = m_Db.AppDir}
+    End Function
+
+    ' Opens the saved bill BillID (0: none) of the template for browsing.
+    Private Shared Function Browse(ByVal MiriBex As Easy.Win.MiriBex.MiriBex, ByVal TemplateID As String, ByVal BillID As Integer) As Form
+        Return MiriBex.ShowBill(TemplateID, True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, BillID)
+    End Function
+
     ' D07: in the bill designer a field is put on the second page of a tab control and a lines grid gets two columns;
     ' saved, the template holds the queries the designer builds, and the bill window lays the field out on that page.
     <Fact>
@@ -291,10 +302,9 @@ Public Class DesignerTests
         Assert.Equal("Select Bill_Ord_Base.FNote,Bill_Ord_Base.FBillID From Bill_Ord_Base", m_Cnn.GetSingleValue("Select FSourceString from t_m_form Where FTemplateID='Ord'"))
         Assert.Equal("Select Bill_Ord_Detail.FBillID,Bill_Ord_Detail.FOrder,Bill_Ord_Detail.FQty From Bill_Ord_Detail Where Bill_Ord_Detail.FBillID=@ Order by Bill_Ord_Detail.FOrder",
                      m_Cnn.GetSingleValue("Select FSourceString from t_m_ctl_grid Where FTemplateID='Ord'"))
-        Dim eu = m_Db.LoginAsAdmin()
-        Dim MiriBex As New Easy.Win.MiriBex.MiriBex With {.ConnectionMain = eu.Connection, .ConnectionAccount = eu.ConnectionAccount, .UserID = eu.LoginUserID, .AppPath = m_Db.AppDir}
+        Dim MiriBex = WarehouseBills()
         Using d As New FormDriver
-            Dim Bill = MiriBex.ShowBill("Ord", True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, 0)
+            Dim Bill = Browse(MiriBex, "Ord", 0)
             Assert.Empty(d.Messages)
             Assert.Equal(PageName, MiriBex.DataWindow(Bill)("FNote").Parent.Name)
             Assert.True(MiriBex.DataWindow(Bill)("FNote").Enabled)
@@ -611,10 +621,9 @@ Public Class DesignerTests
                           End Sub)
             Assert.Empty(d.Messages)
         End Using
-        Dim eu = m_Db.LoginAsAdmin()
-        Dim MiriBex As New Easy.Win.MiriBex.MiriBex With {.ConnectionMain = eu.Connection, .ConnectionAccount = eu.ConnectionAccount, .UserID = eu.LoginUserID, .AppPath = m_Db.AppDir}
+        Dim MiriBex = WarehouseBills()
         Using d As New FormDriver
-            Dim Bill = MiriBex.ShowBill("Cmd", True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, 31)
+            Dim Bill = Browse(MiriBex, "Cmd", 31)
             MiriBex.DoCommand(Bill, "cmdSign")
             Bill.Dispose()
             Assert.Empty(d.Messages)
@@ -654,10 +663,9 @@ Public Class DesignerTests
                           End Sub)
             Assert.Empty(d.Messages)
         End Using
-        Dim eu = m_Db.LoginAsAdmin()
-        Dim MiriBex As New Easy.Win.MiriBex.MiriBex With {.ConnectionMain = eu.Connection, .ConnectionAccount = eu.ConnectionAccount, .UserID = eu.LoginUserID, .AppPath = m_Db.AppDir}
+        Dim MiriBex = WarehouseBills()
         Using d As New FormDriver
-            Dim Bill = MiriBex.ShowBill("SaleOutput", True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, 41)
+            Dim Bill = Browse(MiriBex, "SaleOutput", 41)
             Assert.Equal("西库", MiriBex.DataWindow(Bill)("FStorageID").Text)
             Bill.Dispose()
             Assert.Empty(d.Messages)

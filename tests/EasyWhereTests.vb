@@ -33,6 +33,14 @@ Public Class EasyWhereTests
         g.Item(Row, "InputValue") = Value
     End Sub
 
+    ' Answers the filter dialog with one condition row, then OK.
+    Private Shared Sub OnCondition(ByVal d As FormDriver, ByVal Item As String, ByVal [Operator] As String, ByVal Value As String)
+        d.On("FrmGetWhere", Sub(f, n)
+                                SetCondition(Grid(f, "GridWhere"), 0, "", Item, [Operator], Value)
+                                FormDriver.Click(f, "btnOk")
+                            End Sub)
+    End Sub
+
     Private Function Rows(ByVal Sql As String) As List(Of String)
         Return m_Cnn.GetDataTable(Sql).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToList()
     End Function
@@ -98,10 +106,7 @@ Public Class EasyWhereTests
         ReportDefinitions.AddStockReport(m_Cnn, "Q01E")
         m_Cnn.Execute("Update t_r_sql_query_field Set FDataType=1 Where FQueryID='Q01E' And FFieldName='FStorageID'")
         Using d As New FormDriver
-            d.On("FrmGetWhere", Sub(f, n)
-                                    SetCondition(Grid(f, "GridWhere"), 0, "", "003-FStorageID", "等于", "2")
-                                    FormDriver.Click(f, "btnOk")
-                                End Sub)
+            OnCondition(d, "003-FStorageID", "等于", "2")
             Assert.True(m_Where.GetWhere("Q01E", QueryTypeEnum.Report))
         End Using
         Assert.Equal("(IsNull(s.FStorageID,'')='2')", m_Where.WhereString)
@@ -156,19 +161,13 @@ Public Class EasyWhereTests
     Public Sub AReportsLastConditionsArePublishedAndComeBackAsTheDefaultScheme()
         ReportDefinitions.AddStockReport(m_Cnn, "Q04")
         Using d As New FormDriver
-            d.On("FrmGetWhere", Sub(f, n)
-                                    SetCondition(Grid(f, "GridWhere"), 0, "", "002-FName", "等于", "螺母")
-                                    FormDriver.Click(f, "btnOk")
-                                End Sub)
+            OnCondition(d, "002-FName", "等于", "螺母")
             Assert.True(m_Where.GetWhere("Q04", QueryTypeEnum.Report))
             m_Where.SaveLocalProjToPublic("Q04", QueryTypeEnum.Report, Nothing, "公共")
             Assert.Equal("螺母", CStr(m_Cnn.GetSingleValue("Select FInputValue from t_filterprojDetail Where FFilterID='w-0-Q04' And FProjName=N'公共'")))
 
             ' the user changes the conditions; loading the public scheme brings the published ones back
-            d.On("FrmGetWhere", Sub(f, n)
-                                    SetCondition(Grid(f, "GridWhere"), 0, "", "002-FName", "等于", "垫圈")
-                                    FormDriver.Click(f, "btnOk")
-                                End Sub)
+            OnCondition(d, "002-FName", "等于", "垫圈")
             Assert.True(m_Where.GetWhere("Q04", QueryTypeEnum.Report))
             Assert.Equal("(IsNull(m.FName,'')='垫圈')", m_Where.WhereString)
             m_Where.LoadPublicProjToLocal("Q04", QueryTypeEnum.Report, Nothing, "公共")

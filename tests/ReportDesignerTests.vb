@@ -200,12 +200,7 @@ Public Class ReportDesignerTests
     Public Sub AGridReportShowsItsCellText()
         Dim Shown As String = Nothing
         Using d As New FormDriver
-            d.On("FrmReportNew", Sub(f, n)
-                                     FormDriver.SetText(f, "txtReportID", "RG1")
-                                     FormDriver.SetText(f, "txtReportName", "网格")
-                                     Find(Of Easy.Win.Input.EasyRadioButton)(f, "EasyRadioButton1").Value(True) = 2
-                                     FormDriver.Click(f, "btnOk")
-                                 End Sub)
+            OnNewReport(d, "RG1", "网格", 2)
             InDesigner(d, Sub(Root)
                               SelectNode(Root, "R0")
                               ClickButton(Root, "btnNew")
