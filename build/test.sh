@@ -10,6 +10,9 @@ export LC_ALL=zh_CN.UTF-8
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net452/xunit.console.exe)
 # Each test class runs in its own process: the libraries keep the logged-in user and open forms in shared state.
 classes=$(grep -l '<Fact' tests/*.vb | xargs -n1 grep -m1 -oE '^Public Class [A-Za-z0-9_]+' | awk '{print $3}')
+# Mono's file dialog opens in the folder it remembers (~/.mono/mwf_config); where that folder is gone (an earlier run's)
+# it opens on its Desktop, which takes no typed path, and the tests that answer it wait: they start with none remembered.
+rm -f ~/.mono/mwf_config
 log=$(mktemp)
 T=0; F=0; S=0; missing=0
 for c in $classes; do
