@@ -33,6 +33,18 @@ Public Class FormDriver
         f.BeginInvoke(New MethodInvoker(Sub() b.PerformClick()))
     End Sub
 
+    ' Hands a key message (WM_KEYDOWN &H100, WM_CHAR &H102) to the control that has the focus in c, as the message
+    ' loop hands it: its preview and dialog-key processing first, then the control itself.
+    Public Shared Sub Key(ByVal c As Control, ByVal Msg As Integer, ByVal Code As Integer)
+        Dim f = FocusedIn(c), m = Message.Create(f.Handle, Msg, New IntPtr(Code), IntPtr.Zero)
+        If f.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {m})
+    End Sub
+
+    Public Shared Function FocusedIn(ByVal c As Control) As Control
+        If c.Focused Then Return c
+        Return c.Controls.Cast(Of Control)().Select(Function(x) FocusedIn(x)).FirstOrDefault(Function(x) x IsNot Nothing)
+    End Function
+
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
         Dim open = Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible).ToList()
         Dim box = open.FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")

@@ -193,9 +193,9 @@ Public Class ReportDesignerTests
         Assert.Equal("报表:订单统计", Items)
     End Sub
 
-    ' R01/D12: a grid report (复杂自定义) of two named columns without 字段, one row (nothing typed) and a cell in each
-    ' column with its text at the row and column numbers the designer shows, saved and test-run, shows the texts in
-    ' their cells, in black, and the same texts after 刷新.
+    ' R01/D12: a grid report (复杂自定义) of two columns with only a 标题 (no 列名, no 字段), one row (nothing typed) and
+    ' a cell in each column with its text at the row and column numbers the designer shows, saved and test-run, shows
+    ' the texts in their cells, in black, and the same texts after 刷新.
     <Fact>
     Public Sub AGridReportShowsItsCellText()
         Dim Shown As String = Nothing
@@ -212,8 +212,7 @@ Public Class ReportDesignerTests
                                   ClickButton(Page, "btnAdd")
                               Next
                               Cols.Item(0, "FCaption") = "A"
-                              Cols.Item(0, "FName") = "c1"
-                              Cols.Item(1, "FName") = "c2"
+                              Cols.Item(1, "FCaption") = "B"
                               Cell.Item(0, "FRowIndex") = 1
                               Cell.Item(0, "FColIndex") = 1
                               Cell.Item(0, "FText") = "Hello"
@@ -294,8 +293,7 @@ Public Class ReportDesignerTests
                               Tables.Col = Tables.Cols.IndexOf("FTableName")
                               Tables.FlexGrid.Focus()
                               For Each ch In "t_User"
-                                  Dim c = FocusedIn(f), m = Message.Create(c.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)
-                                  If Not c.PreProcessMessage(m) Then GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {m})
+                                  FormDriver.Key(f, &H102, AscW(ch))
                               Next
                               Dim Btn = CType(Tables.Cols("FTableName").Editor, Control).Controls.OfType(Of Button)().First()
                               Using Bmp As New Drawing.Bitmap(Btn.Width, Btn.Height)
@@ -309,10 +307,5 @@ Public Class ReportDesignerTests
         Assert.Equal("t_User", Typed)
         Assert.True(Arrow > 0)
     End Sub
-
-    Private Shared Function FocusedIn(ByVal c As Control) As Control
-        If c.Focused Then Return c
-        Return c.Controls.Cast(Of Control)().Select(Function(x) FocusedIn(x)).FirstOrDefault(Function(x) x IsNot Nothing)
-    End Function
 
 End Class

@@ -381,6 +381,37 @@ Public Class WarehouseTests
         Assert.Equal(1, CInt(Value("select count(*) from Bill_SaleOutput_Detail where FBillID=" & BillID)))
     End Sub
 
+    ' X01/B06: with the sale bill's 商品 made a drop-down (下拉数据源, type String, as the designer saves it), Tab typed
+    ' in that cell moves to the next cell of the line, where the code typed next lands; the head's 仓库 keeps its value
+    ' (the Tab went to the head's next control: the combo's text box did not pass on its PreviewKeyDown).
+    <Fact>
+    Public Sub TabInADropDownCellOfABillMovesToTheNextCell()
+        Dim Code As String = Nothing, Storage As Object = Nothing
+        Cnn.Execute("Update t_m_ctl_gridcol Set FSourceString='SELECT FID,FCode,FName FROM Base_Materiel',FFieldType=1 Where FTemplateID='SaleOutput' And FFieldName='FMaterielID'")
+        Try
+            Using d As New FormDriver
+                RunProgram(d, Sub(f)
+                                  Dim b = OpenBill("SaleOutput")
+                                  SetHead(b, "FStorageID", Store1)
+                                  Dim g = Bills.DataWindow(b).Grid
+                                  g.Col = g.Cols.IndexOf("FMaterielID")
+                                  g.FlexGrid.StartEditing()
+                                  FormDriver.Key(b, &H100, Keys.Tab)
+                                  For Each ch In "N01"
+                                      FormDriver.Key(b, &H102, AscW(ch))
+                                  Next
+                                  g.FinishEditing()
+                                  Code = g.Item(0, "FMaterielCode")
+                                  Storage = Bills.DataWindow(b)("FStorageID").Value
+                              End Sub)
+            End Using
+        Finally
+            Cnn.Execute("Update t_m_ctl_gridcol Set FSourceString='',FFieldType=2 Where FTemplateID='SaleOutput' And FFieldName='FMaterielID'")
+        End Try
+        Assert.Equal("N01", Code)
+        Assert.Equal(Store1, CInt(Storage))
+    End Sub
+
     ' X04: 查询列表 of the shipped sale bill, 重取 and 确定: the list shows the saved sale and moves the bill to it by
     ' its key (the list's columns are the bill's head fields; the key was not one of them: "无效的列：FBillID").
     <Fact>

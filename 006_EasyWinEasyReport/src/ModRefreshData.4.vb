@@ -227,10 +227,13 @@ Partial Module ModRefreshData
         For Each Row In DtData.Rows
             With Grid.Cols.Add()
                 .FieldName = Row("FFieldName")
-                If Row("FName") = "" Then
+                If Row("FName") <> "" Then
+                    .Name = Row("FName")
+                ElseIf Row("FFieldName") <> "" Then
                     .Name = Row("FFieldName")
                 Else
-                    .Name = Row("FName")
+                    ' A column with only a 标题 is named by its position, so that it keeps its own texts (below).
+                    .Name = "#" & Grid.Cols.Count
                 End If
                 .FieldType = Row("FFieldType")
                 ' Numeric columns align right and checked columns align centre. All other types
@@ -313,7 +316,7 @@ Partial Module ModRefreshData
         DtData.Dispose()
         DtData = Nothing
         ' This records each row's original values, keyed by column name (the field name when the
-        ' column has no name), so that columns without a field keep their own texts.
+        ' column has no name, its position when it has neither), so that each column keeps its own texts.
         For I As Integer = 0 To Grid.Rows.Count - 1
             With CType(Grid.Rows.Item(I).Tag, RowInfo)
                 For J As Integer = 0 To Grid.Cols.Count - 1

@@ -80,6 +80,7 @@ Public MustInherit Class EasyInputBase
     Protected Sub SetEditor(ByVal Editor As System.Windows.Forms.Control)
         m_Editor = Editor
         Me.Controls.Add(Editor)
+        AddHandler Editor.PreviewKeyDown, AddressOf Editor_PreviewKeyDown
         AddHandler Editor.KeyDown, AddressOf Editor_KeyDown
         AddHandler Editor.KeyPress, AddressOf Editor_KeyPress
         AddHandler Editor.KeyUp, AddressOf Editor_KeyUp
@@ -98,6 +99,10 @@ Public MustInherit Class EasyInputBase
     End Property
 
 #Region "编辑控件事件转发"
+    ' A handler that takes Tab or Enter as an input key (a grid cell editor) marks the editor's own event args.
+    Private Sub Editor_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs)
+        OnPreviewKeyDown(e)
+    End Sub
     Private Sub Editor_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         OnKeyDown(e)
     End Sub
