@@ -137,6 +137,12 @@ Partial Public Class EasyGrid
                 e.Cancel = Not ScriptArgs.AllowLostFocuse
             End If
 
+            ' A combo editor refuses typed text that matches no row (with its message) and shows the
+            ' earlier value again: the cell is held like a failed rule.
+            If TypeOf ctl Is Input.EasyComboBox AndAlso Not e.Cancel Then
+                ctl.FinishEditing()
+                If ctl.DataError Then m_ItemError = True : e.Cancel = True
+            End If
         End If
 
         _C1Processing = False
@@ -205,7 +211,7 @@ Partial Public Class EasyGrid
         End If
 
         ' A failed validation pins the current cell: every move is refused until the edit is
-        ' accepted.
+        ' accepted or dropped with Escape.
         If m_ItemError Then
             e.Cancel = True
             Exit Sub
@@ -408,6 +414,12 @@ Partial Public Class EasyGrid
         RaiseEvent KeyDownEdit(Me, Args)
 
         e.Handled = Args.Handled
+        ' Escape drops the edit and the cell keeps its earlier value, so an error of this edit no
+        ' longer holds the grid.
+        If e.KeyCode = Keys.Escape AndAlso Not e.Handled Then
+            m_ItemError = False
+            If TypeOf C1FlexGrid.Editor Is Input.EasyComboBox Then CType(C1FlexGrid.Editor, Input.EasyComboBox).ResetDataValidated()
+        End If
 
         Args = Nothing
 
