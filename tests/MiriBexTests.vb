@@ -593,7 +593,7 @@ Public Class MiriBexTests
 
 #Region "Issue 25"
     ' StockPick: StockIn's design with its store (FStorageID) a list of Base_StoreB06 shown by name, as a basic-data
-    ' field the designer binds to its table (value FID, text FName, no list columns).
+    ' field the designer binds to its table (value FID, text FName, no list columns; a click opens the list).
     Private Sub MakePickTemplate()
         If CInt(m_Cnn.GetSingleValue("select count(*) from t_m_form where FTemplateID='StockPick'")) > 0 Then Return
         m_Cnn.Execute("create table Base_StoreB06 (FID int not null primary key, FCode nvarchar(50), FName nvarchar(50))")
@@ -609,7 +609,7 @@ Public Class MiriBexTests
                 Next
                 If t = "t_m_ctl_base" AndAlso CStr(r("FFieldName")) = "FStorageID" Then
                     Values.AddRange(New Object() {"FCtlClass", "ComboBox", "FSrcTable", "Base_StoreB06", "FSrcField", "FID", "FTextField", "FName", "FValue2", "0",
-                                                  "FSourceString", "Select FID,FCode,FName From Base_StoreB06"})
+                                                  "FSourceString", "Select FID,FCode,FName From Base_StoreB06", "FOpenDropDownStyle", 1})
                 End If
                 InsertDesignRow(t, Values.ToArray())
             Next
@@ -741,6 +741,32 @@ Public Class MiriBexTests
         Assert.Equal(2, CInt(Head(id)("FStorageID")))
         Dim g = Open("StockPick", id)
         Assert.Equal(New Object() {2, "西库"}, New Object() {CInt(MiriBex.DataWindow(g)("FStorageID").Value), MiriBex.DataWindow(g)("FStorageID").Text})
+    End Sub
+
+    ' B06/X01: a click into a bill's list box opens its list and the bill keeps the focus in the box (StartEditing):
+    ' a name typed there is the value when Tab leaves the box, and the list closes (the name was dropped and the list
+    ' stayed open); Up then moves on in the list, which Enter picks from.
+    <Fact>
+    Public Sub ANameTypedAfterAClickOpenedTheListIsTheValue()
+        MakePickTemplate()
+        Dim f = Open("StockPick")
+        MiriBex.DoCommand(f, "cmdNew")
+        Dim Box = CType(MiriBex.DataWindow(f)("FStorageID"), Easy.Win.Input.EasyComboBox)
+        Dim Click = Sub() Box.TextBox.GetType().GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Box.TextBox, {EventArgs.Empty})
+        Dim List = Function() Application.OpenForms.OfType(Of Easy.Win.Input.EasyComboBoxDropDownForm)().SingleOrDefault(Function(x) x.Visible)
+        Click()
+        Assert.NotNull(List())
+        For Each ch In "西库"
+            FormDriver.Key(f, &H102, AscW(ch))
+        Next
+        FormDriver.Key(f, &H100, Keys.Tab)
+        Assert.Equal(2, CInt(Box.Value))
+        Assert.Null(List())
+        Click()
+        FormDriver.Key(f, &H100, Keys.Up)
+        FormDriver.Key(List(), &H100, Keys.Enter)
+        Assert.Equal(1, CInt(Box.Value))
+        f.Dispose()
     End Sub
 
     ' The bill's date box: its calendar draws its days, and a date typed while it is open closes it and is the value

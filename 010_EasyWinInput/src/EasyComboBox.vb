@@ -681,7 +681,15 @@ Public Class EasyComboBox
         MyBase.Refresh()
     End Sub
 
+    ''' <summary>
+    ''' A list that does not have the focus (a click opened it and the box kept the focus, as a data
+    ''' window's StartEditing does) closes without a pick, so that the typed text is looked up.
+    ''' </summary>
     Public Overrides Sub FinishEditing()
+        If m_DroppedDown AndAlso Not m_DropDown.ContainsFocus Then
+            m_DroppedDown = False
+            m_DropDown.Hide()
+        End If
         If Not m_DroppedDown Then ResolveTypedText()
     End Sub
 
@@ -930,8 +938,15 @@ Public Class EasyComboBox
         If e.KeyCode = Keys.F4 OrElse (e.Alt AndAlso e.KeyCode = Keys.Down) Then
             OpenDropDown()
             e.Handled = True
+        ElseIf m_DroppedDown AndAlso Not m_DropDown.ContainsFocus AndAlso (e.KeyCode = Keys.Down OrElse e.KeyCode = Keys.Up) Then
+            ' Up and Down move on in a list that the box kept the focus from, and hand it the keys.
+            With m_DropDown.FlexGrid1
+                .Row = Math.Min(Math.Max(.Row + IIf(e.KeyCode = Keys.Down, 1, -1), .Rows.Fixed), .Rows.Count - 1)
+                .Focus()
+            End With
+            e.Handled = True
         ElseIf e.KeyCode = Keys.Enter Then
-            ResolveTypedText()
+            FinishEditing()
         End If
     End Sub
 
@@ -944,7 +959,7 @@ Public Class EasyComboBox
     End Sub
 
     Private Sub m_TextBox_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles m_TextBox.Leave
-        If Not m_DroppedDown Then ResolveTypedText()
+        FinishEditing()
     End Sub
 #End Region
 
