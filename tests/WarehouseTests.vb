@@ -384,11 +384,11 @@ Public Class WarehouseTests
     ' X01/B06: with the sale bill's 商品 made a drop-down (下拉数据源, type String, as the designer saves it), Tab typed
     ' in that cell moves to the next cell of the line, where the code typed next lands; the head's 仓库 keeps its value
     ' (the Tab went to the head's next control: the combo's text box did not pass on its PreviewKeyDown). A goods ID
-    ' that is not in the list is refused and holds the cell (the next cell was held), until Escape drops it; a key
-    ' typed in another cell then lands there.
+    ' that is not in the list is refused when 保存 finishes the cell (it was written), and on Tab, where it holds its
+    ' cell (the next cell was held) until Escape drops it; a key typed in another cell then lands there.
     <Fact>
     Public Sub TabInADropDownCellOfABillMovesToTheNextCell()
-        Dim Code As String = Nothing, Storage As Object = Nothing, Held As String = Nothing, Messages As String = Nothing, Number As Object = Nothing
+        Dim Code As String = Nothing, Storage As Object = Nothing, Held As String = Nothing, Messages As String = Nothing, Number As Object = Nothing, Goods As Object = Nothing
         Cnn.Execute("Update t_m_ctl_gridcol Set FSourceString='SELECT FID,FCode,FName FROM Base_Materiel',FFieldType=1 Where FTemplateID='SaleOutput' And FFieldName='FMaterielID'")
         Try
             Using d As New FormDriver
@@ -397,6 +397,12 @@ Public Class WarehouseTests
                                   SetHead(b, "FStorageID", Store1)
                                   Dim g = Bills.DataWindow(b).Grid
                                   g.Col = g.Cols.IndexOf("FMaterielID")
+                                  g.FlexGrid.StartEditing()
+                                  For Each ch In "98"
+                                      FormDriver.Key(b, &H102, AscW(ch))
+                                  Next
+                                  g.FinishEditing()
+                                  Goods = g.Item(0, "FMaterielID")
                                   g.FlexGrid.StartEditing()
                                   For Each ch In "99"
                                       FormDriver.Key(b, &H102, AscW(ch))
@@ -423,7 +429,7 @@ Public Class WarehouseTests
         Finally
             Cnn.Execute("Update t_m_ctl_gridcol Set FSourceString='',FFieldType=2 Where FTemplateID='SaleOutput' And FFieldName='FMaterielID'")
         End Try
-        Assert.Equal({"无效的数据！", "FMaterielID", "3"}, {Messages, Held, CStr(Number)})
+        Assert.Equal({"无效的数据！/无效的数据！", "FMaterielID", "3", ""}, {Messages, Held, CStr(Number), CStr(Goods)})
         Assert.Equal("N01", Code)
         Assert.Equal(Store1, CInt(Storage))
     End Sub

@@ -945,6 +945,8 @@ Public Class EasyComboBox
                 .Focus()
             End With
             e.Handled = True
+        ElseIf e.KeyCode = Keys.Escape AndAlso m_DroppedDown Then
+            CloseDropDown()
         ElseIf e.KeyCode = Keys.Enter Then
             FinishEditing()
         End If

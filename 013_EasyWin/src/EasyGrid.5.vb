@@ -170,6 +170,8 @@ Partial Public Class EasyGrid
             ' Document and colour editors are skipped because their ValueChanged handlers
             ' already write the cell value as it changes.
             If Not UserEditor Is Nothing AndAlso _UserEditorEditing AndAlso Not TypeOf UserEditor Is Input.EasyDocument AndAlso Not TypeOf UserEditor Is Input.EasyColor Then
+                ' A combo looks its typed text up first: a refused text is not written.
+                If TypeOf UserEditor Is Input.EasyComboBox Then UserEditor.FinishEditing()
                 Item(Row, Col, BufferNameEnum.PrimaryBuffer, True) = UserEditor.Text
             End If
             C1FlexGrid.FinishEditing()
