@@ -418,11 +418,17 @@ Module ModMain
                         Next
                     Else
                         '不可以采用负库存，只提示不能输出，但可以保存
+                        Dim dblNumber As Double
+                        Dim intPrev As Integer
                         For intRow = 0 To .Rows.Count - 1
+                            dblNumber = 0
+                            For intPrev = 0 To intRow
+                                If .Item(intPrev, "FMaterielID") = .Item(intRow, "FMaterielID") Then dblNumber = dblNumber + .Item(intPrev, "FNumber")
+                            Next
                             ' When negative stock is not allowed, the first short row cancels the
                             ' check with no choice. The bill itself is still saved; only checking
                             ' is refused.
-                            If Cnn.GetSingleValue("Select FStockNumber from Materiel_Stock Where FMaterielID=" & .Item(intRow, "FMaterielID") & " And FStorageID=" & intStorageID) < .Item(intRow, "FNumber") Then
+                            If Cnn.GetSingleValue("Select FStockNumber from Materiel_Stock Where FMaterielID=" & .Item(intRow, "FMaterielID") & " And FStorageID=" & intStorageID) < dblNumber Then
                                 .ScrollToRow(intRow)
                                 MsgBox("对不起，第" & (intRow + 1) & "行商品代码[" & .Item(intRow, "FMaterielCode") & "]的指定仓库的库存量不够！", MsgBoxStyle.Exclamation, "提示")
                                 e.Cancel = True
@@ -508,9 +514,15 @@ Module ModMain
         Select Case e.TemplateID
             Case "CheckBill"
                 If e.Col = e.Grid.Cols.IndexOf("FMaterielID") Then
-                    ' This lookup has no FDate condition, unlike cmdReadAccount. If no row is
+                    ' This lookup matches the bill's FDate, like cmdReadAccount. If no row is
                     ' found, the account columns keep whatever they held.
-                    drStock = Cnn.GetSingleRow("Select FStockNumber,FStockMoney from Materiel_Stock_Check Where FMaterielID=" & e.NewValue & " And FStorageID=" & e.DataWindow.BaseItemValue("FStorageID"))
+                    Dim dtStock As New DataTable
+                    Using comm As SqlClient.SqlCommand = CreateCommand("Select FStockNumber,FStockMoney from Materiel_Stock_Check Where FMaterielID=" & e.NewValue & " And FStorageID=" & e.DataWindow.BaseItemValue("FStorageID") & " And FDate=@p0", CStr(e.DataWindow.BaseItemValue("FDate")))
+                        Using daStock As New SqlClient.SqlDataAdapter(comm)
+                            daStock.Fill(dtStock)
+                        End Using
+                    End Using
+                    If dtStock.Rows.Count > 0 Then drStock = dtStock.Rows(0)
                     If Not drStock Is Nothing Then
                         e.Grid.Item(e.Row, "FAccountNumber") = drStock("FStockNumber")
                         e.Grid.Item(e.Row, "FAccountMoney") = drStock("FStockMoney")
