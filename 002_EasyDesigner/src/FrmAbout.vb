@@ -52,6 +52,12 @@ Public Class FrmAbout
 
     End Sub
 
+    Private Sub FrmAbout_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        If Not Me.PicFlag.Image Is Nothing Then
+            Me.PicFlag.Image.Dispose()
+        End If
+    End Sub
+
     Private Function GetVersion() As String
         Dim strFullName As String
         Dim intPos As Integer
