@@ -191,7 +191,7 @@ Partial Public Class FrmBasicClassEdit
                 End If
 
                 Me.cmbGroupTableName.Text = Row("FGroupTableName")
-                Me.chkAllowGroup.Checked = Row("FAllowGroup") Or Me.rdoDataStyle2.Checked
+                Me.chkAllowGroup.Checked = Row("FAllowGroup") Or (Easy.Win.EasyFC.IsNull(Row("FDataStyle"), 0, "", False) <> 0)
                 Me.chkDataMustAtLeaf.Checked = Row("FDataMustAtLeaf")
 
                 Me.chkCheckActive.Checked = Row("FCheckActive")
