@@ -27,6 +27,7 @@ Partial Public Class FrmBasicClassEdit
             .EditMode = DBKeyAddOrEdit.Add
             .pForm = Me
             .ShowDialog()
+            .Dispose()
         End With
     End Sub
 
@@ -35,6 +36,7 @@ Partial Public Class FrmBasicClassEdit
             .EditMode = DBKeyAddOrEdit.Edit
             .pForm = Me
             .ShowDialog()
+            .Dispose()
         End With
     End Sub
 
