@@ -151,6 +151,7 @@ Partial Public Class FrmBasicClassEdit
                 End If
             Catch ex As Exception
                 MsgBox("删除文件：" & SaveFileDialog1.FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
+                SaveFileDialog1.Dispose()
                 Exit Sub
             End Try
             ModData.ExportBasic(SaveFileDialog1.FileName, ItemClassID)
@@ -186,6 +187,7 @@ Partial Public Class FrmBasicClassEdit
             frmBasicCommandEdit1.AddOrEdit = DBKeyAddOrEdit.Edit
             frmBasicCommandEdit1.pForm = Me
             frmBasicCommandEdit1.ShowDialog()
+            frmBasicCommandEdit1.Dispose()
             frmBasicCommandEdit1 = Nothing
         End If
     End Sub
@@ -303,6 +305,7 @@ Partial Public Class FrmBasicClassEdit
             frmBasicCommandEdit2.AddOrEdit = DBKeyAddOrEdit.Edit
             frmBasicCommandEdit2.pForm = Me
             frmBasicCommandEdit2.ShowDialog()
+            frmBasicCommandEdit2.Dispose()
             frmBasicCommandEdit2 = Nothing
         End If
     End Sub
