@@ -78,7 +78,8 @@ Public Class FrmReportNew
                     & "values(" & intIndex & ",'" & EasyFC.SQLEncode(strReportID) & "','" & EasyFC.SQLEncode(strReportName) & "','" & EasyFC.SQLEncode(strComment) & "'," _
                     & EasyRadioButton1.Value(True) & "," & Me.ParentID & ",1,1,1,'" & EasyFC.SQLEncode(Convert.ToString(UserID)) & "'," & cmbSystem.SelectedValue & ")")
             End Select
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "提示")
             Exit Sub
         End Try
         ' Only SQL, stored-procedure and custom reports are loaded into the designer. Menu entries
@@ -231,15 +232,18 @@ Public Class FrmReportNew
                 Case "SQL Server"
                     Dim DT As DataTable, DR As DataRow, EasyDB As EasyDBConnection
                     EasyDB = EasyUser.BuildSrcConnection(Cnn, cmbSystem.SelectedValue)
-                    DT = EasyDB.GetDataTable("select name from sysobjects where xtype='P' and category=0 order by name")
-                    For Each DR In DT.Rows
-                        cmbSP.Items.Add(DR("name"))
-                    Next
-                    If cmbSP.Items.Count > 0 Then cmbSP.SelectedIndex = 0
-                    ' The source connection is opened only to fill the list and is closed right
-                    ' away.
-                    EasyDB.Close()
-                    EasyDB.Dispose()
+                    Try
+                        DT = EasyDB.GetDataTable("select name from sysobjects where xtype='P' and category=0 order by name")
+                        For Each DR In DT.Rows
+                            cmbSP.Items.Add(DR("name"))
+                        Next
+                        If cmbSP.Items.Count > 0 Then cmbSP.SelectedIndex = 0
+                    Finally
+                        ' The source connection is opened only to fill the list and is closed right
+                        ' away.
+                        EasyDB.Close()
+                        EasyDB.Dispose()
+                    End Try
                     EasyDB = Nothing
                 Case Else
                     cmbSP.Enabled = False
