@@ -58,6 +58,7 @@ Partial Public Class FrmReportStyle1
         Me.GridTable.FinishEditing()
         Me.GridRelation.FinishEditing()
         Me.GridField.FinishEditing()
+        Me.GridParas.FinishEditing()
 
         e.Cancel = False
         If Me.Edited = True Then
