@@ -122,11 +122,14 @@ Partial Public Class FrmReportStyle1
                 MsgBox("保存查询定义失败，错误信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End Try
-            SQL = MiriBex.GetQuerySQL(ReportID, 0)
-            Cnn.RollbackTrans()
+            Try
+                SQL = MiriBex.GetQuerySQL(ReportID, 0)
+            Finally
+                Cnn.RollbackTrans()
+            End Try
             ' The "@" marker goes where FindSQLWord locates GROUP, else ORDER, else at the end of
             ' the text.
-            If InStrRev(SQL, " @") = 0 Or InStrRev(SQL, " @ ") = 0 Then
+            If InStrRev(SQL, " @") = 0 And InStrRev(SQL, " @ ") = 0 Then
                 Dim pos As Integer
                 pos = EasyWhere.FindSQLWord(LCase(SQL), "group")
                 If pos > 0 Then
