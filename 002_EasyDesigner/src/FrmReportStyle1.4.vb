@@ -229,10 +229,10 @@ Partial Public Class FrmReportStyle1
                                                 s01 = Microsoft.VisualBasic.Left(s01, index - 1)
                                             End If
                                             If Trim(Row("FFilterAttachFilter")) <> "" Then
-                                                ' The test reads the attach filter of the column
-                                                ' being loaded, but the appended text comes from the
-                                                ' borrowed column Row1.
-                                                s01 = s01 & " Where " & Row1("FFilterAttachFilter")
+                                                ' The appended text is the attach filter of the
+                                                ' column being loaded, not of the borrowed column
+                                                ' Row1.
+                                                s01 = s01 & " Where " & Row("FFilterAttachFilter")
                                             End If
                                             .Item(, "FSourceString") = s01 & s02
                                             ' Item sources are filtered by code, store FID and
@@ -269,7 +269,7 @@ Partial Public Class FrmReportStyle1
                                                 s01 = Microsoft.VisualBasic.Left(s01, index - 1)
                                             End If
                                             If Trim(Row("FFilterAttachFilter")) <> "" Then
-                                                s01 = s01 & " Where " & Row1("FFilterAttachFilter")
+                                                s01 = s01 & " Where " & Row("FFilterAttachFilter")
                                             End If
                                             .Item(, "FSourceString") = s01 & s02
                                             ' Bill sources are filtered and shown by FBillNo and
@@ -413,7 +413,7 @@ Partial Public Class FrmReportStyle1
                         pStore.ShowDialog()
                         pStore.Dispose()
                         pStore = Nothing
-                    ElseIf e.OldValue = 6 OrElse e.OldValue = 7 OrElse e.NewValue = 8 Then
+                    ElseIf e.OldValue = 6 OrElse e.OldValue = 7 OrElse e.OldValue = 8 Then
                         .Item(e.Row, "FSrcEditorType") = 0
                         .Item(e.Row, "FSrcTable") = ""
                         .Item(e.Row, "FFilter") = 1
