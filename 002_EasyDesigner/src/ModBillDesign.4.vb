@@ -522,7 +522,7 @@ Partial Module ModBillDesign
                     End If
                     SQL = Obj.DB_SourceString
                 ElseIf LCase$(Strings.Left(Obj.DB_SourceFilter, 6)) = "order " Then
-                    SQL = Obj.DB_SourceString & Obj.DB_SourceFilter
+                    SQL = Obj.DB_SourceString & " " & Obj.DB_SourceFilter
                 Else
                     SQL = Obj.DB_SourceString & " Where " & Obj.DB_SourceFilter
                 End If
