@@ -40,15 +40,12 @@ Partial Module ModBillDesign
         '第一种情况正常
         Dim loc As Integer = InStr(start, strSQL, " " & word & " ")
         ' The word must sit between spaces or line feeds; a tab or the string edge does not match.
-        If loc = 0 Then
-            loc = InStr(start, strSQL, vbLf & word & " ")
-            If loc = 0 Then
-                loc = InStr(start, strSQL, " " & word & vbLf)
-                If loc = 0 Then
-                    loc = InStr(start, strSQL, vbLf & word & vbLf)
-                End If
+        For Each pattern As String In New String() {vbLf & word & " ", " " & word & vbLf, vbLf & word & vbLf}
+            Dim other As Integer = InStr(start, strSQL, pattern)
+            If other > 0 AndAlso (loc = 0 OrElse other < loc) Then
+                loc = other
             End If
-        End If
+        Next
         Return loc
     End Function
 
