@@ -119,6 +119,8 @@ Partial Module ModData
                             ' points at the record it was opened on.
                             DesignerForm.TemplateID = oldID : DesignerForm.TemplateName = oldName
                         End Try
+                    Else
+                        DesignerForm.TemplateID = oldID : DesignerForm.TemplateName = oldName
                     End If
                     MainWin.stbState.Text = "就绪"
                 End If
