@@ -83,7 +83,7 @@ Partial Module ModData
             Next
             dt.Dispose()
             dt = Nothing
-            Cnn.Execute("Insert Into t_view_mapping(FViewName,FTableName,FFilter,FIndex,FViewScript)Values('" & Easy.Win.EasyFC.SQLEncode(ViewName) & "','" & dtr("FTableName") & "','" & Easy.Win.EasyFC.SQLEncode(dtr("FFilter")) & "'," & dtr("FIndex") & ",'" & Easy.Win.EasyFC.SQLEncode(Script) & "')")
+            Cnn.Execute("Insert Into t_view_mapping(FViewName,FTableName,FFilter,FIndex,FViewScript)Values('" & Easy.Win.EasyFC.SQLEncode(ViewName) & "','" & Easy.Win.EasyFC.SQLEncode(dtr("FTableName")) & "','" & Easy.Win.EasyFC.SQLEncode(dtr("FFilter")) & "'," & IIf(IsDBNull(dtr("FIndex")), "Null", dtr("FIndex")) & ",'" & Easy.Win.EasyFC.SQLEncode(Script) & "')")
             Cnn.Dispose()
             Cnn = Nothing
             ExportVMP = True
