@@ -103,6 +103,7 @@ Partial Module ModDesign
                     ' swallowed here.
                     pi = Type.GetProperty(propertyDescriptor.Name)
                 Catch
+                    pi = Nothing
                 End Try
                 If Not pi Is Nothing Then
                     If pi.CanWrite Then
