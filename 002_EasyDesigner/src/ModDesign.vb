@@ -105,7 +105,9 @@ Partial Module ModDesign
         For Each ctrl In Container.Controls
             If TypeOf ctrl Is TabControl Then
                 Controls.Add(ctrl)
-                InsertControls(Controls, ctrl)
+                For Each tp As TabPage In ctrl.TabPages
+                    InsertControls(Controls, tp)
+                Next
             ElseIf TypeOf ctrl Is C1.Win.C1Command.C1DockingTabPage Then
                 InsertControls(Controls, ctrl)
             ElseIf TypeOf ctrl Is Easy.Win.Input.GroupBox OrElse TypeOf ctrl Is Easy.Win.Input.Panel Then
@@ -229,8 +231,10 @@ Partial Module ModDesign
     ''' </summary>
     Sub DisSelObj(ByVal Obj)
         If Obj.Tag Is Nothing = False Then
-            Obj.Parent.Controls.Remove(Obj.Tag)
+            Dim sel As Object = Obj.Tag
+            Obj.Parent.Controls.Remove(sel)
             Obj.Tag = Nothing
+            sel.Dispose()
         End If
     End Sub
 
