@@ -166,10 +166,10 @@ Module ModDoc
                 ' FIndex. FIndex is used only for sorting and is not a column of dt.
                 dtTmp = Cnn.GetDataTable(FSQL)
                 For Each row As DataRow In dtTmp.Rows
-                    ' This loop also runs over the two Form rows, so their FDataSetDesc becomes
-                    ' the report name and their full description becomes, for example, 报表名.查询条件文本.
-                    row.Item("FFieldFullDesc") = FDataSetDesc & "." & row.Item("FFieldDesc")
-                    row.Item("FDataSetDesc") = FDataSetDesc
+                    ' This loop also runs over the two Form rows (FGridID -1). They keep their own
+                    ' FDataSetDesc, so their full description becomes, for example, 窗体.查询条件文本.
+                    If CInt(row.Item("FGridID")) <> -1 Then row.Item("FDataSetDesc") = FDataSetDesc
+                    row.Item("FFieldFullDesc") = row.Item("FDataSetDesc") & "." & row.Item("FFieldDesc")
                     dt.ImportRow(row)
                 Next
                 dtTmp.Dispose()
@@ -185,8 +185,8 @@ Module ModDoc
                         "Select FDataSet='" & SrcID & "',FDataSetDesc='" & Replace(FDataSetDesc, "'", "''") & "',FFieldDesc=FCaption,FFieldFullDesc='',FFieldName=case FFieldAlias when '' then FFieldName else FFieldAlias end,FDataType,FGridID=0,FIndex From t_r_sql_query_field where FQueryID='" & SrcID & "' And FQueryType=1 And FDataType<>7 And FFieldName<>'' Order by FIndex"
                 dtTmp = Cnn.GetDataTable(FSQL)
                 For Each row As DataRow In dtTmp.Rows
-                    row.Item("FFieldFullDesc") = FDataSetDesc & "." & row.Item("FFieldDesc")
-                    row.Item("FDataSetDesc") = FDataSetDesc
+                    If CInt(row.Item("FGridID")) <> -1 Then row.Item("FDataSetDesc") = FDataSetDesc
+                    row.Item("FFieldFullDesc") = row.Item("FDataSetDesc") & "." & row.Item("FFieldDesc")
                     dt.ImportRow(row)
                 Next
                 dtTmp.Dispose()
