@@ -283,10 +283,12 @@ Module ModReportDesign
             dr = dt.NewRow
             dr("FSQLTableName") = "t_m_form"
             dr("FName") = "单据模板表"
+            dt.Rows.Add(dr)
             Return dt
         Else
             Dim SrcCnn As Easy.Win.EasyDBConnection
             SrcCnn = EasyUser.BuildSrcConnection(Cnn, SystemID)
+            Try
             ' Only a connection type of 0 adds the source database's own tables. Other types
             ' list custom tables alone, in FIndex order.
             If SrcCnn.ConnectionType = 0 Then
@@ -322,8 +324,10 @@ Module ModReportDesign
                 sql = "Select Type=1,FSQLTableName,FComment as FName from t_CustomTable Where FSystemID=" & SystemID & " Order By FIndex"
                 GetSysTables = Cnn.GetDataTable(sql)
             End If
-            SrcCnn.Dispose()
-            SrcCnn = Nothing
+            Finally
+                SrcCnn.Dispose()
+                SrcCnn = Nothing
+            End Try
         End If
     End Function
 
@@ -394,12 +398,15 @@ Module ModReportDesign
                 dt.Columns.Add("FSQLColumnName")
                 dt.Columns.Add("FName")
                 SrcCnn = EasyUser.BuildSrcConnection(Cnn, SystemID)
-                dtStruct = SrcCnn.GetDataTable("Select * from " & TableName & " Where 1<>1")
-                ' The connection is released as soon as the schema is read, since the loop
-                ' below uses only the returned table.
-                SrcCnn.Close()
-                SrcCnn.Dispose()
-                SrcCnn = Nothing
+                Try
+                    dtStruct = SrcCnn.GetDataTable("Select * from " & TableName & " Where 1<>1")
+                Finally
+                    ' The connection is released as soon as the schema is read, since the loop
+                    ' below uses only the returned table.
+                    SrcCnn.Close()
+                    SrcCnn.Dispose()
+                    SrcCnn = Nothing
+                End Try
                 For i = 0 To dtStruct.Columns.Count - 1
                     rowInsert = dt.NewRow
                     rowInsert("FSQLColumnName") = dtStruct.Columns(i).ColumnName
