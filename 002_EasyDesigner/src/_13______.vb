@@ -296,6 +296,7 @@ Partial Public Class frmNvgLayerProperty
                         obj.image = Nothing
                     Else
                         obj.ActiveStoreFileData = Nothing
+                        obj.ActiveImage = Nothing
                         PropGrid(PropGrid.Row, "PropValue") = "激活图像"
                     End If
                 Case "EasyImage"
