@@ -23,7 +23,9 @@ Partial Public Class frmBillProperty
                 End If
                 For i As Integer = 0 To a.TabPages.Count - 1
                     If LCase(a.TabPages(i).Name) = LCase(Name) Then
-                        Return True
+                        If Not a.TabPages(i).Equals(SelObj) Then
+                            Return True
+                        End If
                     End If
                     If ContainerNameExist(a.TabPages(i), Name, SelObj) Then
                         Return True
@@ -41,7 +43,7 @@ Partial Public Class frmBillProperty
             ElseIf TypeOf (a) Is Easy.Win.Input.SplitContainer Then
                 ' Only the two panels' names are compared here.
                 If LCase(a.Panel1.Name) = LCase(Name) Then
-                    If Not a.Equals(SelObj) Then
+                    If Not a.Panel1.Equals(SelObj) Then
                         Return True
                     End If
                 End If
@@ -49,7 +51,7 @@ Partial Public Class frmBillProperty
                     Return True
                 End If
                 If LCase(a.Panel2.Name) = LCase(Name) Then
-                    If Not a.Equals(SelObj) Then
+                    If Not a.Panel2.Equals(SelObj) Then
                         Return True
                     End If
                 End If
