@@ -117,6 +117,9 @@ Public Class frmBillRelationExport
                 .Dispose()
                 ImportDlg = Nothing
                 System.GC.Collect()
+            Else
+                .Dispose()
+                ImportDlg = Nothing
             End If
         End With
     End Sub
