@@ -79,6 +79,7 @@ Public Class frmBillRelationSet
                             Grid.Item(Grid.Row, "FDispGridName") = ""
                         End If
                     End If
+                    .Dispose()
                 End With
             End If
         End If
@@ -87,6 +88,7 @@ Public Class frmBillRelationSet
     Private Sub cmdExport_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdExport.Click
         Dim dlg As New frmBillRelationExport
         dlg.ShowDialog()
+        dlg.Dispose()
     End Sub
 
     Private Sub cmdEdit_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdEdit.Click
@@ -114,6 +116,7 @@ Public Class frmBillRelationSet
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdCancel.Click
+        Grid.Retrieve(IIf(RadioButton1.Checked, 0, 1), cmbTemplate.Value)
         SetCmdState(False)
     End Sub
 
