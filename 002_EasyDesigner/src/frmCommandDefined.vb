@@ -399,7 +399,8 @@ Partial Public Class frmCommandDefined
         txtRptFlagFunctionUDF2.Enabled = rdoRptFlagFunctionUDF2.Checked
     End Sub
 
-    Private Sub cmbRptFlagDBKey1_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbRptFlagDBKey1.Enter
+    Private Sub cmbRptFlagDBKey1_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbRptFlagCommentSaveField1.Enter, cmbRptFlagDateSaveField1.Enter, _
+        cmbRptFlagBySaveField1.Enter, cmbRptFlagDBKey1.Enter, cmbRptFlagSaveField1.Enter
         Dim strSql As String
         ' The query text is cached in Tag, so the five column lists are reloaded only when the
         ' save table name has changed. An unknown table gives no rows and leaves the lists empty.
@@ -429,8 +430,8 @@ Partial Public Class frmCommandDefined
     Private Sub cmbRptFlagDBKey2_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbRptFlagCommentSaveField2.Enter, cmbRptFlagDateSaveField2.Enter, _
         cmbRptFlagBySaveField2.Enter, cmbRptFlagDBKey2.Enter, cmbRptFlagSaveField2.Enter
         Dim strSql As String
-        ' Same caching as the first set. Here entering any of the five column lists triggers the
-        ' load.
+        ' Same caching as the first set. As there, entering any of the five column lists triggers
+        ' the load.
         strSql = "select name from syscolumns where id=object_id('" & EasyFC.SQLEncode(cmbRptFlagSaveTable2.Text) & "') order by colid"
         If cmbRptFlagDBKey2.Tag <> strSql Then
             cmbRptFlagDBKey2.Items.Clear()
