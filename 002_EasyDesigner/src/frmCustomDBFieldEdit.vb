@@ -86,11 +86,11 @@ Public Class frmCustomDBFieldEdit
         Grid.Item(Nothing, "FName", BufferNameEnum.PrimaryBuffer, True) = Trim(txtName.Text)
         Grid.Item(Nothing, "FComment", BufferNameEnum.PrimaryBuffer, True) = Trim(txtComment.Text)
         If CmbRelData.SelectedIndex > 0 Then
-            ' Values are "table" or "table|id". Item class tables hold one part and sub-message
-            ' types start with t_SubMessage, so both link by FID or FName. Templates hold "update
-            ' table|template id" and link by FBillID or FBillNo. An integer field stores the ID,
-            ' other types the name or number.
-            If GetSubStringN(CmbRelData.SelectedValue, "|") = 1 Or LCase(GetSubString(CmbRelData.SelectedValue, "|", 1)) = "t_submessage" Then
+            ' Values are "table" or "table|id". Item class tables hold one part, sub-message types
+            ' start with t_SubMessage and t_Item may carry its filter, so all three link by FID or
+            ' FName. Templates hold "update table|template id" and link by FBillID or FBillNo. An
+            ' integer field stores the ID, other types the name or number.
+            If GetSubStringN(CmbRelData.SelectedValue, "|") = 1 Or LCase(GetSubString(CmbRelData.SelectedValue, "|", 1)) = "t_submessage" Or LCase(GetSubString(CmbRelData.SelectedValue, "|", 1)) = "t_item" Then
                 Grid.Item(Nothing, "FSrcTable", BufferNameEnum.PrimaryBuffer, True) = GetSubString(CmbRelData.SelectedValue, "|", 1)
                 If CmbDataType.SelectedItem = "整数" Then
                     Grid.Item(Nothing, "FSrcField", BufferNameEnum.PrimaryBuffer, True) = "FID"
@@ -303,6 +303,7 @@ Public Class frmCustomDBFieldEdit
             txtPointN.Visible = True
         Else
             txtSize.Minimum = 0
+            txtSize.Maximum = 8000
             lblLength.Visible = False
             txtSize.Visible = False
             lblPointN.Visible = False
