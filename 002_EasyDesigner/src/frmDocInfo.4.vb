@@ -221,10 +221,10 @@ Partial Public Class frmDocInfo
                     SaveInfo(nd.Name, nd.Nodes)
                 Else
                     rdi = nd.Tag
-                    ' A document node that was never selected has no DocInfo. Only its FIndex is
-                    ' written; its parent, name and settings stay as stored.
+                    ' A document node that was never selected has no DocInfo. Only its FIndex and
+                    ' FFullName are written; its parent, name and settings stay as stored.
                     If rdi Is Nothing Then
-                        hsql = "Update t_OA_DocInfo set FIndex=" & nd.Index & " Where FDocInfoID='" & SQLEncode(nd.Name) & "'"
+                        hsql = "Update t_OA_DocInfo set FFullName='" & SQLEncode(nd.FullPath) & "',FIndex=" & nd.Index & " Where FDocInfoID='" & SQLEncode(nd.Name) & "'"
                         Cnn.Execute(hsql)
                     Else
                         If rdi.IsNew Then
