@@ -125,7 +125,6 @@ Public Class frmFieldProperty
         Dim SelPropName As String
         Dim Rowtopindex As Integer
         With Me.PropGrid
-            If .Row = -1 Then Exit Sub
             .Redraw = False
             FieldInfos = Me.dtField.Select("FFieldName='" & FieldName & "'")
             SelPropName = ""
@@ -168,6 +167,7 @@ Public Class frmFieldProperty
     End Sub
     Private Sub PropGrid_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PropGrid.DoubleClick
         With Me.PropGrid
+            If .Row < 0 Then Exit Sub
             If .Rows(.Row).IsNode Then
                 .Rows(.Row).Node.Expanded = Not .Rows(.Row).Node.Expanded
             ElseIf Strings.Left(.Item(.Row, "PropEnum"), 16) = "Button-ReadOnly:" Then
@@ -220,7 +220,7 @@ Public Class frmFieldProperty
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Me.MouseMoveing = False
         End If
-        If e.Button = Windows.Forms.MouseButtons.Right AndAlso Me.PropGrid.Item(Me.PropGrid.Row, "PropName") = "Image" Then
+        If e.Button = Windows.Forms.MouseButtons.Right AndAlso Me.PropGrid.Row >= 0 AndAlso Me.PropGrid.Item(Me.PropGrid.Row, "PropName") = "Image" Then
             Me.C1ContextMenu1.ShowContextMenu(sender, New Point(e.X, e.Y))
         End If
     End Sub
@@ -270,7 +270,7 @@ Public Class frmFieldProperty
             Case "FSrcFieldDesc"
                 ' On a match, the binding fills dataset, field and type. No match, including the
                 ' empty choice, clears the binding and resets FDataType to 1 in the table.
-                Dim rows() As DataRow = Me.dtFieldSrc.Select("FFieldFullDesc='" & value & "'")
+                Dim rows() As DataRow = Me.dtFieldSrc.Select("FFieldFullDesc='" & Replace(value, "'", "''") & "'")
                 If rows.Length > 0 Then
                     Me.SetPropertyToPropGrid("FSrcDataSet", rows(0).Item("FDataSet"), False)
                     Me.SetPropertyToPropGrid("FSrcField", rows(0).Item("FFieldName"), False)
@@ -432,7 +432,7 @@ Public Class frmFieldProperty
         With Me.PropGrid
             If e.Col = 3 Then
                 If .Rows(e.Row).IsNode Then e.Cancel = True
-                If Strings.Left(.Item(.Row, "PropEnum"), 9) = "ReadOnly" Then e.Cancel = True
+                If Strings.Left(.Item(e.Row, "PropEnum"), 9) = "ReadOnly" Then e.Cancel = True
             End If
         End With
     End Sub
@@ -475,6 +475,7 @@ Public Class frmFieldProperty
                         End If
                     End If
                 End With
+                TextEditor.Dispose()
         End Select
     End Sub
     Private Sub Splitter1_SplitterMoved(ByVal sender As Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles Splitter1.SplitterMoved
