@@ -80,7 +80,7 @@ Public Class frmFunction
         If cmdSave.Enabled Then
             Select Case MsgBox("是否保存所做的修改？", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "提示")
                 Case MsgBoxResult.Yes
-                    SaveInfo("", tvwFunction.Nodes)
+                    cmdSave_Click(cmdSave, Nothing)
                 ' Cancel keeps the form open with its unsaved changes.
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
@@ -281,16 +281,17 @@ Public Class frmFunction
     End Sub
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdSave.Click
-        ' Deletes run before SaveInfo, and DeleteData removes children before the row itself,
+        ' Deletes run after SaveInfo, and DeleteData removes children before the row itself,
         ' following FParentID at every level.
+        SaveInfo("", tvwFunction.Nodes)
         If Not DeleteInfo Is Nothing Then
             Dim ID As String
 
             For Each ID In DeleteInfo
                 DeleteData(ID)
             Next
+            DeleteInfo = Nothing
         End If
-        SaveInfo("", tvwFunction.Nodes)
         cmdSave.Enabled = False
     End Sub
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -779,6 +780,7 @@ Public Class frmFunction
             Dlg.Dispose()
             Dlg = Nothing
             If Type = 0 Then Exit Sub
+            If Type = 2 AndAlso tvwFunction.SelectedNode Is Nothing Then Exit Sub
 
             Dim SaveDlg As New System.Windows.Forms.SaveFileDialog, FileName As String = ""
 
