@@ -11,6 +11,8 @@ Public Class frmGroupEdit
     Private FParentNodeKey As String
     Private FParentCode As String
     Private FOldParentCode As String
+    ' The edited group's own node key; its descendants' keys start with it.
+    Private FNodeKey As String
 
 
     ''' <summary>
@@ -107,6 +109,7 @@ Public Class frmGroupEdit
                 Me.FParentID = CInt(DR("Fparentid"))
                 Me.txtCode.Text = DR("FCode")
                 Me.txtName.Text = DR("FName")
+                Me.FNodeKey = Trim(DR("FNodeKey") & "")
             End If
             Me.Text = StrTempType & "组--修改"
         End If
@@ -130,6 +133,7 @@ Public Class frmGroupEdit
 
 
         Me.txtCode.SelectAll()
+        Me.KeyPreview = True
 
     End Sub
 
@@ -161,7 +165,8 @@ Public Class frmGroupEdit
                     Me.txtParentCode.Focus()
                     Exit Sub
                 Else
-                    If LCase(Trim(Me.txtParentCode.Field("FCode"))) = LCase(Trim(Me.txtCode.Text)) Then
+                    If LCase(Trim(Me.txtParentCode.Field("FCode"))) = LCase(Trim(Me.txtCode.Text)) OrElse _
+                        (Me.FNodeKey <> "" AndAlso Trim(DR("FNodeKey")).StartsWith(Me.FNodeKey)) Then
                         MsgBox("不能将自身设为上级组！", 48, "提示")
                         Exit Sub
                     End If
@@ -245,8 +250,8 @@ Public Class frmGroupEdit
                 Cnn.Execute("Update t_menu_tvw_group set FParentID=" & CStr(FParentID) & _
                     ",FCode='" & Win.EasyFC.SQLEncode(DBKey) & _
                     "',FName='" & Win.EasyFC.SQLEncode(Me.txtName.Text) & "' where FClass='" & FClass & "' And FID=" & CStr(FItemID))
-                ' This comparison is case-sensitive, unlike the parent check above.
-                If Me.FOldParentCode <> Trim(Me.txtParentCode.Text) Then
+                ' Like the parent check above, this comparison ignores case.
+                If LCase(Me.FOldParentCode) <> LCase(Trim(Me.txtParentCode.Text)) Then
                     If Not UpdateNodeKey(FItemID, FParentNodeKey) Then
                         Cnn.RollbackTrans()
                         Exit Sub
