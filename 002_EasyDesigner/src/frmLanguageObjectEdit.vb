@@ -75,6 +75,7 @@ Public Class frmLanguageObjectEdit
                 MsgBox("指定的属性已经注册！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End If
+            Cnn.BeginTrans()
             Try
                 Index = Cnn.GetSingleValue("Select Count(*)+1 from t_LanguageObject Where FParent='" & Trim(txtParent.Text) & "'")
                 Cnn.Execute("Insert Into t_LanguageObject(FParent,FKey,FName,FObjectType,FObjectName,FIndex,FDetail)Values('" & _
@@ -87,7 +88,9 @@ Public Class frmLanguageObjectEdit
                             SQLEncode(LanguageName) & "','" & SQLEncode(txtName.Text) & "')")
                     End If
                 End If
+                Cnn.CommitTrans()
             Catch ex As Exception
+                Cnn.RollbackTrans()
                 MsgBox("注册错误！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End Try
