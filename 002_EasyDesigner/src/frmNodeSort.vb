@@ -33,8 +33,8 @@ Public Class frmNodeSort
     End Sub
 
     Private Sub btnMoveUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMoveUp.Click
-        ' Nothing is ever moved into row 0.
-        If EasyGrid1.Row > 1 Then
+        ' The first row cannot move further up.
+        If EasyGrid1.Row > 0 Then
             EasyGrid1.Rows.Move(EasyGrid1.Row, EasyGrid1.Row - 1)
         End If
     End Sub
