@@ -116,7 +116,7 @@ Partial Public Class frmNvgLayerProperty
                 ' The old value is kept even when the edit is cancelled below.
                 _BeforeEditValue = CStr(.Item(e.Row, e.Col))
                 If .Rows(e.Row).IsNode Then e.Cancel = True
-                If PropGrid.Item(PropGrid.Row, "PropEnum") = "ReadOnly" Then e.Cancel = True
+                If PropGrid.Item(e.Row, "PropEnum") = "ReadOnly" Then e.Cancel = True
             End If
         End With
     End Sub
