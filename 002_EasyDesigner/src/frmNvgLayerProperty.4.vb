@@ -37,6 +37,7 @@ Partial Public Class frmNvgLayerProperty
                         End If
                     End If
                 End With
+                frm.Dispose()
                 frm = Nothing
             Case "Font"
                 Dim Tc As New FontConverter
@@ -229,7 +230,6 @@ Partial Public Class frmNvgLayerProperty
                                 ' The file is read once, and the same byte array is stored on
                                 ' every matching item.
                                 Dim b() As Byte = File.ReadAllBytes(.FileName)
-                                Dim ms As New MemoryStream(b)
                                 Dim s As Object
                                 For Each s In objInfos
                                     obj = s
@@ -238,10 +238,9 @@ Partial Public Class frmNvgLayerProperty
                                             ' The raw file bytes are kept next to the decoded
                                             ' image.
                                             obj.StoreFileData = b
-                                            obj.Image = Image.FromStream(ms)
+                                            obj.Image = Image.FromStream(New MemoryStream(b))
                                     End Select
                                 Next
-                                ms = Nothing
                             Else
                                 Dim b() As Byte = File.ReadAllBytes(.FileName)
                                 Dim ms As New MemoryStream(b)
@@ -262,7 +261,8 @@ Partial Public Class frmNvgLayerProperty
                             ' Reached only when reading and storing the image raise no exception.
                             DesignerForm.Edited = True
                         Catch ex As Exception
-
+                            DesignerForm.Edited = True
+                            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                         End Try
                     End If
                 End With
