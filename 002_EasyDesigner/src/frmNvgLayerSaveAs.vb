@@ -49,6 +49,7 @@ Public Class frmNvgLayerSaveAs
     End Sub
 
     Private Sub frmNvgLayerSaveAs_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.KeyPreview = True
         txtParentCode.Connection = Cnn
         txtParentCode.Value = ParentID
 
