@@ -24,9 +24,10 @@ Friend Class frmPointFind
             i2 = InStr(1, SearchKey, "*")
             i3 = i1 + i2
 
-            ' With no ? or * the key matches anywhere in the cell: "abc" becomes "*abc*".
+            ' With no ? or * the key matches anywhere in the cell: "abc" becomes "*abc*", and [ and
+            ' # are taken literally.
             If i3 = 0 Then
-                SearchKey = "*" & SearchKey & "*"
+                SearchKey = "*" & Replace(Replace(SearchKey, "[", "[[]"), "#", "[#]") & "*"
             End If
 
             For row = rowStart To Grid.Rows.Count - 1
