@@ -132,7 +132,7 @@ Public Class frmPrintFormatNew
         MF = New frmPrintDesigner
         MF.MdiParent = MainWin
         MF.FormatClass = FormatClass
-        MF.ParentID = cmbParent.SelectedValue
+        MF.ParentID = IIf(FormatClass <> 3, cmbParent.SelectedValue, txtParentCode.Value(True))
         MF.FormatID = FID
         MF.FormatName = FName
         MF.PageCount = 1
