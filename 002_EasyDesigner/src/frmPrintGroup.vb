@@ -15,6 +15,8 @@ Public Class frmPrintGroup
     Private FParentNodeKey As String
     Private FParentCode As String
     Private FOldParentCode As String
+    ' The edited group's own node key; its descendants' keys start with it.
+    Private FNodeKey As String
 
     ''' <summary>
     ''' Gives ItemID a new node key under FNewParentNodeKey, then recursively re-keys every child
@@ -81,6 +83,8 @@ Public Class frmPrintGroup
         Dim Caption As String
         Dim row As DataRow
 
+        Me.KeyPreview = True
+
         If EditMode = Easy.Win.EasyUser.DBKeyAddOrEdit.Add Then
             Me.Text = Caption & "打印模板组--新增"
             txtCode.Text = "自动"
@@ -92,6 +96,7 @@ Public Class frmPrintGroup
                 FParentID = row("Fparentid")
                 txtCode.Text = row("FCode")
                 txtName.Text = row("FName")
+                FNodeKey = Trim(row("FNodeKey") & "")
             End If
             Me.Text = "打印模板组" & "--修改"
         End If
@@ -150,7 +155,7 @@ Public Class frmPrintGroup
                     txtParentCode.Focus()
                     Exit Sub
                 End If
-                If LCase(Trim(txtParentCode.Text)) = LCase(Trim(txtCode.Text)) Then
+                If LCase(Trim(txtParentCode.Text)) = LCase(Trim(txtCode.Text)) OrElse (FNodeKey <> "" AndAlso Trim(row("FNodeKey")).StartsWith(FNodeKey)) Then
                     MsgBox("不能将自身设为上级组！", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "提示")
                     Exit Sub
                 End If
@@ -193,7 +198,7 @@ Public Class frmPrintGroup
                             EasyFc.SQLEncode(txtName.Text) & "', " & FParentID & ",'" & NodeKey & "')")
             Else
                 Cnn.Execute("Update t_menu_tvw_group set FParentID=" & FParentID & ",FCode='" & EasyFc.SQLEncode(Code) & "',FName='" & EasyFc.SQLEncode(txtName.Text) & "' where FClass='UDFPrintTemplate' And FID=" & FItemID)
-                If FOldParentCode <> Trim(txtParentCode.Text) Then
+                If LCase(FOldParentCode) <> LCase(Trim(txtParentCode.Text)) Then
                     If UpdateNodeKey(FItemID, FParentNodeKey) = False Then
                         ' Exit Sub after the rollback leaves the dialog open for correction.
                         Cnn.RollbackTrans()
