@@ -72,7 +72,7 @@ Public Class frmRelExcludeSet
             ' among exclusion rows plus one, which is 1 when there are none.
             vIndex = Cnn.GetSingleValue("Select IsNull(max(FIndex),0)+1 from t_bill_relsyn Where FSrcRelField=''")
         Else
-            If Cnn.GetSingleValue("Select count(*) from t_bill_relsyn Where FSrcBillType='" & SQLEncode(cmbSrcBillType.Value(True)) & "' And FSrcRelField='' And FSrcCheckLevel=" & cmbSrcCheckLevel.SelectedIndex & " And FSrcBillType<>'" & SQLEncode(SrcBillType) & "' And FSrcCheckLevel<>" & Val(SrcCheckLevel)) > 0 Then
+            If Cnn.GetSingleValue("Select count(*) from t_bill_relsyn Where FSrcBillType='" & SQLEncode(cmbSrcBillType.Value(True)) & "' And FSrcRelField='' And FSrcCheckLevel=" & cmbSrcCheckLevel.SelectedIndex & " And (FSrcBillType<>'" & SQLEncode(SrcBillType) & "' Or FSrcCheckLevel<>" & Val(SrcCheckLevel) & ")") > 0 Then
                 MsgBox("指定排除设置已经存在！", vbExclamation, "提示")
                 Exit Sub
             End If
