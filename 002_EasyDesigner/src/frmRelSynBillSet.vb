@@ -67,7 +67,7 @@ Public Class frmRelSynBillSet
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         If Me.cmbSrcBillType.Value(True) = "" OrElse Me.cmdTrgBillType.Value(True) = "" Then MsgBox("请指定源单据代码和生成单据的代码！", MsgBoxStyle.Information, "提示") : Exit Sub
-        If Me.cmbSrcRelField.Value(True) = "" Then MsgBox("请指定源单据关联字段和生成单据的关联字段！", MsgBoxStyle.Information, "提示") : Exit Sub
+        If Me.cmbSrcRelField.Value(True) = "" OrElse Me.cmbTagRelField.Value(True) = "" Then MsgBox("请指定源单据关联字段和生成单据的关联字段！", MsgBoxStyle.Information, "提示") : Exit Sub
 
         Dim sSQL As String
         If AddOrEdit = Win.EasyUser.DBKeyAddOrEdit.Add Then
@@ -80,7 +80,7 @@ Public Class frmRelSynBillSet
                    "Values('" & SqlText(Me.cmbSrcBillType.Value(True)) & "','" & SqlText(Me.cmbSrcRelField.Value(True)) & "','" & SqlText(Me.cmdTrgBillType.Value(True)) & "','" & SqlText(Me.cmbTagRelField.Value(True)) & "'," & Me.cmbSrcCheckLevel.SelectedIndex + 1 & "," & IIf(Me.chkTagAutoCheck.Checked, 1, 0) & "," & Me.cmbTagCheckLevel.SelectedIndex + 1 & "," & IIf(Me.chkTagAutoDisable.Checked, 1, 0) & "," & IIf(Me.chkTagAutoDele.Checked, 1, 0) & "," & IIf(Me.chkTagNoFreeEdit.Checked, 1, 0) & "," & IIf(Me.chkTagNoFreeCheck.Checked, 1, 0) & "," & IIf(Me.chkTagNoFreeDisable.Checked, 1, 0) & "," & IIf(Me.chkTagNoFreeDele.Checked, 1, 0) & "," & IIf(Me.chkActive.Checked, 1, 0) & ",'" & EasyFC.SQLEncode(Me.txtComment.Text) & "'," & Cnn.GetSingleValue("Select isnull(count(*),0)+1 from t_bill_relsyn") & ")"
             Cnn.Execute(sSQL)
         Else
-            If Cnn.GetSingleValue("Select count(*) from t_bill_relsyn Where FSrcBillType='" & SqlText(Me.cmbSrcBillType.Value(True)) & "' And FSrcRelField='" & SqlText(Me.cmbSrcRelField.Value(True)) & "' And FTagBillType='" & SqlText(Me.cmdTrgBillType.Value(True)) & "' And FTagRelField='" & SqlText(Me.cmbTagRelField.Value(True)) & "' And FSrcBillType<>'" & SqlText(SrcBillType) & "' And FSrcRelField<>'" & SqlText(SrcRelField) & "' And FTagBillType<>'" & SqlText(TagBillType) & "' And FTagRelField<>'" & SqlText(TagRelField) & "'") > 0 Then
+            If Cnn.GetSingleValue("Select count(*) from t_bill_relsyn Where FSrcBillType='" & SqlText(Me.cmbSrcBillType.Value(True)) & "' And FSrcRelField='" & SqlText(Me.cmbSrcRelField.Value(True)) & "' And FTagBillType='" & SqlText(Me.cmdTrgBillType.Value(True)) & "' And FTagRelField='" & SqlText(Me.cmbTagRelField.Value(True)) & "' And Not (FSrcBillType='" & SqlText(SrcBillType) & "' And FSrcRelField='" & SqlText(SrcRelField) & "' And FTagBillType='" & SqlText(TagBillType) & "' And FTagRelField='" & SqlText(TagRelField) & "')") > 0 Then
                 MsgBox("该关联同步已经存在！", MsgBoxStyle.Exclamation, "提示") : Exit Sub
             End If
             ' The Where clause uses the keys the dialog was opened with, not the edited ones, so
