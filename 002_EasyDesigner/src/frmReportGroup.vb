@@ -10,6 +10,8 @@ Public Class frmReportGroup
     Private FParentNodeKey As String
     Private FParentCode As String
     Private FOldParentCode As String
+    ' The edited group's own node key; its descendants' keys start with it.
+    Private FNodeKey As String
     ''' <summary>
     ''' Gives the node ItemID a new key under FNewParentNodeKey, then re-keys its whole subtree
     ''' depth-first. Returns False if any key cannot be generated; rows already changed stay
@@ -78,6 +80,7 @@ Public Class frmReportGroup
                 FParentID = CType(aDataRow("Fparentid"), Integer)
                 txtCode.Text = CType(aDataRow("FCode"), String)
                 txtName.Text = CType(aDataRow("FName"), String)
+                FNodeKey = Trim(aDataRow("FNodeKey") & "")
             End If
             Me.Text = "报表组--修改"
    
@@ -100,6 +103,7 @@ Public Class frmReportGroup
         FOldParentCode = FParentCode
 
         txtCode.SelectAll()
+        Me.KeyPreview = True
 
     End Sub
 
@@ -135,6 +139,12 @@ Public Class frmReportGroup
                     Exit Sub
                 End If
 
+                If FNodeKey <> "" AndAlso Trim(CType(aDataRow("FNodeKey"), String)).StartsWith(FNodeKey) Then
+                    MsgBox("不能将下级组设为上级组！", MsgBoxStyle.Exclamation, "提示")
+                    txtParentCode.Focus()
+                    Exit Sub
+                End If
+
                 FParentID = CType(aDataRow("FID"), Integer)
                 FParentCode = Trim(txtParentCode.Text)
 
@@ -162,6 +172,9 @@ Public Class frmReportGroup
             txtCode.Focus()
             Exit Sub
         End If
+        If EditMode = DBKeyAddOrEdit.Add AndAlso FNewNodeKey = "" Then
+            Exit Sub
+        End If
 
        '-----------
         If EditMode = DBKeyAddOrEdit.Add Then
@@ -186,7 +199,7 @@ Public Class frmReportGroup
                 Cnn.Execute("Update t_menu_tvw_group set FParentID=" & FParentID & _
                             ",FCode='" & EasyFc.SQLEncode(FNewCode) & "',FName='" & EasyFc.SQLEncode(txtName.Text) & _
                             "' where FClass='Report' And FID=" & FItemID)
-                If FOldParentCode <> Trim(txtParentCode.Text) Then
+                If LCase(FOldParentCode) <> LCase(Trim(txtParentCode.Text)) Then
                     If UpdateNodeKey(FItemID, FParentNodeKey) = False Then
                         Cnn.RollbackTrans()
                         Exit Sub
