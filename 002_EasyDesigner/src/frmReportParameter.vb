@@ -50,7 +50,7 @@ Public Class frmReportParameter
             If m_Edited Then
                 Me.Text = Me.Text & "*"
             Else
-                Me.Text = Me.Text & QueryName & IIf(DataLocked, "(只读)", "")
+                Me.Text = Me.Text & IIf(DataLocked, "(只读)", "")
             End If
         End Set
     End Property
@@ -186,6 +186,7 @@ Public Class frmReportParameter
                     End If
                 Next
             End If
+            frmNameSel.Dispose()
         End If
     End Sub
     Private Sub btnFieldAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFieldAdd.Click
