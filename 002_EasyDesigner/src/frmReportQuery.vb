@@ -224,7 +224,7 @@ Partial Public Class frmReportQuery
 
                                                 lngPos = InStrRev(VB.LCase(sSourceString), " where ")
                                                 If lngPos > 0 Then sSourceString = VB.Left(sSourceString, lngPos - 1)
-                                                If Trim(rowT("FFilterAttachFilter")) <> "" Then sSourceString = sSourceString & " Where " & rowC1("FFilterAttachFilter")
+                                                If Trim(rowT("FFilterAttachFilter")) <> "" Then sSourceString = sSourceString & " Where " & rowT("FFilterAttachFilter")
 
                                                 .Item(, "FSourceString") = sSourceString & sOrderByStr1
                                                 .Item(, "FFilterField") = "FCode"
@@ -253,7 +253,7 @@ Partial Public Class frmReportQuery
 
                                                 lngPos = InStrRev(VB.LCase(sSourceString), " where ")
                                                 If lngPos > 0 Then sSourceString = VB.Left(sSourceString, lngPos - 1)
-                                                If Trim(rowT("FFilterAttachFilter")) <> "" Then sSourceString = sSourceString & " Where " & rowC("FFilterAttachFilter")
+                                                If Trim(rowT("FFilterAttachFilter")) <> "" Then sSourceString = sSourceString & " Where " & rowT("FFilterAttachFilter")
 
                                                 .Item(, "FSourceString") = sSourceString & sOrderByStr
                                                 .Item(, "FFilterField") = "FBillNo"
