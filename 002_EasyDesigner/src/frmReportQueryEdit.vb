@@ -92,17 +92,18 @@ Public Class frmReportQueryEdit
                     Cnn.Execute("Update t_r_sql_query_relation set FQueryID='" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FQueryID='" & Easy.Win.EasyFC.SQLEncode(QueryID) & "' And FQueryType=" & QueryType)
                     Cnn.Execute("Update t_r_sql_query_field set FQueryID='" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FQueryID='" & Easy.Win.EasyFC.SQLEncode(QueryID) & "' And FQueryType=" & QueryType)
 
-                    ' This table is matched on FFormClass=1 and the code only, not on the query
-                    ' type.
-                    Cnn.Execute("Update t_query_command set FQueryID='" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FFormClass=1 And FQueryID='" & Easy.Win.EasyFC.SQLEncode(QueryID) & "'")
-                    ' Parameter fields are matched on FQueryType=11, whatever the type of this
-                    ' dialog.
-                    Cnn.Execute("Update t_r_sql_para_field set FQueryID='" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FQueryID='" & Easy.Win.EasyFC.SQLEncode(QueryID) & "' And FQueryType=11")
+                    ' Commands, parameter fields and grid styles belong to queries (type 1) only,
+                    ' and their tables do not hold the query type.
+                    If QueryType = 1 Then
+                        Cnn.Execute("Update t_query_command set FQueryID='" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FFormClass=1 And FQueryID='" & Easy.Win.EasyFC.SQLEncode(QueryID) & "'")
+                        ' Parameter fields are matched on FQueryType=11.
+                        Cnn.Execute("Update t_r_sql_para_field set FQueryID='" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FQueryID='" & Easy.Win.EasyFC.SQLEncode(QueryID) & "' And FQueryType=11")
 
-                    ' Grid style keys are "MiriBex-1-" plus the code. For example, code abc gives
-                    ' "MiriBex-1-abc".
-                    Cnn.Execute("Update t_gridstyleproj set FGridID='MiriBex-1-" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FGridID='MiriBex-1-" & Easy.Win.EasyFC.SQLEncode(QueryID) & "'")
-                    Cnn.Execute("Update t_gridstyleproj_col set FGridID='MiriBex-1-" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FGridID='MiriBex-1-" & Easy.Win.EasyFC.SQLEncode(QueryID) & "'")
+                        ' Grid style keys are "MiriBex-1-" plus the code. For example, code abc
+                        ' gives "MiriBex-1-abc".
+                        Cnn.Execute("Update t_gridstyleproj set FGridID='MiriBex-1-" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FGridID='MiriBex-1-" & Easy.Win.EasyFC.SQLEncode(QueryID) & "'")
+                        Cnn.Execute("Update t_gridstyleproj_col set FGridID='MiriBex-1-" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FGridID='MiriBex-1-" & Easy.Win.EasyFC.SQLEncode(QueryID) & "'")
+                    End If
                     ' Filter keys are "w-", the query type, "-", then the code. For example, type
                     ' 1 and code abc give "w-1-abc".
                     Cnn.Execute("Update t_filterproj set FFilterID='w-" & QueryType & "-" & Easy.Win.EasyFC.SQLEncode(Trim(txtQueryID.Text)) & "' Where FFilterID='w-" & QueryType & "-" & Easy.Win.EasyFC.SQLEncode(QueryID) & "'")
