@@ -44,6 +44,7 @@ Public Class frmReportStyle3_CellExpBuilder
         Dim cursorIndex As Integer
         Dim index As Integer
 
+        If Me.lstFunction.SelectedItem Is Nothing Then Exit Sub
         cursorIndex = Me.TextBox1.SelectionStart
         ' The function name is the text before the first space. Built-in items give "Int()", and
         ' database items keep their angle brackets, e.g. "<name(paras)>".
