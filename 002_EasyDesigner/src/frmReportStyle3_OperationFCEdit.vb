@@ -67,7 +67,8 @@ Public Class frmReportStyle3_OperationFCEdit
                     If FN_SQLName <> "" Then
                         cmbFN.Text = FN_SQLName
                     End If
-                Catch
+                Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation, "提示")
                 End Try
             End If
         End If
