@@ -179,7 +179,7 @@ Partial Public Class frmRoot
             End Select
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "提示")
         End Try
 
 
@@ -200,11 +200,13 @@ Partial Public Class frmRoot
 
         TreeView1.Nodes.Clear()
         LoadRoot()
-        ' Nodes stays Nothing when no node was expanded. In that case the previous selection
-        ' is not restored and the first root is selected.
+        ' Nodes stays Nothing when no node was expanded. In that case nothing is expanded,
+        ' and the previous selection is restored, falling back to the first root.
         If Nodes Is Nothing Then
             ' LoadRoot must produce at least one root node, or Item(0) throws.
-            TreeView1.SelectedNode = TreeView1.Nodes.Item(0)
+            oNode = GetNode(TreeView1.Nodes, SelectTag)
+            If oNode Is Nothing Then oNode = TreeView1.Nodes.Item(0)
+            TreeView1.SelectedNode = oNode
         Else
 
             ' Tags were recorded parent before child, so each parent is expanded before its
