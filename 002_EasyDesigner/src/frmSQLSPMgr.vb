@@ -109,7 +109,8 @@ Public Class frmSQLSPMgr
                         ' the row stays and the grid still matches the database.
                         Cnn.Execute("drop procedure " & QuoteSqlName(GridSP.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         GridSP.Rows.Delete()
-                    Catch
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "提示")
                     End Try
                 End If
             Case 1
@@ -117,7 +118,8 @@ Public Class frmSQLSPMgr
                     Try
                         Cnn.Execute("drop function " & QuoteSqlName(GridFN.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         GridFN.Rows.Delete()
-                    Catch
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "提示")
                     End Try
                 End If
             Case 2
@@ -125,7 +127,8 @@ Public Class frmSQLSPMgr
                     Try
                         Cnn.Execute("drop trigger " & QuoteSqlName(GridTrigger.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         GridTrigger.Rows.Delete()
-                    Catch
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "提示")
                     End Try
                 End If
             Case 3
@@ -133,7 +136,8 @@ Public Class frmSQLSPMgr
                     Try
                         Cnn.Execute("drop view " & QuoteSqlName(GridView.Item(Nothing, "name", Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer, True)))
                         GridView.Rows.Delete()
-                    Catch
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "提示")
                     End Try
                 End If
         End Select
