@@ -27,21 +27,21 @@ Partial Public Class frmSkinsSet
             ' rather than NULL.
             If MainFormTopImage.BackgroundImage IsNot Nothing Then MainFormTopImage.BackgroundImage.Save(ms1, System.Drawing.Imaging.ImageFormat.Bmp)
             Dim bz1(ms1.Length - 1) As Byte
-            bz1 = ms1.GetBuffer
+            bz1 = ms1.ToArray
             Dim CmdValue1 = Cnn.NewParameter("@image1", SqlDbType.Image)
             CmdValue1.Value = bz1
             Cnn.Command.Parameters.Add(CmdValue1)
             Dim ms2 As New System.IO.MemoryStream
             If MainMenu1.LeftMenuButtonImage IsNot Nothing Then MainMenu1.LeftMenuButtonImage.Save(ms2, System.Drawing.Imaging.ImageFormat.Bmp)
             Dim bz2(ms2.Length - 1) As Byte
-            bz2 = ms2.GetBuffer
+            bz2 = ms2.ToArray
             Dim CmdValue2 = Cnn.NewParameter("@image2", SqlDbType.Image)
             CmdValue2.Value = bz2
             Cnn.Command.Parameters.Add(CmdValue2)
             Dim ms3 As New System.IO.MemoryStream
             If MainMenu1.LeftBarImage IsNot Nothing Then MainMenu1.LeftBarImage.Save(ms3, System.Drawing.Imaging.ImageFormat.Bmp)
             Dim bz3(ms3.Length - 1) As Byte
-            bz3 = ms3.GetBuffer
+            bz3 = ms3.ToArray
             Dim CmdValue3 = Cnn.NewParameter("@image3", SqlDbType.Image)
             CmdValue3.Value = bz3
             Cnn.Command.Parameters.Add(CmdValue3)
@@ -79,7 +79,7 @@ Partial Public Class frmSkinsSet
             Dim ms1_1 As New System.IO.MemoryStream
             If pnlLoginForm.BackgroundImage IsNot Nothing Then pnlLoginForm.BackgroundImage.Save(ms1_1, System.Drawing.Imaging.ImageFormat.Bmp)
             Dim bz1_1(ms1_1.Length - 1) As Byte
-            bz1_1 = ms1_1.GetBuffer
+            bz1_1 = ms1_1.ToArray
             Dim CmdValue1_1 = Cnn.NewParameter("@image1", SqlDbType.Image)
             CmdValue1_1.Value = bz1_1
             Cnn.Command.Parameters.Add(CmdValue1_1)
@@ -95,6 +95,7 @@ Partial Public Class frmSkinsSet
             Cnn.CommitTrans()
             Return True
         Catch ex As Exception
+            Cnn.Command.Parameters.Clear()
             Cnn.RollbackTrans()
             MsgBox("保存皮肤设置错误，信息：" & ex.Message)
         End Try
@@ -307,7 +308,7 @@ Partial Public Class frmSkinsSet
             Exit Sub
         End If
         Dim dlg As New SaveFileDialog
-        dlg.DefaultExt = "cmd"
+        dlg.DefaultExt = "skn"
         dlg.FileName = "皮肤-" & cmbSkinProj.Text
         dlg.Filter = "皮肤(*.skn)|*.skn|所有文件(*.*)|*.*"
         Dim fName As String
