@@ -130,14 +130,18 @@ Partial Public Class frmSkinsSet
         If oFile.ShowDialog = DialogResult.OK Then
             ' GDI+ keeps the file open while the bitmap is in use, so the image file can't be
             ' replaced or deleted meanwhile.
+            Dim oOldImage As System.Drawing.Image = Me.pnlLoginForm.BackgroundImage
             Me.pnlLoginForm.BackgroundImage = System.Drawing.Bitmap.FromFile(oFile.FileName)
+            If oOldImage IsNot Nothing Then oOldImage.Dispose()
         End If
         oFile.Dispose()
         oFile = Nothing
     End Sub
     '清除登录窗体背景图片
     Private Sub btnClearLoginFormBackImg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearLoginFormBackImg.Click
+        Dim oOldImage As System.Drawing.Image = Me.pnlLoginForm.BackgroundImage
         Me.pnlLoginForm.BackgroundImage = Nothing
+        If oOldImage IsNot Nothing Then oOldImage.Dispose()
     End Sub
     '更改登录窗体程序名前景色
     Private Sub btnSetProgramNameForeColor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSetProgramNameForeColor.Click
