@@ -187,6 +187,7 @@ Partial Public Class BaseManagerForm
                     ShowNodeDataFullPath = CBool(IIf(Val(EasyUser.ReadLocalValue("EasyBase-ShowNodeDataFullPath", 1)) = 1, True, False))
                 End If
             End If
+            .Dispose()
         End With
     End Sub
 
@@ -206,6 +207,7 @@ Partial Public Class BaseManagerForm
             If Not .UnDoDefault Then
                 With New FrmAbout
                     .ShowDialog()
+                    .Dispose()
                 End With
             End If
         End With
