@@ -59,9 +59,9 @@ Partial Public Class BaseManagerForm
     '显示和设置编辑菜单上的控件
     Private Sub SetEditMenu()
         cmdNew.Enabled = True
-        ' The root node and group ("G") nodes get a fully disabled menu. ClassName is cleared
-        ' before the caption call so no stale class name stays in the captions.
-        If TreeView1.SelectedNode.Parent Is Nothing Or Strings.Left(TreeView1.SelectedNode.Tag, 1) = "G" Then
+        ' No selection, the root node and group ("G") nodes get a fully disabled menu. ClassName
+        ' is cleared before the caption call so no stale class name stays in the captions.
+        If TreeView1.SelectedNode Is Nothing OrElse TreeView1.SelectedNode.Parent Is Nothing Or Strings.Left(TreeView1.SelectedNode.Tag, 1) = "G" Then
             ClassName = ""
             SetEditMenuCaption("")
             cmdEditMenu.Enabled = False
@@ -125,7 +125,11 @@ Partial Public Class BaseManagerForm
                     ' This must follow the ClassName lookup above, because the captions are
                     ' built from ClassName.
                     SetEditMenuCaption("基础资料")
-                    DataName = Grid.Item(, "FName")
+                    If Grid.Row >= 0 Then
+                        DataName = Grid.Item(, "FName")
+                    Else
+                        DataName = ""
+                    End If
                 Case "A"
                     cmdFind.Enabled = False
                     cmdLocate.Enabled = False
