@@ -119,7 +119,7 @@ Partial Public Class BaseManagerForm
 
     Private Sub Grid_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Grid.MouseUp
         If e.Button = MouseButtons.Right Then
-            If TreeView1.SelectedNode.Parent Is Nothing Then Exit Sub
+            If TreeView1.SelectedNode Is Nothing OrElse TreeView1.SelectedNode.Parent Is Nothing Then Exit Sub
             SetGridContextMenu()
             C1ContextMenu1.ShowContextMenu(sender, New Point(e.X, e.Y))
         End If
@@ -151,7 +151,7 @@ Partial Public Class BaseManagerForm
         Dim N As Integer
         If Type = "B" Then N = 3 Else N = 2
         For Each nodeTmp As TreeNode In node.Nodes
-            If Strings.Left(CStr(nodeTmp.Tag), 1) = Type AndAlso Mid(CStr(nodeTmp.Tag), N) = ClassID Then
+            If Strings.Left(CStr(nodeTmp.Tag), 1) = Type AndAlso Mid(EasyFC.GetSubString(CStr(nodeTmp.Tag), "|", 1), N) = ClassID Then
                 Return nodeTmp
             ElseIf Strings.Left(nodeTmp.Tag, 2) = "G" & Type AndAlso EasyFC.GetSubString(nodeTmp.Tag, "|", 2) = Strings.Left(NodeKey, Len(EasyFC.GetSubString(nodeTmp.Tag, "|", 2))) Then
                 Return GetNode(nodeTmp, Type, ClassID, NodeKey)
