@@ -239,8 +239,8 @@ Partial Public Class BasicItemEditorForm
             ' "11" is the value stored for arrows shown with auto drop-down on.
             ModMain.EasyUser.SaveUserPrivateValue("EasyBase-" & ItemClassID & "-DropDownStyle", "11")
         Else
-            ModMain.EasyUser.DeleteUserPrivateValue("EasyBase-" & ItemClassID & "-DropDownStyle")
             chkAutoDropDownAtFocus.Checked = True
+            ModMain.EasyUser.DeleteUserPrivateValue("EasyBase-" & ItemClassID & "-DropDownStyle")
         End If
     End Sub
 
