@@ -566,7 +566,9 @@ Partial Public Class BasicItemEditorForm
                             End If
                             ' A SQL expression becomes a computed column aliased with the field
                             ' name, so the record query returns it under FSQLColumnName.
-                            strStringBuilder.Append(strExpress1 & " As " & oDataRow("FSQLColumnName") & ",")
+                            If i = 0 OrElse oDataTable.Rows(j)("FPropType") > 0 Then
+                                strStringBuilder.Append(strExpress1 & " As " & oDataRow("FSQLColumnName") & ",")
+                            End If
                         End If
 
                         oGrid.Item(j, "Name") = Trim(oDataRow("FName"))
@@ -736,7 +738,9 @@ Partial Public Class BasicItemEditorForm
                             Else
                                 strExpress1 = Mid(oDataRow("FExpress"), intPos1 + 4, intPos2 - intPos1 - 4)
                             End If
-                            strStringBuilder.Append(strExpress1 & " As " & oDataRow("FSQLColumnName") & ",")
+                            If i = 0 OrElse oDataTable.Rows(j)("FPropType") > 0 Then
+                                strStringBuilder.Append(strExpress1 & " As " & oDataRow("FSQLColumnName") & ",")
+                            End If
                         End If
 
                         ' A trailing "..." marks fields picked from a source table.
