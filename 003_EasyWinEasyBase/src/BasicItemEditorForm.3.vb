@@ -213,6 +213,7 @@ Partial Public Class BasicItemEditorForm
         S1._DataEditor = DataEditor
         S1._ItemClassID = Me.ItemClassID
         IEventHandler._BasicBeginAdd(S1)
+        Return True
     End Function
 
     '功能:提示是否保存数据
