@@ -85,7 +85,7 @@ Partial Public Class BasicItemEditorForm
         If Not dr Is Nothing Then
             If Editable Then
                 '标识为“已审核”后的编辑权限，根据“审核后是否可以修改”确定
-                If Me.CheckActive AndAlso CBool(dr.Item("FCheck")) Then
+                If Me.CheckActive AndAlso CBool(EasyFC.IsNull(dr.Item("FCheck"), False, "", False)) Then
                     Editable = Me.EditableAfterCheck
                     If Not Editable Then
                         Me.stbHelp.Tag = "(" & EasyUser.GetLanguageText("Basic.BasicItemEditorForm.String4", "只读") & ")"
