@@ -88,6 +88,8 @@ Partial Public Class BasicItemEditorForm
             End If
         Next
 
+        If strSQL <> "" Then strSource = strSource & IIf(strSource <> "", " And ", "") & strSQL
+
         Unique = True
         ' With no unique field on any grid tab there is nothing to compare, so the record passes
         ' without a query.
