@@ -51,7 +51,9 @@ Partial Public Class BasicItemEditorForm
                                 Case "日期"
                                     obj = "'" & EasyFC.SQLEncode(obj) & "'"
                             End Select
-                            Expression = Strings.Left(Expression, pos1 - 1) & obj & Mid(Expression, pos2 + 1)
+                            Dim sHead As String = Strings.Left(Expression, pos1 - 1) & obj
+                            Expression = sHead & Mid(Expression, pos2 + 1)
+                            pos1 = Len(sHead)
                         Else
                             MsgBox("计算表达式内无效的字段对象：[" & ItemName & "]！", MsgBoxStyle.Exclamation)
                             Exit Function
@@ -160,7 +162,7 @@ Partial Public Class BasicItemEditorForm
                                 If FieldInExpress(Expression, LCase(Trim(sender.Item(e.Row, "SQLColumnName")))) Then
                                     CType(PropPage.TabPages.Item(I).Tag, EasyGrid).Cols(e.Col).Editor = Nothing
                                     CType(PropPage.TabPages.Item(I).Tag, EasyGrid).Item(J, e.Col) = GetExpressionValue(Expression)
-                                    CType(PropPage.TabPages.Item(I).Tag, EasyGrid).Cols(e.Col).Editor = CType(PropPage.TabPages.Item(I).Tag, EasyGrid).Cell(e.Row, e.Col).Tag
+                                    CType(PropPage.TabPages.Item(I).Tag, EasyGrid).Cols(e.Col).Editor = CType(PropPage.TabPages.Item(I).Tag, EasyGrid).Cell(J, e.Col).Tag
                                     '修改了值，需要更新所有的列
                                     EasyGrid_EnterCell(CType(PropPage.TabPages.Item(I).Tag, EasyGrid), Nothing)
                                 End If
