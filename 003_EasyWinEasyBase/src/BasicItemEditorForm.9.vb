@@ -281,14 +281,14 @@ Partial Public Class BasicItemEditorForm
         ' against MaxSize and stored.
         MyClipImage.Save(MyMemoryStream, System.Drawing.Imaging.ImageFormat.Jpeg)
         If MyImage.MaxSize > 0 Then
-            If Int((MyMemoryStream.GetBuffer.Length / 1024)) > MyImage.MaxSize Then
+            If Int((MyMemoryStream.Length / 1024)) > MyImage.MaxSize Then
                 MsgBox(EasyUser.GetLanguageText("Bill.Component.DataWindow.StringFolder.Prompt5", "选定图片文档超出限定的大小") & "（" & CStr(MyImage.MaxSize) & "k）！", MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                 MyMemoryStream = Nothing
                 Exit Sub
             End If
         End If
         MyImage.Image = MyClipImage
-        MyImage.StoreFileData = MyMemoryStream.GetBuffer
+        MyImage.StoreFileData = MyMemoryStream.ToArray
         MyMemoryStream = Nothing
         ' A clipboard image has no path, so a fixed name is stored as its URL.
         If MyImage.DB_StoreType = 1 Then MyImage.DB_ImageUrl = "ClipBoard.jpg"
