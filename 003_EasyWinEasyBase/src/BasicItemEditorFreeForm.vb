@@ -312,9 +312,9 @@ Partial Public Class BasicItemEditorFreeForm
 
         For Each ob As Object In Me.DataWindow1.ControlsList
             If TypeOf (ob) Is EasyGrid Then
-                ' Each grid restores the layout stored under
-                ' "EasyBase-<TemplateID>-GridStyle-<name>".
-                EasyUser.ReadGridSetting(CType(ob, EasyGrid), "EasyBase-" & DataWindow1.TemplateID & "-GridStyle-" & IIf(ob.Name = "", ob.UpdateTableName, ob.Name))
+                ' Each grid restores the layout that grid settings store under
+                ' "EasyBase-<TemplateID>-GridStyle-<update table, or the grid name without one>".
+                EasyUser.ReadGridSetting(CType(ob, EasyGrid), "EasyBase-" & DataWindow1.TemplateID & "-GridStyle-" & IIf(ob.UpdateTableName <> "", ob.UpdateTableName, ob.Name))
             End If
         Next
 
@@ -672,7 +672,7 @@ Partial Public Class BasicItemEditorFreeForm
         ' BeforeEdit handler. Any failure leaves the record read-only and in View mode.
         If DataWindow1.Editable AndAlso ShowOnly = False Then
             Dim LockCompName, LockMsg, LockOperator As String
-            If EasyUser.IsDataLocked(DataWindow1.UpdateTableName, DataWindow1.CurDataID, False, Nothing, Nothing, LockMsg) Then
+            If EasyUser.IsDataLocked(DataWindow1.UpdateTableName, DataWindow1.CurDataID, False, LockCompName, LockOperator, LockMsg) Then
                 ' A lock that already exists counts as ours only if it came from this machine and
                 ' the logged-in user and the template has an FModifyDate field. Otherwise LockMsg
                 ' goes into stbHelp.Tag and from there into the title.
