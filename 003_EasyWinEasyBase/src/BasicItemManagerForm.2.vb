@@ -113,7 +113,7 @@ Partial Public Class BasicItemManagerForm
                 " left outer join t_LanguageData l4 on 't_itemcommand." & EasyFC.SQLEncode(ItemClassID) & ".'+FCommandName+'.FContextMenuText'=l4.FKey And l4.FLanguageName='" & EasyFC.SQLEncode(ModMain.EasyUser.Language) & "'" & _
                 " left outer join t_LanguageData l5 on 't_itemcommand." & EasyFC.SQLEncode(ItemClassID) & ".'+FCommandName+'.FDisabledPrompt'=l5.FKey And l5.FLanguageName='" & EasyFC.SQLEncode(ModMain.EasyUser.Language) & "'" & _
                 " Where a.FItemClassID='" & EasyFC.SQLEncode(ItemClassID) & "' And a.FForm=0 And a.FUsed=1" & _
-                " Order by a.FContextMenuIndex,a.FButtonIndex,a.FIndex"
+                " Order by a.FMenuIndex,a.FContextMenuIndex,a.FButtonIndex,a.FIndex"
         End If
         Dim dt As DataTable = ModMain.CnnMain.GetDataTable(sCommand)
         Dim drCommand As DataRow
