@@ -178,6 +178,7 @@ Partial Public Class BasicItemManagerForm
             End If
             Me.ReadRegOption()
         End If
+        F.Dispose()
         F = Nothing
     End Sub
 
