@@ -191,10 +191,12 @@ Partial Module ModBase
                 Else
                     'Get ParamValue
                     For i = StartPos + Len(FieldName) To Len(SQLWhere)
-                        ' The value is the text inside the first '(' after the field name. For
+                        ' The value is the text inside the first '(' after the field name, unless
+                        ' an '=' comes before it. For
                         ' "t.FID IN (12,15)" with FieldName "FID" it returns "12,15". For "FID
                         ' = 5" there is no '(', so it returns Nothing. With no closing ')',
                         ' the value runs to the end of the string.
+                        If Mid(SQLWhere, i, 1) = "=" Then Exit For
                         If Mid(SQLWhere, i, 1) = "(" Then
                             For StartPos = i + 1 To Len(SQLWhere)
                                 ' A ')' ends the value only once at least one character has
