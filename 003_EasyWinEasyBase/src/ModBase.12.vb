@@ -134,9 +134,12 @@ Partial Module ModBase
                                 ' FileMode.Create overwrites a file of the same name. Records that
                                 ' share a code and field therefore replace each other's files.
                                 Dim flData As New IO.FileStream(GetDownloadTargetPath(strPath, FN), IO.FileMode.Create)
-                                flData.Write(bytes, 0, bytes.Length)
-                                flData.Close()
-                                flData.Dispose()
+                                Try
+                                    flData.Write(bytes, 0, bytes.Length)
+                                Finally
+                                    flData.Close()
+                                    flData.Dispose()
+                                End Try
                                 flData = Nothing
                                 iSel += 1
                             Catch ex As Exception
@@ -216,9 +219,12 @@ Partial Module ModBase
                                                 FN = CodeStr & "-" & DrText("FOrder") & "-" & FN
                                             End If
                                             Dim flData As New IO.FileStream(GetDownloadTargetPath(strPath, FN), IO.FileMode.Create)
-                                            flData.Write(bytes, 0, bytes.Length)
-                                            flData.Close()
-                                            flData.Dispose()
+                                            Try
+                                                flData.Write(bytes, 0, bytes.Length)
+                                            Finally
+                                                flData.Close()
+                                                flData.Dispose()
+                                            End Try
                                             flData = Nothing
                                             iSel += 1
                                         Catch ex As Exception
@@ -286,9 +292,12 @@ Partial Module ModBase
                                     FN = CodeStr & "-" & DrText("FSQLColumnName") & ".jpg"
                                 End If
                                 Dim flData As New IO.FileStream(GetDownloadTargetPath(strPath, FN), IO.FileMode.Create)
-                                flData.Write(bytes, 0, bytes.Length)
-                                flData.Close()
-                                flData.Dispose()
+                                Try
+                                    flData.Write(bytes, 0, bytes.Length)
+                                Finally
+                                    flData.Close()
+                                    flData.Dispose()
+                                End Try
                                 flData = Nothing
                                 iSel += 1
                             Catch ex As Exception
