@@ -52,6 +52,8 @@ Partial Module ModBase
                             Bytes = CType(ItemValue, Byte())
                             If ItemRow("FEditMask") <> "" Then
                                 ItemInfo = CnnMain.GetSingleValue("Select " & ItemRow("FEditMask") & " from " & TableName & " Where FID=" & ItemID)
+                            Else
+                                ItemInfo = ""
                             End If
                         Else
                             If EasyFC.IsNull(ItemValue, "", "", False) = "" Then
@@ -87,8 +89,11 @@ Partial Module ModBase
                         ' FileMode.Create overwrites an existing file. Two fields that yield the
                         ' same name leave only the last one, yet both count as successes.
                         Dim Stream As New FileStream(GetDownloadFilePath(DirSel, ItemInfo), FileMode.Create)
-                        Stream.Write(Bytes, 0, Bytes.Length)
-                        Stream.Close()
+                        Try
+                            Stream.Write(Bytes, 0, Bytes.Length)
+                        Finally
+                            Stream.Close()
+                        End Try
                         Stream.Dispose()
                         Stream = Nothing
                         ' j counts written files and i counts failures.
@@ -150,8 +155,11 @@ Partial Module ModBase
 
                         ItemInfo = FID + "-" + ItemInfo
                         Dim Stream As New FileStream(GetDownloadFilePath(DirSel, ItemInfo), FileMode.Create)
-                        Stream.Write(Bytes, 0, Bytes.Length)
-                        Stream.Close()
+                        Try
+                            Stream.Write(Bytes, 0, Bytes.Length)
+                        Finally
+                            Stream.Close()
+                        End Try
                         Stream.Dispose()
                         Stream = Nothing
                         j += 1
@@ -195,6 +203,8 @@ Partial Module ModBase
                                         Bytes = CType(ItemRow(0), Byte())
                                         If ColRow("FDynFixedAttachFilter") <> "" Then
                                             ItemInfo = ItemRow(1)
+                                        Else
+                                            ItemInfo = ""
                                         End If
                                     Else
                                         FileName = EasyFC.IsNull(ItemRow(0), "", "", False)
@@ -247,8 +257,11 @@ Partial Module ModBase
                                     End If
 
                                     Dim Stream As New FileStream(GetDownloadFilePath(DirSel, ItemInfo), FileMode.Create)
-                                    Stream.Write(Bytes, 0, Bytes.Length)
-                                    Stream.Close()
+                                    Try
+                                        Stream.Write(Bytes, 0, Bytes.Length)
+                                    Finally
+                                        Stream.Close()
+                                    End Try
                                     Stream.Dispose()
                                     Stream = Nothing
                                     j += 1
@@ -279,6 +292,8 @@ Partial Module ModBase
                             Bytes = CType(ColumnValue, Byte())
                             If ItemRow("FImageServerStorePath") <> "" Then
                                 ItemInfo = CnnMain.GetSingleValue("Select " & ItemRow("FImageServerStorePath") & " from " & TableName & " Where FID=" & ItemID)
+                            Else
+                                ItemInfo = ""
                             End If
                         Else
                             If EasyFC.IsNull(ColumnValue, "", "", False) = "" Then
@@ -313,8 +328,11 @@ Partial Module ModBase
                             ItemInfo = FID + "-" & ItemRow("FSQLColumnName") & ".jpg"
                         End If
                         Dim Stream As New FileStream(GetDownloadFilePath(DirSel, ItemInfo), FileMode.Create)
-                        Stream.Write(Bytes, 0, Bytes.Length)
-                        Stream.Close()
+                        Try
+                            Stream.Write(Bytes, 0, Bytes.Length)
+                        Finally
+                            Stream.Close()
+                        End Try
                         Stream.Dispose()
                         Stream = Nothing
                         j += 1
