@@ -155,12 +155,12 @@ Partial Module ModBase
                 FieldName = Mid(DynFilter, Pos1 + 1, Pos2 - Pos1 - 1)
                 ReplaceStr = ""
                 If FieldName <> "" Then
-                    ReplaceStr = DataEditor(FieldName)
+                    ReplaceStr = Replace(DataEditor(FieldName), "'", "''")
                     DynFilter = Strings.Left(DynFilter, Pos1 - 1) + ReplaceStr + Mid(DynFilter, Pos2 + 1)
                 End If
                 ' Searching resumes after the inserted value, so any "[" inside a field value is
                 ' not treated as a placeholder.
-                Pos1 = InStr(Pos1 + Len(ReplaceStr), DynFilter, "[")
+                Pos1 = InStr(Pos1 + Len(ReplaceStr) + IIf(FieldName = "", 1, 0), DynFilter, "[")
             Loop
         Catch ex As Exception
             MsgBox("动态过滤条件定义错误，信息：" + ex.Message)
