@@ -130,7 +130,7 @@ Partial Module ModBase
 
                             objInitParas.Add(objInitPara)
 
-                            If isCheckFieldPairExist Then
+                            If isCheckFieldPairExist AndAlso t = InitParaType.BaseField Then
                                 '判断要检查的字段
                                 '只支持单行检查
                                 Dim strCheckFieldName As String
@@ -138,7 +138,7 @@ Partial Module ModBase
                                 strCheckField = CnnMain.GetSingleValue("Select FDataType from t_m_ctl_base Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "' And FFieldName='" & Replace(strCheckFieldName, "'", "''") & "'")
 
                                 strCheckField = GetMark(strCheckField)
-                                strWhere &= IIf(intCheckFieldIndex > 1, " And ", "") & strTableName & "." & strCheckFieldName & "=" & strCheckField & Replace(vntControlValue & "", "'", "''") & strCheckField
+                                strWhere &= IIf(strWhere <> "", " And ", "") & strTableName & "." & strCheckFieldName & "=" & strCheckField & Replace(vntControlValue & "", "'", "''") & strCheckField
                             End If
                         Next intCheckFieldIndex
 
@@ -152,7 +152,7 @@ Partial Module ModBase
                             strValueList = EasyWhere.SetSysPara(SetRelReportInitFilter(strValueList, Grid))
                         End If
 
-                        If isCheckFieldPairExist Then
+                        If isCheckFieldPairExist AndAlso strWhere <> "" Then
                             '检查是否已经有新增的单据
                             '首先查单据表
                             Dim lngInstanceID As Integer
