@@ -48,14 +48,14 @@ Partial Friend Module ModBase
         End If
         If RowText >= 0 And RowText < Grid.Rows.Count Then
           If Grid.Cols.IndexOf(FieldName, True) >= 0 Then
-            SubString = Grid.Item(RowText, FieldName)
+            SubString = Replace(Grid.Item(RowText, FieldName), "'", "''")
             strSQL = Strings.Left(strSQL, StartPos - 1) & SubString & Mid(strSQL, EndPos + 2)
           Else
             MsgBox("没有定义的表格列：" & FieldName & "，请修改关联设置！", MsgBoxStyle.Exclamation, "提示")
-            SubString = ""
+            SubString = "["
           End If
         End If
-        I = InStr(StartPos + Len(SubString) + 1, strSQL, "[")
+        I = InStr(StartPos + Len(SubString), strSQL, "[")
       Else
         I = InStr(StartPos + 1, strSQL, "[")
       End If
