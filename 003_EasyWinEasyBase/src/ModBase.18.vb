@@ -74,16 +74,16 @@ Partial Module ModBase
                             strSQL = Left(strSQL, i - 1) & strCol & Mid(strSQL, m + 2)
                         Else
                             MsgBox("没有定义的表格列：" & strGrid & "，请修改关联设置！", MsgBoxStyle.Exclamation, "提示")
-                            ' Cleared so the next search starts just after "[", which leaves
-                            ' this placeholder in the SQL.
-                            strCol = ""
+                            ' Set to one character so the next search starts just after "[",
+                            ' which leaves this placeholder in the SQL.
+                            strCol = "["
                         End If
                     End If
                 End If
                 ' The search resumes after the inserted value, so brackets inside substituted
                 ' data are not read as placeholders. In the example above, it restarts at
-                ' 7+4+1=12, past "A''B".
-                i = InStr(i + Len(strCol) + 1, strSQL, "[")
+                ' 7+4=11, just past "A''B".
+                i = InStr(i + Len(strCol), strSQL, "[")
             Else
                 i = InStr(i + 1, strSQL, "[")
             End If
@@ -236,7 +236,7 @@ Partial Module ModBase
             PrintTable.Rows.Add(dr)
         End If
         ''遍历打印表，批量按照格式打印
-        If Preview Then
+        If Preview AndAlso PrintTable.Rows.Count > 0 Then
             ' The source grid row is applied first and the PrintTable row after it.
             SetPrintData(Grid, dw, CInt(PrintTable.Rows(0)("valdalor_sys_row")))
             ModMain.MiriBex.SetFormatPrintData(PrintTable.Rows(0), dw)
@@ -248,6 +248,8 @@ Partial Module ModBase
                 ModMain.EasyPrint.Print(Easy.Win.EasyPrint.PrintTemplateClassEnum.Card, ItemClassID, FormatID, "", dw, False)
             Next
         End If
+        dw.ParentForm.Dispose()
+        dw = Nothing
         Msg.Close()
         Msg.Dispose()
         Msg = Nothing
@@ -376,6 +378,8 @@ Partial Module ModBase
         Else
             ModMain.EasyPrint.Print(Easy.Win.EasyPrint.PrintTemplateClassEnum.Card, ItemClassID, FormatID, "", dw, True)
         End If
+        dw.ParentForm.Dispose()
+        dw = Nothing
         Msg.Close()
         Msg.Dispose()
         Msg = Nothing
