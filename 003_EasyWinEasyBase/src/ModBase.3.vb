@@ -426,7 +426,7 @@ Partial Module ModBase
                                                     MsgBox(IIf(Obj.DB_Descript <> "", "[" & Obj.DB_Descript & "]", "") & "第" & k + 1 & "行[" & Caption & "]不可空！", 48, ModMain.EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                                     Return False
                                                 Else
-                                                    If Prompt <= 1 Then
+                                                    If Prompt <= 2 Then
                                                         If PromptStructArray Is Nothing Then
                                                             ReDim PromptStructArray(0)
                                                         Else
