@@ -57,7 +57,7 @@ Partial Module ModBase
         Catch ex As Exception
             If CnnMain.TransBegined Then CnnMain.RollbackTrans()
             EventArgs = Nothing
-            MsgBox("启用数据失败，信息：" & ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+            If Prompt Then MsgBox("启用数据失败，信息：" & ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             Return False
         End Try
 
