@@ -35,7 +35,7 @@ Partial Module ModBase
                                 If Trim(CType(objControl.Item(j, "SrcTable"), String)) = "" Then  '没有字典数据源时
                                     objControl.Item(j, "Value") = New_Value
                                 Else  '有字典数据源时。当前行的字典数据源在对应的字典表中进行查找，找到在设置其属性值。
-                                    objRow = CnnMain.GetSingleRow(objControl.Cell(j, "SrcTable").Tag & " And " & objControl.Item(j, "SrcTable") & "." & GetSubString(objControl.Cell(j, KeyField).Tag, "|", 2) & "=" & New_Value)
+                                    objRow = CnnMain.GetSingleRow(objControl.Cell(j, "SrcTable").Tag & " And " & objControl.Item(j, "SrcTable") & "." & GetSubString(objControl.Cell(j, KeyField).Tag, "|", 2) & "='" & SQLEncode(New_Value) & "'")
                                     If Not objRow Is Nothing Then
                                         objControl.Item(j, "DisplayField", , False) = IsNull(objRow.Item(GetSubString(objControl.Cell(j, "DisplayField").Tag, "|", 2)), "", "", False)
                                         objControl.Item(j, "FilterField", , False) = IsNull(objRow.Item(GetSubString(objControl.Cell(j, "FilterField").Tag, "|", 2)), "", "", False)
