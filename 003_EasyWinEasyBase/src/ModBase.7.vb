@@ -256,8 +256,10 @@ lbl_Next:
         End If
 
         For j = i + Len(FieldName) To Len(SQLWhere)
-            ' Only the first "=" after the field name is used. If there is none, the result is
-            ' empty.
+            ' Only an "=" reached before any other operator is used. If there is none, the result
+            ' is empty.
+            If Mid(SQLWhere, j, 1) <> " " And Mid(SQLWhere, j, 1) <> "=" And InStr("<>", Mid(SQLWhere, j, 1)) = 0 Then Exit For
+            If Mid(SQLWhere, j, 2) = "<>" Then Exit For
             If Mid(SQLWhere, j, 1) = "=" Then
                 For i = j + 1 To Len(SQLWhere)
                     ' The value ends at the first space or closing bracket after it has begun. A
@@ -273,7 +275,7 @@ lbl_Next:
 
         ' A leading quote removes both the first and the last character, so 'x' becomes x.
         If Strings.Left(tmpStr, 1) = "'" Then
-            tmpStr = Mid(tmpStr, 2, Len(tmpStr) - 2)
+            tmpStr = Mid(tmpStr, 2, Math.Max(Len(tmpStr) - 2, 0))
         End If
 
 lbl_Find_Next:
