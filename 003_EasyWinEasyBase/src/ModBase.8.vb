@@ -96,9 +96,9 @@ Partial Module ModBase
                         ' opens, before the user has picked anything.
                         BaseSelect = .ReturnDt
                     End With
-                    ' Only the plain modal case without an owner is disposed here. Windows that
+                    ' Only dialogs shown without an owner are disposed here. Windows that
                     ' are still open must stay alive after returning.
-                    If Owner Is Nothing And FormModal = FormShowConstants.vbModal Then
+                    If Owner Is Nothing And FormModal <> FormShowConstants.vbModeless Then
                         FrmAssistantManager.Dispose()
                         FrmAssistantManager = Nothing
                     End If
@@ -140,6 +140,7 @@ Partial Module ModBase
                                 .TempAttachFilter = TempAttachFilter
                                 .ManageEnable = ManageEnable
                                 .Manager = Manager
+                                Manager = False
                                 .GroupNodeFormat = Dr("FGroupNodeFormat")
                                 .ShowDialog()
                                 BaseSelect = .ReturnDt
@@ -299,7 +300,7 @@ Partial Module ModBase
                                 End If
                                 BaseSelect = .ReturnDt
                             End With
-                            If Owner Is Nothing And FormModal = FormShowConstants.vbModal Then
+                            If Owner Is Nothing And FormModal <> FormShowConstants.vbModeless Then
                                 FrmBasicManager.Dispose()
                                 FrmBasicManager = Nothing
                             End If
@@ -319,6 +320,7 @@ Partial Module ModBase
                                     .TempAttachFilter = TempAttachFilter
                                     .ManageEnable = ManageEnable
                                     .Manager = Manager
+                                    Manager = False
                                     .GroupNodeFormat = Dr("FGroupNodeFormat")
                                     .ShowDialog()
                                     BaseSelect = .ReturnDt
