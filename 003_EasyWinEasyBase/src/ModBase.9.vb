@@ -165,6 +165,9 @@ Partial Module ModBase
                         End With
                         NodeDataListSel.Dispose()
                         NodeDataListSel = Nothing
+                        NodeFullTree.Dispose()
+                        NodeFullTree = Nothing
+                        Return DT
                     End If
                 End If
             Else
