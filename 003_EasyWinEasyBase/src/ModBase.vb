@@ -157,6 +157,11 @@ Partial Module ModBase
         ' Cleared so the EditItemID > 0 test reflects only this dialog.
         EditItemID = 0
 
+        '检查是否有权限修改基础资料
+        If CheckPower Then
+            If Not EasyUser.CheckEnabledBasicClass(ItemClassID, Win.EasyUser.Operate1Enum.Edit, False, True, 0) Then Exit Function
+        End If
+
         Dim drItemClass As DataRow = CnnMain.GetSingleRow("Select FDataStyle,FUseFreeEditForm from t_itemclass Where FItemClassID='" & Replace(ItemClassID, "'", "''") & "'")
         '自定义编辑窗口
         If Not drItemClass("FUseFreeEditForm") Then
@@ -222,6 +227,7 @@ Partial Module ModBase
                 dlgEdit.ShowDialog()
                 dlgEdit.Dispose()
                 dlgEdit = Nothing
+                If EditItemID > 0 Then BasicItemEdit = True
             Else
                 MsgBox("找不到对应的录入模板数据，请使用模板设计器设置！", MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             End If
