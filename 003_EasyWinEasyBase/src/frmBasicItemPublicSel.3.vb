@@ -223,7 +223,7 @@ Partial Public Class frmBasicItemPublicSel
                             .Cols.Add()
                             PosDot = InStr(LCase(myDataTable1.Rows(FieldCounter)("FExpress")), "sql:") '获取任务表达式属性中数据库字段标志位置
                             If PosDot = 0 Then
-                                If Trim(EasyFC.IsNull(myDataTable1.Rows(FieldCounter)("FSrcTable"), "", "", False)) = "" Or LCase(Trim(myDataTable1.Rows(FieldCounter)("FSrcField"))) = "fname" Then
+                                If Trim(EasyFC.IsNull(myDataTable1.Rows(FieldCounter)("FSrcTable"), "", "", False)) = "" OrElse LCase(Trim(myDataTable1.Rows(FieldCounter)("FSrcField"))) = "fname" Then
                                     If TreeView1.SelectedDataStyle = 1 AndAlso (ShowNodeDataFullPathPubSimple Or ShowNodeDataFullPath) Then
                                         If LCase(myDataTable1.Rows(FieldCounter)("FSQLColumnName")) = "fname" Then
                                             FieldName = FieldName & SQLTableName & ".FFullName as FName,"
@@ -406,7 +406,7 @@ Lab1:
                     Grid.Retrieve()
                 Else
                     If AttachFilter <> "" Then
-                        Grid.SourceString = Grid.SourceString & Where1 & AttachFilter
+                        Grid.SourceString = Grid.SourceString & Where1 & "(" & AttachFilter & ")"
                         Where1 = " And "
                     End If
                     If TempAttachFilter <> "" Then
@@ -423,7 +423,7 @@ Lab1:
             Else
                 If ShowAllLever Then
                     If EasyFC.GetSubStringN(e.Node.Name, "|") = 1 Then '第一级
-                        Grid.SourceString = SourceString & IIf(ShowDisabledPubSimple Or ShowDisabled, IIf(Trim(AttachFilter) <> "", Where1 & "(" & AttachFilter & ")", ""), Where1 & SQLTableName & ".FDisabled=0" & IIf(Trim(AttachFilter) <> "", " And (" & AttachFilter & ")", "")) & IIf(AttachFilterSQL <> "", " And " & AttachFilterSQL, "") & " Order by " & IIf(AttachOrderBy = "", SQLTableName & ".FCode", AttachOrderBy)
+                        Grid.SourceString = SourceString & IIf(ShowDisabledPubSimple Or ShowDisabled, IIf(Trim(AttachFilter) <> "", Where1 & "(" & AttachFilter & ")", ""), Where1 & SQLTableName & ".FDisabled=0" & IIf(Trim(AttachFilter) <> "", " And (" & AttachFilter & ")", "")) & IIf(AttachFilterSQL <> "", IIf((ShowDisabledPubSimple Or ShowDisabled) AndAlso Trim(AttachFilter) = "", Where1, " And ") & AttachFilterSQL, "") & " Order by " & IIf(AttachOrderBy = "", SQLTableName & ".FCode", AttachOrderBy)
                     Else
                         Select Case TreeView1.SelectedDataStyle
                             Case 0, 2
