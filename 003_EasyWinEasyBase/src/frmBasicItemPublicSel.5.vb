@@ -173,7 +173,7 @@ Partial Public Class frmBasicItemPublicSel
                                         img.Save(IStream, System.Drawing.Imaging.ImageFormat.Jpeg)
 
                                         ReDim Buffer(IStream.Length - 1)
-                                        Buffer = IStream.GetBuffer()
+                                        Buffer = IStream.ToArray()
                                         drRow.Item(Grid.Cols(I).FieldName) = Buffer
                                     End If
                                 Else
@@ -209,7 +209,7 @@ Partial Public Class frmBasicItemPublicSel
                                 img.Save(IStream, System.Drawing.Imaging.ImageFormat.Jpeg)
 
                                 ReDim Buffer(IStream.Length - 1)
-                                Buffer = IStream.GetBuffer()
+                                Buffer = IStream.ToArray()
                                 drRow.Item(Grid.Cols(I).FieldName) = Buffer
                             End If
                         Else
@@ -284,7 +284,10 @@ Partial Public Class frmBasicItemPublicSel
             FrmOption.ItemClassID = Me.ItemClassID
             FrmOption.chkShowDetail.Visible = True
         End If
-        If FrmOption.ShowDialog <> Windows.Forms.DialogResult.OK Then Return
+        If FrmOption.ShowDialog <> Windows.Forms.DialogResult.OK Then
+            FrmOption.Dispose()
+            Return
+        End If
 
         ' This comparison must come before the settings are re-read below, because after that the
         ' fields hold the new values.
@@ -306,6 +309,7 @@ Partial Public Class frmBasicItemPublicSel
             Me.ShowNodeDataFullPath = IIf(Val(EasyUser.ReadLocalValue("EasyBase-ShowNodeDataFullPath-" & Me.ItemClassID, 1)) = 1, True, False)
             Me.ShowDetail = Val(EasyUser.ReadLocalValue("EasyBase-ShowDetail-" & Me.ItemClassID, 1)) = 1
         End If
+        FrmOption.Dispose()
         FrmOption = Nothing
     End Sub
 
