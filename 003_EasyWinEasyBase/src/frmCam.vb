@@ -45,7 +45,7 @@ Friend Class frmCam
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -203,6 +203,7 @@ Friend Class frmCam
             Dim pszFileName As New IntPtr
             pszFileName = Marshal.StringToHGlobalAnsi(path)
             SendMessage(hWndC, WM_CAP_SAVEDIB, 0, pszFileName.ToInt64)
+            Marshal.FreeHGlobal(pszFileName)
         End Sub
     End Class
 #End Region
