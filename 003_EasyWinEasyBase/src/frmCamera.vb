@@ -93,7 +93,7 @@ Friend Class frmCamera
         ' falls back to the first camera.
         If I > 0 Then
             I = CInt(EasyUser.ReadLocalValue("Easy.VideoDeviceIndex", 0))
-            If I < cmbCam.Items.Count Then
+            If I >= 0 AndAlso I < cmbCam.Items.Count Then
                 cmbCam.SelectedIndex = I
             Else
                 cmbCam.SelectedIndex = 0
@@ -139,7 +139,7 @@ Friend Class frmCamera
 
         If cmbSize.Items.Count > 0 Then
             I = CInt(EasyUser.ReadLocalValue("Easy.VideoCapabilitiesIndex", 0))
-            If I < cmbSize.Items.Count Then
+            If I >= 0 AndAlso I < cmbSize.Items.Count Then
                 cmbSize.SelectedIndex = I
             Else
                 cmbSize.SelectedIndex = 0
@@ -171,7 +171,14 @@ Friend Class frmCamera
 
     Private Sub videoSource_NewFrame(ByVal sender As Object, ByVal eventArgs As AForge.Video.NewFrameEventArgs) Handles videoSource.NewFrame
         ' The frame is cloned because AForge disposes the frame bitmap once this handler returns.
-        picView.Image = CType(eventArgs.Frame.Clone(), System.Drawing.Image)
+        Dim frame As System.Drawing.Image = CType(eventArgs.Frame.Clone(), System.Drawing.Image)
+        Me.BeginInvoke(New Action(Of System.Drawing.Image)(AddressOf ShowFrame), frame)
+    End Sub
+
+    Private Sub ShowFrame(ByVal frame As System.Drawing.Image)
+        Dim old As System.Drawing.Image = picView.Image
+        picView.Image = frame
+        If old IsNot Nothing Then old.Dispose()
     End Sub
 
     Private Sub frmImageMgr_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
@@ -268,6 +275,8 @@ Friend Class frmCamera
     Private Sub cmdReturn_Click(ByVal sender As System.Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdReturn.Click
         ' DrawToBitmap renders the control as displayed, so the snapshot has the preview's
         ' on-screen size, not the camera frame size.
+        Dim visibleArea As Rectangle = Rectangle.Intersect(picView.Bounds, New Rectangle(0, 0, Me.Panel1.Width, Me.Panel1.Height))
+        If visibleArea.Width <= 0 OrElse visibleArea.Height <= 0 Then Exit Sub
         Dim bmp As New Bitmap(picView.Width, picView.Height)
         picView.DrawToBitmap(bmp, New Rectangle(0, 0, picView.Width, picView.Height))
 
