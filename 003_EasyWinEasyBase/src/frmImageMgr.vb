@@ -29,6 +29,12 @@ Public Class frmImageMgr
         End If
         If Me.WindowState <> FormWindowState.Minimized Then _
             EasyUser.SaveLocalValue("Easy.ImageMgr-WindowState", Me.WindowState)
+        If Me.ProcFileName <> "" Then
+            Try
+                File.Delete(Me.ProcFileName)
+            Catch ex As IOException
+            End Try
+        End If
     End Sub
 
 #End Region
@@ -140,7 +146,9 @@ Public Class frmImageMgr
                 Me.PictureBox1.DrawToBitmap(x, Me.PictureBox1.ClientRectangle)
                 Me.PictureBox1.Image = x
                 gs = System.Drawing.Graphics.FromImage(x)
-            Else : gs = System.Drawing.Graphics.FromImage(Me.PictureBox1.Image)
+            Else
+                If (Me.PictureBox1.Image.PixelFormat And System.Drawing.Imaging.PixelFormat.Indexed) <> 0 Then Me.PictureBox1.Image = New Bitmap(Me.PictureBox1.Image)
+                gs = System.Drawing.Graphics.FromImage(Me.PictureBox1.Image)
             End If
             ' Entries are drawn in insertion order, so later shapes cover earlier ones. This
             ' Select must stay in step with the one in PictureBox1_Paint, or the committed image
@@ -152,13 +160,16 @@ Public Class frmImageMgr
                     Case gType.Ellipse
                         gs.DrawEllipse(guni.pen, guni.rec)
                     Case gType.StringDraw
-                        gs.DrawString(guni.DrawString, guni.DrawFont, New System.Drawing.SolidBrush(guni.pen.Color), guni.rec)
+                        Using br As New System.Drawing.SolidBrush(guni.pen.Color)
+                            gs.DrawString(guni.DrawString, guni.DrawFont, br, guni.rec)
+                        End Using
                     Case gType.Line
                         gs.DrawLine(guni.pen, guni.p1, guni.p2)
                     Case gType.xPATH
                         gs.DrawPath(guni.pen, guni.points)
                 End Select
             Next
+            gs.Dispose()
             Me.PutImageToImageData()
         End If
         DialogResult = Windows.Forms.DialogResult.OK
@@ -218,9 +229,8 @@ Public Class frmImageMgr
         ' Whatever the source format was, ImageData holds JPEG bytes once the picture has been
         ' rotated or annotated.
         Me.PictureBox1.Image.Save(ms, System.Drawing.Imaging.ImageFormat.Jpeg)
-        ' GetBuffer hands over the stream's internal array, whose length is its capacity.
-        ' ImageData can therefore be longer than the encoded JPEG.
-        Me.ImageData = ms.GetBuffer
+        ' ToArray copies only the written bytes, so ImageData holds exactly the encoded JPEG.
+        Me.ImageData = ms.ToArray
         ms = Nothing
     End Sub
 
@@ -370,11 +380,12 @@ Public Class frmImageMgr
                 Me.ProcFileName = Environment.GetFolderPath(Environment.SpecialFolder.InternetCache) & "\" & System.Guid.NewGuid.ToString & ".jpg"
                 Me.PictureBox1.Image.Save(Me.ProcFileName, System.Drawing.Imaging.ImageFormat.Jpeg)
                 ' Proc_Exited reloads the file when its write time differs from this value.
-                Me.ProcFileLastWriteTime = Now()
+                Me.ProcFileLastWriteTime = File.GetLastWriteTime(Me.ProcFileName)
                 Me.Proc = System.Diagnostics.Process.Start(Me.ProcFileName)
                 ' Process.Start can return Nothing when an already running program takes the file.
                 ' Exited is raised only in edit mode, so a view-only dialog never reloads the
                 ' file.
+                If Me.Proc IsNot Nothing Then Me.Proc.SynchronizingObject = Me
                 If Me.Proc IsNot Nothing Then Me.Proc.EnableRaisingEvents = Me.cmdOK.Visible
             End If
         End If
@@ -515,6 +526,7 @@ Public Class frmImageMgr
                     strEXIFTag = "焦距"
                     strUnit = " mm"
                 Case &H829D 'EXIF: F-number
+                    strEXIFGroup = "图像"
                     strEXIFTag = "F-值"
                     strEXIFUnit = "f/"
                 Case &H8822 'Exposure program
@@ -832,8 +844,8 @@ Public Class frmImageMgr
         If File.Exists(Me.ProcFileName) Then
             If File.GetLastWriteTime(Me.ProcFileName) <> Me.ProcFileLastWriteTime Then
                 Me.ImageData = System.IO.File.ReadAllBytes(Me.ProcFileName)
-                ' Image.FromFile keeps the temporary file open for as long as this image lives.
-                Me.PictureBox1.Image = Image.FromFile(Me.ProcFileName)
+                ' The image is decoded from the bytes in memory, so the temporary file is not held open.
+                Me.PictureBox1.Image = Image.FromStream(New MemoryStream(Me.ImageData))
                 Me.LoadEXIF()
             End If
         End If
@@ -1032,14 +1044,14 @@ Public Class frmImageMgr
         Dim MyStream As New System.IO.MemoryStream
         imgTemp.Save(MyStream, System.Drawing.Imaging.ImageFormat.Jpeg)
         ' The limit is checked against the clipboard image re-encoded as JPEG, not against the
-        ' clipboard's own data. With MaxSize 200, a 210,000-byte buffer gives Int(205.07) = 205
+        ' clipboard's own data. With MaxSize 200, a 210,000-byte JPEG gives Int(205.07) = 205
         ' and is refused.
-        If (Me._ActivePictureBox.MaxSize > 0) AndAlso (Int(MyStream.GetBuffer.Length / 1024) > Me._ActivePictureBox.MaxSize) Then
+        If (Me._ActivePictureBox.MaxSize > 0) AndAlso (Int(MyStream.Length / 1024) > Me._ActivePictureBox.MaxSize) Then
             MsgBox(EasyUser.GetLanguageText("Bill.Component.DataWindow.StringFolder.Prompt5", "选定图片文档超出限定的大小") & "（" & Me._ActivePictureBox.MaxSize & "k）！", MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             MyStream = Nothing
             Exit Sub
         End If
-        Me.ImageData = MyStream.GetBuffer
+        Me.ImageData = MyStream.ToArray
         MyStream = Nothing
         Me.PictureBox1.Image = imgTemp
         ' In path storage the Tag gets a fixed name, since pasted and captured images have no
@@ -1113,7 +1125,9 @@ Public Class frmImageMgr
                 Case gType.Ellipse
                     e.Graphics.DrawEllipse(guni.pen, guni.rec)
                 Case gType.StringDraw
-                    e.Graphics.DrawString(guni.DrawString, guni.DrawFont, New System.Drawing.SolidBrush(guni.pen.Color), guni.rec)
+                    Using br As New System.Drawing.SolidBrush(guni.pen.Color)
+                        e.Graphics.DrawString(guni.DrawString, guni.DrawFont, br, guni.rec)
+                    End Using
                 Case gType.Line
                     e.Graphics.DrawLine(guni.pen, guni.p1, guni.p2)
                 Case gType.xPATH
