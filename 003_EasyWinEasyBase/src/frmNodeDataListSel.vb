@@ -68,7 +68,7 @@ Public Class frmNodeDataListSel
             cmdNew.Enabled = False
             cmdEdit.Enabled = False
             cmdEdit2.Enabled = False
-            cmdNew.Enabled = False
+            cmdDisable.Enabled = False
             cmdDelete.Enabled = False
             cmdDelete2.Enabled = False
             cmdUnDisable.Enabled = False
@@ -186,7 +186,7 @@ Public Class frmNodeDataListSel
                 Grid.Cols.Add()
 
                 If InStr(LCase(dt.Rows(i).Item("FExpress")), "sql:") = 0 Then
-                    If Trim(EasyFC.IsNull(dt.Rows(i).Item("FSrcTable"), "", "", False)) = "" Or LCase(Trim(dt.Rows(i).Item("FSrcField"))) = "fname" Then
+                    If Trim(EasyFC.IsNull(dt.Rows(i).Item("FSrcTable"), "", "", False)) = "" OrElse LCase(Trim(dt.Rows(i).Item("FSrcField"))) = "fname" Then
                         If ShowNodeDataFullPath Then
                             If LCase(Trim(dt.Rows(i).Item("FSQLColumnName"))) = "fname" Then
                                 sSelect = sSelect & TableName & ".FFullName as FName,"
@@ -1154,7 +1154,7 @@ Public Class frmNodeDataListSel
 
             Grid.SourceString = SourceString
             If FixedAttachFilter <> "" Then
-                Grid.SourceString = Grid.SourceString & IIf(firstWhere, " And ", " Where ") & FixedAttachFilter
+                Grid.SourceString = Grid.SourceString & IIf(firstWhere, " And ", " Where ") & "(" & FixedAttachFilter & ")"
                 firstWhere = True
             End If
 
@@ -1249,6 +1249,7 @@ Public Class frmNodeDataListSel
                 ReadRegOption()
             End If
         End If
+        fOptionForm.Dispose()
         fOptionForm = Nothing
     End Sub
 
