@@ -129,7 +129,7 @@ Friend Class frmPointFind
                 End If
                 p = InStr(LCase(dt.Rows(i).Item("FExpress")), "sql:")
                 If p = 0 Then
-                    If Trim(EasyFC.IsNull(dt.Rows(i).Item("FSrcTable"), "", "", False)) = "" Or LCase(Trim(dt.Rows(i).Item("FSrcField"))) = "fname" Then
+                    If Trim(EasyFC.IsNull(dt.Rows(i).Item("FSrcTable"), "", "", False)) = "" OrElse LCase(Trim(dt.Rows(i).Item("FSrcField"))) = "fname" Then
                         cmbField.AddItem(dt.Rows(i).Item("FName"), dt.Rows(i).Item("FSQLColumnName"))
                     Else
                         ' Lookup fields appear in the grid as column name plus display field. For
