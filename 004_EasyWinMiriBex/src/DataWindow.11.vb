@@ -114,7 +114,7 @@ Partial Public Class DataWindow
 
             ' The get menu is shown only when both the grid and the column allow editing.
             cmdGetImageMenu2.Visible = sender.AllowEditing AndAlso sender.Cols(sender.Col).AllowEditing
-            cmdImageClear2.Visible = cmdGetImageMenu2.Enabled
+            cmdImageClear2.Visible = cmdGetImageMenu2.Visible
 
             If sender.Cols(sender.Col).Editor Is Nothing Then
                 Dim guil As New C1.Win.C1Command.C1ToolBar
