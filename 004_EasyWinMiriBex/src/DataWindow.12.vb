@@ -189,10 +189,10 @@ Partial Public Class DataWindow
     Private Sub C1ToolBarImage_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles C1ToolBarImage.MouseLeave
         If _ActivePictureBox.DB_FieldName <> "" OrElse _ActivePictureBox.Name <> "" Then
             ' The toolbar hides only when the pointer leaves it outside the active picture's
-            ' rectangle, built from summed Left/Top offsets. Moving back onto the picture keeps it
+            ' rectangle, measured in the picture's own client coordinates. Moving back onto the picture keeps it
             ' shown.
-            If sender.MousePosition.X < (Me.Left + Page.Left + _ActivePictureBox.Left) Or sender.MousePosition.Y < (Me.Top + Page.Top + _ActivePictureBox.Top) Or _
-                    sender.MousePosition.X > (Me.Left + Page.Left + _ActivePictureBox.Left + _ActivePictureBox.Width) Or sender.MousePosition.Y > (Me.Top + Page.Top + _ActivePictureBox.Top + _ActivePictureBox.Height) Then
+            If _ActivePictureBox.PointToClient(sender.MousePosition).X < 0 Or _ActivePictureBox.PointToClient(sender.MousePosition).Y < 0 Or _
+                    _ActivePictureBox.PointToClient(sender.MousePosition).X > _ActivePictureBox.Width Or _ActivePictureBox.PointToClient(sender.MousePosition).Y > _ActivePictureBox.Height Then
                 Dim cPosition As Point = New Point(Page.AutoScrollPosition.X, Page.AutoScrollPosition.Y)
                 C1ToolBarImage.Visible = False
                 Page.AutoScrollPosition = cPosition
@@ -238,15 +238,25 @@ Partial Public Class DataWindow
                     End If
                     myFileInf = Nothing
                 End If
+                Dim fileData As Byte() = System.IO.File.ReadAllBytes(.FileName)
+                Dim newImage As Image = Nothing
+                If _ActivePictureBox.DB_StoreType = EasyImage.StoreTypeEnum.SingleField Then
+                    Try
+                        newImage = Bitmap.FromStream(New MemoryStream(fileData))
+                    Catch ex As ArgumentException
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                        myOpenDialog.Dispose()
+                        myOpenDialog = Nothing
+                        Exit Sub
+                    End Try
+                End If
                 ' The bytes are kept in StoreFileData for both storage types.
-                _ActivePictureBox.StoreFileData = System.IO.File.ReadAllBytes(.FileName)
+                _ActivePictureBox.StoreFileData = fileData
 
                 ' Database storage decodes the image from the bytes. Otherwise the picture loads
                 ' from the path, and the path is kept in DB_ImageUrl.
                 If _ActivePictureBox.DB_StoreType = EasyImage.StoreTypeEnum.SingleField Then
-                    Dim ms As New MemoryStream(_ActivePictureBox.StoreFileData)
-                    _ActivePictureBox.Image = Bitmap.FromStream(ms)
-                    ms = Nothing
+                    _ActivePictureBox.Image = newImage
                 Else
                     _ActivePictureBox.ImageLocation = .FileName
                     _ActivePictureBox.DB_ImageUrl = .FileName
