@@ -248,6 +248,7 @@ Partial Public Class DataWindow
         End Function
         Public Function Add(ByVal Grid As EasyGrid) As Object
             List.Add(Grid)
+            Return Grid
         End Function
 
         ''' <summary>
