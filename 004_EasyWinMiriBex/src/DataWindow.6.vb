@@ -392,7 +392,7 @@ Partial Public Class DataWindow
         Dim Obj As Object
         For Each Obj In ControlsX
             If TypeOf Obj Is Win.EasyGrid Then
-                e.NewSkin.GridStyle.SetSkin(Me.Grid)
+                e.NewSkin.GridStyle.SetSkin(DirectCast(Obj, Win.EasyGrid))
             ElseIf TypeOf Obj Is C1.Win.C1Command.C1DockingTab Then
                 e.NewSkin.TabControlStyle.SetSkin(DirectCast(Obj, C1.Win.C1Command.C1DockingTab))
             End If
@@ -468,8 +468,8 @@ Partial Public Class DataWindow
                     With ControlsX.Item(i + 1)
                         ' Only direct children of the page are shifted by the page's scroll
                         ' position. Nested controls are positioned inside their own container.
-                        .Top = Int(nTop(i) / nOffsetY) - IIf(.Parent Is Page, Page.AutoScrollPosition.Y, 0)
-                        .Left = Int(nLeft(i) / nOffsetX) - IIf(.Parent Is Page, Page.AutoScrollPosition.X, 0)
+                        .Top = Int(nTop(i) / nOffsetY) + IIf(.Parent Is Page, Page.AutoScrollPosition.Y, 0)
+                        .Left = Int(nLeft(i) / nOffsetX) + IIf(.Parent Is Page, Page.AutoScrollPosition.X, 0)
                         .Height = Int(nHeight(i) / nOffsetY)
                         .Width = Int(nWidth(i) / nOffsetX)
                     End With
