@@ -119,7 +119,7 @@ Partial Public Class DataWindow
                         Case Else
                             Exit Function
                     End Select
-                    If ToGrid.DB_SelSrcAttachFilter <> "" Then tmpSelSqlExpress &= " And " & ToGrid.DB_SelSrcAttachFilter
+                    If ToGrid.DB_SelSrcAttachFilter <> "" Then tmpSelSqlExpress &= IIf(tmpSelSqlExpress <> "", " And ", "") & ToGrid.DB_SelSrcAttachFilter
                     ' A blank or whitespace-only temp attach filter is ignored.
                     If Trim(ToGrid.DB_SelSrcTempAttachFilter) <> "" Then tmpTempAttachFilter = ToGrid.DB_SelSrcTempAttachFilter
                     '加载下拉的数据
