@@ -502,14 +502,14 @@ Public Class MiriBex
     ''' </summary>
     Public Function PrintBill(ByVal TemplateID As String, ByVal Grid As EasyGrid, Optional ByVal OnlySelectedRow As Boolean = True, Optional ByVal DefaultFormatID As String = Nothing, Optional ByVal FastReturnDefaultFormat As Boolean = True) As Integer
         If Not EasyUser.CheckEnabledBillCommand(TemplateID, "cmdPrint", True, Nothing, 0) Then Exit Function
-        Win.MiriBex.PrintBill(TemplateID, Grid, OnlySelectedRow, DefaultFormatID, FastReturnDefaultFormat)
+        Return Win.MiriBex.PrintBill(TemplateID, Grid, OnlySelectedRow, DefaultFormatID, FastReturnDefaultFormat)
     End Function
     ''' <summary>
     ''' If the cmdPrint check fails, this returns 0 and prints nothing.
     ''' </summary>
     Public Function PrintBill(ByVal TemplateID As String, ByVal dt As DataTable, Optional ByVal DefaultFormatID As String = Nothing, Optional ByVal FastReturnDefaultFormat As Boolean = True) As Integer
         If Not EasyUser.CheckEnabledBillCommand(TemplateID, "cmdPrint", True, Nothing, 0) Then Exit Function
-        Win.MiriBex.PrintBill(TemplateID, dt, DefaultFormatID, FastReturnDefaultFormat)
+        Return Win.MiriBex.PrintBill(TemplateID, dt, DefaultFormatID, FastReturnDefaultFormat)
     End Function
 
     ''' <summary>
@@ -723,7 +723,7 @@ Public Class MiriBex
     End Property
 
     Public Shared Function GetServerFileBytes(ByVal FileName As String) As Byte()
-        Return GetServerFileBytes(FileName)
+        Return EasyFC.GetServerFileBytes(CnnMain, FileName)
     End Function
     Public Function ReadBaseDefaultValue(ByVal TemplateID As String, ByVal FieldName As String) As String
         Return Win.MiriBex.ReadBaseDefaultValue(TemplateID, FieldName)
