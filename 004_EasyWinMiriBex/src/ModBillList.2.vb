@@ -42,18 +42,19 @@ Partial Module ModBillList
 
         frmSelBill.FastFilter1.QueryID = TemplateID
         frmSelBill.FastFilter1.InitFastFilter()
+        frmSelBill.Grid.SourceString = frmSelBill.SourceString
+        Dim GridWithWhere As Boolean = frmSelBill.WithSQLWhere
         If Not frmSelBill.FastFilter1.Parameters Is Nothing Then
             frmSelBill.FastFilter1.GetValues()
             If EasyWhere.WhereString <> "" Then
-                frmSelBill.Grid.SourceString = frmSelBill.Grid.SourceString & IIf(frmSelBill.WithSQLWhere, " And ", " Where ") & "(" & EasyWhere.WhereString & ")"
-                frmSelBill.WithSQLWhere = True
+                frmSelBill.Grid.SourceString = frmSelBill.Grid.SourceString & IIf(GridWithWhere, " And ", " Where ") & "(" & EasyWhere.WhereString & ")"
+                GridWithWhere = True
             End If
         End If
 
         frmSelBill.Grid.UpdateTableName = CStr(Dr("FUpdateTableName"))
-        frmSelBill.Grid.SourceString = frmSelBill.SourceString
         If TempAttachFilter <> "" Then
-            frmSelBill.Grid.SourceString = frmSelBill.Grid.SourceString & IIf(frmSelBill.WithSQLWhere, " And ", " Where ") & "(" & TempAttachFilter & ")"
+            frmSelBill.Grid.SourceString = frmSelBill.Grid.SourceString & IIf(GridWithWhere, " And ", " Where ") & "(" & TempAttachFilter & ")"
         Else
             frmSelBill.cmdMore.Visible = False
         End If
