@@ -132,11 +132,11 @@ Partial Friend Module ModBillList
             myFrom.Grid.SourceString = myFrom.SourceString & myFrom.GroupByString & myFrom.HavingString
         End If
         If FixedAttachFilterHaving <> "" Then
+            myFrom.Grid.SourceString = myFrom.Grid.SourceString & IIf(myFrom.HavingString = "", " Having ", " And ") & FixedAttachFilterHaving
             myFrom.HavingString = myFrom.HavingString & IIf(myFrom.HavingString = "", " Having ", " And ") & FixedAttachFilterHaving
-            myFrom.Grid.SourceString = myFrom.SourceString & myFrom.HavingString
         End If
         If strHaving <> "" Then
-            myFrom.Grid.SourceString = myFrom.SourceString & IIf(myFrom.HavingString = "", " Having ", " And ") & strHaving
+            myFrom.Grid.SourceString = myFrom.Grid.SourceString & IIf(myFrom.HavingString = "", " Having ", " And ") & strHaving
         End If
         ' A sort order from the filter dialog replaces the stored ORDER BY instead of adding
         ' to it.
@@ -155,13 +155,16 @@ Partial Friend Module ModBillList
                 splash.Show()
                 splash.Refresh()
             End If
-            myFrom.Grid.Retrieve()
-            myFrom.Grid.AutoSizeCols()
-            If FormBound Is Nothing Then
-                splash.Close()
-                splash.Dispose()
-                splash = Nothing
-            End If
+            Try
+                myFrom.Grid.Retrieve()
+                myFrom.Grid.AutoSizeCols()
+            Finally
+                If FormBound Is Nothing Then
+                    splash.Close()
+                    splash.Dispose()
+                    splash = Nothing
+                End If
+            End Try
         End If
         'Grid保存的相对路径
         EasyUser.ReadGridSetting(myFrom.Grid, "MiriBex-1-" & QueryID & "-CustomDataList")
