@@ -144,11 +144,11 @@ Partial Module ModBillList
 
                 If FixedAttachFilterHaving <> "" Then
                     frmDataList.HavingString = frmDataList.HavingString & IIf(frmDataList.HavingString = "", " Having ", " And ") & FixedAttachFilterHaving
-                    frmDataList.Grid.SourceString = frmDataList.SourceString & frmDataList.HavingString
+                    frmDataList.Grid.SourceString = frmDataList.SourceString & IIf(strWhereString <> "", IIf(frmDataList.WithSQLWhere, " And ", " Where ") & strWhereString, "") & frmDataList.GroupByString & frmDataList.HavingString
                 End If
 
                 If strHavingString <> "" Then
-                    frmDataList.Grid.SourceString = frmDataList.SourceString & IIf(frmDataList.HavingString = "", " Having ", " And ") & strHavingString
+                    frmDataList.Grid.SourceString = frmDataList.Grid.SourceString & IIf(frmDataList.HavingString = "", " Having ", " And ") & strHavingString
                 End If
 
                 ' A sort chosen in the filter dialog replaces the saved Order By completely.
@@ -211,11 +211,14 @@ Partial Module ModBillList
                     lWaiting.Show()
                     lWaiting.Refresh()
 
-                    frmDataList.Grid.Retrieve()
-                    frmDataList.Grid.AutoSizeCols(False)
-                    lWaiting.Close()
-                    lWaiting.Dispose()
-                    lWaiting = Nothing
+                    Try
+                        frmDataList.Grid.Retrieve()
+                        frmDataList.Grid.AutoSizeCols(False)
+                    Finally
+                        lWaiting.Close()
+                        lWaiting.Dispose()
+                        lWaiting = Nothing
+                    End Try
                 End If
 
                 ' This key, the size key and the window-state key share the
