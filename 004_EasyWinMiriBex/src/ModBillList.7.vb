@@ -198,7 +198,7 @@ Partial Friend Module ModBillList
                         ' A property with no source table, or one that points at a source's
                         ' fname field, is read straight from the base table. Any other
                         ' property is fetched through a left join.
-                        If Trim(EasyFC.IsNull(Dt.Rows(I).Item("FSrcTable"), "", "", False)) = "" Or LCase(Trim(Dt.Rows(I).Item("FSrcField"))) = "fname" Then
+                        If Trim(EasyFC.IsNull(Dt.Rows(I).Item("FSrcTable"), "", "", False)) = "" OrElse LCase(Trim(Dt.Rows(I).Item("FSrcField"))) = "fname" Then
                             StrSelect = StrSelect & strFromTable & "." & Dt.Rows(I).Item("FSQLColumnName") & ","
                             Grid.Cols(I).FieldName = Dt.Rows(I).Item("FSQLColumnName")
                             Select Case Dt.Rows(I).Item("FDataType")
@@ -235,9 +235,9 @@ Partial Friend Module ModBillList
                         Else
                             Grid.Cols(I).Visible = Dt.Rows(I).Item("FVisible")
                         End If
-                        ' This runs after the rights check, and the expression result then
-                        ' overwrites Visible and Visible2.
-                        If Dt.Rows(I).Item("FVisible") Then
+                        ' This runs after the rights check, only for columns still visible,
+                        ' and the expression result then overwrites Visible and Visible2.
+                        If Grid.Cols(I).Visible Then
                             If Dt.Rows(I).Item("FVisibleExpress") <> "" Then
                                 Grid.Cols(I).Visible2 = EasyFC.Evaluate(EasyWhere.SetSysPara(Dt.Rows(I).Item("FVisibleExpress")))
                                 Grid.Cols(I).Visible = Grid.Cols(I).Visible2
