@@ -54,11 +54,11 @@ Partial Module ModBillList
                 Loop
             Next
 
-            ' Removing the last column can leave a comma directly before " from ", which is
-            ' dropped here.
+            ' Removing the last column can leave a comma, possibly followed by spaces, before
+            ' " from ", which is dropped here.
             nPos = InStrRev(LCase(SourceString), " from ")
-            If Mid(SourceString, nPos - 1, 1) = "," Then
-                SourceString = Left(SourceString, nPos - 2) & Mid(SourceString, nPos)
+            If nPos > 1 AndAlso Right(RTrim(Left(SourceString, nPos - 1)), 1) = "," Then
+                SourceString = Left(SourceString, InStrRev(SourceString, ",", nPos - 1) - 1) & Mid(SourceString, nPos)
             End If
 
 
