@@ -479,8 +479,8 @@ Partial Module ModCheck
                                             Return False
                                         Else
                                             ' Type 0 has already returned, so this branch is
-                                            ' type 1 only. Types 3 to 5 go to the Else.
-                                            If asInputType <= 1 Then
+                                            ' types 1 and 2 only. Types 3 to 5 go to the Else.
+                                            If asInputType <= 2 Then
                                                 If Prompt Is Nothing Then
                                                     ReDim Prompt(0)
                                                 Else
