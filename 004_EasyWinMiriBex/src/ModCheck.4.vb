@@ -110,7 +110,7 @@ Partial Friend Module ModCheck
             BillForm.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
             ' The result counts only successful approvals, while Count counts attempts. With 5
             ' selected rows and 3 approved, the splash ends at 5/5 and the function returns 3.
-            If CheckBill(BillForm, Level, CheckComment, False, Nothing, False, True, True, True) Then CheckBill += 1
+            If CheckBill(BillForm, Level, CheckComment, False, Nothing, IsReturn, True, True, True) Then CheckBill += 1
             Count += 1
             Sp.Label1.Text = EasyUser.GetLanguageText("Bill.Module.ModCheck.String2", "正在") & C1Command(BillForm, "cmdCheck" & Level).Text & "，" & EasyUser.GetLanguageText("Bill.Module.ModCheck.String3", "已完成") & "(" & Count & "/" & SelectedCount & ")..."
             Sp.Refresh()
@@ -156,7 +156,7 @@ Partial Friend Module ModCheck
         ' An empty table approves nothing and returns 0.
         For i = 0 To dt.Rows.Count - 1
             BillForm.DataWindow1.MoveToRecord(dt.Rows(i).Item("FBillID"))
-            If CheckBill(BillForm, Level, CheckComment, True, Nothing, False, True, True, True) Then CheckBill += 1
+            If CheckBill(BillForm, Level, CheckComment, True, Nothing, IsReturn, True, True, True) Then CheckBill += 1
             ' Progress uses i + 1 because i is zero-based. The last row shows n/n.
             Sp.Label1.Text = EasyUser.GetLanguageText("Bill.Module.ModCheck.String2", "正在") & C1Command(BillForm, "cmdCheck" & Level).Text & "，" & EasyUser.GetLanguageText("Bill.Module.ModCheck.String3", "已完成") & "(" & i + 1 & "/" & dt.Rows.Count & ")..."
             Sp.Refresh()
