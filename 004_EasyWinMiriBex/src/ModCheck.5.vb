@@ -117,8 +117,9 @@ Partial Friend Module ModCheck
                     Dim FTagRelValue As Integer = Form.DataWindow1.BaseItemValue(rw("FTagRelField"))
                     If FTagRelValue > 0 Then
                         If CnnMain.GetSingleValue("Select count(*) from " & rw("FUpdateTableName") & " Where " & rw("FSrcRelField") & "=" & Form.DataWindow1.CurDataID & " And FBillType='" & rw("FSrcBillType") & "'") > 0 Then
+                            PromptMsg = EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt6", "本操作是由") & "[" & rw("FTemplateName") & "]" & EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt7", "自动关联的，不能处理！")
                             If Prompt Then
-                                MsgBox(EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt6", "本操作是由") & "[" & rw("FTemplateName") & "]" & EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt7", "自动关联的，不能处理！"), MsgBoxStyle.Exclamation, "提示")
+                                MsgBox(PromptMsg, MsgBoxStyle.Exclamation, "提示")
                             End If
                             dt.Dispose()
                             dt = Nothing
@@ -191,6 +192,9 @@ Partial Friend Module ModCheck
             End If
             If Form.DataWindow1.ClosedChkLevel = Level Then
                 ssql &= ",FClosed=0"
+            End If
+            If FCheckCommentSupport Then
+                ssql &= ",FCheckComment" & Level & "=''"
             End If
             If FBackCheck Then
                 If Not UnCheckBill(Form, Level + 1, Prompt, False, False, chkSyn) Then
