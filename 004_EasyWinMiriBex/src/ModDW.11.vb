@@ -49,9 +49,9 @@ Partial Module ModDW
                                 End Select
                                 ' If Mark is a single quote, table Customer, field Code, cell C01
                                 ' and filter Status=1 give: Select Top 1 * from Customer Where
-                                ' Code='C01' And Status=1. Top 1 means only the first match is
+                                ' Code='C01' And (Status=1). Top 1 means only the first match is
                                 ' used when the key is not unique.
-                                SQL = "Select Top 1 * from " & Grid.Cols(Col).DB_SrcTable & " Where " & Grid.Cols(Col).DB_SrcField & "=" & Mark & EasyFC.SQLEncode(Grid.Item(Row, Col)) & Mark & IIf(AddWhere <> "", " And ", "") & AddWhere
+                                SQL = "Select Top 1 * from " & Grid.Cols(Col).DB_SrcTable & " Where " & Grid.Cols(Col).DB_SrcField & "=" & Mark & EasyFC.SQLEncode(Grid.Item(Row, Col)) & Mark & IIf(AddWhere <> "", " And (" & AddWhere & ")", "")
                                 RS = CnnAccount.GetSingleRow(SQL)
                                 blnExecSQL = True
                             End If
@@ -252,7 +252,7 @@ Partial Module ModDW
                                                 Case Else
                                                     AddWhere = Trim(Grid.Cols(Col).DB_AttachFilter)
                                             End Select
-                                            SQL = "Select Top 1 * from " & Grid.Cols(Col).DB_SrcTable & " Where " & Grid.Cols(Col).DB_SrcField & "=" & Mark & EasyFC.SQLEncode(Grid.Item(Row, Col)) & Mark & IIf(AddWhere <> "", " And ", "") & AddWhere
+                                            SQL = "Select Top 1 * from " & Grid.Cols(Col).DB_SrcTable & " Where " & Grid.Cols(Col).DB_SrcField & "=" & Mark & EasyFC.SQLEncode(Grid.Item(Row, Col)) & Mark & IIf(AddWhere <> "", " And (" & AddWhere & ")", "")
                                             RS = CnnAccount.GetSingleRow(SQL)
                                             blnExecSQL = True
                                         End If
