@@ -113,7 +113,9 @@ Partial Module ModDW
                                         Else
                                             ctlO.Value(False) = Nothing
                                         End If
-                                        ctlO.UserFileName = IsNull(dr.Item(ctlO.DB_UserFileNameStoreField), "", "")
+                                        If ctlO.DB_UserFileNameStoreField <> "" Then
+                                            ctlO.UserFileName = IsNull(dr.Item(ctlO.DB_UserFileNameStoreField), "", "")
+                                        End If
                                     Else
                                         ctlO.Value(False) = IsNull(dr.Item(ctlO.DB_FieldName), "", "")
                                         If ctlO.DB_UserFileNameStoreField <> "" Then
@@ -143,7 +145,7 @@ Partial Module ModDW
                                         Else
                                             ' 采用记录关联过滤字段
                                             Dim sSql As String
-                                            Dim i As Integer, j As Integer
+                                            Dim i As Integer, j As Integer, nTail As Integer
                                             Dim KC As Char
                                             Dim sFieldName As String
                                             sSql = ctlO.SourceString
@@ -162,6 +164,7 @@ Partial Module ModDW
                                                 ' token. If no terminator is found, the token runs
                                                 ' to the end of the string.
                                                 j -= 1
+                                                nTail = Len(sSql) - j
                                                 ' A bare "@" with no name takes the window's primary
                                                 ' key value.
                                                 If j = i Then
@@ -180,9 +183,9 @@ Partial Module ModDW
                                                         Exit Sub
                                                     End If
                                                 End If
-                                                ' The search restarts after i in the rewritten
-                                                ' string, which now holds the substituted value.
-                                                i = InStr(i + 1, sSql, "@")
+                                                ' The search restarts after the substituted value in
+                                                ' the rewritten string.
+                                                i = InStr(Len(sSql) - nTail + 1, sSql, "@")
                                             Loop
                                             ctlO.Fill(sSql)
                                         End If
