@@ -69,7 +69,7 @@ Partial Module ModDW
                 FieldName = Mid(SourceString, Left_Renamed + 1, i2 - Left_Renamed)
                 Dim Item As Object = dw(FieldName)
                 If Not Item Is Nothing Then
-                    value = Item.Value
+                    value = Replace(CStr(Item.Value), "'", "''")
                     SourceString = Left(SourceString, Left_Renamed - 1) & value & Mid(SourceString, i2 + 1)
                 Else
                     MsgBox("表格数据源语句需要的参数不在表外项集合中！", MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
@@ -98,6 +98,8 @@ Partial Module ModDW
                         tValue = SetDynFormat(dw, CType(EasyWhere.GetSysVariableValue(BaseItemNames, True, EasyFC.FieldType.String), System.String))
                     End If
                     Format = Left(Format, nLeft - 1) & tValue & Mid(Format, nRight + 1)
+                Else
+                    nLeft = nLeft + 1
                 End If
                 nLeft = InStr(nLeft + Len(tValue), Format, "[")
             End While
@@ -125,6 +127,8 @@ Partial Module ModDW
                         tValue = SetDynFormat(dw, Grid, Row, CType(EasyWhere.GetSysVariableValue(BaseItemNames, True, EasyFC.FieldType.String), System.String))
                     End If
                     Format = Left(Format, nLeft - 1) & tValue & Mid(Format, nRight + 1)
+                Else
+                    nLeft = nLeft + 1
                 End If
                 nLeft = InStr(nLeft + Len(tValue), Format, "[")
             End While
