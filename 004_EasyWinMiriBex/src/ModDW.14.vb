@@ -170,6 +170,7 @@ Partial Module ModDW
                 p = InStr(strExpression, "[")
                 If p > 0 Then
                     While p > 0
+                        strData = ""
                         If p > 0 Then
                             q = InStr(p + 1, strExpression, "]")
                             If q > 0 Then
@@ -200,7 +201,8 @@ Partial Module ModDW
                                             strExpression = Left(strExpression, p - 1) & strData & Mid(strExpression, q + 1)
                                         Else
                                             strMark = EasyFC.GetMark(CType(edtItem, Object).DataType)
-                                            strExpression = Left(strExpression, p - 1) & strMark & Replace(CStr(CType(edtItem, Object).Value), "'", "''") & strMark & Mid(strExpression, q + 1)
+                                            strData = strMark & Replace(CStr(CType(edtItem, Object).Value), "'", "''") & strMark
+                                            strExpression = Left(strExpression, p - 1) & strData & Mid(strExpression, q + 1)
                                         End If
                                     Else
                                         MsgBox("计算表达式内无效的字段对象：[" & strItemName & "]！", MsgBoxStyle.Exclamation)
@@ -211,7 +213,7 @@ Partial Module ModDW
                                 End If
                             End If
                         End If
-                        p = InStr(p + Len(strData) + 1, strExpression, "[")
+                        p = InStr(p + IIf(strData = "", 1, Len(strData)), strExpression, "[")
                     End While
                 End If
                 ' The gridfooter search is case-insensitive.
