@@ -36,7 +36,8 @@ Partial Module ModDW
                                     If Left(ParaExpr1, 4) <> "Row." Then
                                         BaseItem = BaseItemEditor(dw, ParaExpr1)
                                         If BaseItem IsNot Nothing Then
-                                            ' An @DB: expression gets the raw value wrapped in the
+                                            ' An @DB: expression gets the value, with any mark in it
+                                            ' doubled, wrapped in the
                                             ' mark GetMark returns for its data type, instead of
                                             ' the literal forms below.
                                             If Left(Expression, 4) <> "@DB:" Then
@@ -60,7 +61,7 @@ Partial Module ModDW
                                                              Mid(Expression, PosIndex1 + 1)
                                             Else
                                                 MarkString = EasyFC.GetMark(BaseItem.DataType)
-                                                Expression = Left(Expression, PosIndex - 1) & MarkString & BaseItem.Value & MarkString & Mid(Expression, PosIndex1 + 1)
+                                                Expression = Left(Expression, PosIndex - 1) & MarkString & Replace(BaseItem.Value & "", MarkString, MarkString & MarkString) & MarkString & Mid(Expression, PosIndex1 + 1)
                                             End If
                                             ' The column is recalculated only if the changed field
                                             ' appears in its template. The comparison ignores
@@ -80,7 +81,7 @@ Partial Module ModDW
                                 ' FieldValue is set only outside the @DB: branch, so the scan
                                 ' skips that inserted text. In every other case it restarts one
                                 ' character after this "[".
-                                PosIndex = InStr(PosIndex + Len(FieldValue) + 1, Expression, "[")
+                                PosIndex = InStr(PosIndex + IIf(FieldValue = "", 1, Len(FieldValue)), Expression, "[")
                             Loop
                         End If
                         If IsCalExpr Then
@@ -401,6 +402,7 @@ Partial Module ModDW
             ' Paste requires AllowEditing, so turning it off refuses a nested paste or user edits
             ' while ItemChanged handlers run. It is set back to True at the end.
             Grid.AllowEditing = False
+            Try
             If TypeOf Grid.DB_CopyRow Is EasyGrid.RowCollection.Row Then
                 Dim CopyRow As EasyGrid.RowCollection.Row = Grid.DB_CopyRow
                 If CopyRow.Index >= 0 AndAlso CopyRow.Index < Grid.Rows.Count Then
@@ -421,6 +423,7 @@ Partial Module ModDW
                             r = Grid.Row
                         Else
                             r = Grid.Rows.Insert()
+                            If r < 0 Then Exit For
                         End If
                         GridCopyRow(dw, Grid, CopyRow, r, RaiseItemChanged)
                     Else
@@ -431,7 +434,9 @@ Partial Module ModDW
                     End If
                 Next
             End If
+            Finally
             Grid.AllowEditing = True
+            End Try
         End If
     End Sub
 #End Region
