@@ -844,7 +844,6 @@ Partial Module ModDW
                         Else
                             .DB_Editable = row("FEditable")
                         End If
-                        .DB_VisibleExpress = row("FVisibleExpress")
                         .DB_EditableExpress = row("FEditableExpress")
                         .DB_IsCopy = row("FIsCopy")
 
@@ -912,7 +911,6 @@ Partial Module ModDW
                         Else
                             .DB_Editable = row("FEditable")
                         End If
-                        .DB_VisibleExpress = row("FVisibleExpress")
                         .DB_EditableExpress = row("FEditableExpress")
                         .DB_IsCopy = row("FIsCopy")
 
