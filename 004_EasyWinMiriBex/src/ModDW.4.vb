@@ -133,6 +133,7 @@ Partial Friend Module ModDW
                 Ft = Ft - 1
             Loop
             N = N.Substring(Ft)
+            Ls = Lc + Ft
             If LCase(N) = "gridfooter1" OrElse LCase(N) = "gridfooter2" OrElse LCase(N) = "griditem" Then
                 ' N1 + 2 steps over the "(" to the grid argument.
                 Lc = N1 + 2
