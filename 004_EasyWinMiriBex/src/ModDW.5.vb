@@ -182,15 +182,18 @@ Partial Module ModDW
                 GetBaseItemExpressionValue = CnnMain.GetSingleValue(s1)
             Else
                 Dim db = EasyUser.BuildSrcConnection(CnnMain, DBSysID)
-                GetBaseItemExpressionValue = db.GetSingleValue(s1)
-                ' Only a separately built connection is closed. Closing CnnMain here would break
-                ' the shared main connection.
-                If db Is CnnMain Then
-                Else
-                    db.Close()
-                    db.Dispose()
-                    db = Nothing
-                End If
+                Try
+                    GetBaseItemExpressionValue = db.GetSingleValue(s1)
+                Finally
+                    ' Only a separately built connection is closed. Closing CnnMain here would break
+                    ' the shared main connection.
+                    If db Is CnnMain Then
+                    Else
+                        db.Close()
+                        db.Dispose()
+                        db = Nothing
+                    End If
+                End Try
             End If
         End If
     End Function
