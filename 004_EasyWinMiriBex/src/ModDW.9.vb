@@ -123,13 +123,15 @@ Partial Friend Module ModDW
                 '*******************************************************************************************************************************
                 'Visible
                 '*******************************************************************************************************************************
+                Dim blnButtonVisible As Boolean = objControl.DB_Visible > 0
                 If (objControl.DB_Visible > 0) AndAlso (objControl.DB_VisibleExpress <> "") Then
-                    objControl.Visible = GetBaseItemExpressionValue(dw, objControl.DB_VisibleExpress)
+                    blnButtonVisible = GetBaseItemExpressionValue(dw, objControl.DB_VisibleExpress)
+                    objControl.Visible = blnButtonVisible
                 End If
                 '*******************************************************************************************************************************
                 'Enabled
                 '*******************************************************************************************************************************
-                If objControl.Visible = True Then
+                If blnButtonVisible = True Then
                     ' DB_Enabled and DB_Visible act as switches. A value of zero or less leaves
                     ' the property untouched even when an expression is stored.
                     If (objControl.DB_Enabled > 0) AndAlso (objControl.DB_EnabledExpress <> "") Then
