@@ -48,14 +48,15 @@ Partial Friend Module ModDW
     Public Function GetActiveGrid(ByVal dw As DataWindow, ByVal Parent As Object, Optional ByVal MustEditable As Boolean = True) As EasyGrid
         Dim Obj As Object
 
-        ' On a tab page, the first child that is not a grid ends the search with whatever its
-        ' recursion returns. Later children are never examined.
+        ' On a tab page, children are examined in order; container children are searched
+        ' recursively and the first grid found wins.
         If TypeOf Parent Is C1DockingTabPage Then
             For Each Obj In Parent.Controls
                 If TypeOf Obj Is EasyGrid Then
                     If Obj.Visible AndAlso (Not MustEditable OrElse Obj.AllowEditing) Then Return Obj
-                Else
-                    Return GetActiveGrid(dw, Obj)
+                ElseIf TypeOf Obj Is System.Windows.Forms.ContainerControl Then
+                    Dim Found As EasyGrid = GetActiveGrid(dw, Obj, MustEditable)
+                    If Found IsNot Nothing Then Return Found
                 End If
             Next
         Else
@@ -65,7 +66,7 @@ Partial Friend Module ModDW
             If TypeOf Obj Is EasyGrid Then Return Obj
             If TypeOf Obj Is System.Windows.Forms.SplitContainer Then
                 If TypeOf Obj.ActiveControl Is EasyGrid AndAlso (Not MustEditable OrElse Obj.ActiveControl.AllowEditing) Then Return Obj.ActiveControl
-                Dim EasyGrid As EasyGrid = GetActiveGrid(dw, Obj)
+                Dim EasyGrid As EasyGrid = GetActiveGrid(dw, Obj, MustEditable)
                 Return EasyGrid
             End If
 
@@ -122,9 +123,9 @@ Partial Friend Module ModDW
         ' An empty default returns Nothing.
         If Row IsNot Nothing AndAlso Row("FDefaultValue_u") <> "" Then
             If Row("FSrcTable") = "" Then
-                Return Row("FDefaultValue_u")()
+                Return Row("FDefaultValue_u")
             ElseIf Row("FTextField") = Row("FSrcField") Then
-                Return Row("FDefaultValue_u")()
+                Return Row("FDefaultValue_u")
             Else
                 Return CnnMain.GetSingleValue("Select " & Row("FSrcField") & " From " & Row("FSrcTable") & " Where " & Row("FTextField") & "='" & Replace(Row("FDefaultValue_u").ToString, "'", "''") & "'")
             End If
