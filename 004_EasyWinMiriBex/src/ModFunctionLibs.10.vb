@@ -219,6 +219,7 @@ Partial Module ModFunctionLibs
                             End If
                     End Select
                 Next stp
+                If Not bar Is Nothing Then bar.Dispose()
                 bar = Nothing
                 ' Subtotals are updated after recalculation so they use the final cell values.
                 If c.DB_RelField <> "" Then UpdateSubtotal(c, c.DB_RelField, c.DB_FilterField)
