@@ -86,8 +86,8 @@ Partial Module ModFunctionLibs
                 ' Fields sharing a name share one column, which is added only once.
                 If dt.Columns.IndexOf(fn) = -1 Then
                     dt.Columns.Add(fn)
-                    c.DB_FieldName = fn
                 End If
+                c.DB_FieldName = fn
             End If
         Next
         Dim drTemp As DataRow = Nothing
@@ -103,6 +103,13 @@ Partial Module ModFunctionLibs
                     Case 0
                         drTemp = dt.NewRow
                         SetLabelPrintData(drTemp, Grid, i, 1)
+                        If DataColumns = 1 Then
+                            dt.Rows.Add(drTemp)
+                            If Preview Then
+                                t += 1
+                                Exit For
+                            End If
+                        End If
                     Case DataColumns - 1
                         SetLabelPrintData(drTemp, Grid, i, DataColumns)
                         dt.Rows.Add(drTemp)
@@ -274,6 +281,7 @@ Partial Module ModFunctionLibs
                 f.Refresh()
             End If
         Next
+        BatchProcessing = False
         BFC.Dispose()
         BFC = Nothing
         f.Dispose()
@@ -316,6 +324,7 @@ Partial Module ModFunctionLibs
             f.Label1.Text = EasyUser.GetLanguageText("Bill.Module.ModCheck.String2", "正在") & "打印，" & EasyUser.GetLanguageText("Bill.Module.ModCheck.String3", "已完成") & "(" & i + 1 & "/" & dt.Rows.Count & ")..."
             f.Refresh()
         Next
+        BatchProcessing = False
         BFC.Dispose()
         BFC = Nothing
         f.Dispose()
