@@ -177,7 +177,7 @@ Partial Module ModFunctionLibs
             Dim TempView As DataRow
             For Each TempView In dt.Rows
                 If Form.DataWindow1.BaseItemValue(TempView.Item("FTagRelField")) > 0 Then
-                    If CnnMain.GetSingleValue("Select count(*) from " & TempView.Item("FUpdateTableName") & " Where " & TempView.Item("FSrcRelField") & "=" & Form.DataWindow1.CurDataID & " And FBillType='" & Replace(TempView.Item("FSrcBillType").ToString(), "'", "''") & "'") > 0 Then
+                    If CnnMain.GetSingleValue("Select count(*) from " & TempView.Item("FUpdateTableName") & " Where " & TempView.Item("FSrcRelField") & "=" & Form.DataWindow1.BaseItemValue(TempView.Item("FTagRelField")) & " And FBillType='" & Replace(TempView.Item("FSrcBillType").ToString(), "'", "''") & "'") > 0 Then
                         If Prompt Then MsgBox(EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt6", "本操作是由") & "[" & TempView.Item("FTemplateName") & "]" & EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt7", "自动关联的，不能处理！"), MsgBoxStyle.Exclamation, "提示")
                         dt.Dispose()
                         dt = Nothing
@@ -241,9 +241,9 @@ Partial Module ModFunctionLibs
                     For Each TempView2 In Tempdt.Rows
                         ' Linked bills are run without prompts, without committing and without
                         ' the auto-link guard, so they join this transaction. A failure only
-                        ' aborts the cascade when the rule has FTagNoFreeDisable set; other
-                        ' failures are passed over.
-                        If UnDisableBill(TempView.Item("FTagBillType"), TempView2.Item("FBillID"), False, False, False, PromptMsg) = False AndAlso TempView.Item("FTagNoFreeDisable") Then
+                        ' aborts the cascade when the rule has FTagNoFreeDisable set or when the
+                        ' shared transaction has been rolled back; other failures are passed over.
+                        If UnDisableBill(TempView.Item("FTagBillType"), TempView2.Item("FBillID"), False, False, False, PromptMsg) = False AndAlso (TempView.Item("FTagNoFreeDisable") OrElse Not CnnAccount.TransBegined) Then
                             FlagSuccess = False
                             Exit For
                         End If
