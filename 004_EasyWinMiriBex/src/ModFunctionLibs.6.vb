@@ -87,12 +87,12 @@ Partial Module ModFunctionLibs
 
         ' Refuses a document that another document created through an active FTagNoFreeDele
         ' link. That happens when its FTagRelField is above 0 and a row of the source type
-        ' still points at CurDataID. Cascaded deletes pass chkSyn False so that dependents
+        ' holds that value in FSrcRelField. Cascaded deletes pass chkSyn False so that dependents
         ' created this way can still be removed.
         If chkSyn AndAlso CnnMain.GetSingleValue("Select count(*) from t_bill_relsyn where FTagBillType='" & Replace(Form.DataWindow1.TemplateID, "'", "''") & "' And FTagRelField<>'' And FTagNoFreeDele=1 And FActive=1") > 0 Then
             Dim dt As DataTable = CnnMain.GetDataTable("Select a.FTagRelField,a.FSrcBillType,a.FSrcRelField,b.FUpdateTableName,b.FTemplateName from t_bill_relsyn a inner join t_m_form b on a.FSrcBillType=b.FTemplateID and b.FClass=0 where a.FTagBillType='" & Replace(Form.DataWindow1.TemplateID, "'", "''") & "' And a.FTagRelField<>'' And a.FTagNoFreeDele=1 And a.FActive=1 Order By a.FIndex")
             For Each dr As DataRow In dt.Rows
-                If Form.DataWindow1.BaseItemValue(dr("FTagRelField")) > 0 AndAlso CnnMain.GetSingleValue("Select count(*) from " & dr("FUpdateTableName") & " Where " & dr("FSrcRelField") & "=" & Form.DataWindow1.CurDataID & " And FBillType='" & Replace(CStr(dr("FSrcBillType")), "'", "''") & "'") > 0 Then
+                If Form.DataWindow1.BaseItemValue(dr("FTagRelField")) > 0 AndAlso CnnMain.GetSingleValue("Select count(*) from " & dr("FUpdateTableName") & " Where " & dr("FSrcRelField") & "=" & Form.DataWindow1.BaseItemValue(dr("FTagRelField")) & " And FBillType='" & Replace(CStr(dr("FSrcBillType")), "'", "''") & "'") > 0 Then
                     If Prompt Then
                         MsgBox(EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt6", "本操作是由") & "[" & dr("FTemplateName") & "]" & EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt7", "自动关联的，不能处理！"), MsgBoxStyle.Exclamation, "提示")
                     End If
@@ -207,9 +207,10 @@ Partial Module ModFunctionLibs
                             For Each dr3 As DataRow In dt3.Rows
                                 ' Dependents are deleted silently, without committing, and
                                 ' with chkSyn False. A failed dependent aborts the whole
-                                ' delete only when its link has FTagNoFreeDele set. Other
-                                ' failures are ignored.
-                                If Not DeleteBill(dr("FTagBillType"), dr3("FBillID"), False, False, False, PromptMsg) AndAlso dr("FTagNoFreeDele") Then
+                                ' delete when its link has FTagNoFreeDele set or when it
+                                ' rolled back the shared transaction. Other failures are
+                                ' ignored.
+                                If Not DeleteBill(dr("FTagBillType"), dr3("FBillID"), False, False, False, PromptMsg) AndAlso (dr("FTagNoFreeDele") OrElse Not CnnAccount.TransBegined) Then
                                     TagDelete = False
                                     Exit For
                                 End If
@@ -378,7 +379,7 @@ Partial Module ModFunctionLibs
             CountTo = Grid.Rows.Count
         End If
 
-        For i = 0 To Grid.Rows.Count - 1
+        For i = Grid.Rows.Count - 1 To 0 Step -1
             ' AndAlso binds tighter than Or. A row is taken when all rows are wanted, or when
             ' it is still inside the grid and is selected.
             If Not OnlySelectedRow Or i < Grid.Rows.Count AndAlso OnlySelectedRow AndAlso Grid.Rows(i).Selected Then
@@ -386,7 +387,6 @@ Partial Module ModFunctionLibs
                 BillMng.DataWindow1.MoveToRecord(Grid.Item(i, "FBillID", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
                 If DeleteBill(BillMng, False, True, True, PromptMsg) Then
                     DeleteBill = DeleteBill + 1
-                    i = i - 1
                 End If
                 ' Count advances for every attempted row, including failed ones, so the
                 ' progress reflects attempts rather than deletions.
