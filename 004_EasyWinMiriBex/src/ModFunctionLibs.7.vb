@@ -270,11 +270,11 @@ Partial Module ModFunctionLibs
                                             If CheckRowIndex >= 0 Then
                                                 If Grid.Cols(CheckRowIndex).DB_SrcTable = "" And Grid.Cols(CheckRowIndex).DB_SrcField <> "" Then
                                                     If dt.Columns.IndexOf(Grid.Cols(CheckRowIndex).DB_SrcField) >= 0 Then
-                                                        Value = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).DB_SrcField), "", "", False)
+                                                        Value_Str = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).DB_SrcField), "", "", False)
                                                     End If
                                                 Else
                                                     If dt.Columns.IndexOf(Grid.Cols(CheckRowIndex).FieldName) >= 0 Then
-                                                        Value = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).FieldName), "", "", False)
+                                                        Value_Str = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).FieldName), "", "", False)
                                                     Else
                                                         If FillByRelSrcField Then
                                                             If dt.Columns.IndexOf(Grid.Cols(CheckRowIndex).DB_SrcField) >= 0 Then
@@ -308,11 +308,11 @@ Partial Module ModFunctionLibs
                                                     If CheckRowIndex >= 0 Then
                                                         If Grid.Cols(CheckRowIndex).DB_SrcTable = "" And Grid.Cols(CheckRowIndex).DB_SrcField <> "" Then
                                                             If dt.Columns.IndexOf(Grid.Cols(CheckRowIndex).DB_SrcField) >= 0 Then
-                                                                Value = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).DB_SrcField), "", "", False)
+                                                                Value_Str = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).DB_SrcField), "", "", False)
                                                             End If
                                                         Else
                                                             If dt.Columns.IndexOf(Grid.Cols(CheckRowIndex).FieldName) >= 0 Then
-                                                                Value = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).FieldName), "", "", False)
+                                                                Value_Str = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).FieldName), "", "", False)
                                                             ElseIf FillByRelSrcField Then
                                                                 If dt.Columns.IndexOf(Grid.Cols(CheckRowIndex).DB_SrcField) >= 0 Then
                                                                     Value_Str = IsNull(dt.Rows(i).Item(Grid.Cols(CheckRowIndex).DB_SrcField), "", "", False)
