@@ -277,11 +277,11 @@ Partial Module ModFunctionLibs
 											If Grid.Cols(lCol).DB_SrcTable = "" And Grid.Cols(lCol).DB_SrcField <> "" Then
 
 												If dt.Columns.IndexOf(Grid.Cols(lCol).DB_SrcField) >= 0 Then
-													vd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).DB_SrcField), "", "", False)
+													sd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).DB_SrcField), "", "", False)
 												End If
 											Else
 												If dt.Columns.IndexOf(Grid.Cols(lCol).FieldName) >= 0 Then
-													vd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).FieldName), "", "", False)
+													sd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).FieldName), "", "", False)
 												ElseIf FillByRelSrcField Then
 													If dt.Columns.IndexOf(Grid.Cols(lCol).DB_SrcField) >= 0 Then
 														sd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).DB_SrcField), "", "", False)
@@ -315,11 +315,11 @@ Partial Module ModFunctionLibs
 														If Grid.Cols(lCol).DB_SrcTable = "" And Grid.Cols(lCol).DB_SrcField <> "" Then
 
 															If dt.Columns.IndexOf(Grid.Cols(lCol).DB_SrcField) >= 0 Then
-																vd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).DB_SrcField), "", "", False)
+																sd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).DB_SrcField), "", "", False)
 															End If
 														Else
 															If dt.Columns.IndexOf(Grid.Cols(lCol).FieldName) >= 0 Then
-																vd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).FieldName), "", "", False)
+																sd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).FieldName), "", "", False)
 															ElseIf FillByRelSrcField Then
 																If dt.Columns.IndexOf(Grid.Cols(lCol).DB_SrcField) >= 0 Then
 																	sd = IsNull(dt.Rows(ir).Item(Grid.Cols(lCol).DB_SrcField), "", "", False)
