@@ -27,15 +27,15 @@ Partial Module ModFunctionLibs
                                 .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, 0, -1, iCol1 + 1, EasyUser.GetLanguageText("Report.frmReport.StringFolder.String1", "合计"))
                                 ' An empty label entry falls back to "{0}" plus the localized
                                 ' subtotal text, with {0} taking the group's value.
-                                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, i, i, iCol1 + 1, IIf(EasyFC.GetSubString(SubtotalTexts, ",", i) = "", "{0}" & EasyUser.GetLanguageText("Report.frmReport.StringFolder.String2", "小计"), EasyFC.GetSubString(SubtotalTexts, ",", i)))
+                                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Sum, i, iCol + 1, iCol1 + 1, IIf(EasyFC.GetSubString(SubtotalTexts, ",", i) = "", "{0}" & EasyUser.GetLanguageText("Report.frmReport.StringFolder.String2", "小计"), EasyFC.GetSubString(SubtotalTexts, ",", i)))
                             Case "avg"
                                 '平均
                                 .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Average, 0, -1, iCol1 + 1, EasyUser.GetLanguageText("Report.frmReport.StringFolder.String1", "合计"))
-                                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Average, i, i, iCol1 + 1, IIf(EasyFC.GetSubString(SubtotalTexts, ",", i) = "", "{0}" & EasyUser.GetLanguageText("Report.frmReport.StringFolder.String2", "小计"), EasyFC.GetSubString(SubtotalTexts, ",", i)))
+                                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Average, i, iCol + 1, iCol1 + 1, IIf(EasyFC.GetSubString(SubtotalTexts, ",", i) = "", "{0}" & EasyUser.GetLanguageText("Report.frmReport.StringFolder.String2", "小计"), EasyFC.GetSubString(SubtotalTexts, ",", i)))
                             Case "count"
                                 '计数
                                 .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Count, 0, -1, iCol1 + 1, EasyUser.GetLanguageText("Report.frmReport.StringFolder.String1", "合计"))
-                                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Count, i, i, iCol1 + 1, IIf(EasyFC.GetSubString(SubtotalTexts, ",", i) = "", "{0}" & EasyUser.GetLanguageText("Report.frmReport.StringFolder.String2", "小计"), EasyFC.GetSubString(SubtotalTexts, ",", i)))
+                                .Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Count, i, iCol + 1, iCol1 + 1, IIf(EasyFC.GetSubString(SubtotalTexts, ",", i) = "", "{0}" & EasyUser.GetLanguageText("Report.frmReport.StringFolder.String2", "小计"), EasyFC.GetSubString(SubtotalTexts, ",", i)))
                         End Select
                     Next
                 End If
