@@ -52,7 +52,7 @@ Partial Friend Module ModFunctionLibs
         Dim blnEditableAfterCheck3 As Boolean
         Dim blnEditableAfterCheck4 As Boolean
 
-        Dim objForm As New BillManagerForm
+        Dim objForm As BillManagerForm = Nothing
         ' Single quotes are doubled so the template ID stays inside the SQL string literal. Only
         ' rows with FClass=0 count as bill templates.
         dr = CnnMain.GetSingleRow("Select FTemplateName,FWidth,FHeight,FFixedWindow,FUpdateTableName,FEditableAfterDisabled,FEditableAfterCheck1,FEditableAfterCheck2,FEditableAfterCheck3,FEditableAfterCheck4 from t_m_form Where FTemplateID='" & Replace(TemplateID, "'", "''") & "' And FClass=0")
@@ -107,6 +107,7 @@ Partial Friend Module ModFunctionLibs
                     e._BillID = BillID
 
                     '增加事件作为参数，以便根据事件参数进行判断
+                    objForm = New BillManagerForm
                     IEventHandler._ConfirmEditableForState(objForm, e)
 
                     ' Editing is blocked only when the handler and the template both disallow it,
@@ -122,6 +123,7 @@ Partial Friend Module ModFunctionLibs
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt2", "已") & _
                                         CnnMain.GetSingleValue("Select FCommandText from t_m_command Where FTemplateID='" & Replace(TemplateID, "'", "''") & "' And FCommandName='cmdDisable'") & _
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt3", "不能修改！"), vbInformation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                                objForm.Dispose()
                                 Exit Function
                             End If
                         End If
@@ -135,6 +137,7 @@ Partial Friend Module ModFunctionLibs
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt2", "已") & _
                                         CnnMain.GetSingleValue("Select FCommandText from t_m_command Where FTemplateID='" & Replace(TemplateID, "'", "''") & "' And FCommandName='cmdCheck1'") & _
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt3", "不能修改！"), vbInformation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                                objForm.Dispose()
                                 Exit Function
                             End If
                         End If
@@ -145,6 +148,7 @@ Partial Friend Module ModFunctionLibs
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt2", "已") & _
                                         CnnMain.GetSingleValue("Select FCommandText from t_m_command Where FTemplateID='" & Replace(TemplateID, "'", "''") & "' And FCommandName='cmdCheck2'") & _
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt3", "不能修改！"), vbInformation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                                objForm.Dispose()
                                 Exit Function
                             End If
                         End If
@@ -155,6 +159,7 @@ Partial Friend Module ModFunctionLibs
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt2", "已") & _
                                         CnnMain.GetSingleValue("Select FCommandText from t_m_command Where FTemplateID='" & Replace(TemplateID, "'", "''") & "' And FCommandName='cmdCheck3'") & _
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt3", "不能修改！"), vbInformation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                                objForm.Dispose()
                                 Exit Function
                             End If
                         End If
@@ -165,6 +170,7 @@ Partial Friend Module ModFunctionLibs
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt2", "已") & _
                                         CnnMain.GetSingleValue("Select FCommandText from t_m_command Where FTemplateID='" & Replace(TemplateID, "'", "''") & "' And FCommandName='cmdCheck4'") & _
                                         EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt3", "不能修改！"), vbInformation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                                objForm.Dispose()
                                 Exit Function
                             End If
                         End If
@@ -172,15 +178,19 @@ Partial Friend Module ModFunctionLibs
 
                     ' A locked record ends the open here, before any window is created.
                     If EasyUser.IsDataLocked(strUpdateTable, CStr(BillID), True, Nothing, Nothing, Nothing) Then
+                        objForm.Dispose()
                         Return Nothing
                     End If
 
                 Catch ex As Exception
+                    If Not objForm Is Nothing Then objForm.Dispose()
                     MsgBox(ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                     Exit Function
                 End Try
 
         End Select
+
+        If objForm Is Nothing Then objForm = New BillManagerForm
 
         ' The splash is painted before the slow template load. Every path below disposes it before
         ' returning or showing a dialog.
