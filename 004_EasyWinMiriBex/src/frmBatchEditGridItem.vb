@@ -142,8 +142,8 @@ Friend Class frmBatchEditGridItem
 
             BatchProcessing = True
             Grid.AllowEditing = False
-            CnnAccount.BeginTrans()
             Try
+                CnnAccount.BeginTrans()
                 For j = 0 To Grid.Rows.Count - 1
                     If (Me.RadioButton1.Checked AndAlso Grid.Rows(j).Selected) Or Me.RadioButton2.Checked Then
                         ' i counts only written rows, so the shown position does not advance for a
@@ -155,7 +155,7 @@ Friend Class frmBatchEditGridItem
                         Args._DataWindow = Me.DataWindow
                         Args._Grid = Grid
                         Args._Name = IIf(Grid.Name = "", Grid.UpdateTableName, Grid.Name)
-                        Args._Row = Grid.Row
+                        Args._Row = j
                         Args._Col = Grid.Col
                         Args._TemplateID = Me.DataWindow.TemplateID
                         Args._BillID = Me.DataWindow.CurBillID
@@ -179,6 +179,7 @@ Friend Class frmBatchEditGridItem
                 Exit Sub
             Finally
                 BatchProcessing = False
+                Grid.AllowEditing = True
                 Me.lblState.Visible = False
             End Try
 
