@@ -77,7 +77,7 @@ Friend Class frmImportGridData2
         Dim NewDR As Easy.Win.EasyGrid.RowCollection.Row
         ' Row 0 of the sheet is the header row. Its text is the source column name, and it is
         ' auto-mapped when it equals a target caption.
-        For iCol = 0 To NewBook.ColumnsCount(cmbSheet.SelectedIndex)
+        For iCol = 0 To NewBook.ColumnsCount(cmbSheet.SelectedIndex) - 1
             NewDR = GridDetail.Rows.Add
             NewDR("FSourceColumn", True) = Trim(NewBook.CellText(cmbSheet.SelectedIndex, 0, iCol))
             If GetTargColIndex(NewDR("FSourceColumn", True)) >= 0 Then
