@@ -14,7 +14,7 @@ Friend Class frmPointFind
         ' Text with no ? or * is wrapped for a substring match, so "abc" becomes "*abc*". Text
         ' that has a wildcard is used as a Like pattern as it stands.
         If InStr(1, SearchKey, "?") + InStr(1, SearchKey, "*") = 0 Then
-            SearchKey = "*" & SearchKey & "*"
+            SearchKey = "*" & Replace(Replace(SearchKey, "[", "[[]"), "#", "[#]") & "*"
         End If
         Dim i As Integer
         Dim SearchText As String
@@ -51,19 +51,21 @@ Friend Class frmPointFind
     Private Sub btnFind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFind.Click
         Dim i As Integer
         Dim j As Integer
+        Dim k As Integer
         If Me.cmbField.SelectedValue = "" Then
+            i = -1
             For j = 0 To Me.Grid.Cols.Count - 1
                 ' Visible2 must be set; columns with Visible off are searched only when hidden
                 ' columns are included.
                 If Me.Grid.Cols(j).Visible2 AndAlso (Me.Grid.Cols(j).Visible Or Me.chkFindHidden.Checked) Then
                     If Me.chkFullMatch.Checked Then
-                        i = Me.Grid.FindRow(Me.txtValue.Text, CurRow, j, Me.chkCaseSensitive.Checked, Me.chkFullMatch.Checked, True)
+                        k = Me.Grid.FindRow(Me.txtValue.Text, CurRow, j, Me.chkCaseSensitive.Checked, Me.chkFullMatch.Checked, True)
                     Else
-                        i = FindRow(Me.txtValue.Text, CurRow, j, Me.chkCaseSensitive.Checked)
+                        k = FindRow(Me.txtValue.Text, CurRow, j, Me.chkCaseSensitive.Checked)
                     End If
-                    ' The first column in order that has a match wins, even if a later column
-                    ' matches a nearer row.
-                    If i >= 0 Then Exit For
+                    ' The match nearest to CurRow going forward, with wrap-around, wins across
+                    ' all columns.
+                    If k >= 0 AndAlso (i < 0 OrElse (k - CurRow + Me.Grid.Rows.Count) Mod Me.Grid.Rows.Count < (i - CurRow + Me.Grid.Rows.Count) Mod Me.Grid.Rows.Count) Then i = k
                 End If
             Next
         Else
