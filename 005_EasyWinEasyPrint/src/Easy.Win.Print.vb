@@ -275,7 +275,7 @@ Partial Module ModPrint
         RetStr = Replace(RetStr, "[单位简称]", EasyUser.ClientShortName)
         RetStr = Replace(RetStr, "[打印人]", UserName)
         RetStr = Replace(RetStr, "[日期]", Format(Now.Date, "yyyy-MM-dd"))
-        RetStr = Replace(RetStr, "[日期时间]", Format(Now, "yyyy-MM-dd hh:mm:ss"))
+        RetStr = Replace(RetStr, "[日期时间]", Format(Now, "yyyy-MM-dd HH:mm:ss"))
         RetStr = Replace(RetStr, "[长日期]", Format(Now, "yyyy年MM月dd日"))
 
         Return RetStr
