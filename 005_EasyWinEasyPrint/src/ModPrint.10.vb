@@ -156,8 +156,14 @@ L0:
             ' A failed select is taken to mean the tables are missing: all six are created and the
             ' query is run once more. If creation or the retry fails, the exception leaves this
             ' method.
-            CreatSysTable(Cnn)
-            Dr = Cnn.GetSingleRow("select * from t_print_proj Where FPrintID='" & Replace(PrintID, "'", "''") & "' And FProjName='" & Replace(ProjName, "'", "''") & "'")
+            Try
+                CreatSysTable(Cnn)
+                Dr = Cnn.GetSingleRow("select * from t_print_proj Where FPrintID='" & Replace(PrintID, "'", "''") & "' And FProjName='" & Replace(ProjName, "'", "''") & "'")
+            Catch When ret
+                Cnn.Close()
+                Cnn.Dispose()
+                Throw
+            End Try
 
         End Try
         Try
@@ -195,6 +201,11 @@ L0:
             End If
             Dr = Nothing
         Catch ex As Exception
+        Finally
+            If ret AndAlso Cnn IsNot Nothing Then
+                Cnn.Close()
+                Cnn.Dispose()
+            End If
         End Try
     End Sub
     '为了直接使用Document而做
@@ -215,8 +226,14 @@ Optional ByVal ProjName As String = "默认方案", Optional ByRef PaperName As 
         Try
             Dr = Cnn.GetSingleRow("select * from t_print_proj Where FPrintID='" & Replace(PrintID, "'", "''") & "' And FProjName='" & Replace(ProjName, "'", "''") & "'")
         Catch ex As Exception
-            CreatSysTable(Cnn)
-            Dr = Cnn.GetSingleRow("select * from t_print_proj Where FPrintID='" & Replace(PrintID, "'", "''") & "' And FProjName='" & Replace(ProjName, "'", "''") & "'")
+            Try
+                CreatSysTable(Cnn)
+                Dr = Cnn.GetSingleRow("select * from t_print_proj Where FPrintID='" & Replace(PrintID, "'", "''") & "' And FProjName='" & Replace(ProjName, "'", "''") & "'")
+            Catch When ret
+                Cnn.Close()
+                Cnn.Dispose()
+                Throw
+            End Try
         End Try
         Try
             If Dr IsNot Nothing Then
@@ -248,6 +265,11 @@ Optional ByVal ProjName As String = "默认方案", Optional ByRef PaperName As 
             Dr.Table.Dispose()
             Dr = Nothing
         Catch ex As Exception
+        Finally
+            If ret AndAlso Cnn IsNot Nothing Then
+                Cnn.Close()
+                Cnn.Dispose()
+            End If
         End Try
     End Sub
 
