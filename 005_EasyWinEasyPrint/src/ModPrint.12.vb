@@ -283,6 +283,10 @@ Partial Friend Module ModPrint
 				PrintInfo.FixedPrint = dr.Item("FFixPrint")
 				If PrintInfo.FixedPrint Then SingleRow = False
 			Catch ex As Exception
+				If ShowProgress Then
+					Splash.Hide()
+					MsgBox(ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+				End If
 			End Try
 			dr = Nothing
 
