@@ -161,12 +161,16 @@ Partial Module ModPrint
         ModPrint.AttachPrintID = ""
         ' The file name was checked as non-empty above, so RenderReport always takes its file
         ' branch here.
-        ModPrint.RenderReport(CType(-1, PrintTemplateClassEnum), "", "", RecordSource, ReportDefinitionXmlFileName, ReportName) '2012年3月25日
-        frmNew.Close()
-        frmNew.Dispose()
-        frmNew = Nothing
+        Dim blnRendered As Boolean = False
+        Try
+            blnRendered = ModPrint.RenderReport(CType(-1, PrintTemplateClassEnum), "", "", RecordSource, ReportDefinitionXmlFileName, ReportName) '2012年3月25日
+        Finally
+            frmNew.Close()
+            frmNew.Dispose()
+            frmNew = Nothing
+        End Try
 
-        If Not C1Report Is Nothing Then
+        If blnRendered AndAlso Not C1Report Is Nothing Then
             PrintForm = New frmPreview
             PrintForm.C1PrintPreview1.Document = C1Report.Document
             Cnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
@@ -233,11 +237,15 @@ Partial Module ModPrint
         frmNew.Refresh()    '完成启动窗体内容显示，窗体可能通过修改标题实现内容显示，因此本语句不可少
         ModPrint.PrintID = PrintID   '2012年5月7日 保存PrintID，用于发生错误时查找
         ModPrint.PrintTypeID = PrintTemplateTypeEnum.XML
-        RenderReport(CType(-1, PrintTemplateClassEnum), "", "", RecordSource, ReportDefinitionXmlFileName, ReportName)
-        frmNew.Close()
-        frmNew.Dispose()
-        frmNew = Nothing
-        If Not C1Report Is Nothing Then
+        Dim blnRendered As Boolean = False
+        Try
+            blnRendered = RenderReport(CType(-1, PrintTemplateClassEnum), "", "", RecordSource, ReportDefinitionXmlFileName, ReportName)
+        Finally
+            frmNew.Close()
+            frmNew.Dispose()
+            frmNew = Nothing
+        End Try
+        If blnRendered AndAlso Not C1Report Is Nothing Then
             '打印时需要通过C1Report.Document来设置打印份数和打印机，因此对C1Report.Document进行设置
             If ShowPrinterSettingsDialog = True Then
                 C1Report.Document.PrinterSettings = dlgPrint.PrinterSettings
