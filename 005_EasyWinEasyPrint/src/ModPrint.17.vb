@@ -81,8 +81,12 @@ Partial Module ModPrint
                 ' Open workbooks are closed before the error is shown. The Finally still disposes
                 ' the form.
                 xlApp.Workbooks.Close()
+                xlApp.Quit()
+                If System.Runtime.InteropServices.Marshal.IsComObject(xlApp) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(xlApp)
                 xlApp = Nothing
                 MsgBox("覆盖文件错误，信息：" & ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, "提示")
+                dlg.Dispose()
+                dlg = Nothing
                 Exit Sub
             Finally
                 frm.Dispose()
@@ -276,14 +280,17 @@ Partial Module ModPrint
             If IO.Path.GetExtension(dlg.FileName) = ".xls" Then
                 ' Format 56 is Excel 97-2003. Excel 12 and later need it stated to write .xls, and
                 ' format 51 writes .xlsx.
-                If xlApp.Version >= "12.0" Then
+                If Val(xlApp.Version) >= 12 Then
                     xlWorkSheet.SaveAs(dlg.FileName, 56)
                 Else
                     xlWorkSheet.SaveAs(dlg.FileName)
                 End If
             Else
-                If xlApp.Version < "12.0" Then
+                If Val(xlApp.Version) < 12 Then
                     MsgBox("对不起，您的系统没有安装Offic 2007及以上版本，所以无法导出2007格式的文档！", MsgBoxStyle.Information, "提示")
+                    xlApp.DisplayAlerts = False
+                    xlApp.Workbooks.Close()
+                    xlApp.Quit()
                     ' The jump leaves the save block, but the COM objects below are still
                     ' released.
                     GoTo DoNext
