@@ -363,12 +363,15 @@ Partial Module ModPrint
                                 CurrentY = 0
 
 
-                                ' Re-entrant call that starts the new page. It renders the titles
+                                ' When a grid comes before this field, a re-entrant call starts
+                                ' the new page. It renders the titles
                                 ' and the objects from the start of PrintObjects again, then
                                 ' returns at the first grid without adding closing notes. It also
                                 ' updates CurrentY, OffsetTop and LastBlockY, which this loop then
                                 ' uses. PreBlk is local, so it is unchanged here.
-                                GenerateDoc(True)
+                                If GridPrecedes(obj) Then
+                                    GenerateDoc(True)
+                                End If
                                 LastTop = 0
 
 
@@ -412,6 +415,7 @@ Partial Module ModPrint
 
                     LastTop = CInt(ParentA + OffsetTop - PageOffset)
                     LastLeft = ParentL + OffsetLeft
+                    ObjH = CInt(oo.Height / rt)
 
                     If (LastTop + ObjH > PageBodyHeight) Then
                         doc.NewPageConfigure()
@@ -455,6 +459,7 @@ Partial Module ModPrint
                     LastTop = ParentA + oo.CheckBox.Top / rt + OffsetTop - PageOffset
                     LastLeft = ParentL + oo.CheckBox.Left / rt + OffsetLeft
                     ObjW = CInt(oo.CheckBox.Width / rt)
+                    ObjH = CInt(oo.CheckBox.Height / rt)
                     DocStyle = New C1DocStyle(doc)
                     DocStyle.Font = oo.Font
                     DocStyle.TextAlignHorz = oo.TextAlign
@@ -793,5 +798,13 @@ Partial Module ModPrint
         DocStyle.Dispose()
         DocStyle = Nothing
     End Sub
+
+    Private Function GridPrecedes(ByVal target As StruObjInfo) As Boolean
+        For Each o As StruObjInfo In PrintObjects
+            If o.obj Is target.obj Then Return False
+            If TypeOf o.obj Is EasyGrid Then Return True
+        Next
+        Return False
+    End Function
 
 End Module
