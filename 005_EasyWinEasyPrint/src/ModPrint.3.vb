@@ -121,6 +121,7 @@ Partial Module ModPrint
 								If PrintInfo.CoverPrint Then objtext = Space(Len(objtext))
 								dr = .RenderDirectText(objleft, objtop, objtext, objwidth, objheight, style)
 							End If
+							style.Dispose()
 							style = New C1DocStyle(doc)
 							style.Font = tmpobj.Font
 							style.TextColor = If(tmpobj.ForeColor, forecolor)
@@ -193,6 +194,7 @@ Partial Module ModPrint
 							objtop = objtop + OffsetTop - PageOffset
 							objleft = objleft + OffsetLeft
 							objwidth = tmpobj.CheckBox.Width / rt
+							objheight = tmpobj.CheckBox.Height / rt
 
 							style = New C1DocStyle(doc)
 							style.Font = tmpobj.Font
@@ -223,7 +225,7 @@ Partial Module ModPrint
 					Case TypeOf tmpobj Is Input.EasyRadioButton
 						rb = tmpobj
 						style = New C1DocStyle(doc)
-						objtop = objtopM + OffsetTop
+						objtop = objtopM + OffsetTop - PageOffset
 						objheight = rb.Height
 						' Option groups page by the body height, not PageH. After a break,
 						' OffsetTop is rebuilt so the gap below the last drawn element (oiold)
@@ -239,7 +241,7 @@ Partial Module ModPrint
 								objtop = objtop - (pageheight - CurrentY)
 							End If
 							If objtop < PageHeaderHeight Then objtop = PageHeaderHeight
-							OffsetTop = objtop - objtopM
+							OffsetTop = objtop - objtopM + PageOffset
 						End If
 						objwidth = 0
 						objheight = 0
@@ -292,7 +294,7 @@ Partial Module ModPrint
 									objtop = objtop - (pageheight - CurrentY)
 								End If
 								If objtop < PageHeaderHeight Then objtop = PageHeaderHeight
-								OffsetTop = objtop - objtopM
+								OffsetTop = objtop - objtopM + PageOffset
 							End If
 							' Recomputed because OffsetTop may have changed in the break above.
 							objtop = objtopM + Radio.Top / rt + OffsetTop - PageOffset
