@@ -195,6 +195,7 @@ Partial Module ModPrint
 
                         End If
 
+                        defstyle.Dispose()
                         defstyle = New C1DocStyle(doc)
                         defstyle.Font = o.Font
                         defstyle.TextColor = o.ForeColor
@@ -244,6 +245,7 @@ Partial Module ModPrint
                             ' Each line is measured and rendered on its own, so a page can break
                             ' between lines.
                             Dim n As Integer
+                            lLinesHeight = 0
                             For n = 0 To CType(o, EasyTextBox).TextBox.Lines.Length - 1
                                 '处理边界
                                 If Not PrintInfo.CoverPrint Then
@@ -295,6 +297,7 @@ Partial Module ModPrint
                                     ' The retried line is placed 5 units below the CurrentY left
                                     ' after the new page is set up.
                                     sCurTop = sCurTop + CurrentY + 5
+                                    OffsetTop = sCurTop - lstop
                                 Else
                                     ti = .RenderDirectText(pLeftHead, sCurTop - ti.Height, lText, pWidthHead, 0, defstyle)
                                     CurrentY = ti.RenderedArea.Bottom
@@ -308,7 +311,7 @@ Partial Module ModPrint
                                 LastBlockY = 1
                             End If
                         Else
-                            pHeightHead = o.TextBox.Height
+                            pHeightHead = o.TextBox.Height / rt
                             ti = .RenderDirectText(pLeftHead, sCurTop, lText, pWidthHead, pHeightHead, defstyle)
 
                         End If
@@ -320,6 +323,7 @@ Partial Module ModPrint
                         defstyle = Nothing
 
                     Case TypeOf o Is EasyCheckBox
+                        pHeightHead = o.Height / rt
                         sCurTop = lstop
                         pLeftHead = lleft
                         sCurTop += OffsetTop
@@ -367,6 +371,7 @@ Partial Module ModPrint
                         sCurTop += OffsetTop - PageOffset
                         pLeftHead += OffsetLeft
                         pWidthHead = o.CheckBox.Width / rt
+                        pHeightHead = o.CheckBox.Height / rt
 
                         defstyle = New C1DocStyle(doc)
                         defstyle.Font = o.Font
@@ -465,8 +470,8 @@ Partial Module ModPrint
                             End If
                             rbb = rad.RadioButtons(i).RadioButton
 
-                            pLeftHead = lleft + rbb.Left + OffsetLeft
-                            sCurTop = lstop + rbb.Top + OffsetTop - PageOffset
+                            pLeftHead = lleft + rbb.Left / rt + OffsetLeft
+                            sCurTop = lstop + rbb.Top / rt + OffsetTop - PageOffset
                             pWidthHead = rbb.Width / rt
                             pHeightHead = rbb.Height / rt
 
