@@ -111,6 +111,7 @@ Partial Module ModPrint
         Dim ColIndex As Integer
 
         Dim RowIndex As Integer
+        Dim HeaderRowIndex As Integer
 
         Dim CurColIndex As Integer
 
@@ -294,6 +295,7 @@ Partial Module ModPrint
 
                     If Grid.ShowCaption Then
 
+                        HeaderRowIndex = 0
                         For RowIndex = 0 To .Rows.Fixed - 1
                             If .Rows(RowIndex).Visible Then
                                 HeaderText = .GetDataDisplay(RowIndex, ColIndex)
@@ -301,12 +303,12 @@ Partial Module ModPrint
                                 ' Header text is blanked but the cells and sizes stay, so the
                                 ' layout matches a normal print.
                                 If PrintInfo.CoverPrint = True Then HeaderText = ""
-                                RenderTable.Header.Cell(RowIndex, CurColIndex).RenderText.Text = HeaderText
+                                RenderTable.Header.Cell(HeaderRowIndex, CurColIndex).RenderText.Text = HeaderText
 
-                                RenderTable.Header.Cell(RowIndex, CurColIndex).StyleTableCell.TextAlignHorz = ColInfo.ColFixedAlign
+                                RenderTable.Header.Cell(HeaderRowIndex, CurColIndex).StyleTableCell.TextAlignHorz = ColInfo.ColFixedAlign
 
-                                RenderTable.Header.Cell(RowIndex, CurColIndex).StyleTableCell.Spacing.Top = PrintInfo.HeaderSpace
-                                RenderTable.Header.Cell(RowIndex, CurColIndex).StyleTableCell.Spacing.Bottom = PrintInfo.HeaderSpace
+                                RenderTable.Header.Cell(HeaderRowIndex, CurColIndex).StyleTableCell.Spacing.Top = PrintInfo.HeaderSpace
+                                RenderTable.Header.Cell(HeaderRowIndex, CurColIndex).StyleTableCell.Spacing.Bottom = PrintInfo.HeaderSpace
 
                                 ' Several visible fixed rows are joined with "|", so captions
                                 ' "Sales" and "Qty" become "Sales|Qty".
@@ -315,6 +317,7 @@ Partial Module ModPrint
                                 ' CellText takes the real caption even when CoverPrint blanks the
                                 ' printed header, so ColCaption still holds it.
                                 CellText = CellText & .GetDataDisplay(RowIndex, ColIndex)
+                                HeaderRowIndex = HeaderRowIndex + 1
                             End If
                         Next
 
@@ -352,7 +355,7 @@ Partial Module ModPrint
                     End If
                 End If
             Else
-                AutoScaleRatio = (Grid.Width - 1) / DefColWidths
+                AutoScaleRatio = ((Grid.Width / rt) - 1) / DefColWidths
             End If
 
             ' When no rule above set a ratio it stays 0, which VB treats as False, so the columns
