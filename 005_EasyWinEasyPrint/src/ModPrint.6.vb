@@ -75,9 +75,9 @@ Partial Module ModPrint
             '新增一行
             RenderTable.Body.Cell(DstRow, 0).RenderText.Text = "　"
             '在第一列设置一个空格
-            If GridInfo.SpecifyHeaderFont Then
+            If GridInfo.SpecifyBodyFont Then
                 ' 指定行高
-                RenderTable.Body.Rows(DstRow).Height = GridInfo.HeaderRowHeight
+                RenderTable.Body.Rows(DstRow).Height = GridInfo.BodyRowHeight
             ' A grid row at or above MaxSize keeps its displayed height; otherwise the row
             ' sizes to its text with MinSize as the floor.
             ElseIf .AutoSizeRowsHeight Then
@@ -140,6 +140,7 @@ Partial Module ModPrint
                     ' 下一行
                     DstRow = RenderTable.Body.Rows.Add
                     '新增加一行
+                    FirstCellIndex = -1
                     For lCol = 0 To .Cols.Count - 1
 
                         If .Cols.Item(lCol).Visible Then
@@ -161,7 +162,7 @@ Partial Module ModPrint
                                 ' to the highest S seen and records AllowMerging for SpanBody.
                                 If lGridColInfo.ColVisible AndAlso lColInfo.Value = 1 Then
                                     S = Val(lColInfo.Describe)
-                                    ReDim Preserve MergingMarkCol(S)
+                                    If MergingMarkCol Is Nothing OrElse UBound(MergingMarkCol) < S Then ReDim Preserve MergingMarkCol(S)
                                     MergingMarkCol(S) = .Cols.Item(lCol).AllowMerging
                                     If FootMergingStartCol < 0 Or CurRow < FootMergingStartCol Then
                                         If lCol > 0 Then
@@ -198,7 +199,7 @@ Partial Module ModPrint
                                                             RenderTable.Body.Cell(DstRow, S).HeightManagement = C1.C1PrintDocument.LengthManagementRuleEnum.Float
                                                             RenderTable.Body.Cell(DstRow, S).WidthManagement = C1.C1PrintDocument.LengthManagementRuleEnum.Float
                                                             RenderTable.Body.Cell(DstRow, S).Height = RenderTable.Body.Rows(DstRow).Height
-                                                            RenderTable.Body.Cell(DstRow, S).Width = RenderTable.Body.Rows(DstRow).Width
+                                                            RenderTable.Body.Cell(DstRow, S).Width = RenderTable.Columns(S).Width
                                                             ImageAlign.BestFit = True
                                                             ImageAlign.AlignHorz = C1.C1PrintDocument.ImageAlignHorzEnum.Center
                                                             ImageAlign.AlignVert = C1.C1PrintDocument.ImageAlignVertEnum.Middle
