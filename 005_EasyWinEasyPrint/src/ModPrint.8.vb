@@ -160,7 +160,7 @@ Partial Module ModPrint
                             ' to the highest one seen and keeps each column's AllowMerging for
                             ' SpanBody.
                             ColCount = Val(info.Describe)
-                            ReDim Preserve Dstar(ColCount)
+                            If Dstar Is Nothing OrElse UBound(Dstar) < ColCount Then ReDim Preserve Dstar(ColCount)
                             Dstar(ColCount) = Grid.FlexGrid.Cols(j).AllowMerging
                             If FooterRow < 0 Or CurRow < FooterRow Then
                                 If j > 0 Then
@@ -188,7 +188,7 @@ Partial Module ModPrint
                                                         RenderTable.Body.Cell(k, ColCount).HeightManagement = LengthManagementRuleEnum.Manual
                                                         RenderTable.Body.Cell(k, ColCount).WidthManagement = LengthManagementRuleEnum.Manual
                                                         RenderTable.Body.Cell(k, ColCount).Height = RenderTable.Body.Rows(k).Height
-                                                        RenderTable.Body.Cell(k, ColCount).Width = RenderTable.Body.Rows(k).Width
+                                                        RenderTable.Body.Cell(k, ColCount).Width = RenderTable.Columns(ColCount).Width
                                                         .BestFit = True
                                                         .AlignHorz = ImageAlignHorzEnum.Center '水平居中
                                                         .AlignVert = ImageAlignVertEnum.Center '垂直居中
@@ -305,10 +305,10 @@ PassGunSpan:
         Loop
 
         If Grid.PrintAutoHeight = False Then
-            ' Stretches or shrinks every header and body row by the same factor to fill the grid's
-            ' height minus one. For example, a grid height of 301 and content of 250 give a factor
+            ' Stretches or shrinks every header and body row by the same factor to fill the usable
+            ' height minus one. For example, a usable height of 301 and content of 250 give a factor
             ' of 1.2.
-            div = (Grid.Height - 1) / RenderTable.ActualContentHeight
+            div = (EndTable - 1) / RenderTable.ActualContentHeight
             With RenderTable
                 ' 表头的行定高
                 For i = 0 To .Header.Rows.Count - 1
