@@ -87,9 +87,11 @@ Partial Module ModPrint
                     '填充 Footer
                     If Grid.ShowFooter Then
                         '填充表格Footer
+                        Dim footerRow As Integer = 0
                         For row As Integer = 0 To Grid.FooterGrid.Rows.Count - 1
                             If Grid.FooterGrid.Rows(row).Visible Then
-                                RenderTable.Footer.Cell(row, c).RenderText.Text = Grid.FooterGrid.GetDataDisplay(row, col)
+                                RenderTable.Footer.Cell(footerRow, c).RenderText.Text = Grid.FooterGrid.GetDataDisplay(row, col)
+                                footerRow += 1
                             End If
                         Next
                     End If
@@ -297,7 +299,7 @@ Partial Module ModPrint
                 Exit For
             End If
         Next
-        Return counter
+        Return Math.Max(counter, 1)
     End Function
 
     ''' <summary>
