@@ -57,10 +57,10 @@ Partial Friend Class frmPageSetting
                     col = CType(li.Tag, GridColInfo)
                 Catch ex As Exception
                 End Try
-                ' And binds tighter than Or, so this reads (col found And ColVisible) Or
-                ' ShowHidden. With ShowHidden set, every column that passes the test above is
-                ' added whatever its ColVisible.
-                If Not IsNothing(col) AndAlso col.ColVisible Or ShowHidden Then
+                ' The column is added when its entry is found and it is either marked visible or
+                ' ShowHidden is set. With ShowHidden set, every found column that passes the test
+                ' above is added whatever its ColVisible.
+                If Not IsNothing(col) AndAlso (col.ColVisible Or ShowHidden) Then
                     curCol = grdSimulation.Cols.Add()
                     curCol.Width = col.ColWidth * ModMain.rt
                     curCol.HeaderAlign = GetEgColAlignFromHorizontalAlignment(col.ColFixedAlign)
@@ -195,7 +195,7 @@ Partial Friend Class frmPageSetting
                 ' Converting back rounds to whole pixels. At 96 DPI, 26 mm is about 98.27 px and
                 ' is stored as 98, so reading and rewriting a width can shift it by a few pixels.
                 ColInfo.ColWidth = CInt(Math.Round(ToPixelsX(Val(editValue), ScaleMode.Millimeters), 0))
-                col.Width = ColInfo.ColWidth
+                col.Width = ColInfo.ColWidth * ModMain.rt
             Case "Align" '内容对齐"
                 Dim objColInfo As Object = GetTextAlignID(editValue)
                 ColInfo.ColAlign = objColInfo
@@ -341,7 +341,7 @@ Partial Friend Class frmPageSetting
         cvFont = Nothing
         ' The preview is rebuilt last because it reads lblHeaderFont and the two row-height boxes
         ' set above.
-        FillgrdSimulationData(GridInfo)
+        FillgrdSimulationData(GridInfo, btnShowAllCol.Checked)
     End Sub
     Private Sub ckTextVisible_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ckTextVisible.CheckedChanged
         With grdItem.Rows(grdItem.Row)
@@ -385,6 +385,7 @@ Partial Friend Class frmPageSetting
                 txtFontDemo.Font = fd.Font
                 txtFontDemo.Text = "表体 " & txtFontDemo.Font.Name & " " & txtFontDemo.Font.Size & "pt"
                 .Item("FBodyFont", True) = cvFont.ConvertToString(fd.Font)
+                lblBodyFont.Font = fd.Font
                 cvFont = Nothing
                 Dim iCol As Integer
                 Dim col As GridColInfo
