@@ -21,7 +21,7 @@ Partial Friend Class frmPageSetting
         Catch ex As Exception
 
         End Try
-        I.ColWidth = grdSimulation.Cols(e.Col).Width / rt
+        If I IsNot Nothing Then I.ColWidth = grdSimulation.Cols(e.Col).Width / rt
         ReadProperty(e.Col)
 
     End Sub
