@@ -567,6 +567,7 @@ Partial Friend Class frmPageSetting
         End With
         objrow("FFixed", True) = Me.ckTextFixed.Checked
         objrow("FAlign", True) = Me.cmbTextAlign.SelectedValue
+        objrow("FVisible", True) = Me.ckTextVisible.Checked
         converterColor = Nothing
         converter = Nothing
     End Sub
