@@ -279,7 +279,9 @@ Friend Class frmPreview
             Splash.Label1.Text = "正在生成png图片文件..."
             Splash.Refresh()
             ' Only the page numbered 1 is written; other pages are not exported.
-            ModPrint.doc.PageAsMetafile(1, True).Save(frm.FileName, System.Drawing.Imaging.ImageFormat.Png)
+            Using Mf As System.Drawing.Image = ModPrint.doc.PageAsMetafile(1, True)
+                Mf.Save(frm.FileName, System.Drawing.Imaging.ImageFormat.Png)
+            End Using
             Splash.Close()
             Splash.Dispose()
             Splash = Nothing
@@ -464,7 +466,7 @@ Friend Class frmPreview
                                     ' The hit zone is 5 pixels on each side of the edge. The first
                                     ' edge found wins, and the method leaves with the splitter
                                     ' shown.
-                                    If xPageMousePos >= (HB(j).Bound.Left + k) * C1PrintPreview1.PreviewPane.ZoomFactor - 5 AndAlso xPageMousePos <= (HB(j).Bound.Left + k) * C1PrintPreview1.PreviewPane.ZoomFactor + 5 Then
+                                    If xPageMousePos >= (HB(j).Bound.Left * ModMain.rt + k) * C1PrintPreview1.PreviewPane.ZoomFactor - 5 AndAlso xPageMousePos <= (HB(j).Bound.Left * ModMain.rt + k) * C1PrintPreview1.PreviewPane.ZoomFactor + 5 Then
                                         Splitter.Top = Rec.Top + Math.Round((HB(j).Bound.Top * ModMain.rt + U.ConvertUnit(Margins.Top / 100, UnitTypeEnum.Inch, UnitTypeEnum.Twip)) * C1PrintPreview1.PreviewPane.ZoomFactor, 0) + C1PrintPreview1.C1PreviewPane.AutoScrollPosition.Y + C1PrintPreview1.C1PreviewPane.Top + 2
                                         Splitter.Height = HB(j).Bound.Height * C1PrintPreview1.PreviewPane.ZoomFactor * ModMain.rt
                                         Splitter.Left = Rec.Left + Math.Round((HB(j).Bound.Left * ModMain.rt + k + U.ConvertUnit(Margins.Left / 100, UnitTypeEnum.Inch, UnitTypeEnum.Twip)) * C1PrintPreview1.PreviewPane.ZoomFactor, 0) + C1PrintPreview1.C1PreviewPane.AutoScrollPosition.X + C1PrintPreview1.C1PreviewPane.Left + 1
