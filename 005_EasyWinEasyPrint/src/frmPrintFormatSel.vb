@@ -16,15 +16,18 @@ Private Sub frmFormatPrint_Load(ByVal sender As System.Object, ByVal e As System
                         "Where FClass=" & CStr([Class]) & " And FParentID='" & Replace(ParentID, "'", "''") & "' And FVisible=1 Order by FIndex")
     ' A default ID passed in by the caller wins; the locally saved one is read only when none was
     ' given.
+    Dim savedBuiltIn As Boolean = False
     If DefaultFormatID = "" Then
-        DefaultFormatID = EasyUser.ReadLocalValue(Key & "-DefaultFormatID", "")
+        DefaultFormatID = EasyUser.ReadLocalValue(Key & "-DefaultFormatID", vbNullChar)
+        savedBuiltIn = (DefaultFormatID = "") AndAlso [Class] <> PrintTemplateClassEnum.Other AndAlso ShowDefaultFormat
+        If DefaultFormatID = vbNullChar Then DefaultFormatID = ""
     End If
     For Each rw As DataRow In rs.Rows
         i = ListView1.Items.Add(rw("FFormatName"), IIf(rw("FDefault"), 1, 0))
         i.Tag = rw("FFormatID")
         ' Without a default ID, the row flagged FDefault is preselected; if several are flagged,
         ' the last one wins.
-        If DefaultFormatID = "" Then
+        If DefaultFormatID = "" AndAlso Not savedBuiltIn Then
             If rw("FDefault") Then
                 oi = i
             End If
