@@ -236,7 +236,7 @@ Partial Module ModPrint
                         ' render table.
                         If Info.Value = 1 Then
                             j = Val(Info.Describe)
-                            ReDim Preserve SpanArr(j)
+                            If SpanArr Is Nothing OrElse UBound(SpanArr) < j Then ReDim Preserve SpanArr(j)
                             ' SpanArr records, per printed column, whether merging is allowed, for
                             ' SpanBody.
                             SpanArr(j) = FlexGrid.Cols(col).AllowMerging
@@ -272,7 +272,7 @@ Partial Module ModPrint
                                                 RenderTable.Body.Cell(i, j).HeightManagement = LengthManagementRuleEnum.Fixed
                                                 RenderTable.Body.Cell(i, j).WidthManagement = LengthManagementRuleEnum.Fixed
                                                 RenderTable.Body.Cell(i, j).Height = RenderTable.Body.Rows(i).Height
-                                                RenderTable.Body.Cell(i, j).Width = RenderTable.Body.Rows(i).Width
+                                                RenderTable.Body.Cell(i, j).Width = RenderTable.Columns(j).Width
 
                                                 BackImageAlign.BestFit = True
                                                 BackImageAlign.AlignHorz = ImageAlignHorzEnum.Center
