@@ -73,7 +73,7 @@ Public Class AlarmData
                 vpos = EasyWhere.FindSQLWord(sSql, "order")
                 If vpos > 0 Then sSql = Strings.Left(sSql, vpos - 1)
                 vpos = EasyWhere.FindSQLWhere(sSql)
-                sSql = sSql & IIf(vpos > 0, " And ", " Where ") & dr!FAttachFilter
+                sSql = sSql & IIf(vpos > 0, " And ", " Where ") & sWhere
             End If
             ' With no variable name the "@" is dropped, otherwise it takes the number. Only the
             ' first "@" is handled.
