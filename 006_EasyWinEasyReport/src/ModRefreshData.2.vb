@@ -219,6 +219,8 @@ Partial Module ModRefreshData
                 NodeFilterSQL = Form.FilterBasicGroupTableAlias & ".FNodeKey Like '" & NodeKey & "%'"
             End If
         Else
+            NodeFilterSQL = _BeforeRefreshDataEventArgs.NodeFilterSQL
+            NodeFilterDescribe = _BeforeRefreshDataEventArgs.NodeFilterDescribe
             BasicFilterSQL = NodeFilterSQL & IIf(NodeFilterSQL <> "" And BasicFilterSQL <> "", " And ", "") & BasicFilterSQL
             NodeFilter = NodeFilterDescribe
             If tmpSQL2 <> "" Then
@@ -281,7 +283,7 @@ Partial Module ModRefreshData
                     tmpSQL2 = tmpSQL2 & " Where (" & gDynamicFilterSQL & ")"
                 End If
             End If
-            If gDynamicFilterDescribe <> "" Then
+            If gDynamicFilterDescribe <> "" AndAlso InStr(BasicFilterDescribe, gDynamicFilterDescribe) = 0 Then
                 Form.lblFilterDesc.Text = Form.lblFilterDesc.Text & IIf(Trim(BasicFilterDescribe) <> "" Or Trim(NodeFilter) <> "", " 并且 ", "") & gDynamicFilterDescribe
             End If
         End If
@@ -425,6 +427,7 @@ Partial Module ModRefreshData
         End If
         Dim tmpCNN As EasyDBConnection
         Dim dtResult As DataTable
+        Dim TimeOut As Integer = -1
         Try
             If Form.SystemID = 0 Then
                 tmpCNN = CnnAccount
@@ -432,7 +435,6 @@ Partial Module ModRefreshData
                 tmpCNN = EasyUser.BuildSrcConnection(CnnMain, Form.SystemID)
             End If
             dtResult = New DataTable
-            Dim TimeOut As Integer
             TimeOut = tmpCNN.CommandTimeout
             tmpCNN.CommandTimeout = 600
             tmpCNN.GetDataTable(dtResult, tmpSQL2)
@@ -450,6 +452,14 @@ Partial Module ModRefreshData
         Catch ex As Exception
             Form.StatusBarStateText = "查询错误:" & ex.Message
             MsgBox("报表查询错误，错误信息:" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "提示")
+            If Not tmpCNN Is Nothing Then
+                If TimeOut >= 0 Then tmpCNN.CommandTimeout = TimeOut
+                If Form.SystemID > 0 Then
+                    tmpCNN.Close()
+                    tmpCNN.Dispose()
+                    tmpCNN = Nothing
+                End If
+            End If
             Exit Sub
         End Try
         Form.StatusBarStateText = EasyUser.GetLanguageText("Report.frmReport.StatusBar.stbState2", "状态：数据查询完毕(返回记录") & Form.Grid.Rows.Count & ")"
