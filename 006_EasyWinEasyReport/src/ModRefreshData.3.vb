@@ -63,7 +63,7 @@ Partial Module ModRefreshData
         ' 确定数据过滤标准语句
         Dim FilterSQL As String
         Dim FilterDescribe As String
-        FilterSQL = Form.AttachFilterSQL & IIf(Trim(Form.AttachFilterSQL) <> "" And Trim(DynamicFilterSQL) <> "", " And (" & DynamicFilterSQL & ")", "")
+        FilterSQL = Form.AttachFilterSQL & IIf(Trim(Form.AttachFilterSQL) <> "" And Trim(DynamicFilterSQL) <> "", " And ", "") & IIf(Trim(DynamicFilterSQL) <> "", "(" & DynamicFilterSQL & ")", "")
         FilterDescribe = Form.AttachFilterDescribe & IIf(Trim(Form.AttachFilterDescribe) <> "" And Trim(DynamicFilterDescribe) <> "", " 并且 ", "") & DynamicFilterDescribe
 
 
@@ -180,7 +180,7 @@ Partial Module ModRefreshData
                     ' The class condition goes in front of any node condition already in
                     ' BasicFilter.
                     BasicFilter = Form.FilterBasicTableAlias & ".FItemClassID='" & Replace(Form.TreeView1.SelectedItemClassID, "'", "''") & "'" & IIf(BasicFilter <> "", " And " & BasicFilter, "")
-                    FilterDescribe = "基础资料=" & Form.TreeView1.SelectedItemClassName & IIf(Form.AttachFilterDescribe <> "", " 并且 ", "") & Form.AttachFilterDescribe
+                    FilterDescribe = "基础资料=" & Form.TreeView1.SelectedItemClassName & IIf(Trim(FilterDescribe) <> "", " 并且 ", "") & FilterDescribe
                 End If
             End If
 
@@ -191,6 +191,8 @@ Partial Module ModRefreshData
         Else
             ' The handler turned off the tree filter, so the tree selection adds nothing to the
             ' parameters.
+            NodeFilterSQL = EventArg.NodeFilterSQL
+            NodeDescribe = EventArg.NodeFilterDescribe
             FilterSQL = NodeFilterSQL & IIf(NodeFilterSQL <> "" And FilterSQL <> "", " And ", "") & FilterSQL
             NodeFilterDescribe = NodeDescribe
         End If
