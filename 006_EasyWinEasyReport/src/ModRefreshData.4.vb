@@ -34,7 +34,7 @@ Partial Module ModRefreshData
         Dim Filter As String '基础资料树过滤条件
         Dim SelectNodeDescrTree As String '基础资料树过滤条件描述
         Dim FullAttachFilterDescr As String
-        FullAttachFilterSQL = Form.AttachFilterSQL & IIf(Trim(Form.AttachFilterSQL) <> "" And Trim(ResultAttFilterSQL) <> "", " And (" & ResultAttFilterSQL & ")", "")
+        FullAttachFilterSQL = Form.AttachFilterSQL & IIf(Trim(Form.AttachFilterSQL) <> "" And Trim(ResultAttFilterSQL) <> "", " And ", "") & IIf(Trim(ResultAttFilterSQL) <> "", "(" & ResultAttFilterSQL & ")", "")
         ' The connector is added only when both descriptions are non-blank, so the text never
         ' starts or ends with " 并且 ".
         FullAttachFilterDescr = Form.AttachFilterDescribe & IIf(Trim(Form.AttachFilterDescribe) <> "" And Trim(ResultAttFilterDescr) <> "", " 并且 ", "") & ResultAttFilterDescr
@@ -120,9 +120,8 @@ Partial Module ModRefreshData
                     Filter = Form.FilterBasicTableAlias & ".FID=" & Form.TreeView1.SelectedItemID
                 End If
                 ' For t_item the item class goes in front of the node filter, joined with And. For
-                ' example, class 3 with item 12 gives "a.FItemClassID='3' And a.FID=12". This also
-                ' replaces the combined description built above, leaving only the class name and
-                ' the attach description.
+                ' example, class 3 with item 12 gives "a.FItemClassID='3' And a.FID=12". The class
+                ' name also goes in front of the combined description built above.
                 If LCase(Form.FilterBasicTableName) = "t_item" Then
                     If Form.Parameters.IndexOf("@ItemClassID") <> -1 Then
                         Form.Parameters.Item("@ItemClassID").Value = Form.TreeView1.SelectedItemClassID
@@ -133,7 +132,7 @@ Partial Module ModRefreshData
                         & Replace(Form.TreeView1.SelectedItemClassID, "'", "''") _
                         & "'" _
                         & IIf(Filter <> "", " And " & Filter, "")
-                        FullAttachFilterDescr = "基础资料=" & Form.TreeView1.SelectedItemClassName & IIf(Form.AttachFilterDescribe <> "", " 并且 ", "") & Form.AttachFilterDescribe
+                        FullAttachFilterDescr = "基础资料=" & Form.TreeView1.SelectedItemClassName & IIf(Trim(FullAttachFilterDescr) <> "", " 并且 ", "") & FullAttachFilterDescr
                     End If
                 End If
             End If
@@ -147,6 +146,8 @@ Partial Module ModRefreshData
             ' With node filtering off, the tree selection leaves the report parameters untouched.
             ' The node filter goes in front of the attach filter, and And is added only when both
             ' parts are non-empty.
+            ResourceFilter = e.NodeFilterSQL
+            ArgsAttFilterDescr = e.NodeFilterDescribe
             FullAttachFilterSQL = ResourceFilter & IIf(ResourceFilter <> "" And FullAttachFilterSQL <> "", " And ", "") & FullAttachFilterSQL
             SelectNodeDescrTree = ArgsAttFilterDescr
         End If
