@@ -21,10 +21,9 @@ Partial Friend Module ModRefreshData
            Dim B As Boolean
 
            B = False
-           ' Only cells in the rectangle from the top-left corner to the edited cell are scanned.
-           ' A formula below or to the right of the edited cell is never checked.
-           For i = 0 To e.Row
-               For j = 0 To e.Col
+           ' Every cell of the grid is scanned, so a formula in any row or column is checked.
+           For i = 0 To sender.Rows.Count - 1
+               For j = 0 To sender.Cols.Count - 1
 
                    '不是当前单元格
                    If i <> e.Row OrElse j <> e.Col Then
@@ -241,8 +240,6 @@ Partial Friend Module ModRefreshData
                                            If LastCell = e.Col Then
                                                GoTo DoExecute
                                            End If
-                                       Else
-                                           Exit While
                                        End If
 
                                    Else
