@@ -34,7 +34,6 @@ Partial Module ModRefreshData
                                     If r = 0 Then
                                         Comm = Comm & ","
                                         r = InStr(Comm, ",")
-                                        q = q + 1
                                         RowFromS = Comm
                                         ColFromS = ""
                                     Else
@@ -119,7 +118,7 @@ Partial Module ModRefreshData
                                         RowTo = GetFactRowIndex(sender, RowTo, i)
                                     End If
                                     Total = 0
-                                    If Right(RowFromS, 2) = "[]" Then
+                                    If Right(RowFromS, 2) = "[]" AndAlso ColFrom >= 0 Then
                                         For RowIndex = 0 To sender.Rows.Count - 1
                                             If sender.Rows(RowIndex).Tag.SrcRow = RowFrom Then
                                                 For ColIndex = ColFrom To Col_SumTo
