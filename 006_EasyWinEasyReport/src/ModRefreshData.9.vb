@@ -152,15 +152,17 @@ Partial Friend Module ModRefreshData
                             If k > FlagNext Then
                                 RowTitle = Mid(mTempScreen, FlagNext + 1, k - FlagNext - 1)
                                 If Grid.Cols.IndexOf(RowTitle, False) >= 0 Then
+                                    l = Len(mTempScreen) - k
                                     If Footer = -1 Then
                                         mTempScreen = Left(mTempScreen, FlagNext - 1) & Grid.Item(Nothing, RowTitle) & Mid(mTempScreen, k + 1)
                                     Else
                                         mTempScreen = Left(mTempScreen, FlagNext - 1) & Mid(mTempScreen, k + 1)
                                     End If
+                                    FlagNext = Len(mTempScreen) - l - 1
                                 End If
                             End If
-                            ' The scan restarts two characters past the last "[". A bracket with
-                            ' no closing "]" is left as it is.
+                            ' The scan restarts just after a replaced name, or two characters past
+                            ' the last "[" otherwise. A bracket with no closing "]" is left as it is.
                             FlagNext = InStr(FlagNext + 2, mTempScreen, "[")
                         End While
                         Chart.Header.Text = mTempScreen
@@ -268,12 +270,15 @@ Partial Friend Module ModRefreshData
                             k = InStr(FlagNext + 1, mTempScreen, "]")
                             If k > FlagNext Then
                                 RowTitle = Mid(mTempScreen, FlagNext + 1, k - FlagNext - 1)
+                                l = Len(mTempScreen) - k
                                 ' An empty "[]" becomes the caption of the charted column. A named
                                 ' column gives its caption, not a cell value.
                                 If RowTitle = "" Then
                                     mTempScreen = Left(mTempScreen, FlagNext - 1) & GetColCaption(Grid.Cols.Item(Mtitlecol).Caption) & Mid(mTempScreen, k + 1)
+                                    FlagNext = Len(mTempScreen) - l - 1
                                 ElseIf Grid.Cols.IndexOf(RowTitle, False) >= 0 Then
                                     mTempScreen = Left(mTempScreen, FlagNext - 1) & GetColCaption(Grid.Cols.Item(RowTitle).Caption) & Mid(mTempScreen, k + 1)
+                                    FlagNext = Len(mTempScreen) - l - 1
                                 End If
                             End If
                             FlagNext = InStr(FlagNext + 2, mTempScreen, "[")
@@ -350,10 +355,13 @@ Partial Friend Module ModRefreshData
                             k = InStr(FlagNext + 1, mTempScreen, "]")
                             If k > FlagNext Then
                                 RowTitle = Mid(mTempScreen, FlagNext + 1, k - FlagNext - 1)
+                                l = Len(mTempScreen) - k
                                 If RowTitle = "" Then
                                     mTempScreen = Left(mTempScreen, FlagNext - 1) & GetColCaption(Grid.Cols.Item(Grid.Col).Caption) & Mid(mTempScreen, k + 1)
+                                    FlagNext = Len(mTempScreen) - l - 1
                                 ElseIf Grid.Cols.IndexOf(RowTitle, False) >= 0 Then
                                     mTempScreen = Left(mTempScreen, FlagNext - 1) & GetColCaption(Grid.Cols.Item(RowTitle).Caption) & Mid(mTempScreen, k + 1)
+                                    FlagNext = Len(mTempScreen) - l - 1
                                 End If
                             End If
                             FlagNext = InStr(FlagNext + 2, mTempScreen, "[")
@@ -362,7 +370,7 @@ Partial Friend Module ModRefreshData
                         Chart.Header.Visible = True
                     End If
                     '创建序列
-                    SearchStr = GetSubString(colsname, "|", 1)
+                    SearchStr = GetSubString(cols, "|", 1)
                     For c = 2 To GetSubStringN(cols, "|")
                         ColName = GetSubString(cols, "|", c)
                         ColCaption = GetSubString(colsnametemp, "|", c)
@@ -428,10 +436,13 @@ Partial Friend Module ModRefreshData
                             k = InStr(FlagNext + 1, mTempScreen, "]")
                             If k > FlagNext Then
                                 RowTitle = Mid(mTempScreen, FlagNext + 1, k - FlagNext - 1)
+                                l = Len(mTempScreen) - k
                                 If RowTitle = "" Then
                                     mTempScreen = Left(mTempScreen, FlagNext - 1) & GetColCaption(Grid.Cols.Item(Grid.Col).Caption) & Mid(mTempScreen, k + 1)
+                                    FlagNext = Len(mTempScreen) - l - 1
                                 ElseIf Grid.Cols.IndexOf(RowTitle, False) >= 0 Then
                                     mTempScreen = Left(mTempScreen, FlagNext - 1) & GetColCaption(Grid.Cols.Item(RowTitle).Caption) & Mid(mTempScreen, k + 1)
+                                    FlagNext = Len(mTempScreen) - l - 1
                                 End If
                             End If
                             FlagNext = InStr(FlagNext + 2, mTempScreen, "[")
@@ -440,7 +451,7 @@ Partial Friend Module ModRefreshData
                         Chart.Header.Visible = True
                     End If
                     'AxisX值
-                    SearchStr = GetSubString(colsname, "|", 1)
+                    SearchStr = GetSubString(cols, "|", 1)
                     ' Series exist only when the first entry names a grid column. The loop at the
                     ' end indexes series by row number.
                     If Grid.Cols.IndexOf(SearchStr, False) >= 0 Then
