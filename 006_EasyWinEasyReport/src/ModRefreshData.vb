@@ -95,6 +95,7 @@ Partial Module ModRefreshData
         Dim para As String
         Do While p > 0
             p2 = InStr(p + 1, strSQL, "]")
+            If p2 = 0 Then Exit Do
             para = Mid(strSQL, p + 1, p2 - p - 1)
             If para <> "" Then  '说明两者之间的内容是有意义的
                 If Parameters.IndexOf(para) >= 0 Then  '说明已经定义
