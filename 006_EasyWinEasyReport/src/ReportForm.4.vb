@@ -329,7 +329,7 @@ Partial Public Class ReportForm
                         Select Case Me.ReportStyle
                             Case 0
                                 If Not ModMain.CnnMain.GetSingleValue("Select FTableName from t_r_sql_query_table Where FTableAlias='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "' Or FTableName='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "'") = "" Then
-                                    Me.FilterBasicGroupTableName = ModMain.CnnMain.GetSingleValue("Select FTableName from t_r_sql_query_table Where FQueryID='" & sqlReportID & "' And FQueryType=0 And FTableAlias='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "' Or FTableName='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "'")
+                                    Me.FilterBasicGroupTableName = ModMain.CnnMain.GetSingleValue("Select FTableName from t_r_sql_query_table Where FQueryID='" & sqlReportID & "' And FQueryType=0 And (FTableAlias='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "' Or FTableName='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "')")
                                 End If
                             Case 1, 2
                                 If ModMain.CnnMain.GetSingleValue("Select count(*) from t_ItemPropDesc Where FSrcTable='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "' And FSrcField='FID'") > 0 Then
@@ -344,7 +344,7 @@ Partial Public Class ReportForm
                         Select Case Me.ReportStyle
                             Case 0
                                 If Not ModMain.CnnMain.GetSingleValue("Select FTableName from t_r_sql_query_table Where FTableAlias='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "' Or FTableName='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "'") = "" Then
-                                    Me.FilterBasicGroupTableName = ModMain.CnnMain.GetSingleValue("Select FTableName from t_r_sql_query_table Where FQueryID='" & sqlReportID & "' And FQueryType=0 And FTableAlias='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "' Or FTableName='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "'")
+                                    Me.FilterBasicGroupTableName = ModMain.CnnMain.GetSingleValue("Select FTableName from t_r_sql_query_table Where FQueryID='" & sqlReportID & "' And FQueryType=0 And (FTableAlias='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "' Or FTableName='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "')")
                                 End If
                             Case 1, 2
                                 If ModMain.CnnMain.GetSingleValue("Select count(*) from t_ItemPropDesc Where FSrcTable='" & Replace(Me.FilterBasicGroupTableAlias, "'", "''") & "' And FSrcField='FID'") > 0 Then
