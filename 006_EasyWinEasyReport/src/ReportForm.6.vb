@@ -89,9 +89,9 @@ Partial Public Class ReportForm
                     Exit Sub
                 End If
             End If
-            ' Val reads only the leading number after "Design:" and stops at the first tab, so
-            ' "Design:12" plus a tab and more text gives 12.
-            DoCommandClass(ReportID, Me, Grid, e.Command, e.Command.Name, Val(Mid(e.Command.Category, 8)))
+            ' Only the text before the first tab is passed to Val, which reads the number after
+            ' "Design:", so "Design:12" plus a tab and more text gives 12.
+            DoCommandClass(ReportID, Me, Grid, e.Command, e.Command.Name, Val(Mid(Split(e.Command.Category, vbTab)(0), 8)))
         End If
     End Sub
     ''' <summary>
