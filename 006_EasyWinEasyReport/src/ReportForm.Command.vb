@@ -355,13 +355,14 @@ Module ModCommand
 
     ' Get C1CommandMenuItem from Menu Item Name
     Public Function C1Menu(ByVal Form As ReportForm, ByVal Name As String) As C1.Win.C1Command.C1CommandLink
-        ' Index is not reset between menus. In this pass it counts links across every menu in the
-        ' holder, in holder order.
+        ' Index is reset for each menu. In this pass it is the position within the menu that holds
+        ' the link.
         Index = 0
         Dim Command As C1.Win.C1Command.C1Command = C1Command(Form, Name)
         Dim Obj As Object
         For Each Obj In Form.C1CommandHolder1.Commands
             If TypeOf Obj Is C1.Win.C1Command.C1CommandMenu Then
+                Index = 0
                 Dim MenuItem As C1.Win.C1Command.C1CommandLink
                 For Each MenuItem In CType(Obj, C1.Win.C1Command.C1CommandMenu).CommandLinks
                     If MenuItem.Command Is Command Then Return MenuItem
