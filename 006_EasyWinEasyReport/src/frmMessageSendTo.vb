@@ -53,6 +53,7 @@ Friend Class frmMessageSendTo
             Dim SubNode As TreeNode = e.Node.Nodes.Add(DT.Rows(i)("FUserID"), DT.Rows(i)("FUserName"))
             SubNode.ImageIndex = 1
             SubNode.SelectedImageIndex = 1
+            SubNode.Checked = e.Node.Checked
         Next
         DT.Dispose()
         DT = Nothing
@@ -77,9 +78,9 @@ Friend Class frmMessageSendTo
                     For Each R As DataRow In DT.Rows
                         CnnMain.Execute("Insert Into t_Message(FSendTime,FSendUserID,FReceUserID,FMessageText,FLinks,FRead)Values(convert(varchar(19),getdate(),120)," & UserID & "," & R("FUserID") & ",'" & EasyFc.SQLEncode(Message) & "','" & EasyFc.SQLEncode(Links) & "',0)")
                     Next
+                    Num += DT.Rows.Count
                     DT.Dispose()
                     DT = Nothing
-                    Num = 1
                 End If
             End If
         Next
