@@ -100,7 +100,7 @@ Partial Friend Class frmReportList
 
             FSql = "Select FID,FCode,FName from t_menu_tvw_group Where FClass='Report' And FParentID=" & Val(e.Node.Tag) & " Order by FCode"
         Else
-            FSql = "Select a.FID,IsNull(l.FText,a.FName) as FName from t_menu_tvw_group a left outer join t_LanguageData l on l.FKey='t_menu_tvw_group.Report.'+cast(a.FID as varchar(10)) And l.FClass=1 And l.FLanguageName='" & Replace(EasyUser.Language, "'", "''") & "' Where a.FClass='Report' And a.FParentID=" & Val(e.Node.Tag)
+            FSql = "Select a.FID,IsNull(l.FText,a.FName) as FName from t_menu_tvw_group a left outer join t_LanguageData l on l.FKey='t_menu_tvw_group.Report.'+cast(a.FID as varchar(10)) And l.FClass=1 And l.FLanguageName='" & Replace(EasyUser.Language, "'", "''") & "' Where a.FClass='Report' And a.FParentID=" & Val(e.Node.Tag) & " Order by a.FCode"
         End If
         DTTree = cnnMain.GetDataTable(FSql)
         ' Every group gets a placeholder, so even an empty group shows an expand glyph.
