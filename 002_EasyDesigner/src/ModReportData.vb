@@ -381,7 +381,7 @@ Module ModReportData
     Friend Function BuildReportSQL(ByVal Cnn As EasyDBConnection, ByVal ReportID As String) As String
         If Cnn.GetSingleValue("Select count(*) from t_r_sql_query_field Where FQueryType=0 And FOutPut=1 And FQueryID='" & EasyFC.SQLEncode(ReportID) & "'") = 0 Then Return ""
         Dim SQL As String = MiriBex.GetQuerySQL(ReportID, 0)
-        If InStrRev(SQL, " @") = 0 Or InStrRev(SQL, " @ ") = 0 Then
+        If InStrRev(SQL, " @") = 0 And InStrRev(SQL, " @ ") = 0 Then
             Dim pos As Integer = EasyWhere.FindSQLWord(LCase(SQL), "group")
             If pos = 0 Then pos = EasyWhere.FindSQLWord(LCase(SQL), "order")
             If pos > 0 Then
