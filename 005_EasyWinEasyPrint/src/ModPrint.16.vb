@@ -125,7 +125,15 @@ Partial Module ModPrint
 
         frm.Show()
         frm.Refresh()
-        If Not RenderReport(ClassID, ParentID, FormatID, RecordSource, ReportDefinitionXmlFileName, ReportName) Then
+        Dim blnRendered As Boolean = False
+        Try
+            blnRendered = RenderReport(ClassID, ParentID, FormatID, RecordSource, ReportDefinitionXmlFileName, ReportName)
+        Catch
+            frm.Close()
+            frm.Dispose()
+            Throw
+        End Try
+        If Not blnRendered Then
             frm.Close()
             frm.Dispose()
             frm = Nothing
