@@ -470,7 +470,7 @@ Partial Module ModOffic
                 If Path.GetExtension(FileName) = ".xlsx" Then
                     ' Excel before 12.0 cannot write .xlsx, so the old file is moved back and
                     ' saving is skipped.
-                    If ExcelApp.Version < "12.0" Then
+                    If Val(ExcelApp.Version) < 12 Then
                         MsgBox("对不起，您的系统没有安装Offic 2007及以上版本，所以无法导出2007格式的文档！", MsgBoxStyle.Information, "提示")
                         If RestoreOldFile AndAlso IO.File.Exists(tmpFile & IO.Path.GetFileName(FileName)) Then
                             IO.File.Move(tmpFile & IO.Path.GetFileName(FileName), FileName)

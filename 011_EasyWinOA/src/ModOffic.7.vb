@@ -118,7 +118,7 @@ Partial Module ModOffic
             ' later and uses Word's default format. Every other name is saved in Word 97 format,
             ' even when the template is .docx.
             If IO.Path.GetExtension(FileName) = ".docx" Then
-                If WordApp.Version < "12.0" Then
+                If Val(WordApp.Version) < 12 Then
                     MsgBox("对不起，您的系统没有安装Offic 2007及以上版本，所以无法导出2007格式的文档！", MsgBoxStyle.Information, "提示")
                     Exit Try
                 End If
