@@ -443,6 +443,8 @@ Module ModReportDesign
         End If
 
         For j = i + Len(FieldName) To Len(SQLWhere)
+            If Mid(SQLWhere, j, 1) <> " " And Mid(SQLWhere, j, 1) <> "=" And InStr("<>", Mid(SQLWhere, j, 1)) = 0 Then Exit For
+            If Mid(SQLWhere, j, 2) = "<>" Then Exit For
             If Mid(SQLWhere, j, 1) = "=" Then
                 ' A space directly after "=" ends the scan at once, so "FBillType = 'SO'"
                 ' yields an empty value.
@@ -460,7 +462,7 @@ L1:
         ' A value starting with a quote loses its first and last characters, on the assumption
         ' that it also ends with a quote.
         If Microsoft.VisualBasic.Left(GetFilterValueFromSQLWhere, 1) = "'" Then
-            GetFilterValueFromSQLWhere = Mid(GetFilterValueFromSQLWhere, 2, Len(GetFilterValueFromSQLWhere) - 2)
+            GetFilterValueFromSQLWhere = Mid(GetFilterValueFromSQLWhere, 2, Math.Max(Len(GetFilterValueFromSQLWhere) - 2, 0))
         End If
     End Function
 
