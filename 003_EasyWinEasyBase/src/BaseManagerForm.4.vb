@@ -109,7 +109,7 @@ Partial Public Class BaseManagerForm
 								' column.
 								iSqlPos = InStr(LCase(dt.Rows(i)("FExpress")), "sql:")
 								If iSqlPos = 0 Then
-									If Trim(EasyFC.IsNull(dt.Rows(i)("FSrcTable"), "", "", False)) = "" Or LCase(Trim(dt.Rows(i)("FSrcField"))) = "fname" Then
+									If Trim(EasyFC.IsNull(dt.Rows(i)("FSrcTable"), "", "", False)) = "" OrElse LCase(Trim(dt.Rows(i)("FSrcField"))) = "fname" Then
 										If Val(Mid(EasyFC.GetSubString(e.Node.Tag, "|", 1), 2, 1)) = 1 AndAlso ShowNodeDataFullPath Then '是全路径ID
 											If LCase(dt.Rows(i)("FSQLColumnName")) = "fname" Then
 												ssql = ssql & curTableName & ".FFullName as FName,"
@@ -282,7 +282,7 @@ EX:
 							If EasyUser.IsDefaultLanguage Then
 								sQuery = "Select * from t_itemcommand Where FItemClassID='" & EID & "'" & " And FForm=0 And FUsed=1 Order by FMenuIndex,FContextMenuIndex,FButtonIndex,FIndex"
 							Else
-								sQuery = "Select a.*,isnull(l.FText,a.FCommandText) as FCommandText_l,isnull(l2.FText,a.FButtonText) as FButtonText_l,isnull(l3.FText,a.FToolTipText) as FToolTipText_l,isnull(l4.FText,a.FContextMenuText) as FContextMenuText_l,isnull(l5.FText,a.FDisabledPrompt) as FDisabledPrompt_l from t_itemcommand a left outer join t_LanguageData l on 't_itemcommand." & EID & ".'+FCommandName+'.FCommandText'=l.FKey And l.FLanguageName='" & EasyUser.Language & "' " & "left outer join t_LanguageData l2 on 't_itemcommand." & EID & ".'+FCommandName+'.FButtonText'=l2.FKey And l2.FLanguageName='" & EasyUser.Language & "' " & "left outer join t_LanguageData l3 on 't_itemcommand." & EID & ".'+FCommandName+'.FToolTipText'=l3.FKey And l3.FLanguageName='" & EasyUser.Language & "' " & "left outer join t_LanguageData l4 on 't_itemcommand." & EID & ".'+FCommandName+'.FContextMenuText'=l4.FKey And l4.FLanguageName='" & EasyUser.Language & "' " & "left outer join t_LanguageData l5 on 't_itemcommand." & EID & ".'+FCommandName+'.FDisabledPrompt'=l5.FKey And l5.FLanguageName='" & EasyUser.Language & "' " & "Where a.FItemClassID='" & EID & "'" & " And a.FForm=0 And a.FUsed=1 Order by a.FButtonIndex,a.FContextMenuIndex,a.FMenuIndex,a.FIndex"
+								sQuery = "Select a.*,isnull(l.FText,a.FCommandText) as FCommandText_l,isnull(l2.FText,a.FButtonText) as FButtonText_l,isnull(l3.FText,a.FToolTipText) as FToolTipText_l,isnull(l4.FText,a.FContextMenuText) as FContextMenuText_l,isnull(l5.FText,a.FDisabledPrompt) as FDisabledPrompt_l from t_itemcommand a left outer join t_LanguageData l on 't_itemcommand." & EID & ".'+FCommandName+'.FCommandText'=l.FKey And l.FLanguageName='" & EasyUser.Language & "' " & "left outer join t_LanguageData l2 on 't_itemcommand." & EID & ".'+FCommandName+'.FButtonText'=l2.FKey And l2.FLanguageName='" & EasyUser.Language & "' " & "left outer join t_LanguageData l3 on 't_itemcommand." & EID & ".'+FCommandName+'.FToolTipText'=l3.FKey And l3.FLanguageName='" & EasyUser.Language & "' " & "left outer join t_LanguageData l4 on 't_itemcommand." & EID & ".'+FCommandName+'.FContextMenuText'=l4.FKey And l4.FLanguageName='" & EasyUser.Language & "' " & "left outer join t_LanguageData l5 on 't_itemcommand." & EID & ".'+FCommandName+'.FDisabledPrompt'=l5.FKey And l5.FLanguageName='" & EasyUser.Language & "' " & "Where a.FItemClassID='" & EID & "'" & " And a.FForm=0 And a.FUsed=1 Order by a.FMenuIndex,a.FContextMenuIndex,a.FButtonIndex,a.FIndex"
 							End If
 
 							'设置工具栏按钮

@@ -125,7 +125,7 @@ Partial Public Class BasicItemManagerForm
                                     ' Image object.
                                     ImageTemp.Save(stream, System.Drawing.Imaging.ImageFormat.Jpeg)
                                     ReDim bPic(stream.Length - 1)
-                                    bPic = stream.GetBuffer()
+                                    bPic = stream.ToArray()
                                     dr.Item(Grid.Cols.Item(i).FieldName) = bPic
                                 Else
                                     dr.Item(Grid.Cols.Item(i).FieldName) = Grid.Item(j, i)
@@ -156,7 +156,7 @@ Partial Public Class BasicItemManagerForm
                             stream = New System.IO.MemoryStream
                             ImageTemp.Save(stream, System.Drawing.Imaging.ImageFormat.Jpeg)
                             ReDim bPic(stream.Length - 1)
-                            bPic = stream.GetBuffer()
+                            bPic = stream.ToArray()
                             dr.Item(Grid.Cols.Item(i).FieldName) = bPic
                         Else
                             dr.Item(Grid.Cols.Item(i).FieldName) = Grid.Item(Col:=i)

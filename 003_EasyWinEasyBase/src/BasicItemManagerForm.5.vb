@@ -76,7 +76,7 @@ Partial Public Class BasicItemManagerForm
                 If intpos1 = 0 Then
                     ' A property with no source table, or one whose source field is FName, is read
                     ' straight from the main table without a join.
-                    If Trim(EasyFC.IsNull(ds.Rows(i)("FSrcTable"), "", "", False)) = "" Or LCase(Trim(ds.Rows(i)("FSrcField"))) = "fname" Then
+                    If Trim(EasyFC.IsNull(ds.Rows(i)("FSrcTable"), "", "", False)) = "" OrElse LCase(Trim(ds.Rows(i)("FSrcField"))) = "fname" Then
                         sqlstr = sqlstr & TableName & "." & ds.Rows(i)("FSQLColumnName") & ","
                         Grid.Cols(i).FieldName = ds.Rows(i)("FSQLColumnName")
                         Select Case ds.Rows(i)("FDataType")

@@ -55,7 +55,7 @@ Partial Module ModBase
             If SQLPos = 0 Then
                 ' A column with no source table, or one whose source field is FName, is read
                 ' directly from the base table with no join.
-                If Trim(EasyFC.IsNull(ItemPropList.Rows(i)("FSrcTable"), "", "", False)) = "" Or LCase(Trim(ItemPropList.Rows(i)("FSrcField"))) = "fname" Then ''FSrcTable基表字段
+                If Trim(EasyFC.IsNull(ItemPropList.Rows(i)("FSrcTable"), "", "", False)) = "" OrElse LCase(Trim(ItemPropList.Rows(i)("FSrcField"))) = "fname" Then ''FSrcTable基表字段
                     If DataStyle = 1 Then ''列表
                         If ShowNodeDataFullPath Then
                             If LCase(ItemPropList.Rows(i)("FSQLColumnName")) = "fname" Then
