@@ -32,7 +32,7 @@ Partial Module ModBillList
                 If a = 0 Then
                     Editor = ModDW.BaseItemEditor(dw, Trim(strCol))
                     If Editor Is Nothing Then
-                        strCol = ""
+                        strCol = "["
                     Else
                         strCol = Replace(CStr(Editor.Value & ""), "'", "''")
                         strSQL = Strings.Left(strSQL, i - 1) & strCol & Mid(strSQL, m + 2)
@@ -47,7 +47,7 @@ Partial Module ModBillList
                         strGrid = Mid(strGrid, a + 1)
                     End If
                     strRow = Trim(EasyFC.GetSubString(strCol, ",", 1))
-                    strCol = ""
+                    strCol = "["
                     If Not G Is Nothing Then
                         Dim r As Integer = IIf(strRow = "", G.Row, CInt(Val(strRow)))
                         If r >= 0 AndAlso r < G.Rows.Count Then
@@ -62,7 +62,7 @@ Partial Module ModBillList
                 End If
                 ' The search resumes after the inserted value, so brackets inside substituted
                 ' data are not read as placeholders.
-                i = InStr(i + Len(strCol) + 1, strSQL, "[")
+                i = InStr(i + Len(strCol), strSQL, "[")
             Else
                 i = InStr(i + 1, strSQL, "[")
             End If

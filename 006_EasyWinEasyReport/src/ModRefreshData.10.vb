@@ -138,11 +138,11 @@ Partial Friend Module ModRefreshData
 							strSQL = Left(strSQL, i1 - 1) & temp & Mid(strSQL, i2 + 2)
 						Else
 							MsgBox("没有定义的表格列：" & Col & "，请修改关联设置！", MsgBoxStyle.OKOnly Or MsgBoxStyle.Exclamation, "提示")
-							temp = ""
+							temp = "["
 						End If
 					End If
 				End If
-				i1 = InStr(i1 + Len(temp) + 1, strSQL, "[")
+				i1 = InStr(i1 + Len(temp), strSQL, "[")
 			Else
 				i1 = InStr(i1 + 1, strSQL, "[")
 			End If
