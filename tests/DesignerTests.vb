@@ -98,6 +98,25 @@ Public Class DesignerTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select FID from t_menu_tvw_group Where FClass='Query' And FName='库存查询组'")))
     End Sub
 
+    ' D03: a group cannot be moved under one of its own subgroups; it keeps its parent.
+    <Fact>
+    Public Sub AGroupCannotBeMovedUnderItsOwnSubgroup()
+        m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Basic',91,'91','成品类',0,'091')")
+        m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Basic',92,'9101','半成品类',91,'091001')")
+        Using d As New FormDriver
+            d.On("frmGroupEdit", Sub(f, n)
+                                     If n = 0 Then Find(Of Easy.Win.Input.EasyComboBox)(f, "txtParentCode").Value(True) = 92
+                                     FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
+                                 End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "B91")
+                              Command(Root, "cmdEditGroup")
+                          End Sub)
+            Assert.Equal({"不能将自身设为上级组！"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='Basic' And FID=91")))
+    End Sub
+
     ' D04: a new basic-data class is stored with its standard properties and its data table is created.
     <Fact>
     Public Sub ANewBasicDataClassIsStoredWithItsDataTable()

@@ -277,6 +277,24 @@ Public Class DesignerToolsTests
         Assert.Equal("{LEAVE}", m_Cnn.GetSingleValue("Select FDocInfoID from t_OA_FuncDocs Where FFuncID='" & Unit & "'"))
     End Sub
 
+    ' D19: an OA function organisation deleted and then saved by answering Yes when the form closes is gone from the
+    ' database.
+    <Fact>
+    Public Sub AnOAFunctionDeletedAndSavedOnClosingIsGone()
+        m_Cnn.Execute("Insert into t_OA_Func(FFuncID,FFuncName,FParentID,FFullName,FNodeType,FIndex,FType) values('{DROPME}','旧组织','','旧组织',0,0,0)")
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            OnDialog(d, "frmFunction", Sub(f)
+                                           Dim Tree = Find(Of TreeView)(f, "tvwFunction")
+                                           Tree.SelectedNode = Tree.Nodes.Find("{DROPME}", False)(0)
+                                           Command(f, "cmdDelete")
+                                       End Sub)
+            InDesigner(d, Sub(Root) Tool("OA功能"))
+            Assert.Equal({"是否保存所做的修改？"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_OA_Func Where FFuncID='{DROPME}'")))
+    End Sub
+
     ' D20: the skin manager (Tools menu) deletes a scheme with its settings; the other scheme stays.
     <Fact>
     Public Sub DeletingASkinSchemeRemovesItsSettings()

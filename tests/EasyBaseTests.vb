@@ -334,6 +334,23 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
+    ' Managing the categories with multi-select shows their list only (the category tree followed it and overrode
+    ' its result).
+    <Fact>
+    Public Sub ManagingCategoriesWithMultiSelectShowsTheirListOnly()
+        Dim Shown As New List(Of String)
+        Using d As New FormDriver
+            For Each Name In {"frmNodeDataListSel", "FrmBasicNodeManager"}
+                d.On(Name, Sub(f, n)
+                               Shown.Add(f.GetType().Name)
+                               CloseForm(f)
+                           End Sub)
+            Next
+            Base.NodeKeyManager("Base_Materiel", True)
+        End Using
+        Assert.Equal({"frmNodeDataListSel"}, Shown.Distinct())
+    End Sub
+
     ' B06: another screen picks goods from the class's list: the chosen row comes back.
     <Fact>
     Public Sub PickingGoodsReturnsTheChosenRow()
@@ -404,6 +421,60 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
+    ' Issue 46: an item entered before its class got approval (its FCheck still null) opens for editing and is saved
+    ' (the null approval state could not be read, so the item did not open).
+    <Fact>
+    Public Sub AnItemEnteredBeforeApprovalWasTurnedOnIsEdited()
+        If CInt(Cnn.GetSingleValue("select count(*) from t_ItemClass where FItemClassID='46'")) = 0 Then
+            Cnn.Execute("Create table Base_Tool46(FID int not null primary key,FParentID int,FCode nvarchar(50),FName nvarchar(255),FDisabled bit default 0,FCheck int)")
+            AddClass("46", "工具46", "Base_Tool46", CheckActive:=True)
+            AddProp("46", 6, "审核", "FCheck", "逻辑", "", Visible:=False, DefaultValue:="0")
+        End If
+        Dim ID = CInt(Cnn.GetSingleValue("select isnull(max(FID),0)+1 from t_Item"))
+        Cnn.Execute("Insert into t_Item(FItemClassID,FParentID,FID,FCode,FName,FFullName,FDetail,FDisabled) Values('46',0," & ID & ",'T4601',N'锯',N'锯',1,0)")
+        Cnn.Execute("Insert into Base_Tool46(FID,FParentID,FCode,FName,FDisabled) Values(" & ID & ",0,'T4601',N'锯',0)")
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            If n = 0 Then
+                                                SetProp(f, "FName", "钢锯")
+                                                Press(f, "cmdSave")
+                                            Else
+                                                CloseForm(f)
+                                            End If
+                                        End Sub)
+            Assert.True(Base.BasicItemEdit("46", ID), String.Join("|", d.Messages))
+        End Using
+        Assert.Equal("钢锯", CStr(Cnn.GetSingleValue("select FName from Base_Tool46 where FID=" & ID)))
+    End Sub
+
+    ' Issue 46: a field taken from a source table and marked unique keeps a second item with its value from being saved
+    ' (such fields were left out of the check): a class whose items each need a group of their own.
+    <Fact>
+    Public Sub ASecondItemInTheGroupOfAClassWithAUniqueGroupIsRefused()
+        If CInt(Cnn.GetSingleValue("select count(*) from t_ItemClass where FItemClassID='47'")) = 0 Then
+            Cnn.Execute("Create table Base_Place47(FID int not null primary key,FParentID int,FCode nvarchar(50),FName nvarchar(255),FDisabled bit default 0)")
+            AddClass("47", "库位47", "Base_Place47")
+            Cnn.Execute("Update t_ItemPropDesc set FUnique=1-FUnique where FItemClassID='47' and FSQLColumnName in ('FParentID','FName')")
+        End If
+        Dim Name As String = "库位甲"
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            If n = 0 Then
+                                                SetProp(f, "FName", Name)
+                                                Press(f, "cmdSave")
+                                            Else
+                                                CloseForm(f)
+                                            End If
+                                        End Sub)
+            d.Answer = Function(t) DialogResult.No
+            Assert.True(Base.BasicItemAdd("47", 0) > 0, String.Join("|", d.Messages))
+            Name = "库位乙"
+            Assert.Equal(0, Base.BasicItemAdd("47", 0))
+            Assert.Contains(d.Messages, Function(m) m.Contains("存在数据相同的记录"))
+        End Using
+        Assert.Equal(1, CInt(Cnn.GetSingleValue("select count(*) from Base_Place47")))
+    End Sub
+
     ' Logical delete disables an item in both tables and undelete brings it back; a physical delete removes it.
     <Fact>
     Public Sub LogicalDeleteDisablesAndUndeleteRestores()
@@ -416,6 +487,32 @@ Public Class EasyBaseTests
         Assert.False(CBool(Cnn.GetSingleValue("select FDisabled from t_Item where FID=" & ID)))
         Assert.True(Base.BasicItemDelete("04", ID, False, False))
         Assert.Equal(0, CInt(Cnn.GetSingleValue("select count(*) from Base_Materiel where FID=" & ID)))
+    End Sub
+
+    ' A user without the right to change the goods class gets no editor for an item: he is told so (the right was
+    ' never checked).
+    <Fact>
+    Public Sub AnItemIsNotOpenedForEditingWithoutTheRightToChangeIt()
+        Dim ID = AddGoods("R001", "角尺")
+        Cnn.Execute("Insert into t_User(FID,FUserName,FPwd,FEmpID,FComment,FDisabled) Values(21,'clerk','',0,'',0)")
+        Cnn.Execute("Update t_ItemClass set FProtect=1,FEditableUsers='' where FItemClassID='04'")
+        Dim eu = m_Db.LoginAsAdmin()
+        Dim Opened = False
+        Try
+            eu.LoginUserID = 21
+            Using d As New FormDriver
+                d.On("BasicItemEditorForm", Sub(f, n)
+                                                Opened = True
+                                                CloseForm(f)
+                                            End Sub)
+                Assert.False(Base.BasicItemEdit("04", ID))
+                Assert.False(Opened)
+                Assert.Contains("对不起，您没有此操作的权限！", d.Messages)
+            End Using
+        Finally
+            eu.LoginUserID = 2
+            Cnn.Execute("Update t_ItemClass set FProtect=0 where FItemClassID='04'")
+        End Try
     End Sub
 
     ' B07: a goods item is exported to PDF through the print format the designer gave its class (class 2, no XML

@@ -254,6 +254,27 @@ Public Class EasyPrintTests
         Assert.Equal(5, Bill.Rows.Count)
     End Sub
 
+    ' The built-in template set as the default is preselected when the dialog opens again, though a format of the
+    ' table is flagged as its default.
+    <Fact>
+    Public Sub TheBuiltInTemplateSetAsDefaultIsPreselectedOverAFlaggedFormat()
+        m_Cnn.Execute("Insert into t_pnt_form(FClass,FParentID,FFormatID,FFormatName,FIndex,FDefault,FVisible) Values(0,'StockOut','F9',N'出库单F9',1,1,1)")
+        Dim Chosen, Again As String
+        Using d As New FormDriver
+            d.On("frmPrintFormatSel", Sub(f, n)
+                                          Ui.Find(Of ListView)(f, "ListView1").Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "缺省模板").Selected = True
+                                          FormDriver.Click(f, "btnSetAsDefault")
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            Chosen = m_Print.PrintFormatSel(Easy.Win.EasyPrint.PrintTemplateClassEnum.Bill, "StockOut")
+            d.On("frmPrintFormatSel", Sub(f, n) FormDriver.Click(f, "btnOk"))
+            Again = m_Print.PrintFormatSel(Easy.Win.EasyPrint.PrintTemplateClassEnum.Bill, "StockOut")
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("", Chosen)
+        Assert.Equal("", Again)
+    End Sub
+
     ' X06: a form printed on the default template (its controls where they stand) puts a field's label on the line of
     ' its value: on the page the label (same text and font as the value) has its ink as high as the value's.
     <Fact>
@@ -277,5 +298,26 @@ Public Class EasyPrintTests
         ' the label takes the first 35 pixels of the screen (52 at the page's 150 dpi), the value the rest
         Dim Top = Function(x0 As Integer, x1 As Integer) Enumerable.Range(0, Page.Height).First(Function(y) Enumerable.Range(x0, x1 - x0).Any(Function(x) Ink(x, y)))
         Assert.InRange(Top(Left, Left + 45) - Top(Left + 55, Left + 120), -3, 3)
+    End Sub
+
+    ' X06: a form whose multi-line memo field (no grid on the form) runs past the page bottom goes on with the memo's
+    ' remaining lines on the next page.
+    <Fact>
+    Public Sub AMemoFieldRunningPastThePageBottomGoesOnOnTheNextPage()
+        Dim Pages As Integer
+        Using Host As New Form
+            Host.Controls.Add(New Input.EasyTextBox With {.MultiLine = True, .Font = New Drawing.Font("宋体", 9), .Bounds = New Drawing.Rectangle(10, 600, 215, 60),
+                                                          .Text = String.Join(vbCrLf, Enumerable.Range(1, 40).Select(Function(i) "备注 " & i))})
+            Host.Show()
+            Using d As New FormDriver
+                d.On("FrmAbout", Sub(x, n) x.Close())
+                d.On("frmPreview", Sub(x, n)
+                                       Pages = m_Print.PrintDocument.PageCount
+                                       Ui.ClickPreviewButton(x, "c1pBtnClose")
+                                   End Sub)
+                m_Print.Preview("X06B", Host)
+            End Using
+        End Using
+        Assert.Equal(2, Pages)
     End Sub
 End Class

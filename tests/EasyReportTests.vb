@@ -243,6 +243,21 @@ Public Class EasyReportTests
         Assert.Equal(New String() {"M01"}, Rows)
     End Sub
 
+    ' A text parameter's value with an opening bracket and no closing one.
+    <Fact>
+    Public Sub ATextParameterWithAnOpeningBracketIsReadIntoTheReportSQL()
+        ReportDefinitions.AddStockReport(m_Cnn, "R10", "Select m.FCode from Materiel_Stock s inner join Base_Materiel m on m.FID=s.FMaterielID Where s.FStorageID=1 And m.FName<>Left(@Name,2) @ Order by m.FCode")
+        ReportDefinitions.AddParameter(m_Cnn, "R10", 0, 1, "@Name", "名称", 1, "等于", "螺母[")
+        Dim Rows As String() = Nothing
+        Using d As New FormDriver
+            Assert.Empty(Run("R10", d, Sub(f, n)
+                                           Rows = Codes(f)
+                                           f.Close()
+                                       End Sub))
+        End Using
+        Assert.Equal(New String() {"M01", "M03"}, Rows)
+    End Sub
+
     <Fact>
     Public Sub DrillingThroughOpensTheRelatedReportForTheStorageOfTheCurrentRow()
         ReportDefinitions.AddStockReport(m_Cnn, "R03", "Select s.FStorageID,count(*) as FCount,sum(s.FStockNumber) as FQty from Materiel_Stock s @ Group by s.FStorageID Order by s.FStorageID")
@@ -358,6 +373,23 @@ Public Class EasyReportTests
         End Using
     End Sub
 
+    ' A chart of one series a row over the automatic columns (every visible number column, the first naming the
+    ' rows) opens without an error.
+    <Fact>
+    Public Sub AMultiRowChartOverTheAutomaticColumnsHasASeriesForEachRow()
+        ReportDefinitions.AddStockReport(m_Cnn, "R09")
+        m_Cnn.Execute("Update t_r_main Set FChartLoad=2,FChartTypeDefault='2',FChartView3D='0',FChartDataBindType=4,FChartColsName='',FChartColsCaption='',FChartXText='',FChartYText='',FChartTitle='' Where FReportID='R09'")
+        Dim Count As Integer
+        Using d As New FormDriver
+            Assert.Empty(Run("R09", d, Sub(f, n)
+                                           Dim c As Object = Ui.Find(Of Control)(f, "PanelData").Controls.Cast(Of Control)().Single(Function(x) TypeName(x) = "C1Chart")
+                                           Count = c.ChartGroups.Group0.ChartData.SeriesList.Count
+                                           f.Close()
+                                       End Sub))
+        End Using
+        Assert.Equal(4, Count)
+    End Sub
+
     ' R03: a double-click on a row opens the related report marked for it, with no prompts about the bill and
     ' basic-data columns the row lacks; a command designed for the report (class 8) opens its report.
     <Fact>
@@ -367,6 +399,8 @@ Public Class EasyReportTests
         m_Cnn.Execute("Update t_r_main Set FReportName=N'库存明细' Where FReportID='R07D'")
         m_Cnn.Execute("Insert into t_r_relreports(FReportID,FRelReportID,FIndex,FMenuText,FButtonText,FActiveCondition,FDblClickActive,FToFilterSQL,FToFilterDesc,FToParas) Values('R07','R07D',1,'','','',1,'s.FStorageID=[FStorageID]','','')")
         m_Cnn.Execute("Insert into t_r_command(FReportID,FIndex,FCommandName,FCommandText,FCommandClass,FCommandDefined,FUsed,FInMenuBar,FMenuText,FMenuIndex,FMenuDelimiter,FButtonText,FButtonIndex,FButtonDelimiter,FToolTipText,FContextMenuText,FContextMenuIndex,FContextMenuDelimiter,FEnabledExpress,FDisabledPrompt) Values('R07',1,'cmdAll',N'全部',8,'R07D',1,0,'',0,0,N'全部',0,0,'','',0,0,'','')")
+        ' the rule of a designed command may start with a digit: it is not read into the command's class
+        m_Cnn.Execute("Insert into t_r_command(FReportID,FIndex,FCommandName,FCommandText,FCommandClass,FCommandDefined,FUsed,FInMenuBar,FMenuText,FMenuIndex,FMenuDelimiter,FButtonText,FButtonIndex,FButtonDelimiter,FToolTipText,FContextMenuText,FContextMenuIndex,FContextMenuDelimiter,FEnabledExpress,FDisabledPrompt) Values('R07',2,'cmdAll2',N'全部2',8,'R07D',1,0,'',0,0,N'全部2',1,0,'','',0,0,'1=1','')")
         Dim Detail As String() = Nothing, Opened As New List(Of String)
         Using d As New FormDriver
             Assert.Empty(Run("R07", d, Sub(f, n)
@@ -384,13 +418,15 @@ Public Class EasyReportTests
                                                GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(g.FlexGrid, New Object() {EventArgs.Empty})
                                            ElseIf n = 1 Then
                                                Ui.ClickCommand(f, "cmdAll")
+                                           ElseIf n = 2 Then
+                                               Ui.ClickCommand(f, "cmdAll2")
                                            Else
                                                f.Close()
                                            End If
                                        End Sub))
         End Using
         Assert.Equal(New String() {"M01"}, Detail)
-        Assert.Equal(2, Opened.Count)
+        Assert.Equal(3, Opened.Count)
     End Sub
 
     ' Q03: 刷新 reads the value typed into the quick filter bar (the rows of storage 2, then none of storage 3, with

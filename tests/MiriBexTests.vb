@@ -293,6 +293,17 @@ Public Class MiriBexTests
         End Using
     End Sub
 
+    ' A default saved for a head field that has no source table is given back as it was saved.
+    <Fact>
+    Public Sub ASavedDefaultOfAHeadFieldIsGivenBack()
+        MiriBex.SaveBaseDefaultValue("StockIn", "FRemark", "样品")
+        Try
+            Assert.Equal("样品", CStr(MiriBex.GetBaseDefaultSaveValue("StockIn", "FRemark")))
+        Finally
+            m_Cnn.Execute("delete from t_m_def_base where FTemplateID='StockIn' And FFieldName='FRemark'")
+        End Try
+    End Sub
+
     ' A goods code entered in a line raises GridItemChanged with the grid, row, column and new value; what the
     ' handler writes into the line (a price) is saved with it.
     <Fact>
@@ -308,8 +319,8 @@ Public Class MiriBexTests
     End Sub
 
     ' X02: checking level 1 asks for the checker's comment (frmCheckComment) and, as the template's check settings
-    ' say, checks level 2 with it; unchecking level 1 takes level 2 back too. BeforeCheck1/AfterCheck1/BeforeUnCheck1
-    ' see the bill, its head and its lines.
+    ' say, checks level 2 with it; unchecking level 1 takes level 2 and the comment back too. BeforeCheck1/AfterCheck1/
+    ' BeforeUnCheck1 see the bill, its head and its lines.
     <Fact>
     Public Sub CheckingWithACommentCascadesToLevelTwoAndUncheckingTakesItBack()
         Dim id = NewBill("check")
@@ -328,7 +339,7 @@ Public Class MiriBexTests
                 Assert.Equal(New String() {"BeforeCheck1 StockIn " & id & " check 1", "AfterCheck1 StockIn " & id & " " & h("FBillNo")}, Seen.Where(Function(s) s.StartsWith("BeforeCheck1") OrElse s.StartsWith("AfterCheck1")).ToArray())
                 MiriBex.DoCommand(f, "cmdUnCheck1")
                 h = Head(id)
-                Assert.Equal(New Object() {0, 0, 0}, New Object() {CInt(h("FCheck1")), CInt(h("FCheck2")), CInt(h("FCheck"))})
+                Assert.Equal(New Object() {0, 0, 0, ""}, New Object() {CInt(h("FCheck1")), CInt(h("FCheck2")), CInt(h("FCheck")), h("FCheckComment1") & ""})
                 Assert.Contains("BeforeUnCheck1 StockIn " & id & " True", Seen)
             End Using
         Finally
@@ -455,6 +466,29 @@ Public Class MiriBexTests
         End Using
     End Sub
 
+    ' Checking the list's selected bills, the checker who picks "不批准" in the comment dialog sends them back.
+    <Fact>
+    Public Sub BillsSentBackFromTheListAreReturnedNotChecked()
+        Dim id = NewBill("sent back")
+        m_Cnn.Execute("insert into t_m_chkexpand (FTemplateID,FLevel,FCheckCommentSupport,FAutoCheckNext,FAutoCheckNextCondition,FAutoCheckComment,FAutoFinalCheck,FChkCmtBasicTable,FCommandPrompt,FOKCommandText,FReturnCommandText,FReturnSupport,FReturnToLevel) values ('StockIn',1,1,0,'','',0,'',0,'','',1,1)")
+        Try
+            Using d As New FormDriver
+                d.On("frmCheckComment", Sub(c, n) FormDriver.Click(c, "btnNO"))
+                d.On("BillListForm", Sub(c, n)
+                                         If n > 0 Then c.Close() : Return
+                                         Dim g = Ui.Find(Of EasyGrid)(c, "Grid")
+                                         g.Rows(g.FindRow(id, 0, "FBillID", False, True)).Selected = True
+                                         Ui.ClickCommand(c, "cmdCheck1")
+                                     End Sub)
+                MiriBex.BillList(FormShowConstants.vbModal, "StockIn", Nothing, "列表", RetrieveAfterOpenEnum.NotShowFilterDialog)
+                Dim h = Head(id)
+                Assert.Equal(New Object() {0, 1}, New Object() {CInt(h("FCheck1")), CInt(h("FReturn1"))})
+            End Using
+        Finally
+            m_Cnn.Execute("delete from t_m_chkexpand where FTemplateID='StockIn'")
+        End Try
+    End Sub
+
     ' X05: a return bill's own command (its handler, as the program's "PointStock") picks lines of the stock-in bill
     ' it refers to (SelBillDetail) and fills its grid with them (FillGrid); the return is saved with those lines.
     <Fact>
@@ -495,6 +529,32 @@ Public Class MiriBexTests
         End Using
     End Sub
 
+    ' The selection dialog opens with the bills of the template's quick filter, and a new quick filter value searched
+    ' for replaces it.
+    <Fact>
+    Public Sub TheSelectionDialogFollowsTheQuickFilter()
+        NewBill("quick a")
+        NewBill("quick b")
+        ReportDefinitions.AddParameter(m_Cnn, "StockIn", 0, 1, "Bill_StockIn_Base.FRemark", "备注", 1, "等于", "quick a")
+        Try
+            Dim Listed As New List(Of String)
+            Using d As New FormDriver
+                d.On("frmSelBill", Sub(c, n)
+                                       Dim g = Ui.Find(Of EasyGrid)(c, "Grid")
+                                       Listed.Add(String.Join(",", Enumerable.Range(0, g.Rows.Count).Select(Function(r) CStr(g.Item(r, "FRemark"))).Distinct()))
+                                       If n > 0 Then c.Close() : Return
+                                       Ui.Find(Of Control)(c, "FastFilter1").Controls.OfType(Of Input.EasyTextBox)().First().Value = "quick b"
+                                       Ui.ClickCommand(c, "cmdSearch")
+                                   End Sub)
+                MiriBex.SelBill("StockIn")
+            End Using
+            Assert.Equal(New String() {"quick a", "quick b"}, Listed.ToArray())
+        Finally
+            m_Cnn.Execute("delete from t_r_sql_para_field where FQueryID='StockIn'")
+            m_Cnn.Execute("delete from t_r_sql_para where FQueryID='StockIn'")
+        End Try
+    End Sub
+
     ' X06: a bill is exported to PDF through its print format; BeforePrint sees the bill and the format; the format's
     ' fields are filled from the bill.
     <Fact>
@@ -527,9 +587,15 @@ Public Class MiriBexTests
             Next
         Next
         Book.Save(Xls)
+        Dim Mapped As Integer = -1
         Using d As New FormDriver
             d.On("frmImportGridData", Sub(c, n)
-                                          If n = 0 Then FormDriver.Click(c, "btnGetExcelFile") Else FormDriver.Click(c, "btnImport")
+                                          If n = 0 Then
+                                              FormDriver.Click(c, "btnGetExcelFile")
+                                          Else
+                                              Mapped = CType(c.Controls.Find("GridDetail", True)(0), EasyGrid).Rows.Count
+                                              FormDriver.Click(c, "btnImport")
+                                          End If
                                       End Sub)
             d.On("DialogForm", Sub(c, n) Ui.AnswerFileDialog(c, Xls))
             MiriBex.ImportData("StockIn")
@@ -538,6 +604,8 @@ Public Class MiriBexTests
             dw("FDate").Value = #2024-05-07#
             MiriBex.DoCommand(f, "cmdSave")
             Assert.Empty(d.Messages)
+            ' one mapping row for each of the sheet's three columns
+            Assert.Equal(3, Mapped)
             Dim lines = m_Cnn.GetDataTable("select FMaterielID,FMoney from Bill_StockIn_Detail where FBillID=" & dw.CurBillID & " order by FOrder")
             Assert.Equal(New Decimal() {21, 10, 22, 21}, lines.Rows.Cast(Of DataRow).SelectMany(Function(x) New Decimal() {CDec(x(0)), CDec(x(1))}).ToArray())
         End Using

@@ -168,7 +168,8 @@ Public Class ReportDesignerTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='PC2' And FParaName='FStorageID'")))
     End Sub
 
-    ' D09: picking a bill in the project relation settings lists its related items.
+    ' D09: picking a bill in the project relation settings lists its related items; a link deleted and then cancelled
+    ' stays through a later save.
     <Fact>
     Public Sub PickingABillListsItsRelatedItems()
         m_Cnn.Execute("Insert into t_m_form(FTemplateID,FTemplateName,FComment,FClass,FParentID,FWidth,FHeight,FPageName,FPageDirection,FPageWidth,FPageHeight,FScaleControlStyle,FModel,FMultiData,FCodeFormat,FModification,FViewableUsers,FVisible,FProtect,FIndex,FModiDate)" &
@@ -177,20 +178,24 @@ Public Class ReportDesignerTests
         m_Cnn.Execute("Insert into t_m_Rel_BillSet(FTemplateID,FRelTemplateID,FRelFieldName,FGridID,FText,FDispGridID,FOrder,FComment,FClass,FRemoveComFilter,FFilter,FType,FVisible) Values('Ord2','RB1','',-1,N'订单统计',-1,1,'',N'报表',0,'',0,1)")
         Dim Items As String = Nothing
         Using d As New FormDriver
-            d.Answer = Function(Text) If(Text.StartsWith("确定要退出"), DialogResult.Yes, DialogResult.None)
+            d.Answer = Function(Text) If(Text.StartsWith("确定要"), DialogResult.Yes, DialogResult.None)
             OnDialog(d, "frmBillRelationSet", Sub(f)
                                                   Find(Of Easy.Win.Input.EasyComboBox)(f, "cmbTemplate").Value(True) = "Ord2"
                                                   Dim Grid = Find(Of EasyGrid)(f, "Grid")
                                                   Items = String.Join(",", Enumerable.Range(0, Grid.Rows.Count).Select(Function(r) Grid.Item(r, "FClass") & ":" & Grid.Item(r, "FRelTemplateName")))
+                                                  For Each c In {"cmdEdit", "cmdDeleteRel", "cmdCancel", "cmdEdit", "cmdSave"}
+                                                      Command(f, c)
+                                                  Next
                                               End Sub)
             InDesigner(d, Sub(Root)
                               For Each c In Member(Of Object)(MainWin, "C1CommandHolder1").Commands
                                   If CStr(c.Text).StartsWith("项目关联项设置") Then Invoke(c)
                               Next
                           End Sub)
-            Assert.Equal(New String() {"确定要退出关联项设置程序吗？"}, d.Messages.ToArray())
+            Assert.Equal(New String() {"确定要删除选中的关联吗？", "确定要退出关联项设置程序吗？"}, d.Messages.ToArray())
         End Using
         Assert.Equal("报表:订单统计", Items)
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_m_Rel_BillSet Where FTemplateID='Ord2'")))
     End Sub
 
     ' R01/D12: a grid report (复杂自定义) of two columns with only a 标题 (no 列名, no 字段), one row (nothing typed) and

@@ -484,6 +484,29 @@ Public Class WarehouseTests
         Assert.Equal({0, 1, 2, 3}, Prompts.ToArray())
     End Sub
 
+    ' BeforeCheck1: with negative stock not allowed, a sale of two lines of 6 screws, each within the 10 in stock but
+    ' not together, is refused.
+    <Fact>
+    Public Sub ASaleWhoseLinesTogetherExceedTheStockIsRefused()
+        Dim Approved As Integer = -1
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            RunProgram(d, Sub(f)
+                              Users.SavePublicValue("Allow负库存", "0")
+                              Dim b = OpenBill("SaleOutput")
+                              SetHead(b, "FDate", PeriodStart.AddDays(5), "FStorageID", Store1)
+                              AddLine(b, "FMaterielID", Screw, "FMaterielCode", "S01", "FNumber", 6)
+                              AddLine(b, "FMaterielID", Screw, "FMaterielCode", "S01", "FNumber", 6)
+                              Assert.True(Save(b))
+                              Bills.DoCommand(b, "cmdCheck1")
+                              Approved = Checked(b)
+                              Users.SavePublicValue("Allow负库存", "1")
+                          End Sub)
+            Assert.Contains(d.Messages, Function(m) m.Contains("第2行商品代码[S01]的指定仓库的库存量不够"))
+        End Using
+        Assert.Equal(0, Approved)
+    End Sub
+
     ' BeforeUnCheck1: once its month is closed an approved bill can't be un-approved.
     <Fact>
     Public Sub AnApprovedBillOfAClosedMonthCanNotBeUnapproved()
