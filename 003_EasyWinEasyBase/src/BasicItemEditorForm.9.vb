@@ -253,9 +253,16 @@ Partial Public Class BasicItemEditorForm
                     End If
                     ' The file's own bytes are stored unchanged, and the displayed image is
                     ' decoded from them.
-                    MyImage.StoreFileData = File.ReadAllBytes(.FileName)
-                    MyMemoryStream = New MemoryStream(MyImage.StoreFileData)
-                    MyImage.Image = Image.FromStream(MyMemoryStream)
+                    Dim FileData As Byte() = File.ReadAllBytes(.FileName)
+                    MyMemoryStream = New MemoryStream(FileData)
+                    Try
+                        MyImage.Image = Image.FromStream(MyMemoryStream)
+                    Catch ex As ArgumentException
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                        MyOpenFileDialog = Nothing
+                        Exit Sub
+                    End Try
+                    MyImage.StoreFileData = FileData
                     MyMemoryStream = Nothing
                     ' Store type 1 keeps the source path as the image URL.
                     If MyImage.DB_StoreType = 1 Then MyImage.DB_ImageUrl = .FileName

@@ -116,9 +116,16 @@ Public Class frmImageMgr
                 ' with Image.FromFile, so the file itself is not held open. GDI+ needs the stream
                 ' to stay readable for the image's lifetime. Setting ms to Nothing only drops the
                 ' local reference and leaves the stream open.
-                Me.ImageData = System.IO.File.ReadAllBytes(.FileName)
-                ms = New MemoryStream(Me.ImageData)
-                Me.PictureBox1.Image = System.Drawing.Image.FromStream(ms)
+                Dim FileData As Byte() = System.IO.File.ReadAllBytes(.FileName)
+                ms = New MemoryStream(FileData)
+                Try
+                    Me.PictureBox1.Image = System.Drawing.Image.FromStream(ms)
+                Catch ex As ArgumentException
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+                    dlg = Nothing
+                    Exit Sub
+                End Try
+                Me.ImageData = FileData
                 ms = Nothing
                 ' Tag is replaced only for path storage. For other storage types it keeps the
                 ' earlier value.

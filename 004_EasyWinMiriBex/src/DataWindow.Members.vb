@@ -764,7 +764,11 @@ Partial Public Class DataWindow
         If Dlg.ShowDialog = DialogResult.OK Then
             Dim Data() As Byte = File.ReadAllBytes(Dlg.FileName)
             Dim ms As New MemoryStream(Data)
-            SetGridCellImage(Grid, Image.FromStream(ms), Data, Dlg.FileName)
+            Try
+                SetGridCellImage(Grid, Image.FromStream(ms), Data, Dlg.FileName)
+            Catch ex As ArgumentException
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
+            End Try
         End If
         Dlg.Dispose()
     End Sub

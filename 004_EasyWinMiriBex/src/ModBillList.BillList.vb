@@ -66,9 +66,12 @@ Partial Module ModBillList
                 splash.Show()
                 splash.Refresh()
             End If
-            f.ShowData(strWhere, "", strOrderBy, strDepiction)
-            f.Grid.AutoSizeCols(False)
-            If splash IsNot Nothing Then splash.Dispose()
+            Try
+                f.ShowData(strWhere, "", strOrderBy, strDepiction)
+                f.Grid.AutoSizeCols(False)
+            Finally
+                If splash IsNot Nothing Then splash.Dispose()
+            End Try
         End If
         EasyUser.ReadGridSetting(f.Grid, "MiriBex-" & TemplateID & "-BillListForm")
 
