@@ -84,7 +84,7 @@ Partial Friend Module ModCheck
             If CnnMain.GetSingleValue("Select count(*) from t_bill_relsyn where FTagBillType='" & Form.DataWindow1.TemplateID & "' And FTagRelField<>'' And FTagCheckLevel=" & Level & " And FTagNoFreeCheck=1 And FActive=1") > 0 Then
                 dataRows = CnnMain.GetDataTable("Select a.FSrcRelField,a.FTagRelField,a.FSrcBillType,b.FUpdateTableName,b.FTemplateName from t_bill_relsyn a inner join t_m_form b on a.FSrcBillType=b.FTemplateID and b.FClass=0 where a.FTagBillType='" & Form.DataWindow1.TemplateID & "' And a.FTagCheckLevel=" & Level & " And a.FTagNoFreeCheck=1 And a.FActive=1 Order By a.FIndex")
                 For Each row In dataRows.Rows
-                    If Form.DataWindow1.BaseItemValue(row("FTagRelField")) > 0 AndAlso CnnMain.GetSingleValue("Select count(*) from " & row("FUpdateTableName") & " Where " & row("FSrcRelField") & "=" & Form.DataWindow1.CurDataID & " And FBillType='" & row("FSrcBillType") & "'") > 0 Then
+                    If Form.DataWindow1.BaseItemValue(row("FTagRelField")) > 0 AndAlso CnnMain.GetSingleValue("Select count(*) from " & row("FUpdateTableName") & " Where " & row("FSrcRelField") & "=" & Form.DataWindow1.BaseItemValue(row("FTagRelField")) & " And FBillType='" & row("FSrcBillType") & "'") > 0 Then
                         PromptMsg = EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt6", "本操作是由") & "[" & row("FTemplateName") & "]" & EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt7", "自动关联的，不能处理！")
                         If Prompt Then MsgBox(PromptMsg, MsgBoxStyle.Exclamation, "提示")
                         dataRows.Dispose()

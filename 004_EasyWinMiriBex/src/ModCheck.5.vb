@@ -116,7 +116,7 @@ Partial Friend Module ModCheck
                 For Each rw As DataRow In dt.Rows
                     Dim FTagRelValue As Integer = Form.DataWindow1.BaseItemValue(rw("FTagRelField"))
                     If FTagRelValue > 0 Then
-                        If CnnMain.GetSingleValue("Select count(*) from " & rw("FUpdateTableName") & " Where " & rw("FSrcRelField") & "=" & Form.DataWindow1.CurDataID & " And FBillType='" & rw("FSrcBillType") & "'") > 0 Then
+                        If CnnMain.GetSingleValue("Select count(*) from " & rw("FUpdateTableName") & " Where " & rw("FSrcRelField") & "=" & FTagRelValue & " And FBillType='" & rw("FSrcBillType") & "'") > 0 Then
                             PromptMsg = EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt6", "本操作是由") & "[" & rw("FTemplateName") & "]" & EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt7", "自动关联的，不能处理！")
                             If Prompt Then
                                 MsgBox(PromptMsg, MsgBoxStyle.Exclamation, "提示")

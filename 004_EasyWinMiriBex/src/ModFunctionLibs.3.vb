@@ -191,9 +191,9 @@ hh:
                 tDataTab = CnnMain.GetDataTable("Select a.FTagRelField,a.FSrcBillType,a.FSrcRelField,b.FUpdateTableName,b.FTemplateName from t_bill_relsyn a inner join t_m_form b on a.FSrcBillType=b.FTemplateID and b.FClass=0 where a.FTagBillType='" & Form.DataWindow1.TemplateID & "' And a.FTagRelField<>'' And a.FTagNoFreeDisable=1 And a.FActive=1 Order By a.FIndex")
                 For Each tDataRow In tDataTab.Rows
                     ' Both conditions must hold: the relation field is set (above zero), and a
-                    ' source row of that bill type still points at this document.
+                    ' source row of that bill type holds that value in its relation field.
                     If Form.DataWindow1.BaseItemValue(tDataRow.Item("FTagRelField")) > 0 Then
-                        If CnnMain.GetSingleValue("Select count(*) from " & tDataRow.Item("FUpdateTableName") & " Where " & tDataRow.Item("FSrcRelField") & "=" & Form.DataWindow1.CurDataID & " And FBillType='" & tDataRow.Item("FSrcBillType") & "'") > 0 Then
+                        If CnnMain.GetSingleValue("Select count(*) from " & tDataRow.Item("FUpdateTableName") & " Where " & tDataRow.Item("FSrcRelField") & "=" & Form.DataWindow1.BaseItemValue(tDataRow.Item("FTagRelField")) & " And FBillType='" & tDataRow.Item("FSrcBillType") & "'") > 0 Then
                             If Prompt Then MsgBox(EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt6", "本操作是由") & "[" & tDataRow.Item("FTemplateName") & "]" & EasyUser.GetLanguageText("Bill.Component.BillDataWindow.Prompt7", "自动关联的，不能处理！"), MsgBoxStyle.Exclamation, "提示")
                             tDataTab.Dispose()
                             tDataTab = Nothing
