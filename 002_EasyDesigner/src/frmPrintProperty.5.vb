@@ -57,6 +57,7 @@ Partial Public Class frmPrintProperty
                         End If
                     End If
                 End With
+                frm.Dispose()
                 frm = Nothing
             Case "ExpressionBuilder"
                 '表达式生成器

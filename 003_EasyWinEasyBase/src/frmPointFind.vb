@@ -10,9 +10,9 @@ Friend Class frmPointFind
             ByVal caseSensitive As Boolean) As Integer
         '先检查字符串中是否含有通配符，如果没有，则自动在开头和结尾加上*
         If InStr(1, SearchKey, "?") + InStr(1, SearchKey, "*") = 0 Then
-            ' Without a wildcard the search is a substring match: "abc" becomes "*abc*". Like also
-            ' treats # and [ ] as pattern characters, and those are left as typed.
-            SearchKey = "*" & SearchKey & "*"
+            ' Without a wildcard the search is a substring match: "abc" becomes "*abc*". [ and #
+            ' are taken literally.
+            SearchKey = "*" & Replace(Replace(SearchKey, "[", "[[]"), "#", "[#]") & "*"
         End If
         ' The pattern and every cell are both lowercased, so the comparison ignores case.
         If Not caseSensitive Then SearchKey = LCase(SearchKey)
