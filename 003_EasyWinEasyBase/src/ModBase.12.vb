@@ -131,16 +131,9 @@ Partial Module ModBase
                                     End If
                                     FN = CodeStr & "-" & FN
                                 End If
-                                ' FileMode.Create overwrites a file of the same name. Records that
+                                ' WriteAllBytes overwrites a file of the same name. Records that
                                 ' share a code and field therefore replace each other's files.
-                                Dim flData As New IO.FileStream(GetDownloadTargetPath(strPath, FN), IO.FileMode.Create)
-                                Try
-                                    flData.Write(bytes, 0, bytes.Length)
-                                Finally
-                                    flData.Close()
-                                    flData.Dispose()
-                                End Try
-                                flData = Nothing
+                                IO.File.WriteAllBytes(GetDownloadTargetPath(strPath, FN), bytes)
                                 iSel += 1
                             Catch ex As Exception
                                 ' Any failure while reading, decoding or writing one attachment is
@@ -218,14 +211,7 @@ Partial Module ModBase
                                                 ' code, e.g. "A01-3-FPic.jpg".
                                                 FN = CodeStr & "-" & DrText("FOrder") & "-" & FN
                                             End If
-                                            Dim flData As New IO.FileStream(GetDownloadTargetPath(strPath, FN), IO.FileMode.Create)
-                                            Try
-                                                flData.Write(bytes, 0, bytes.Length)
-                                            Finally
-                                                flData.Close()
-                                                flData.Dispose()
-                                            End Try
-                                            flData = Nothing
+                                            IO.File.WriteAllBytes(GetDownloadTargetPath(strPath, FN), bytes)
                                             iSel += 1
                                         Catch ex As Exception
                                             iErr += 1
@@ -291,14 +277,7 @@ Partial Module ModBase
                                     ' format.
                                     FN = CodeStr & "-" & DrText("FSQLColumnName") & ".jpg"
                                 End If
-                                Dim flData As New IO.FileStream(GetDownloadTargetPath(strPath, FN), IO.FileMode.Create)
-                                Try
-                                    flData.Write(bytes, 0, bytes.Length)
-                                Finally
-                                    flData.Close()
-                                    flData.Dispose()
-                                End Try
-                                flData = Nothing
+                                IO.File.WriteAllBytes(GetDownloadTargetPath(strPath, FN), bytes)
                                 iSel += 1
                             Catch ex As Exception
                                 iErr += 1

@@ -86,16 +86,9 @@ Partial Module ModBase
                             ' No original name is known, so the file gets no extension.
                             ItemInfo = FID + "-" & ItemRow("FFieldName")
                         End If
-                        ' FileMode.Create overwrites an existing file. Two fields that yield the
+                        ' WriteAllBytes overwrites an existing file. Two fields that yield the
                         ' same name leave only the last one, yet both count as successes.
-                        Dim Stream As New FileStream(GetDownloadFilePath(DirSel, ItemInfo), FileMode.Create)
-                        Try
-                            Stream.Write(Bytes, 0, Bytes.Length)
-                        Finally
-                            Stream.Close()
-                        End Try
-                        Stream.Dispose()
-                        Stream = Nothing
+                        File.WriteAllBytes(GetDownloadFilePath(DirSel, ItemInfo), Bytes)
                         ' j counts written files and i counts failures.
                         j += 1
                     Catch ex As Exception
@@ -154,14 +147,7 @@ Partial Module ModBase
                         End If
 
                         ItemInfo = FID + "-" + ItemInfo
-                        Dim Stream As New FileStream(GetDownloadFilePath(DirSel, ItemInfo), FileMode.Create)
-                        Try
-                            Stream.Write(Bytes, 0, Bytes.Length)
-                        Finally
-                            Stream.Close()
-                        End Try
-                        Stream.Dispose()
-                        Stream = Nothing
+                        File.WriteAllBytes(GetDownloadFilePath(DirSel, ItemInfo), Bytes)
                         j += 1
                     Catch ex As Exception
                         i += 1
@@ -256,14 +242,7 @@ Partial Module ModBase
                                         ItemInfo = FID + "-" & ItemRow("FOrder") & "-" & ItemInfo
                                     End If
 
-                                    Dim Stream As New FileStream(GetDownloadFilePath(DirSel, ItemInfo), FileMode.Create)
-                                    Try
-                                        Stream.Write(Bytes, 0, Bytes.Length)
-                                    Finally
-                                        Stream.Close()
-                                    End Try
-                                    Stream.Dispose()
-                                    Stream = Nothing
+                                    File.WriteAllBytes(GetDownloadFilePath(DirSel, ItemInfo), Bytes)
                                     j += 1
                                 Catch ex As Exception
                                     i += 1
@@ -327,14 +306,7 @@ Partial Module ModBase
                             ' column name.
                             ItemInfo = FID + "-" & ItemRow("FSQLColumnName") & ".jpg"
                         End If
-                        Dim Stream As New FileStream(GetDownloadFilePath(DirSel, ItemInfo), FileMode.Create)
-                        Try
-                            Stream.Write(Bytes, 0, Bytes.Length)
-                        Finally
-                            Stream.Close()
-                        End Try
-                        Stream.Dispose()
-                        Stream = Nothing
+                        File.WriteAllBytes(GetDownloadFilePath(DirSel, ItemInfo), Bytes)
                         j += 1
                     Catch ex As Exception
                         i += 1
