@@ -189,10 +189,10 @@ Partial Public Class DataWindow
     Private Sub C1ToolBarImage_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles C1ToolBarImage.MouseLeave
         If _ActivePictureBox.DB_FieldName <> "" OrElse _ActivePictureBox.Name <> "" Then
             ' The toolbar hides only when the pointer leaves it outside the active picture's
-            ' rectangle, measured in the picture's own client coordinates. Moving back onto the picture keeps it
-            ' shown.
-            If _ActivePictureBox.PointToClient(sender.MousePosition).X < 0 Or _ActivePictureBox.PointToClient(sender.MousePosition).Y < 0 Or _
-                    _ActivePictureBox.PointToClient(sender.MousePosition).X > _ActivePictureBox.Width Or _ActivePictureBox.PointToClient(sender.MousePosition).Y > _ActivePictureBox.Height Then
+            ' rectangle, measured in the picture's own client coordinates. Moving back onto the
+            ' picture keeps it shown.
+            Dim pt As Point = _ActivePictureBox.PointToClient(sender.MousePosition)
+            If pt.X < 0 Or pt.Y < 0 Or pt.X > _ActivePictureBox.Width Or pt.Y > _ActivePictureBox.Height Then
                 Dim cPosition As Point = New Point(Page.AutoScrollPosition.X, Page.AutoScrollPosition.Y)
                 C1ToolBarImage.Visible = False
                 Page.AutoScrollPosition = cPosition

@@ -183,7 +183,6 @@ Friend Class frmBatchEditGridItem
                 Me.lblState.Visible = False
             End Try
 
-            Grid.AllowEditing = True
             EasyUser.WriteOperateLog("成批修改" & Me.Tag & "属性：" & cmbField.Text & "。")
             MsgBox(EasyUser.GetLanguageText("Basic.frmBasicItemBatchModi.Prompt3", "成功修改记录数：") & i & "，" & EasyUser.GetLanguageText("Basic.frmBasicItemBatchModi.Prompt4", "失败：") & m - i & "！", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
 

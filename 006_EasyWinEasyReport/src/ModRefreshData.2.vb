@@ -427,7 +427,6 @@ Partial Module ModRefreshData
         End If
         Dim tmpCNN As EasyDBConnection
         Dim dtResult As DataTable
-        Dim TimeOut As Integer = -1
         Try
             If Form.SystemID = 0 Then
                 tmpCNN = CnnAccount
@@ -435,15 +434,20 @@ Partial Module ModRefreshData
                 tmpCNN = EasyUser.BuildSrcConnection(CnnMain, Form.SystemID)
             End If
             dtResult = New DataTable
+            Dim TimeOut As Integer
             TimeOut = tmpCNN.CommandTimeout
             tmpCNN.CommandTimeout = 600
-            tmpCNN.GetDataTable(dtResult, tmpSQL2)
-            tmpCNN.CommandTimeout = TimeOut
-            If Form.SystemID > 0 Then
-                tmpCNN.Close()
-                tmpCNN.Dispose()
-                tmpCNN = Nothing
-            End If
+            ' The timeout is restored and a source connection released also when the query fails.
+            Try
+                tmpCNN.GetDataTable(dtResult, tmpSQL2)
+            Finally
+                tmpCNN.CommandTimeout = TimeOut
+                If Form.SystemID > 0 Then
+                    tmpCNN.Close()
+                    tmpCNN.Dispose()
+                    tmpCNN = Nothing
+                End If
+            End Try
             SetGrid(Form.Grid, Form.ReportID, Form.ReportStyle, dtResult, Form.Parameters, True)
             Form.Grid.Fill(dtResult, False, False, True)
             Form.Grid.SourceString = tmpSQL2
@@ -452,14 +456,6 @@ Partial Module ModRefreshData
         Catch ex As Exception
             Form.StatusBarStateText = "查询错误:" & ex.Message
             MsgBox("报表查询错误，错误信息:" & ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "提示")
-            If Not tmpCNN Is Nothing Then
-                If TimeOut >= 0 Then tmpCNN.CommandTimeout = TimeOut
-                If Form.SystemID > 0 Then
-                    tmpCNN.Close()
-                    tmpCNN.Dispose()
-                    tmpCNN = Nothing
-                End If
-            End If
             Exit Sub
         End Try
         Form.StatusBarStateText = EasyUser.GetLanguageText("Report.frmReport.StatusBar.stbState2", "状态：数据查询完毕(返回记录") & Form.Grid.Rows.Count & ")"
