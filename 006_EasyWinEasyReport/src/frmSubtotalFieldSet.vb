@@ -68,8 +68,10 @@ Friend Class frmSubtotalFieldSet
             FieldName = Trim$(arrField(I))
             If FieldName <> "" Then
                 J = List1.FindValue(FieldName)
-                List2.AddItem(List1.Item(J), FieldName)
-                List1.RemoveItem(J)
+                If J >= 0 Then
+                    List2.AddItem(List1.Item(J), FieldName)
+                    List1.RemoveItem(J)
+                End If
             End If
         Next
     End Sub
