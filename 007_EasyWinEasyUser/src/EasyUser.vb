@@ -711,10 +711,10 @@ Public Class EasyUser
         Return ModMain.GetLoginEmployeeName(Cnn, 0)
     End Function
     Public Function GetLoginEmployeeName(ByVal UserID As Integer) As String
-        Return ModMain.GetLoginUserRealName(UserID)
+        Return ModMain.GetLoginEmployeeName(m_Cnn, UserID)
     End Function
     Public Function GetLoginEmployeeName(ByVal Cnn As EasyDBConnection, ByVal UserID As Integer) As String
-        Return ModMain.GetLoginUserRealName(Cnn, UserID)
+        Return ModMain.GetLoginEmployeeName(Cnn, UserID)
     End Function
 #End Region
 
