@@ -30,6 +30,7 @@ Public Class GridDynStyleDescViewer
                         .Width = 32
                         .Item(0) = "样式"
                         ' Row and band index keep each style name distinct within one call.
+                        If EasyGrid1.Styles.Contains("DynamicStyle_" & I & "_" & BandIndex) Then EasyGrid1.Styles.Remove("DynamicStyle_" & I & "_" & BandIndex)
                         S = EasyGrid1.Styles.Add("DynamicStyle_" & I & "_" & BandIndex)
                         S.ParseString(GetSubString(StyleExpress, ChrW(9), BandIndex + 2))
                         EasyGrid1.SetCellStyle(0, .Index, S)

@@ -545,6 +545,14 @@ Namespace C1.Win.C1FlexGrid
             Return s
         End Function
 
+        Public Function Contains(ByVal name As String) As Boolean
+            Return Item(name) IsNot Nothing
+        End Function
+
+        Public Sub Remove(ByVal name As String)
+            m_List.Remove(Item(name))
+        End Sub
+
         Friend Function CreateHidden(ByVal parent As CellStyle) As CellStyle
             Return New CellStyle("", m_Grid, parent)
         End Function
