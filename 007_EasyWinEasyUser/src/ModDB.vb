@@ -597,7 +597,7 @@ Friend Module ModDB
                 End If
 
                 Key = DBKey
-                If m_Cnn.GetSingleValue("Select Count(" & FieldName & ") from " & TableName & " Where " & FieldName & "=" & DQM & SQLEncode(Key) & DQM & IIf(AddOrEdit = DBKeyAddOrEdit.recEdit, IIf(Trim(OldDBKey) <> "", " And " & FieldName & "<>" & DQM & SQLEncode(OldDBKey) & DQM, ""), "") & IIf(Trim(AttachFilter) <> "", " And ", "") & AttachFilter) > 0 Then
+                If m_Cnn.GetSingleValue("Select Count(" & FieldName & ") from " & TableName & " Where " & FieldName & "=" & DQM & SQLEncode(Key) & DQM & IIf(AddOrEdit = DBKeyAddOrEdit.recEdit, IIf(Trim(OldDBKey) <> "", " And " & FieldName & "<>" & DQM & OldDBKey & DQM, ""), "") & IIf(Trim(AttachFilter) <> "", " And ", "") & AttachFilter) > 0 Then
                     If m_Cnn.TransBegined Then m_Cnn.RollbackTrans()
                     If ExistPromptMsg <> "" Then
                         If ExistPromptMsg = "此代码已使用！" Then
@@ -723,7 +723,7 @@ Friend Module ModDB
 
                 Key = DBKey
                 If m_Cnn.GetSingleValue("Select Count(*) from " & UpdateTableName & " Where FBillNo='" & SQLEncode(Key) & "'" & _
-                                        IIf(AddOrEdit = DBKeyAddOrEdit.recEdit, IIf(Trim(OldDBKey) <> "", " And FBillNo<>'" & SQLEncode(OldDBKey) & "'", ""), "") & _
+                                        IIf(AddOrEdit = DBKeyAddOrEdit.recEdit, IIf(Trim(OldDBKey) <> "", " And FBillNo<>'" & OldDBKey & "'", ""), "") & _
                                         IIf(Trim(AttachFilter) <> "", " And ", "") & AttachFilter) > 0 Then
                     If m_Cnn.TransBegined Then m_Cnn.RollbackTrans()
                     If ExistPromptMsg <> "" Then
@@ -888,7 +888,7 @@ Friend Module ModDB
 
     Public Function CloseEditorForms() As Boolean
         Dim i As Integer
-        For i = 0 To System.Windows.Forms.Application.OpenForms.Count - 1
+        For i = System.Windows.Forms.Application.OpenForms.Count - 1 To 0 Step -1
             If i < System.Windows.Forms.Application.OpenForms.Count Then
                 Dim frm As Form = System.Windows.Forms.Application.OpenForms.Item(i)
 
