@@ -38,6 +38,14 @@ Friend Module ModLanguage
             Menu.CommandLinks.Add(cmExternal)
             AddHandler cmdLanguage.Click, AddressOf cmdLanguage_Click
         Next
+        If LanguageName = "" AndAlso DefaultLanguageName <> "" Then
+            LanguageName = DefaultLanguageName
+            For Each cmLink As C1CommandLink In Menu.CommandLinks
+                If Not cmLink.Command Is Nothing AndAlso cmLink.Command.Category = "LanguageMenu:" & DefaultLanguageName Then
+                    cmLink.Command.Checked = True
+                End If
+            Next
+        End If
         ' If the saved name matches no visible row and no row is flagged default, the first menu
         ' entry is chosen. With the Order by clause, that is the lowest FIndex.
         If LanguageName = "" Then
@@ -117,7 +125,7 @@ Friend Module ModLanguage
     End Function
 
     Public Function GetLanguageText(ByVal Key As String, ByVal [Class] As Integer, ByVal LanguageName As String, ByVal DefaultText As String) As String
-        Return GetLanguageText(ModMain.m_Cnn, Key, 0, LanguageName, DefaultText)
+        Return GetLanguageText(ModMain.m_Cnn, Key, [Class], LanguageName, DefaultText)
     End Function
 
     Public Function GetLanguageText(ByVal m_Cnn As EasyDBConnection, ByVal Key As String, ByVal [Class] As Integer, ByVal LanguageName As String, ByVal DefaultText As String) As String
