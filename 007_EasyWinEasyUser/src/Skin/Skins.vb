@@ -38,7 +38,9 @@ Namespace Skin
 
         Default Public ReadOnly Property Item(ByVal name As String) As Skin
             Get
-                Item = CType(List.Item(IndexOf(name)), Skin)
+                Dim Idx As Integer = IndexOf(name)
+                If Idx = -1 Then Return Nothing
+                Item = CType(List.Item(Idx), Skin)
             End Get
         End Property
 
