@@ -126,11 +126,13 @@ Friend Class frmActAttachDB
         End If
 
         Dim strSQL As String
+        Dim blnAttached As Boolean = False
         ' Single quotes are doubled because the name and path are spliced into the statement. Only
         ' the data file is named; no log file is passed.
         strSQL = "sp_attach_db @dbname = '" & Replace(Trim(txtDBName.Text), "'", "''") & "', @filename1 = '" & Replace(txtMDFFile.Text, "'", "''") & "'"
         Try
             cnn.Execute(strSQL)
+            blnAttached = True
 
             Dim dtmStartDate, dtmEndDate As String
 
@@ -152,11 +154,21 @@ Friend Class frmActAttachDB
                     dtmStartDate = "'" & dr("FStartDate") & "'"
                     dtmEndDate = "'" & dr("FEndDate") & "'"
                 Catch ex As Exception
+                    cnnNew.Dispose()
+                    cnnNew = Nothing
+                    DetachAttachedDB(cnn)
+                    cnn.Dispose()
+                    cnn = Nothing
                     frmS.Close()
                     MsgBox(GetLanguageText("User.frmActRestore.StringFolder.Prompt11", "无效的帐套数据库，请核对！"), MsgBoxStyle.Exclamation, GetLanguageText("MsgBoxTitle", "提示"))
                     Exit Sub
                 End Try
             Else
+                cnnNew.Dispose()
+                cnnNew = Nothing
+                DetachAttachedDB(cnn)
+                cnn.Dispose()
+                cnn = Nothing
                 frmS.Close()
                 MsgBox(GetLanguageText("User.frmActRestore.StringFolder.Prompt12", "无法连接帐套数据库，导致系统无法读取帐套起始和截止日期！"), MsgBoxStyle.Exclamation, GetLanguageText("MsgBoxTitle", "提示"))
                 Exit Sub
@@ -188,10 +200,22 @@ Friend Class frmActAttachDB
             Me.DialogResult = DialogResult.OK
             Me.Close()
         Catch ex As Exception
+            If cnn IsNot Nothing Then
+                If blnAttached Then DetachAttachedDB(cnn)
+                cnn.Dispose()
+                cnn = Nothing
+            End If
             frmS.Close()
             frmS = Nothing
 
             MsgBox("附加帐套数据库错误，信息：" & ex.Message, MsgBoxStyle.Exclamation, GetLanguageText("MsgBoxTitle", "提示"))
+        End Try
+    End Sub
+
+    Private Sub DetachAttachedDB(ByVal cnn As EasyDBConnection)
+        Try
+            cnn.Execute("sp_detach_db @dbname = '" & Replace(Trim(txtDBName.Text), "'", "''") & "'")
+        Catch
         End Try
     End Sub
 
