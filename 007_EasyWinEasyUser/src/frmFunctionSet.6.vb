@@ -284,6 +284,8 @@ Partial Friend Class FrmFunctionSet
                     If m_Cnn.GetSingleValue("Select count(*) from t_CustomFunctions Where FCode='" & SQLEncode(tmpRow("FCode")) & "'") = 0 Then
                         Dim NewID As Integer = Val(GetDBKey("t_CustomFunctions", "FID", DBKeyDataType.Numeric, "自动", "", "", False, True, DBKeyAddOrEdit.recAdd, "", "", "", "此代码已使用！"))
                         If NewID = 0 Then
+                            If m_Cnn.TransBegined Then m_Cnn.RollbackTrans()
+                            tmpAccessCnn.Dispose()
                             Exit Function
                         End If
                         Dim ParentID As Integer = m_Cnn.GetSingleValue("Select FID from t_CustomFunctions Where FCode='" & SQLEncode(IsNull(tmpRow("FParentCode"), "", "", False)) & "'")
