@@ -526,7 +526,7 @@ Partial Friend Class frmFunctionSet2
                         Case 1
                             coltable = m_Cnn.GetDataTable("Select FFieldName,case when FText<>'' then FText else FFieldName end as FText from t_r_sp_colset Where FReportID='" & Replace(grouprow("FReportID").ToString, "'", "''") & "' And FVisible=1 And FProtect=1 Order by FIndex")
                         Case 2
-                            coltable = m_Cnn.GetDataTable("Select FFieldName,FCaption as FText from t_r_ud_grid_col Where FReportID='" & Replace(grouprow("FReportID").ToString, "'", "''") & "' And FVisible=1 And FProtect=1 Order by FIndex")
+                            coltable = m_Cnn.GetDataTable("Select FFieldName,case when FCaption<>'' then FCaption else FFieldName end as FText from t_r_ud_grid_col Where FReportID='" & Replace(grouprow("FReportID").ToString, "'", "''") & "' And FVisible=1 And FProtect=1 Order by FIndex")
                     End Select
                     If coltable IsNot Nothing Then
                         If coltable.Rows.Count > 0 Then
