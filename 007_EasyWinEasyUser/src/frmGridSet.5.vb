@@ -29,7 +29,7 @@ Partial Friend Class frmGridSet
     Private Sub lblGridFont_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim frm As New FontDialog
         frm.Font = sender.Font
-        If frm.ShowDialog Then
+        If frm.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             sender.Font = frm.Font
             PreviewGrid.Font = frm.Font
             PreviewGrid.FixedFont = frm.Font
