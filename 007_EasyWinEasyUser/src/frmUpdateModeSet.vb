@@ -90,12 +90,12 @@ Friend Class frmUpdateModeSet
                 ' file.
                 fileinfo.Attributes = FileAttributes.Normal
                 Dim fs As New StreamReader(strPathFileName, Encoding.Default)
+                Try
                 sline = fs.ReadLine
                 While Not sline Is Nothing
                     iPos = InStr(sline, "=")
-                    ' A line with no "=" gives Left a length of -1 and throws. The outer Catch
-                    ' then exits, leaving the designer defaults.
-                    sKey = LCase(Microsoft.VisualBasic.Left(sline, iPos - 1))
+                    ' A line with no "=" gets an empty key and is skipped.
+                    If iPos > 0 Then sKey = LCase(Microsoft.VisualBasic.Left(sline, iPos - 1)) Else sKey = ""
                     Select Case sKey
                         Case "updatemode"
                             ' Lowercased and trimmed so the saved "Local" matches "local" below.
@@ -125,11 +125,14 @@ Friend Class frmUpdateModeSet
                     End Select
                     sline = fs.ReadLine
                 End While
+                Finally
                 fs.Close()
+                End Try
                 fs = Nothing
             Catch ex As Exception
                 Exit Sub
             End Try
+        End If
 
             fileinfo = Nothing
 
@@ -138,7 +141,7 @@ Friend Class frmUpdateModeSet
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             fileinfo = New FileInfo(Application.StartupPath + "\Upgrade.ini")
 
-            ' Upgrade.ini is read only when Start.ini exists.
+            ' Upgrade.ini is read whether or not Start.ini exists.
             If fileinfo.Exists Then
                 fileinfo.Attributes = FileAttributes.Normal
                 Dim fs As New StreamReader(Application.StartupPath + "\Upgrade.ini", Encoding.Default)
@@ -170,6 +173,7 @@ Friend Class frmUpdateModeSet
 
             fileinfo = Nothing
 
+        If File.Exists(strPathFileName) Then
             Select Case UpdateMode
                 Case "local"
                     RadioButton1.Checked = True
