@@ -37,6 +37,11 @@ Friend Class frmUserEntrustEdit
             cmbUser.Focus()
             Exit Sub
         End If
+        If IsDate(C1DateEdit1.Value) AndAlso IsDate(C1DateEdit2.Value) AndAlso CDate(C1DateEdit2.Value) < CDate(C1DateEdit1.Value) Then
+            MsgBox("结束日期不能早于开始日期！", MsgBoxStyle.Exclamation, GetLanguageText("MsgBoxTitle", "提示"))
+            C1DateEdit2.Focus()
+            Exit Sub
+        End If
 
         Dim strUserName As String
         Dim strSQL As String
