@@ -193,6 +193,10 @@ Partial Friend Class FrmGetParameter
                             var_filterSQL = "dbo.OperateAllow(" & row("FSrcTable") & ".FViewableUsers," & UserID & ")=1"
                         End If
                         If var_filterSQL <> "" Then
+                            If var_HasWhere Then
+                                var_sql = Strings.Left(var_sql, I + 6) & "(" & Mid(var_sql, I + 7) & ")"
+                                var_sql2 = var_sql
+                            End If
                             var_sql = var_sql & IIf(var_HasWhere, " And ", " Where ") & var_filterSQL
                             ' The lookup template gets the same view filter but no ORDER BY,
                             ' because it is used as a derived table.
@@ -237,6 +241,7 @@ Partial Friend Class FrmGetParameter
         CnnLocal = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         var_rs = Nothing
         ' Without a local configuration database, only the default scheme is offered.
+        Try
         If EasyUser.GetLocalConfigConnection(CnnLocal) Then
             Try
                 var_rs = CnnLocal.GetDataTable("Select * from t_filterproj Where FFilterID='" & Replace(var_FilterID, "'", "''") & "' And FProjName<>'默认方案'")
@@ -256,8 +261,10 @@ Partial Friend Class FrmGetParameter
                 TabNode.SelectedImageIndex = 5
             Next
         End If
+        Finally
         CnnLocal.Dispose()
         CnnLocal = Nothing
+        End Try
         TreeView1.Nodes(0).Expand()
         ' The default scheme starts selected.
         TreeView1.SelectedNode = TreeView1.Nodes(0).Nodes(0)
