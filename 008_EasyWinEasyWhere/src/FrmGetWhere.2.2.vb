@@ -161,7 +161,7 @@ Partial Friend Class FrmGetWhere
 											' set by the handler is joined to it with And.
 											Dynamic.DynamicFixedFilter = "(" & SetDynFilter(Me, sender.Cell(sender.Row, "MustInput").Tag) & ")" & IIf(Dynamic.DynamicFixedFilter <> "", " And (" & Dynamic.DynamicFixedFilter & ")", "")
 										End If
-										sender.Item(, "DynamicFilter") = Dynamic.DynamicFixedFilter
+										sender.Item(sender.Row, "DynamicFilter") = Dynamic.DynamicFixedFilter
 										If sender.Cell(sender.Row, "Comment").Tag <> "" Then
 											Dynamic.DynamicTempFilter = "(" & SetDynFilter(Me, sender.Cell(sender.Row, "Comment").Tag) & ")" & IIf(Dynamic.DynamicTempFilter <> "", " And (" & Dynamic.DynamicTempFilter & ")", "")
 										End If
