@@ -22,16 +22,16 @@ Partial Friend Class FrmGetWhere
                     ' DataType and ColumnInfo are read below only after this call fills them
                     ' in.
                     ReadFieldInfo(sender, e.Row, Mid(e.NewValue, 5)) '读取此栏目的属性值
-                    Select Case Trim(sender.Item(sender.Row, "DataType"))
+                    Select Case Trim(sender.Item(e.Row, "DataType"))
                         Case 1 '文本
                             ' A non-empty ColumnInfo gets the shorter operator list, even for
                             ' text fields.
-                            If sender.Item(sender.Row, "ColumnInfo") = "" Then
-                                sender.Cell(sender.Row, "Operater").Style = ModMain.GetOperator1(GridWhere) '"等于,不等于,为空,不为空,大于,小于,大于等于,小于等于"
+                            If sender.Item(e.Row, "ColumnInfo") = "" Then
+                                sender.Cell(e.Row, "Operater").Style = ModMain.GetOperator1(GridWhere) '"等于,不等于,为空,不为空,大于,小于,大于等于,小于等于"
                             Else
-                                sender.Cell(sender.Row, "Operater").Style = ModMain.GetOperator2(GridWhere) '"等于,不等于,为空,不为空"
+                                sender.Cell(e.Row, "Operater").Style = ModMain.GetOperator2(GridWhere) '"等于,不等于,为空,不为空"
                             End If
-                            Dim aItemMap As NoSortedList = sender.Cell(sender.Row, "Operater").Style.DataMap
+                            Dim aItemMap As NoSortedList = sender.Cell(e.Row, "Operater").Style.DataMap
                             ' Keep the operator the user had if the new list still offers it;
                             ' otherwise fall back to the list's default.
                             If Not aItemMap.ContainsValue(sender.ItemDisplay(e.Row, "Operater")) Then
@@ -39,41 +39,41 @@ Partial Friend Class FrmGetWhere
                             End If
 
                         Case 2 '数字
-                            If sender.Item(sender.Row, "ColumnInfo") = "" Then
-                                sender.Cell(sender.Row, "Operater").Style = ModMain.GetOperator3(GridWhere)
+                            If sender.Item(e.Row, "ColumnInfo") = "" Then
+                                sender.Cell(e.Row, "Operater").Style = ModMain.GetOperator3(GridWhere)
                             Else
-                                sender.Cell(sender.Row, "Operater").Style = ModMain.GetOperator2(GridWhere)
+                                sender.Cell(e.Row, "Operater").Style = ModMain.GetOperator2(GridWhere)
                             End If
-                            Dim aItemMap As NoSortedList = sender.Cell(sender.Row, "Operater").Style.DataMap
+                            Dim aItemMap As NoSortedList = sender.Cell(e.Row, "Operater").Style.DataMap
                             If Not aItemMap.ContainsValue(sender.ItemDisplay(e.Row, "Operater")) Then
                                 sender.Item(e.Row, "Operater") = "等于"
                             End If
 
                         Case 3 '日期
-                            sender.Cell(sender.Row, "Operater").Style = ModMain.GetOperator3(GridWhere) '"等于,不等于,为空,不为空,大于,小于,大于等于,小于等于")
-                            Dim aItemMap As NoSortedList = sender.Cell(sender.Row, "Operater").Style.DataMap
+                            sender.Cell(e.Row, "Operater").Style = ModMain.GetOperator3(GridWhere) '"等于,不等于,为空,不为空,大于,小于,大于等于,小于等于")
+                            Dim aItemMap As NoSortedList = sender.Cell(e.Row, "Operater").Style.DataMap
                             If Not aItemMap.ContainsValue(sender.ItemDisplay(e.Row, "Operater")) Then
                                 sender.Item(e.Row, "Operater") = "等于"
                             End If
 
                         Case 4 '布尔
-                            sender.Cell(sender.Row, "Operater").Style = ModMain.GetOperator4(GridWhere) '"等于,不等于"
-                            Dim aItemMap As NoSortedList = sender.Cell(sender.Row, "Operater").Style.DataMap
+                            sender.Cell(e.Row, "Operater").Style = ModMain.GetOperator4(GridWhere) '"等于,不等于"
+                            Dim aItemMap As NoSortedList = sender.Cell(e.Row, "Operater").Style.DataMap
                             If Not aItemMap.ContainsValue(sender.ItemDisplay(e.Row, "Operater")) Then
                                 sender.Item(e.Row, "Operater") = "等于"
                             End If
 
                         Case 5 ' 相似
-                            sender.Cell(sender.Row, "Operater").Style = ModMain.GetOperator5(GridWhere)
-                            Dim aItemMap As NoSortedList = sender.Cell(sender.Row, "Operater").Style.DataMap
+                            sender.Cell(e.Row, "Operater").Style = ModMain.GetOperator5(GridWhere)
+                            Dim aItemMap As NoSortedList = sender.Cell(e.Row, "Operater").Style.DataMap
                             If Not aItemMap.ContainsValue(sender.ItemDisplay(e.Row, "Operater")) Then
                                 ' This list's default is "相似", not "等于".
                                 sender.Item(e.Row, "Operater") = "相似"
                             End If
 
                         Case Else
-                            sender.Cell(sender.Row, "Operater").Style = ModMain.GetOperator1(GridWhere) '"等于,不等于,为空,不为空,大于,小于,大于等于,小于等于"
-                            Dim aItemMap As NoSortedList = sender.Cell(sender.Row, "Operater").Style.DataMap
+                            sender.Cell(e.Row, "Operater").Style = ModMain.GetOperator1(GridWhere) '"等于,不等于,为空,不为空,大于,小于,大于等于,小于等于"
+                            Dim aItemMap As NoSortedList = sender.Cell(e.Row, "Operater").Style.DataMap
                             If Not aItemMap.ContainsValue(sender.ItemDisplay(e.Row, "Operater")) Then
                                 sender.Item(e.Row, "Operater") = "等于"
                             End If
