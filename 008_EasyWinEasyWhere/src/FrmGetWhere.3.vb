@@ -79,7 +79,7 @@ Partial Friend Class FrmGetWhere
                     ' If no parameter field has an FStyle starting with "Use:1", a plain
                     ' EasyGrid is built by BuildParaGrid. Otherwise the ParasFilter control is
                     ' used.
-                    If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryType=" & (CType(nQueryType2, Integer)) & " And FQueryID='" & Replace(QueryID, "'", "''") & "' And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
+                    If CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryType=" & (CType(nQueryType2, Integer)) & " And FQueryID='" & Replace(AppendQueryID, "'", "''") & "' And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
                         obj = New EasyGrid
                         Me.BuildParaGrid(AppendQueryID, CType(nQueryType2, QueryTypeEnum), "", QueryTypeEnum.Report, CType(obj, EasyGrid))
                     Else
