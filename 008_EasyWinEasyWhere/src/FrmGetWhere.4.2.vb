@@ -192,6 +192,10 @@ Partial Friend Class FrmGetWhere
                         ' The permission clause goes into both the list SQL and FullFilter, joined
                         ' with And or Where according to FixFilter. FixedFilter is left as it was.
                         If GroupSQL <> "" Then
+                            If FixFilter Then
+                                STR = Microsoft.VisualBasic.Left(STR, i + 6) & "(" & Mid(STR, i + 7) & ")"
+                                FullFilter = STR
+                            End If
                             STR = STR & IIf(FixFilter, " And ", " Where ") & GroupSQL
                             FullFilter = FullFilter & IIf(FixFilter, " And ", " Where ") & GroupSQL
                             FixFilter = True
@@ -350,6 +354,10 @@ Partial Friend Class FrmGetWhere
                         End If
 
                         If GroupSQL <> "" Then
+                            If FixFilter Then
+                                STR = Microsoft.VisualBasic.Left(STR, i + 6) & "(" & Mid(STR, i + 7) & ")"
+                                FullFilter = STR
+                            End If
                             STR = STR & IIf(FixFilter, " And ", " Where ") & GroupSQL
                             FullFilter = FullFilter & IIf(FixFilter, " And ", " Where ") & GroupSQL
                             FixFilter = True
@@ -723,6 +731,7 @@ Partial Friend Class FrmGetWhere
                                         ' be True while FullFilter is still False. The permission
                                         ' clause must then start FullAdd with Where.
                                         If FindSQLWhere(ST) > 0 Then
+                                            ST = Microsoft.VisualBasic.Left(ST, FindSQLWhere(ST) + 6) & "(" & Mid(ST, FindSQLWhere(ST) + 7) & ")"
                                             FixFilter = True
                                             FullFilter = True
                                         End If
@@ -826,7 +835,7 @@ Partial Friend Class FrmGetWhere
                             If LCase(Trim(CtlRow("FSrcTable"))) = LCase(Trim(CnnMain.GetSingleValue("Select FSrcTable from t_m_ctl_base Where FTemplateID='" & SqlLiteral(QueryID) & "' And FFieldName='" & SqlLiteral(CtlRow("FSelActiveByField")) & "'"))) Then
                                 Grid.Item(Row, "TableAlias") = CnnMain.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" & SqlLiteral(QueryID) & "'") & "_" & CtlRow("FSrcTable") & "_" & CtlRow("FSelActiveByField") & "_" & CnnMain.GetSingleValue("Select FSrcField from t_m_ctl_base Where FTemplateID='" & SqlLiteral(QueryID) & "' And FFieldName='" & SqlLiteral(CtlRow("FSelActiveByField")) & "'")
                             Else
-                                Grid.Item(Row, "TableAlias") = Trim(CnnMain.GetSingleValue("Select FSrcTable from t_m_ctl_base Where FTemplateID='" & SqlLiteral(QueryID) & "' And FFieldName='" & SqlLiteral(CtlRow("FSelActiveByField")) & "'")) & "_" & CtlRow("FSrcTable") & "_" & CtlRow("FRelationField") & "_" & CtlRow("FSrcField")
+                                Grid.Item(Row, "TableAlias") = Trim(CnnMain.GetSingleValue("Select FSrcTable from t_m_ctl_base Where FTemplateID='" & SqlLiteral(QueryID) & "' And FFieldName='" & SqlLiteral(CtlRow("FSelActiveByField")) & "'")) & "_" & CtlRow("FSelActiveByField") & "_" & CtlRow("FSrcTable") & "_" & CtlRow("FRelationField") & "_" & CtlRow("FSrcField")
                             End If
                             Grid.Item(Row, "FieldAlias") = DBFieldName
                         End If
@@ -1101,6 +1110,7 @@ BillDetail:
                         ' reaches STR only, so FullFilter alone decides whether FullAdd gets And
                         ' or Where.
                         If FindSQLWhere(STR) > 0 Then
+                            STR = Microsoft.VisualBasic.Left(STR, FindSQLWhere(STR) + 6) & "(" & Mid(STR, FindSQLWhere(STR) + 7) & ")"
                             FixFilter = True
                             FullFilter = True
                         End If
