@@ -98,7 +98,7 @@ Partial Friend Class FrmGetWhere
                                           IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
                                           IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & ",0)" & _
                                           GetOperater(Grid.Item(I, "Operater", 0, True)) & _
-                                          Val(Grid.Item(I, "ReturnValue", 0, True))
+                                          Trim(Str(If(Grid.Item(I, "ReturnValue", 0, True) = "", 0, CDbl(Grid.Item(I, "ReturnValue", 0, True)))))
                                 StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & _
                                            IIf(Not Trim(Grid.Item(I, "InputValue", 0, True)) = "", Grid.Item(I, "DescriptValue", 0, True), EasyUser.GetLanguageText("Report.CustomFilter.Null", "空"))
                             End If
@@ -207,12 +207,14 @@ Partial Friend Class FrmGetWhere
 
             Else
                 ' A row with no field only contributes its bracket. That bracket goes into the
-                ' WHERE text and the description, never into the HAVING text.
+                ' WHERE text, the HAVING text and the description.
                 If InStr(1, GetJoin(Grid.Item(I, "Join", 0, True)), "(") <> 0 Then
                     BuildWhereString = BuildWhereString & "("
+                    BuildHavingString = BuildHavingString & "("
                     BuildWhereDepiction = BuildWhereDepiction & "("
                 ElseIf InStr(1, GetJoin(Grid.Item(I, "Join", 0, True)), ")") <> 0 Then
                     BuildWhereString = BuildWhereString & ")"
+                    BuildHavingString = BuildHavingString & ")"
                     BuildWhereDepiction = BuildWhereDepiction & ")"
                 End If
             End If
