@@ -131,7 +131,11 @@ Partial Friend Class FrmGetWhere
 
 
                                             End If
-                                            IndeNo = 0
+                                            If TableNameString(0) <> "" Then
+                                                IndeNo = 0
+                                            Else
+                                                TableNameString = Nothing
+                                            End If
                                         Else
                                             If CnnMain.FieldExists(TableName, Grid.Item(i, "ParaName")) Then
                                                 For tableNameIndex = 0 To TableNameString.Length - 1
@@ -175,6 +179,9 @@ Partial Friend Class FrmGetWhere
                                                         "exists (select " & Grid.Item(i, "ParaName") & " from (" & TableNameStringKeep & " Where " & _
                                                         TableName & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & "=" & _
                                                         TableName1 & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & ") " & TableName & " Where "
+                                                    Else
+                                                        ReDim Preserve TableNameString(IndeNo - 1)
+                                                        IndeNo = -1
                                                     End If
 
 
