@@ -27,8 +27,8 @@ Partial Friend Class FrmGetWhere
         Dim frmPro As New frmSaveAsProj
         ' Preselects local storage when the local branch or one of its schemes is selected, shared
         ' storage otherwise.
-        If TreeView1.SelectedNode Is TreeView1.Nodes(0) Or _
-            TreeView1.SelectedNode.Parent Is TreeView1.Nodes(0) Then
+        If TreeView1.SelectedNode Is TreeView1.Nodes(0) OrElse _
+            (TreeView1.SelectedNode IsNot Nothing AndAlso TreeView1.SelectedNode.Parent Is TreeView1.Nodes(0)) Then
             frmPro.RadioButton1.Checked = True
         Else
             frmPro.RadioButton2.Checked = True
@@ -130,7 +130,7 @@ Partial Friend Class FrmGetWhere
             Dim Tbl As DataTable
             Dim TmpNode As TreeNode
             e.Node.Nodes.Remove(e.Node.Nodes(0))
-            Tbl = CnnMain.GetDataTable("Select FProjName from t_filterproj Where FFilterID='w-" & CInt(QueryType) & "-" & QueryID & "'")
+            Tbl = CnnMain.GetDataTable("Select FProjName from t_filterproj Where FFilterID='w-" & CInt(QueryType) & "-" & QueryID & IIf(AttachFilterID = "", "", "-" & AttachFilterID) & "'")
             For Each Rcd In Tbl.Rows
                 TmpNode = e.Node.Nodes.Add(CStr(Rcd("FProjName")), CStr(Rcd("FProjName")))
                 TmpNode.ImageIndex = 5
