@@ -174,6 +174,7 @@ Partial Module ModMain
         I = InStr(Text, "[")
         Do While I > 0
             J = InStr(I + 1, Text, "]")
+            If J = 0 Then Exit Do
             ParameterName = Mid(Text, I + 1, J - I - 1)
             If Parameters.IndexOf(ParameterName) >= 0 Then
                 Description = Parameters(ParameterName).Descript
@@ -226,7 +227,7 @@ Partial Module ModMain
                 ParameterName = Mid(Text, I, J - I + 1)
                 If Parameters.IndexOf(ParameterName) >= 0 Then
                     Text = Left(Text, I - 1) & Parameters(ParameterName).Descript & Mid(Text, J + 1)
-                    I = InStr(I + Len(ParameterName), Text, "@")
+                    I = InStr(I + Len(Parameters(ParameterName).Descript), Text, "@")
                     If Not RetuDescParaArgs.Contains(ParameterName) Then RetuDescParaArgs.Add(ParameterName, ParameterName)
                 Else
                     I = InStr(I + 1, Text, "@")
