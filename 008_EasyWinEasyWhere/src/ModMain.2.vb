@@ -113,7 +113,7 @@ Partial Module ModMain
                                                             TableName & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & "=" & TemplateID & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & ") " & TableName & " Where "
                                                     End If
                                                 End If
-                                                P1 = 0
+                                                If ParameterGroup(0) <> "" Then P1 = 0
                                             Else
                                                 If CnnMain.FieldExists(TableName, Parameters(I).Name) Then
                                                     For MinF = 0 To ParameterGroup.Length - 1
@@ -152,6 +152,8 @@ Partial Module ModMain
                                                         If TempStr <> "" Then
                                                             ParameterGroup(P1) = TableName & ".Where" & vbTab & "exists (select " & Parameters(I).Name & " from (" & TempStr & " Where " & _
                                                                 TableName & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & "=" & TemplateID & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & ") " & TableName & " Where "
+                                                        Else
+                                                            P1 = -1
                                                         End If
                                                     End If
                                                 End If
@@ -199,14 +201,14 @@ Partial Module ModMain
         If ParameterGroup Is Nothing = False Then
             For I = 0 To ParameterGroup.Length - 1
                 TempStr = GetSubString(ParameterGroup(I), vbTab, 2)
-                WhereStringParameter = WhereStringParameter & IIf(WhereStringParameter <> "", " And ", "") & Left(TempStr, Len(TempStr) - 5) & ")"
+                If Len(TempStr) >= 5 Then WhereStringParameter = WhereStringParameter & IIf(WhereStringParameter <> "", " And ", "") & Left(TempStr, Len(TempStr) - 5) & ")"
             Next
         End If
         If Len(HavingStringParameter) >= 5 Then
             HavingStringParameter = Left(HavingStringParameter, Len(HavingStringParameter) - 5)
         End If
-        If Len(WhereDepictionParameter) >= 4 Then
-            WhereDepictionParameter = Left(WhereDepictionParameter, Len(WhereDepictionParameter) - 4)
+        If Len(WhereDepictionParameter) >= Len(EasyUser.GetLanguageText("Report.CustomFilter.Join.And", "并且")) + 2 Then
+            WhereDepictionParameter = Left(WhereDepictionParameter, Len(WhereDepictionParameter) - Len(EasyUser.GetLanguageText("Report.CustomFilter.Join.And", "并且")) - 2)
         End If
         If FilterParaDescFormat <> "" Then
             Dim ExplainedDescParameter As Collection = New Collection
