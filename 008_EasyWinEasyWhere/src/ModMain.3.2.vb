@@ -129,8 +129,8 @@ Partial Module ModMain
     Public Sub SetParameterValue(ByVal Form As Object, ByVal ParameterName As String, ByVal Value As Object, Optional ByVal RaiseItemChanged As Boolean = False)
         Dim Index As Integer
         Dim Grid As EasyGrid
-        If TypeOf Form Is FastFilter Then
-            With CType(Form, FastFilter)
+        If TypeOf Form Is FastFilter OrElse TypeOf Form Is ParasFilter Then
+            With CType(Form, ParasFilter)
                 For Index = 0 To .FastFilters.Length - 1
                     If LCase(.FastFilters(Index).ParaName) = LCase(ParameterName) Then
                         Select Case True
@@ -166,7 +166,7 @@ Partial Module ModMain
             If TypeOf Form Is FrmGetParameter Then
                 Grid = CType(Form, FrmGetParameter).Grid
             Else
-                ' Any form other than FastFilter or FrmGetParameter must be FrmGetWhere, or
+                ' Any form other than FastFilter, ParasFilter or FrmGetParameter must be FrmGetWhere, or
                 ' this cast throws.
                 Grid = CType(Form, FrmGetWhere).TabPageWhere.Tag.Panel1.Tag
             End If
