@@ -104,7 +104,7 @@ Partial Module ModMain
                                                         strSubWhere(0) = strSubTable & ".Where" & vbTab & "exists (select " & Parameters(i).Name & " from (" & strSubSQL & " Where " & strSubTable & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & "=" & strMainTable & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & ") " & strSubTable & " Where "
                                                     End If
                                                 End If
-                                                lngFoundSubWhere = 0
+                                                If strSubWhere(0) <> "" Then lngFoundSubWhere = 0
                                             Else
                                                 If CnnMain.FieldExists(strSubTable, Parameters(i).Name) = True Then
                                                     For n = 0 To strSubWhere.Length - 1
@@ -145,6 +145,8 @@ Partial Module ModMain
 
                                                         If strSubSQL <> "" Then
                                                             strSubWhere(lngFoundSubWhere) = strSubTable & ".Where" & vbTab & "exists (select " & Parameters(i).Name & " from (" & strSubSQL & " Where " & strSubTable & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & "=" & strMainTable & "." & IIf(QueryType = QueryTypeEnum.BillBase, "FBillID", "FID") & ") " & strSubTable & " Where "
+                                                        Else
+                                                            lngFoundSubWhere = -1
                                                         End If
                                                     End If
                                                 End If
@@ -190,11 +192,12 @@ Partial Module ModMain
         If Not strSubWhere Is Nothing Then
             For i = 0 To strSubWhere.Length - 1
                 strOperator = GetSubString(strSubWhere(i), vbTab, 2)
-                WhereStringParameter = WhereStringParameter & IIf(WhereStringParameter <> "", " And ", "") & Left(strOperator, Len(strOperator) - 5) & ")"
+                If Len(strOperator) >= 5 Then WhereStringParameter = WhereStringParameter & IIf(WhereStringParameter <> "", " And ", "") & Left(strOperator, Len(strOperator) - 5) & ")"
             Next
         End If
         If Len(HavingStringParameter) >= 5 Then HavingStringParameter = Left(HavingStringParameter, Len(HavingStringParameter) - 5)
-        If Len(WhereDepictionParameter) >= 4 Then WhereDepictionParameter = Left(WhereDepictionParameter, Len(WhereDepictionParameter) - 4)
+        Dim strAndText As String = " " & EasyUser.GetLanguageText("Report.CustomFilter.Join.And", "并且") & " "
+        If Len(WhereDepictionParameter) >= Len(strAndText) Then WhereDepictionParameter = Left(WhereDepictionParameter, Len(WhereDepictionParameter) - Len(strAndText))
 
         If FilterParaDescFormat <> "" Then
             Dim objNameColl As New Collection
