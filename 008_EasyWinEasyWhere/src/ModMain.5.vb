@@ -36,7 +36,7 @@ Partial Module ModMain
                 End If
                 ' The search resumes near the inserted text instead of rescanning from the
                 ' start of the string.
-                tmpP = InStr(tmpP + Len(Value), DynFilter, "[")
+                If key <> "" Then tmpP = InStr(tmpP + Len(valuemark) * 2 + Len(Value), DynFilter, "[") Else tmpP = InStr(tmpPP + 1, DynFilter, "[")
             End While
         Catch ex As Exception
             ' A "[" with no closing "]" gives a negative Mid length, and that error is
