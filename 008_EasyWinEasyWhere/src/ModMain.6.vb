@@ -196,9 +196,9 @@ Partial Module ModMain
                                 ' Conditions on aggregates must go to HAVING, since SQL does not
                                 ' allow aggregates in WHERE.
                                 If InStr(LCase(par.Name), "sum(") > 0 Or InStr(LCase(par.Name), "avg(") > 0 Or InStr(LCase(par.Name), "count(") > 0 Then
-                                    CustomFilterSQLHaving = CustomFilterSQLHaving & IIf(CustomFilterSQLHaving <> "", " And ", "") & Trim(par.Name) & GetOperater(rowPara("FOperator")) & IIf(InStr(rowPara("FOperator"), "包括") = 0, "", "(") & strQuote & strLike & par.Value & strLike & strQuote & IIf(InStr(rowPara("FOperator"), "包括") = 0, "", ")")
+                                    CustomFilterSQLHaving = CustomFilterSQLHaving & IIf(CustomFilterSQLHaving <> "", " And ", "") & Trim(par.Name) & GetOperater(rowPara("FOperator")) & IIf(InStr(rowPara("FOperator"), "包括") = 0, "", "(") & strQuote & strLike & IIf(strQuote = "'", Replace(par.Value & "", "'", "''"), par.Value) & strLike & strQuote & IIf(InStr(rowPara("FOperator"), "包括") = 0, "", ")")
                                 Else
-                                    CustomFilterSQLWhere = CustomFilterSQLWhere & IIf(CustomFilterSQLWhere <> "", " And ", "") & Trim(par.Name) & GetOperater(rowPara("FOperator")) & IIf(InStr(rowPara("FOperator"), "包括") = 0, "", "(") & strQuote & strLike & par.Value & strLike & strQuote & IIf(InStr(rowPara("FOperator"), "包括") = 0, "", ")")
+                                    CustomFilterSQLWhere = CustomFilterSQLWhere & IIf(CustomFilterSQLWhere <> "", " And ", "") & Trim(par.Name) & GetOperater(rowPara("FOperator")) & IIf(InStr(rowPara("FOperator"), "包括") = 0, "", "(") & strQuote & strLike & IIf(strQuote = "'", Replace(par.Value & "", "'", "''"), par.Value) & strLike & strQuote & IIf(InStr(rowPara("FOperator"), "包括") = 0, "", ")")
                                 End If
                             End If
                         End If
