@@ -36,7 +36,7 @@ Public Class MultiSelector
                 Dim Tab As DataTable
                 ' sender.Text is late-bound. It is the button caption on a click, and the
                 ' control's Text when opened with F2.
-                Tab = C.BaseSelect(SrcTable, FixedFilter & IIf((FixedFilter <> "") And (DynamicFixedFilter <> ""), " And ", "") & DynamicTempFilter, DynamicTempFilter, True, sender.Text, True, EasyBase.RetrieveAtOpenEnum.None)
+                Tab = C.BaseSelect(SrcTable, FixedFilter & IIf((FixedFilter <> "") And (DynamicFixedFilter <> ""), " And ", "") & DynamicFixedFilter, DynamicTempFilter, True, sender.Text, True, EasyBase.RetrieveAtOpenEnum.None)
                 If Not Tab Is Nothing Then
                     Dim R As DataRow
                     Dim Dis As String
@@ -69,7 +69,7 @@ Public Class MultiSelector
             Case QueryTypeEnum.BillBase
                 Dim C As New MiriBex.MiriBex
                 Dim Tab As DataTable
-                Tab = C.SelBill(BillGroup, FixedFilter & IIf((FixedFilter <> "") And (DynamicFixedFilter <> ""), " And ", "") & DynamicTempFilter, DynamicTempFilter, True)
+                Tab = C.SelBill(BillGroup, FixedFilter & IIf((FixedFilter <> "") And (DynamicFixedFilter <> ""), " And ", "") & DynamicFixedFilter, DynamicTempFilter, True)
                 If Not Tab Is Nothing Then
                     Dim R As DataRow
                     Dim Dis As String
@@ -103,6 +103,7 @@ Public Class MultiSelector
 
     Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
         m_Value = ""
+        Descript = ""
         TextBox1.Text = ""
         ' This fires even when the value was already empty.
         RaiseEvent ValueChanged(Me, e)
