@@ -56,7 +56,7 @@ Partial Friend Class FrmGetWhere
 
                     ' With no parameter field whose FStyle starts with "Use:1", a plain grid is
                     ' built. Otherwise the ParasFilter control takes the parameters.
-                    If ModMain.CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryType=" & FQueryType & " And FQueryID='" & SqlLiteral(QueryID) & "' And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
+                    If ModMain.CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryType=" & FQueryType & " And FQueryID='" & SqlLiteral(AppendQueryID) & "' And IsNull(FStyle,'') like 'Use:1%'") = 0 Then
                         FGridParas = New EasyGrid
                         BuildParaGrid(AppendQueryID, FQueryType, FGridParas)
                     Else
@@ -514,6 +514,7 @@ Partial Friend Class FrmGetWhere
         Node.SelectedImageIndex = 5
 
         FCnn = New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Access)
+        Try
         ' If no local config connection is obtained, only the default scheme is listed.
         If ModMain.EasyUser.GetLocalConfigConnection(FCnn) Then
             Try
@@ -537,8 +538,10 @@ Partial Friend Class FrmGetWhere
                 Node.SelectedImageIndex = 5
             Next
         End If
+        Finally
         FCnn.Dispose()
         FCnn = Nothing
+        End Try
 
         TreeView1.Nodes.Item(0).Expand()
         TreeView1.SelectedNode = TreeView1.Nodes.Item(0).Nodes.Item(0)
