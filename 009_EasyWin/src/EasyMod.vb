@@ -60,7 +60,7 @@ Module EasyMod
         While n <> 0
             Mid$(mString, n, 1) = ""
             mString = Left$(mString, n - 1) & " " & Mid$(mString, n + 1)
-            n = InStr(n + 2, mString, vbCr)
+            n = InStr(n + 1, mString, vbCr)
         End While
         '换行
         n = InStr(1, mString, vbLf)
@@ -388,11 +388,12 @@ Module EasyMod
         Else
             ToRMB = ""
             Num = TakePoint(Number)
+            If Num = 0 Then Num = MoneyLength(Number) + 1
             If Num - 1 > 10 Then
                 ToRMB = "****数据溢出****"
                 Exit Function
             End If
-            If Num = 1 Or (Num = 2 And Mid(Trim(Str(Number)), Num + 1, 1) = "0") Then
+            If Num = 1 Or (Num = 2 And Mid(Trim(Str(Number)), Num - 1, 1) = "0") Then
                 bol2 = True
             Else
                 If Num = 0 Then Num = MoneyLength(Number) + 1
@@ -486,11 +487,12 @@ Module EasyMod
         Else
             ToChineseNumber = ""
             Num = TakePoint(Number)
+            If Num = 0 Then Num = MoneyLength(Number) + 1
             If Num - 1 > 10 Then
                 ToChineseNumber = "****数据溢出****"
                 Exit Function
             End If
-            If Num = 1 Or (Num = 2 And Mid(Trim(Str(Number)), Num + 1, 1) = "0") Then
+            If Num = 1 Or (Num = 2 And Mid(Trim(Str(Number)), Num - 1, 1) = "0") Then
                 bol2 = True
             Else
                 If Num = 0 Then Num = MoneyLength(Number) + 1
