@@ -155,7 +155,7 @@ Partial Public Class Button
     End Property
     Private m_StoreFileData() As Byte
 
-    <DefaultValue(False), Browsable(False), EditorBrowsable(EditorBrowsableState.Never)> Public Property DB_ToolTipText() As String
+    <DefaultValue(GetType([Object]), Nothing), Browsable(False), EditorBrowsable(EditorBrowsableState.Never)> Public Property DB_ToolTipText() As String
         Get
             Return m_DB_ToolTipText
         End Get
