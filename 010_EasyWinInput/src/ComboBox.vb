@@ -90,7 +90,7 @@ Partial Public Class ComboBox
             MyBase.SelectedIndex = -1
             If Items.Count >= 1 Then
                 For i = 0 To Items.Count - 1
-                    If ItemValue(i) = value Then
+                    If ItemText(i) = value Then
                         MyBase.SelectedIndex = i
                         Exit For
                     End If
