@@ -39,13 +39,14 @@ Partial Public Class Panel
             ' the shift keeps the result within Short.
             Dim wParam As Short = CType(m.WParam.ToInt32 >> 16, Short)
             If (m.WParam.ToInt32 And &HFFFF) = SB_THUMBTRACK Then
+                pNew = Me.AutoScrollPosition
                 If m.Msg = WM_HSCROLL Then
                     pNew.X = wParam
                 Else
                     pNew.Y = wParam
                 End If
-                ' pNew keeps both axes between messages, so the axis not being dragged is set to
-                ' its last tracked value.
+                ' pNew starts from the current position, so the axis not being dragged keeps
+                ' where it is now.
                 MyBase.AutoScrollPosition = pNew
             End If
         End If
