@@ -184,7 +184,7 @@ Friend Class DocCheckPnl
 
                             For i = 1 To cnt
                                 If CInt(.Fields.Item(i).Type) = Word.WdFieldType.wdFieldFormTextInput Then
-                                    FF = .FormFields(i)
+                                    FF = .Fields.Item(i).FormField
                                     SubRows = Dt.Select("FFieldName='" & FF.Name & "'")
                                     If SubRows.Length > 0 Then
                                         Select Case LCase(SubRows(0)("FSrcField"))
