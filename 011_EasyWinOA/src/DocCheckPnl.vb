@@ -176,7 +176,7 @@ Friend Class DocCheckPnl
                     n = .Fields.Count
                     For i = 1 To n
                         If .Fields.Item(i).Type = 70 Then
-                            ff = .FormFields(i)
+                            ff = .Fields.Item(i).FormField
                             fields = dt.Select("FFieldName='" & ff.Name & "'")
                             If fields.Length > 0 Then
                                 Select Case LCase(fields(0)("FSrcField"))
