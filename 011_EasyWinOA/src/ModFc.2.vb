@@ -78,18 +78,21 @@ Module ModFc
             EventArgs.m_QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Bill
             EventArgs.m_QueryID = QueryID
             Dim BillForm As New Easy.Win.MiriBex.BillDataWindow()
-            BillForm.LoadTemplate(QueryID)
-            BillForm.SetReadOnly(True)
-            BillForm.MoveToRecord(ID)
-            EventArgs.m_DataForm = BillForm
-            EventArgs.m_FromID = Cnn.GetSingleValue("Select FSenderID from t_OA_TaskMsg Where FDocPackID='" & EasyFC.SQLEncode(QueryID) & "' And FFlowID='" & ID & "' And FReceiverID='G" & DeptID & "U" & EmpID & "'")
-            EventArgs.m_FromName = Cnn.GetSingleValue("Select FSenderName from t_OA_TaskMsg Where FDocPackID='" & EasyFC.SQLEncode(QueryID) & "' And FFlowID='" & ID & "' And FReceiverID='G" & DeptID & "U" & EmpID & "'")
-            ' The handler runs inside the Try, so an exception it raises rolls back every write
-            ' above.
-            IEventHandler._AfterExaminePass(EventArgs)
-            EventArgs = Nothing
-            BillForm.Dispose()
-            BillForm = Nothing
+            Try
+                BillForm.LoadTemplate(QueryID)
+                BillForm.SetReadOnly(True)
+                BillForm.MoveToRecord(ID)
+                EventArgs.m_DataForm = BillForm
+                EventArgs.m_FromID = Cnn.GetSingleValue("Select FSenderID from t_OA_TaskMsg Where FDocPackID='" & EasyFC.SQLEncode(QueryID) & "' And FFlowID='" & ID & "' And FReceiverID='G" & DeptID & "U" & EmpID & "'")
+                EventArgs.m_FromName = Cnn.GetSingleValue("Select FSenderName from t_OA_TaskMsg Where FDocPackID='" & EasyFC.SQLEncode(QueryID) & "' And FFlowID='" & ID & "' And FReceiverID='G" & DeptID & "U" & EmpID & "'")
+                ' The handler runs inside the Try, so an exception it raises rolls back every write
+                ' above.
+                IEventHandler._AfterExaminePass(EventArgs)
+                EventArgs = Nothing
+            Finally
+                BillForm.Dispose()
+                BillForm = Nothing
+            End Try
             Cnn.CommitTrans()
             Return True
         Catch e As Exception
@@ -226,8 +229,9 @@ Module ModFc
         Else
             LeaderID = Cnn.GetSingleValue("Select FLeaderID from t_UserGroup Where FID=" & Val(Mid(ID, 2)))
         End If
+        Dim LeaderName As String
         If InStr(LeaderID, "U") > 0 Then
-            retLeaderName = Cnn.GetSingleValue("Select e.FName from t_User a Inner Join t_Employee e on a.FEmpID=e.FID Where a.FID=" & Mid(LeaderID, InStr(LeaderID, "U") + 1))
+            LeaderName = Cnn.GetSingleValue("Select e.FName from t_User a Inner Join t_Employee e on a.FEmpID=e.FID Where a.FID=" & Mid(LeaderID, InStr(LeaderID, "U") + 1))
         End If
         If LeaderID <> "" Then
             ' A person recorded as their own leader adds no recipient IDs.
@@ -240,7 +244,7 @@ Module ModFc
                 Dim dtGroupByUser As DataTable = cnn.GetDataTable("Select a.FUserGroupID,b.FGroupName,e.FName from t_UserGroupRelation a inner join t_UserGroup b on a.FUserGroupID=b.FID Inner Join t_User u on a.FUserID=u.FID Inner Join t_Employee e on u.FEmpID=e.FID Where a.FUserID=" & Val(Mid(LeaderID, 2)) & " And a.FUserGroupID>2")
                 For Each drUserGroup As DataRow In dtGroupByUser.Rows
                     retLeaderID &= IIf(retLeaderID <> "", vbTab, "") & "G" & drUserGroup("FUserGroupID") & LeaderID
-                    retLeaderName &= IIf(retLeaderName <> "", vbTab, "") & drUserGroup("FName")
+                    retLeaderName &= IIf(retLeaderName <> "", vbTab, "") & LeaderName
                 Next
                 dtGroupByUser.Dispose()
                 dtGroupByUser = Nothing
@@ -279,6 +283,10 @@ Module ModFc
         Next
         dtMustProcOption.Dispose()
         dtMustProcOption = Nothing
+        If Not Cnn.TransBegined Then
+            Cnn.BeginTrans()
+        End If
+        Try
         Cnn.Execute("Update t_OA_TaskMsg set FMsgState='Finish',FFinishTime=getdate() Where FDocPackID='" & EasyFC.SQLEncode(QueryID) & "' And FFlowID='" & ID & "' And FMsgType='BillExaming' And FReceiverID='" & EasyFC.SQLEncode(OrgID) & "'")
         Cnn.Execute("Insert Into t_OA_FileExamines(FFileID,FDocInfoID,FCheckResult,FCheckerID,FCheckerName,FCheckTime,FCheckComment,FCheckStep)Values('" & EasyFC.SQLEncode(FileID) & "','" & DocInfoID & "',1,'" & EasyFC.SQLEncode(OrgID) & "','" & EasyFC.SQLEncode(EasyUser.GetLoginUserRealName()) & "',getdate(),'" & EasyFC.SQLEncode(CheckComment) & "'," & CurStep & ")")
         ' FCheckStep now holds the step of the approver who receives the file. The next call reads
@@ -323,6 +331,12 @@ Module ModFc
         EventArgs = Nothing
         BillForm.Dispose()
         BillForm = Nothing
+        Cnn.CommitTrans()
+        Return True
+        Catch e As Exception
+            Cnn.RollbackTrans()
+            ReturnMsg = "审批错误，信息：" & e.Message
+        End Try
     End Function
 
     ''' <summary>
