@@ -17,7 +17,8 @@ Partial Module ModOffic
     Public Sub ExportToExcelForGrid(ByVal QueryID As String, ByVal QueryType As Short, ByVal Grid As EasyGrid, ByVal FilterDesc As String, ByVal Paras As Easy.Win.EasyWhere.ParameterCollection, _
                                      ByVal DocInfoID As String, ByVal ShowSaveAsDialog As Boolean, ByVal FileName As String, ByVal OpenPrompt As Boolean, _
                                      Optional ByVal ExportStep As Short = -1, Optional ByVal Space_row As Integer = 1)
-        Dim tmpFile, DocInfoName As String
+        Static tmpFile As String
+        Dim DocInfoName As String
 
         If ExportStep <= 0 Then
             If DocInfoID = "" Then
@@ -152,6 +153,10 @@ Partial Module ModOffic
                 End If
                 saveFileDialog1.Dispose()
                 saveFileDialog1 = Nothing
+            Else
+                ExcelApp = New Excel.Application
+                ExcelApp.Workbooks.Open(tmpFile)
+                Sheet = ExcelApp.Sheets(1)
             End If
 
             ' Cancelling the save dialog ends the export.
@@ -167,7 +172,7 @@ Partial Module ModOffic
                     ' Template addresses are moved down by Offset_Row. After a 5-row block it is
                     ' 5; with Space_row 1 it becomes 6, and a field at "B3" lands on row 9.
                     Offset_Row = Offset_Row + Space_row
-                    Sheet.Paste(Sheet.Cells(Offset_Row, 1))
+                    Sheet.Paste(Sheet.Cells(Offset_Row + 1, 1))
                 End If
                 '导出单值区域
                 If ExportStep <= 0 Then
@@ -455,8 +460,9 @@ Partial Module ModOffic
                         MergCells(Sheet, RangeOffset_Row, fRange.Column, RangeOffset_Row + Grid.Rows.Count - 1, fRange.Column)
                     End If
                 Next
-                ' Moves the template addresses for the next step past the rows this grid added.
-                Offset_Row = Offset_Row + Grid.Rows.Count
+                ' Moves the template addresses for the next step to the last used row, past this
+                ' block and the rows this grid added.
+                Offset_Row = Sheet.UsedRange.Row + Sheet.UsedRange.Rows.Count - 1
             End If
 
             ' Only the single-call and final steps save; step 2 fills nothing and just finishes
