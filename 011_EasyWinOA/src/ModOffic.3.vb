@@ -41,6 +41,7 @@ Partial Module ModOffic
                 ' Reset for each placeholder, so a placeholder that resolves to nothing is
                 ' replaced by an empty string.
                 Caption = ""
+                Value = ""
                 Name = Mid(Text, I + 1, J - I - 1)
                 ' "[]" takes its source wholly from the rule instead of from the placeholder text.
                 If Name = "" Then
@@ -113,13 +114,17 @@ Partial Module ModOffic
                         If LCase(cGridName) = LCase(dw.UpdateTableName) Then
                             If LCase(dr.Item("FSrcField")) = LCase(Name) Then
                                 If dr.Item("FExpression") = "" Then
-                                    ' No column check is made here, unlike the undotted form.
-                                    Value = drSrc.Item(Name)
+                                    ' A name that is not a column of the record gives an empty value.
+                                    If drSrc.Table.Columns.IndexOf(Name) >= 0 Then
+                                        Value = drSrc.Item(Name)
+                                    Else
+                                        Value = ""
+                                    End If
                                 Else
                                     Value = dw.ExecuteExpression(dr.Item("FExpression"))
                                 End If
                                 Caption = GetFormatedText(Value, dr.Item("FFillExpress"), dr.Item("FDataType"))
-                            Else
+                            ElseIf drSrc.Table.Columns.IndexOf(Name) >= 0 Then
                                 Caption = EasyFC.IsNull(drSrc.Item(Name), "", "", False)
                             End If
                         Else
