@@ -339,7 +339,7 @@ AddRowImage:
                 dtg.Dispose()
                 dtg = Nothing
                 ' Later grids move down by the number of rows inserted here.
-                ibegin += ebgrid.Rows.Count - 1
+                ibegin += Math.Max(ebgrid.Rows.Count - 1, 0)
             End If
         Next
         dtf.Dispose()
