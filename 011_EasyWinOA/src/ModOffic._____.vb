@@ -88,7 +88,7 @@ Partial Module ModOffic
                                 If LCase(dr("FSrcField")) = LCase(fieldName) Then
                                     Dim cellValue As Object
                                     If dr("FExpression") = "" Then
-                                        cellValue = SrcGrid.Item(Row, fieldName)
+                                        cellValue = ModMain.EasyWhere.GetSysVariableValue(fieldName)
                                     Else
                                         cellValue = SrcGrid.GetExpressionValue(dr("FExpression"), Row)
                                     End If
@@ -106,7 +106,7 @@ Partial Module ModOffic
                         fieldName = Mid(fieldName, pos + 1)
                         If LCase(TableName) = LCase(dw.UpdateTableName) Then
                             '目的表就是数据集的表，则直接取数据集的字段值.
-                            cellText = IsNull(drSrc(fieldName), "")
+                            If drSrc.Table.Columns.IndexOf(fieldName) >= 0 Then cellText = IsNull(drSrc(fieldName), "")
                         Else
                             ' If no grid matches TableName, cellText stays "" and the placeholder
                             ' is removed.
