@@ -94,6 +94,8 @@ Partial Module ModOffic
                 ElseIf DataType = FieldType.String Then
                     If Format = "中文数字" Then
                         GetFormatedText = EasyFC.ToChineseNumeric(Value)
+                    Else
+                        GetFormatedText = CStr(Value)
                     End If
                 ElseIf DataType = FieldType.Date Then
                     If IsDate(Value) Then
@@ -200,6 +202,7 @@ Partial Module ModOffic
         m = InStr(strSQL, "[")
         Do While m > 0
             i = InStr(m + 1, strSQL, "]")
+            If i = 0 Then Exit Do
             s = Mid(strSQL, m + 1, i - m - 1)
             If s <> "" Then
                 If Parameters.IndexOf(s) >= 0 Then
@@ -228,6 +231,10 @@ Partial Module ModOffic
             If q > 0 Then
                 v = ""
                 s = Mid(Text, p + 1, q - p - 1)
+                If Left(s, 1) = "[" AndAlso Mid(Text, q + 1, 1) = "]" Then
+                    q = q + 1
+                    s = Mid(Text, p + 1, q - p - 1)
+                End If
                 If s = "" Then
                     s = dr.Item("FSrcField")
                     Select Case LCase(s)
