@@ -192,7 +192,11 @@ Friend Class frmDocList
                     EasyFC.UploadServerFile(Cnn, Files, OA_DocPack_File_StorePath & "/" & FileID & FFileExtension)
                 Catch ex As Exception
                     MsgBox("上传文件错误，信息：" & ex.Message)
+                    Cnn.Command.Parameters.Add(Cnn.NewParameter("@FileID", FileID, SqlDbType.NVarChar))
+                    Cnn.Execute("Delete from t_OA_Files Where FFileID=@FileID")
+                    Cnn.Command.Parameters.Clear()
                     frm.GridFiles.Rows.Delete()
+                    frm.GridFiles.Tag = ""
                     Return
                 End Try
             End If
