@@ -17,6 +17,7 @@ Partial Friend Class frmDocPackProc
                 Nodes = tvwFiles.Nodes
                 ParentNodeID = ""
             Else
+                If tvwFiles.SelectedNode.FirstNode IsNot Nothing AndAlso tvwFiles.SelectedNode.FirstNode.Name = "" Then tvwFiles.SelectedNode.Expand()
                 Nodes = tvwFiles.SelectedNode.Nodes
                 ParentNodeID = tvwFiles.SelectedNode.Name
             End If
@@ -181,16 +182,20 @@ Partial Friend Class frmDocPackProc
                     Case Else
                         FilePath = GetFilePathInFolder(Environment.GetFolderPath(Environment.SpecialFolder.InternetCache), File("FFileDesc") & File("FFileExtension"))
                         myFile = New System.IO.FileStream(FilePath, IO.FileMode.Create)
-                        If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
-                            myBytes = File("FFileContent")
-                        Else
-                            myBytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath & "/" & File("FFileID") & File("FFileExtension"))
-                        End If
-                        myFile.Write(myBytes, 0, myBytes.Length)
-                        myFile.Close()
+                        Try
+                            If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
+                                myBytes = File("FFileContent")
+                            Else
+                                myBytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath & "/" & File("FFileID") & File("FFileExtension"))
+                            End If
+                            myFile.Write(myBytes, 0, myBytes.Length)
+                        Finally
+                            myFile.Close()
+                        End Try
                         myFile.Dispose()
                         myFile = Nothing
                         Proc = Process.Start(FilePath)
+                        If Proc Is Nothing Then Return Nothing
                         With Proc
                             .WaitForInputIdle()
                             ScreenBound = pnlRight.RectangleToScreen(PnlWorkArea.Bounds)
@@ -241,6 +246,7 @@ Partial Friend Class frmDocPackProc
 
     Private Sub cmdNewChildFolder_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdNewChildFolder.Click
         Dim NewID As String = "{" & Guid.NewGuid.ToString.ToUpper & "}"
+        If tvwFiles.SelectedNode.FirstNode IsNot Nothing AndAlso tvwFiles.SelectedNode.FirstNode.Name = "" Then tvwFiles.SelectedNode.Expand()
         Cnn.Execute("Insert Into t_OA_Files(FDocPackID,FFileID,FParentID,FFileDesc,FNodeType)Values('" & DocPackID & "','" & NewID & "','" & tvwFiles.SelectedNode.Name & "','新子文件夹',1)")
         tvwFiles.SelectedNode.Nodes.Add(NewID, "新子文件夹", "Folder", "Folder").BeginEdit()
     End Sub
@@ -279,6 +285,7 @@ Partial Friend Class frmDocPackProc
         End If
 
         If EasyUser.CheckEnabled(AbleUsers, 0) Then Return True
+        If Strings.Left(SpecPower, 6) <> "Level:" Then Return False
 
         Select Case SpecPower
             Case "Level:0"
@@ -328,20 +335,23 @@ Partial Friend Class frmDocPackProc
 
     Private Sub cmdSaveAs_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdSaveAs.Click
         Dim SaveFileDlg As SaveFileDialog
-        Dim MyFileInfo As DataRow = Cnn.GetSingleRow("Select FFileID,FFileExtension,FFileContent from t_OA_Files Where FFileID='" & tvwFiles.SelectedNode.Name & "'")
+        Dim MyFileInfo As DataRow = Cnn.GetSingleRow("Select FFileID,FFileDesc,FFileExtension,FFileContent from t_OA_Files Where FFileID='" & tvwFiles.SelectedNode.Name & "'")
         SaveFileDlg = New SaveFileDialog
         SaveFileDlg.Filter = MyFileInfo("FFileExtension") & "|*" & MyFileInfo("FFileExtension") & "|所有文件（*.*）|*.*"
-        SaveFileDlg.FileName = tvwFiles.SelectedNode.Text
+        SaveFileDlg.FileName = MyFileInfo("FFileDesc")
         If SaveFileDlg.ShowDialog = DialogResult.OK Then
             Dim myBytes() As Byte
             Dim myFile As System.IO.FileStream = New System.IO.FileStream(SaveFileDlg.FileName, IO.FileMode.Create)
-            If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
-                myBytes = MyFileInfo("FFileContent")
-            Else
-                myBytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath & "/" & MyFileInfo("FFileID") & MyFileInfo("FFileExtension"))
-            End If
-            myFile.Write(myBytes, 0, myBytes.Length)
-            myFile.Close()
+            Try
+                If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
+                    myBytes = MyFileInfo("FFileContent")
+                Else
+                    myBytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath & "/" & MyFileInfo("FFileID") & MyFileInfo("FFileExtension"))
+                End If
+                myFile.Write(myBytes, 0, myBytes.Length)
+            Finally
+                myFile.Close()
+            End Try
             myFile.Dispose()
             myFile = Nothing
         End If
