@@ -112,17 +112,23 @@ DocFile:
                         End If
                         Dim fs As New FileStream(FileName, FileMode.Create)
                         Dim bytes() As Byte
-                        If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
-                            bytes = Row("FFileContent")
-                        Else
-                            bytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath + "/" & Row("FFileID") & Row("FFileExtension"))
-                        End If
-                        fs.Write(bytes, 0, bytes.Length)
-                        fs.Close()
+                        Try
+                            If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
+                                bytes = Row("FFileContent")
+                            Else
+                                bytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath + "/" & Row("FFileID") & Row("FFileExtension"))
+                            End If
+                            fs.Write(bytes, 0, bytes.Length)
+                        Finally
+                            fs.Close()
+                        End Try
                         fs.Dispose()
                         fs = Nothing
                         Dim Process As Process
                         Process = System.Diagnostics.Process.Start(FileName)
+                        If Process Is Nothing Then
+                            Return Nothing
+                        End If
                         Process.WaitForInputIdle()
                         Dim Bounds As Rectangle = Me.RectangleToScreen(pnlRight.Bounds)
                         SetWindowPos(Process.MainWindowHandle, 0, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height, 64)
