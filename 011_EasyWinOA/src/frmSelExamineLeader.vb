@@ -106,9 +106,9 @@ Friend Class frmSelExamineLeader
             If InStr(ID, "U") = 0 Then
                 sqlString = "Select FType=0,FParentID,FGroupName As FName from t_UserGroup Where FID=" & Val(Mid(ID, 2))
             Else
-                ' For "G5U7", Val("5U7") gives parent group 5, and the text after "U" gives user
-                ' 7.
-                sqlString = "Select FType=1,FParentID=" & Val(Mid(ID, 2)) & ",a.FUserName+case when not e.FName is null and a.FUserName<>e.FName then '['+e.FName+']' else '' end As FName from t_User a left outer join t_Employee e on a.FEmpID=e.FID Where a.FID=" & Val(Mid(ID, InStr(ID, "U") + 1))
+                ' For "G5U7", Val("5U") gives parent group 5 ("U7" gives 0, the root), and the text
+                ' after "U" gives user 7.
+                sqlString = "Select FType=1,FParentID=" & Val(Mid(ID, 2, InStr(ID, "U") - 1)) & ",a.FUserName+case when not e.FName is null and a.FUserName<>e.FName then '['+e.FName+']' else '' end As FName from t_User a left outer join t_Employee e on a.FEmpID=e.FID Where a.FID=" & Val(Mid(ID, InStr(ID, "U") + 1))
             End If
 
             rowItem = Cnn.GetSingleRow(sqlString)
