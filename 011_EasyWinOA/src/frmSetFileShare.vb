@@ -303,7 +303,7 @@ Friend Class frmSetFileShare
                 chkSetDelable.Enabled = False
                 chkSetEditable.Checked = False
                 chkSetEditable.Enabled = False
-                EasyGrid1.Rows.Delete()
+                EasyGrid1.Rows.Delete(r)
             End If
         End If
     End Sub
