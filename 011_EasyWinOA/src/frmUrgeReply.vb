@@ -36,15 +36,15 @@ Friend Class frmUrgeReply
         r = Cnn.GetSingleRow("Select * from t_OA_Urge Where FUrgeID='" & EasyFC.SQLEncode(UrgeID) & "'")
         lblSender.Text = r.Item("FSenderName")
         SenderID = r.Item("FSenderID")
-        lblSendTime.Text = Format(r.Item("FUrgeDate"), "yyyy年MM月dd日 hh:mm:ss")
+        lblSendTime.Text = Format(r.Item("FUrgeDate"), "yyyy年MM月dd日 HH:mm:ss")
         lblTaskName.Text = r.Item("FUrgeTask")
 
         If MsgType = "Reply" Then
             lblReplyName.Text = r.Item("FReplyUserName")
-            lblReplyTime.Text = Format(r.Item("FReplyDate"), "yyyy年MM月dd日 hh:mm:ss")
+            lblReplyTime.Text = Format(r.Item("FReplyDate"), "yyyy年MM月dd日 HH:mm:ss")
         Else
             lblReplyName.Text = EasyUser.GetLoginUserRealName
-            lblReplyTime.Text = Format(Now, "yyyy年MM月dd日 hh:mm:ss")
+            lblReplyTime.Text = Format(Now, "yyyy年MM月dd日 HH:mm:ss")
         End If
         txtSendMessage.Text = r.Item("FUrgeOpi")
         ' FReplyOpi may be null when no reply has been saved yet.
@@ -70,6 +70,8 @@ Friend Class frmUrgeReply
             End If
         End If
 
+        Dim oldTaskMsgID As String = TaskMsgID
+        Dim oldMsgType As String = MsgType
         Cnn.BeginTrans()
         Try
             SaveReply()
@@ -82,6 +84,8 @@ Friend Class frmUrgeReply
             Me.Close()
         Catch ex As Exception
             Cnn.RollbackTrans()
+            TaskMsgID = oldTaskMsgID
+            MsgType = oldMsgType
             MsgBox("发送消息错误，信息：" & ex.Message)
         End Try
     End Sub
