@@ -5,7 +5,7 @@ Friend Class frmUrgeSend
     Private Sub frmUrgeSend_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         EasyUser.SetSkin(Me)
         ' This time is display only. The stored times come from getdate().
-        lblSendTime.Text = Format(Now, "yyyy年MM月dd日 hh:mm:ss")
+        lblSendTime.Text = Format(Now, "yyyy年MM月dd日 HH:mm:ss")
         ' A saved draft replaces the TaskName and ReceiverID set by the caller.
         If UrgeID <> "" Then
             Dim dmUrge As DataRow = cnn.GetSingleRow("Select FUrgeTask,FUrgeOpi,FReplyUserID from t_OA_Urge Where FUrgeID='" & EasyFC.SQLEncode(UrgeID) & "'")
@@ -35,6 +35,7 @@ Friend Class frmUrgeSend
         End If
         ' Saving the draft and releasing the message share one transaction, so a failure leaves
         ' neither change.
+        Dim savedUrgeID As String = UrgeID
         cnn.BeginTrans()
         Try
             SaveUrge()
@@ -45,6 +46,7 @@ Friend Class frmUrgeSend
             Me.Close()
         Catch ex As Exception
             cnn.RollbackTrans()
+            UrgeID = savedUrgeID
             MsgBox("发送消息错误，信息：" & ex.Message)
         End Try
 
