@@ -13,12 +13,12 @@ Partial Public Class EasyDBConnection
                 ' returned by the service.
                 m_Transaction = m_Connection.BeginTrans(m_Connection.DBName, currentDate, encryptPass).ToString
             Else
-                ' If the open fails or is cancelled, no transaction is started and
-                ' TransBegined stays False.
+                ' If the open fails or is cancelled, an exception is thrown, no transaction is
+                ' started and TransBegined stays False.
                 If m_ConnectionKeepType = ConnectionKeepTypeEnum.AlwaysClose Then
                     Dim sresult As Boolean = OpenConnection()
                     If Not sresult Then
-                        Return
+                        Throw New Exception("连接数据库失败，事务未能开始！")
                     End If
                 End If
                 m_Transaction = m_Connection.BeginTransaction
