@@ -86,8 +86,8 @@ Partial Public Class EasyDBConnection
         If Me.m_ConnectionType = ConnectionTypeEnum.WebService Then
             Dim nowDate As String = DateTime.Now.ToString()
             Dim keyString As String = Me.m_Connection.getPassword(nowDate)
-            dataSet = Me.m_Connection.GetDataSet(Me.m_Connection.DBName, CommandText, Me.m_Transaction, nowDate, keyString)
-            Return 0
+            dataSet = Me.m_Connection.GetDataSet(Me.m_Connection.DBName, CommandText, Me.m_Transaction, nowDate, keyString).Tables(0)
+            Return dataSet.Rows.Count
         End If
 
         If Me.m_Connection.State <> ConnectionState.Open Then
