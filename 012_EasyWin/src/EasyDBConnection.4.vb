@@ -69,7 +69,9 @@ Partial Public Class EasyDBConnection
             Dim sDateTime As String, sPassword As String
             sDateTime = DateTime.Now.ToString()
             sPassword = m_Connection.getPassword(sDateTime)
-            CType(m_Connection, EasyWebService).ValiditySQL(m_Connection.DBName, CommandText, sDateTime, sPassword)
+            ' As with ExecuteProcedure, an empty string means valid; any other text is the error.
+            m_ErrDescription = CType(m_Connection, EasyWebService).ValiditySQL(m_Connection.DBName, CommandText, sDateTime, sPassword)
+            bResult = (m_ErrDescription = "")
         Else
             With m_Command
                 If m_Connection.State <> ConnectionState.Open AndAlso Not OpenConnection() Then
@@ -81,6 +83,19 @@ Partial Public Class EasyDBConnection
             End With
             Select Case m_ConnectionType
                 Case ConnectionTypeEnum.OleDB
+                    Dim oleReader As OleDbDataReader
+                    Try
+                        oleReader = m_Command.ExecuteReader(IIf(m_ConnectionKeepType = ConnectionKeepTypeEnum.AlwaysOpen Or m_BatchProcess Or Not (m_Transaction Is Nothing), CommandBehavior.Default, CommandBehavior.CloseConnection))
+                        oleReader.Close()
+                        oleReader = Nothing
+                        bResult = True
+                    Catch ex As OleDbException
+                        m_ErrDescription = ex.Message
+                    Finally
+                        If m_ConnectionKeepType = ConnectionKeepTypeEnum.AlwaysClose AndAlso Not m_BatchProcess AndAlso m_Transaction Is Nothing Then
+                            m_Connection.Close()
+                        End If
+                    End Try
                 Case ConnectionTypeEnum.SqlClient
                     Dim sqlReader As SqlDataReader
                     Try
@@ -150,7 +165,10 @@ Partial Public Class EasyDBConnection
         If m_WriteExeLog Then
             Dim strSQL As String
             strSQL = "Insert into t_DBExecuteLog(FMachine,FDatetime,FCommandText)values('" & SQLEncode(Environment.MachineName) & "',getdate(),'" & SQLEncode(CommandText) & "')"
-            Cnn_WriteLog.Execute(strSQL)
+            Try
+                Cnn_WriteLog.Execute(strSQL)
+            Catch
+            End Try
         End If
     End Sub
 
