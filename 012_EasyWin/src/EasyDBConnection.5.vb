@@ -182,6 +182,7 @@ Partial Public Class EasyDBConnection
             WriteExecuteErrLog(err.Source, sSql, err.Message)
             Throw New Exception("表:" & FromTable & "->" & ToTable & "," & err.Message)
         End Try
+        Return True
 
     End Function
 
