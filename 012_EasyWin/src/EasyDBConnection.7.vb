@@ -61,6 +61,7 @@ Partial Public Class EasyDBConnection
      Next
    End Select
    Dim daTab As New DataTable
+   If dataTable Is Nothing Then dataTable = daTab
    ExecuteProcedureWithResult = m_DataAdapter.Fill(dataTable)
    WriteExecuteLog(ProcedureName)
   Catch ex As Exception
@@ -96,7 +97,7 @@ Partial Public Class EasyDBConnection
    PasswordStr = StartDate.ToString
    Dim SecureStr As String
    SecureStr = m_Connection.getPassword(PasswordStr)
-   Dim SqlParas(para.Length) As SqlParameter
+   Dim SqlParas(para.Length - 1) As SqlParameter
    For i As Integer = 0 To para.Length - 1
     SqlParas(i) = New SqlParameter
     SqlParas(i).ParameterName = para(i).ParameterName
@@ -151,7 +152,7 @@ Partial Public Class EasyDBConnection
    PasswordStr = StartDate.ToString
    Dim SecureStr As String
    SecureStr = m_Connection.getPassword(PasswordStr)
-   Dim SqlParas(para.Length) As SqlParameter
+   Dim SqlParas(para.Length - 1) As SqlParameter
    For i As Integer = 0 To para.Length - 1
     SqlParas(i) = New SqlParameter
     SqlParas(i).ParameterName = para(i).ParameterName
