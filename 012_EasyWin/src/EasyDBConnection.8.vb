@@ -225,7 +225,7 @@ Partial Public Class EasyDBConnection
             Now = System.DateTime.Now.ToString
             Password = Me.m_Connection.getPassword(Now)
 
-            ReDim sqlPara(para.Length)
+            ReDim sqlPara(para.Length - 1)
 
             For i As Integer = 0 To para.Length - 1
                 sqlPara(i) = New SqlParameter
@@ -233,7 +233,7 @@ Partial Public Class EasyDBConnection
                 If IsDBNull(para(i).Value) = False Then
                     sqlPara(i).Value = para(i).Value
                 End If
-                sqlPara(i).SqlDbType = para(i).DbType
+                sqlPara(i).SqlDbType = para(i).SqlDbType
             Next
 
             Return Me.m_Connection.ExecuteProcedureWithResult(ProcedureName, sqlPara, Me.m_Transaction, Now, Password).Tables(0)
@@ -310,7 +310,7 @@ Partial Public Class EasyDBConnection
             Now = System.DateTime.Now.ToString
             Password = Me.m_Connection.getPassword(Now)
 
-            ReDim sqlPara(para.Length)
+            ReDim sqlPara(para.Length - 1)
 
             For i As Integer = 0 To para.Length - 1
                 sqlPara(i) = New SqlParameter
@@ -318,7 +318,7 @@ Partial Public Class EasyDBConnection
                 If IsDBNull(para(i).Value) = False Then
                     sqlPara(i).Value = para(i).Value
                 End If
-                sqlPara(i).SqlDbType = para(i).DbType
+                sqlPara(i).SqlDbType = para(i).SqlDbType
             Next
 
                     dataTable = Me.m_Connection.ExecuteProcedureWithResult(ProcedureName, sqlPara, Me.m_Transaction, Now, Password).Tables(0)
