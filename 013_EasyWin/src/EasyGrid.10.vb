@@ -61,7 +61,7 @@ Partial Public Class EasyGrid
             Next DbKeyCount
             SrcString = SrcString & " Where " & ResultString
         Else
-            If (DBKeyValue.GetType.Name = "String") Then
+            If (DBKeyValue.GetType.Name = "String") OrElse (DBKeyValue.GetType.Name = "DateTime") Then
                 SpaceString = "'"
                 DBKeyValue = Replace(DBKeyValue & "", "'", "''")
             End If
@@ -80,6 +80,7 @@ Partial Public Class EasyGrid
                         DestRow.Item(i) = dr.Item(DataSource.Columns(i).ColumnName)
                     End If
                 Next i
+                If Row >= DataSource.Rows.Count Then DataSource.Rows.Add(DestRow)
             End If
             With Me.C1FlexGrid
                 Dim objStyle As CellStyle
@@ -102,7 +103,7 @@ Partial Public Class EasyGrid
                                     If m_Cols.Item(ColIndex).Format = "0" Then
                                         objValue = dr.Item(m_Cols.Item(ColIndex).DB_DynFixedAttachFilter)
                                     Else
-                                        objValue = System.IO.Path.GetExtension(dr.Item(m_Cols.Item(ColIndex).DB_DynFixedAttachFilter))
+                                        objValue = Mid(System.IO.Path.GetExtension(dr.Item(m_Cols.Item(ColIndex).DB_DynFixedAttachFilter)), 2)
                                         If objValue <> "" Then objValue = objValue & EasyDocument.MessageText1
                                     End If
                                     .SetUserData(Row + .Rows.Fixed, ColIndex + 1, dr.Item(i))
@@ -165,9 +166,9 @@ Partial Public Class EasyGrid
                         ElseIf m_Cols(ColIndex).FieldType = Column.FieldTypeEnum.Color Then
                             objValue = dr.Item(i)
                             If Not IsDBNull(objValue) Then
-                                objStyle = .Styles("Color" & Row + .Rows.Fixed & ColIndex + 1)
+                                objStyle = .Styles("Color" & Row + .Rows.Fixed & "_" & ColIndex + 1)
                                 If objStyle Is Nothing Then
-                                    objStyle = .Styles.Add("Color" & Row + .Rows.Fixed & ColIndex + 1)
+                                    objStyle = .Styles.Add("Color" & Row + .Rows.Fixed & "_" & ColIndex + 1)
                                 End If
                                 objStyle.BackColor = System.Drawing.Color.FromArgb(CInt(Val(objValue)))
                                 .SetCellStyle(Row + .Rows.Fixed, ColIndex + 1, objStyle)
