@@ -109,7 +109,7 @@ Partial Public Class EasyGrid
                                         ' GetExtension keeps the leading dot, so "report.pdf"
                                         ' gives ".pdf"; the Mid(..., 2) calls below drop it and
                                         ' give "pdf".
-                                        k = IO.Path.GetExtension([DataTable].DefaultView.Item(i).Item(m_Cols(j).DB_DynFixedAttachFilter))
+                                        k = Mid(IO.Path.GetExtension([DataTable].DefaultView.Item(i).Item(m_Cols(j).DB_DynFixedAttachFilter)), 2)
                                         ' An empty extension gets no label suffix here, unlike the
                                         ' database-stored branch below, which always appends it.
                                         If k <> "" Then
@@ -192,10 +192,10 @@ Partial Public Class EasyGrid
                         ElseIf m_Cols(j).FieldType = Column.FieldTypeEnum.Color Then
                             k = [DataTable].DefaultView.Item(i).Item(m_Cols(j).FieldName)
                             If Not IsDBNull(k) Then
-                                Dim [Style] As CellStyle = .Styles("Color" & oRow.Index & (j + 1))
+                                Dim [Style] As CellStyle = .Styles("Color" & oRow.Index & "_" & (j + 1))
                                 ' One named style per cell, reused if a style with that name
                                 ' already exists.
-                                If [Style] Is Nothing Then [Style] = .Styles.Add("Color" & oRow.Index & (j + 1))
+                                If [Style] Is Nothing Then [Style] = .Styles.Add("Color" & oRow.Index & "_" & (j + 1))
                                 ' The value is read as a signed ARGB integer, e.g. -65536 (FF FF
                                 ' 00 00) gives opaque red; text that Val cannot read gives 0.
                                 [Style].BackColor = System.Drawing.Color.FromArgb(CInt(Val(k)))
