@@ -90,7 +90,7 @@ FirstFlag:
             '检测关键字是否重复
             For j = 0 To m_Cols.Count - 1
                 If m_Cols(j).DBKey = True Then
-                    strUK &= Item(i, j, BufferNameEnum.PrimaryBuffer, True)
+                    strUK &= Item(i, j, BufferNameEnum.PrimaryBuffer, True) & vbNullChar
                     If ItemState(i, j, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.DataModified Or ItemState(i, j, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.NewModified Then   '有变化
                         bUK = True
                     End If
@@ -103,7 +103,7 @@ FirstFlag:
                         strDBKey = ""   '构造关键字
                         For k = 0 To m_Cols.Count - 1
                             If m_Cols(k).DBKey Then
-                                strDBKey &= Item(j, k, BufferNameEnum.PrimaryBuffer, True)
+                                strDBKey &= Item(j, k, BufferNameEnum.PrimaryBuffer, True) & vbNullChar
                             End If
                         Next
                         If LCase(strUK) = LCase(strDBKey) Then
@@ -130,7 +130,7 @@ FirstFlag:
             strUK = ""
             For j = 0 To m_Cols.Count - 1
                 If m_Cols(j).Unique Then '检查是否有修改
-                    strUK &= Item(i, j, BufferNameEnum.PrimaryBuffer, True)
+                    strUK &= Item(i, j, BufferNameEnum.PrimaryBuffer, True) & vbNullChar
                     If ItemState(i, j, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.DataModified Or ItemState(i, j, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.NewModified Then   '有变化
                         bUNI = True
                     End If
@@ -142,7 +142,7 @@ FirstFlag:
                         strDBKey = ""   '构造关键字
                         For k = 0 To m_Cols.Count - 1
                             If m_Cols(k).Unique Then
-                                strDBKey &= Item(j, k, BufferNameEnum.PrimaryBuffer, True)
+                                strDBKey &= Item(j, k, BufferNameEnum.PrimaryBuffer, True) & vbNullChar
                             End If
                         Next
                         If LCase(strUK) = LCase(strDBKey) Then
