@@ -58,6 +58,7 @@ Partial Public Class EasyGrid
     End Sub
 
     Protected Overrides Sub OnBackColorChanged(ByVal e As System.EventArgs)
+        MyBase.OnBackColorChanged(e)
         If Me.Parent IsNot Nothing Then
             ' Both the grid and its empty area take the parent's back color. Nothing changes when
             ' there is no parent.
@@ -72,11 +73,14 @@ Partial Public Class EasyGrid
         Dim expr As String
         Dim iRow As Integer
         ' Works row by row, scrolling to each row before evaluating its columns. The "<...>"
-        ' prefix is not stripped here.
+        ' prefix is stripped as in the other recalculations.
         For iRow = 0 To Rows.Count - 1
             For iCol = 0 To Cols.Count - 1
                 expr = Cols(iCol).Expression
                 If expr <> "" Then
+                    If Strings.Left(expr, 1) = "<" Then
+                        expr = Mid(expr, InStr(expr, ">") + 1)
+                    End If
                     ScrollToRow(iRow)
                     Item(iRow, iCol, BufferNameEnum.PrimaryBuffer, True) = ModGrid.GetExpressionValue(Me, expr, iRow)
                 End If
@@ -293,7 +297,7 @@ Partial Public Class EasyGrid
         range.Image = sender.Image
         sender.Dispose()
         sender = Nothing
-        sender.Tag.SynImageLoader = Nothing
+        gridCell.SynImageLoader = Nothing
     End Sub
 
     Private Sub C1FlexGrid_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles C1FlexGrid.Disposed
