@@ -623,10 +623,11 @@ Partial Public Class EasyGrid
                         ' 2, and with "x;A" the key is 0. SortedList.Add throws on a duplicate
                         ' key, such as "1;A|1;B" or "1.2;A|0.9;B", which both give 1. Set
                         ' FieldType before ComboList so the key type matches the cell values.
-                        Map.Add(IIf(m_FieldType = FieldTypeEnum.Numeric, CInt(Val(EasyFC.GetSubString(s(l), ";", 1))), EasyFC.GetSubString(s(l), ";", 1)), EasyFC.GetSubString(s(l), ";", 2))
+                        Map.Add(If(m_FieldType = FieldTypeEnum.Numeric, CObj(CInt(Val(EasyFC.GetSubString(s(l), ";", 1)))), CObj(EasyFC.GetSubString(s(l), ";", 1))), EasyFC.GetSubString(s(l), ";", 2))
                     Next l
                     m_Grid.C1FlexGrid.Cols(m_Index + 1).DataMap = Map
                 Else
+                    m_Grid.C1FlexGrid.Cols(m_Index + 1).DataMap = Nothing
                     m_Grid.C1FlexGrid.Cols(m_Index + 1).ComboList = Value
                 End If
             End Set
