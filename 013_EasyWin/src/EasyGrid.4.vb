@@ -182,9 +182,10 @@ Partial Public Class EasyGrid
                             ' The colour is applied before the change test, so an unchanged
                             ' colour is still written. A cell style is made only when the cell
                             ' has none and is reused after that.
+                            If ns Then ItemState(Row, Col, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.DataModified
                             CS = .GetCellStyle(ActualRow, Col + 1)
                             If CS Is Nothing Then
-                                CS = .Styles.Add("Color" & ActualRow & (Col + 1))
+                                CS = .Styles.Add("Color" & ActualRow & "_" & (Col + 1))
                             End If
                             CS.BackColor = System.Drawing.Color.FromArgb(CInt(Value))
                             .SetCellStyle(ActualRow, Col + 1, CS)
