@@ -15,7 +15,7 @@ Partial Public Class EasyGrid
 #End Region
 #Region "StartEditing"
     Public Overloads Function StartEditing() As Boolean
-        StartEditing(Row, Col)
+        Return StartEditing(Row, Col)
     End Function
     Public Overloads Function StartEditing(ByVal Row As Integer, ByVal Col As Integer) As Boolean
         ' Cells whose ComboList is "..." are never opened here. When any check fails, or
