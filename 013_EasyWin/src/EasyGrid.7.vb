@@ -167,10 +167,10 @@ Partial Public Class EasyGrid
                 ' TailRow 2 sort as 18, and AfterSort restores 20.
                 Me.C1FlexGrid.Rows.Count = Me.C1FlexGrid.Rows.Count - m_Rows.TailRow
                 Me.C1FlexGrid.Col = e.Col
-            End If
 
-            ' Stays set through the sort and is cleared in AfterSort.
-            _C1Processing = True
+                ' Stays set through the sort and is cleared in AfterSort.
+                _C1Processing = True
+            End If
         Else
             e.Cancel = True
         End If
@@ -185,11 +185,9 @@ Partial Public Class EasyGrid
         e.Order = UserEventArgs.Order
         UserEventArgs = Nothing
 
-        If Not e.Cancel Then
-            ' Re-adds the rows removed in BeforeSort, then renumbers them.
-            Me.C1FlexGrid.Rows.Count = Me.C1FlexGrid.Rows.Count + m_Rows.TailRow
-            Call SetRowNumber(Me.C1FlexGrid, m_Rows.TailRow, 0, -1)
-        End If
+        ' Re-adds the rows removed in BeforeSort, then renumbers them.
+        Me.C1FlexGrid.Rows.Count = Me.C1FlexGrid.Rows.Count + m_Rows.TailRow
+        Call SetRowNumber(Me.C1FlexGrid, m_Rows.TailRow, 0, -1)
 
         _C1Processing = False
     End Sub
