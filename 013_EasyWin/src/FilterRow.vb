@@ -169,7 +169,7 @@ Friend Class FilterRow
 
 				Dim table As Data.DataTable = Grid.DataSource
 				For i = 0 To table.Rows.Count - 1
-					If Not Vals.Contains(table.Rows(i)(ColIndex)) Then Vals.Add(table.Rows(i)(ColIndex))
+					If Not Vals.Contains(CStr(EasyFC.IsNull(table.Rows(i)(ColIndex), "", "", False))) Then Vals.Add(CStr(EasyFC.IsNull(table.Rows(i)(ColIndex), "", "", False)))
 				Next
 				table = Nothing
 				ComboList = ""
@@ -294,6 +294,7 @@ Friend Class FilterRow
 			Grid.DataSource.DefaultView.RowFilter = filterString
 			cr.Clip = clip
 		Catch ex As Exception
+			MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 		End Try
 	End Sub
 
