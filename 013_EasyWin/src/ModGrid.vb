@@ -125,7 +125,9 @@ Module ModGrid
                                 Caption = Mid(Caption, 5)
                                 EditMark = EasyFC.GetMark(Grid.Cols(Caption).FieldType)
                                 If EditMark = "'" Then EditMark = """" '将单引号替换成双引号，以避免单引号的转义问题
-                                Expression = Left(Expression, iLeft - 1) & EditMark & Grid.Item(Row, Caption, EasyGrid.BufferNameEnum.PrimaryBuffer, True) & EditMark & Mid(Expression, iRight + 1)
+                                Temp = "" & Grid.Item(Row, Caption, EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                                If EditMark = """" Then Temp = EasyFC.ExprEncode(Temp)
+                                Expression = Left(Expression, iLeft - 1) & EditMark & Temp & EditMark & Mid(Expression, iRight + 1)
                             Else
                                 If Grid.DataWindow IsNot Nothing Then
                                     CP = Grid.DataWindow.BaseItemEditor(Caption)
@@ -733,10 +735,10 @@ Module ModGrid
                     Else
                         v1 = .Cols(lRow).Footer2
                     End If
-                    If InStr(Footer, "(") > 0 Then
-                        pos1 = InStr(Footer, "(")
-                        pos2 = InStrRev(Footer, ")")
-                        v2 = Mid(Footer, pos1 + 1, pos2 - pos1 - 1)
+                    If InStr(v1, "(") > 0 Then
+                        pos1 = InStr(v1, "(")
+                        pos2 = InStrRev(v1, ")")
+                        v2 = Mid(v1, pos1 + 1, pos2 - pos1 - 1)
                         If .Cols.IndexOf(v2, False) = Col Then .FooterGrid.Item(FooterN, lRow + 1) = Value
                     End If
                 End If
@@ -804,6 +806,7 @@ Module ModGrid
                 If v1 = "" Then v1 = .Cols(.FooterMerging.Col).Format
                 If .Cols(.FooterMerging.Col).Footer1 <> "" Then
                     .FooterMerging.Value1 = Val(.Cols(.FooterMerging.Col).Footer1Value)
+                    Value = .FooterMerging.Value1
                     If v1 <> "" Then
                         pos = InStr(v1, "中文金额")
                         If pos > 0 Then
@@ -848,7 +851,8 @@ Module ModGrid
                     Next
                 End If
                 If .Cols(.FooterMerging.Col).Footer2 <> "" Then
-                    .FooterMerging.Value1 = Val(.Cols(.FooterMerging.Col).Footer2Value)
+                    .FooterMerging.Value2 = Val(.Cols(.FooterMerging.Col).Footer2Value)
+                    Value = .FooterMerging.Value2
                     If v1 <> "" Then
                         pos = InStr(v1, "中文金额")
                         If pos > 0 Then
