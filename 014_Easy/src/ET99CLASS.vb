@@ -37,7 +37,7 @@ Public Module ET99MOD
         Next lCount
     End Sub
 
-    Public Sub ByteArrayToString(ByVal str As String, ByVal ByteArray() As Byte, ByVal lSize As Long)
+    Public Sub ByteArrayToString(ByRef str As String, ByVal ByteArray() As Byte, ByVal lSize As Long)
         Dim lCount As Long
 
         str = ""
@@ -105,7 +105,7 @@ Public Module ET99MOD
         Next lCount
     End Sub
 
-    Public Sub ByteArrayToLong(ByVal lRet As Long, ByVal ByteArray() As Byte)
+    Public Sub ByteArrayToLong(ByRef lRet As Long, ByVal ByteArray() As Byte)
         Dim sTmp2 As String
         Dim stmp3 As String
 
@@ -160,7 +160,7 @@ Public Module ET99MOD
         End If
     End Sub
 
-    Public Sub VersionToString(ByVal Version As Long, ByVal Info As String)
+    Public Sub VersionToString(ByVal Version As Long, ByRef Info As String)
         Dim byTemp1, byTemp2 As Byte
         Dim iTemp As Integer
         Dim sTemp2 As String
@@ -192,7 +192,7 @@ Public Module ET99MOD
         If m_Data Is Nothing Then
             Return ""
         End If
-        For i As Integer = 0 To m_Data.Length - 2
+        For i As Integer = 0 To m_Data.Length - 1
             If m_Data(i) = &H0 Or m_Data(i) = &HFF Then
                 Exit For
             End If
