@@ -10,6 +10,7 @@ Friend Class frmWorkGroupEdit
     Private FParentNodeKey As String    '上级组节点代码
     Private FParentCode As String       '上级组代码
     Private FOldParentCode As String    '原上级组代码
+    Private FNodeKey As String          '本组节点代码
     Friend FClass As Integer    '分类 1，工作组 2，报表组
     Private mEasyFc As New EasyFC
     ''' <summary>
@@ -101,6 +102,7 @@ Friend Class frmWorkGroupEdit
                 FParentID = DR.Item("Fparentid")
                 txtCode.Text = DR.Item("FCode")
                 txtName.Text = DR.Item("FName")
+                FNodeKey = Trim(DR.Item("FNodeKey") & "")
 
             End If
 
@@ -170,7 +172,9 @@ Friend Class frmWorkGroupEdit
                     Exit Sub
                 End If
 
-                If VB.LCase(Trim(txtParentCode.Field("FCode"))) = VB.LCase(Trim(txtCode.Text)) Then
+                ' A descendant's node key starts with this group's key, so it cannot be the parent either.
+                If VB.LCase(Trim(txtParentCode.Field("FCode"))) = VB.LCase(Trim(txtCode.Text)) OrElse _
+                    (FNodeKey <> "" AndAlso Trim(DR.Item("FNodeKey")).StartsWith(FNodeKey)) Then
                     VB.MsgBox(EasyUser.GetLanguageText("MainWin.EasyMenu.frmWorkGroupEdit.Prompt4", "不能将自身设为上级组！"), MsgBoxStyle.Exclamation _
                         , EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                     Exit Sub
