@@ -171,7 +171,9 @@ Partial Public Class MainMenu
                             ' 16x16 image from it.
                             buf = CType(obj, Byte())
                             ms = New IO.MemoryStream(buf)
-                            Me.ImageList1.Images.Add(New Icon(ms, 16, 16))
+                            Using ico As New Icon(ms, 16, 16)
+                                Me.ImageList1.Images.Add(ico)
+                            End Using
                             buf = Nothing
                             ms = Nothing
                             ' The new icon is the last one in the list, so with 30 images
