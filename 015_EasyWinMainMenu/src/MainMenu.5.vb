@@ -67,7 +67,10 @@ Partial Public Class MainMenu
                     Dim b() As Byte
                     b = dr("FIcon")
                     Dim ms As New MemoryStream(b)
-                    ImageList1.Images.Add(New Icon(ms, 16, 16))
+                    Dim ico As New Icon(ms, 16, 16)
+                    ImageList1.Images.Add(ico)
+                    ico.Dispose()
+                    ms.Dispose()
                     b = Nothing
                     ms = Nothing
 
@@ -245,7 +248,10 @@ Partial Public Class MainMenu
                                 If Not IsDBNull(dr1("FIcon")) Then
                                     b = dr1("FIcon")
                                     Dim ms As New MemoryStream(b)
-                                    ImageList1.Images.Add(New Icon(ms, 16, 16))
+                                    Dim ico As New Icon(ms, 16, 16)
+                                    ImageList1.Images.Add(ico)
+                                    ico.Dispose()
+                                    ms.Dispose()
                                     b = Nothing
                                     ms = Nothing
 
