@@ -163,7 +163,9 @@ Partial Public Class MainMenu
                                 Dim ms As System.IO.MemoryStream
                                 Value = Row1("FIcon")
                                 ms = New System.IO.MemoryStream(Value)
-                                ImageList1.Images.Add(New System.Drawing.Icon(ms, 16, 16))
+                                Dim ico As New System.Drawing.Icon(ms, 16, 16)
+                                ImageList1.Images.Add(ico)
+                                ico.Dispose()
                                 Value = Nothing
                                 ms = Nothing
                                 ' The icon was just appended, so its index is Count - 1.
@@ -212,6 +214,7 @@ Private Sub TreeView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.
         Else
 			' Only the root nodes tagged "User1" (work tasks) and "User2" (reports) get a menu.
 			' Other root tags show nothing.
+			If TreeView1.SelectedNode Is Nothing Then Exit Sub
 			If TreeView1.SelectedNode.Parent Is Nothing Then
 				Select Case TreeView1.SelectedNode.Tag
 				Case "User1"
