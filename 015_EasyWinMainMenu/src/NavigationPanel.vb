@@ -103,6 +103,9 @@ Imports Easy.Win.EasyUser
         Dim Cnn As New Easy.Win.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         Dim SQL As String
         If EasyUser.GetLocalConfigConnection(Cnn) Then
+            ' One transaction, so a failed copy leaves no layer row and is copied again next time.
+            Cnn.BeginTrans()
+            Try
             ' The cached layer row holds only FLayerID. It marks the layer as cached and is
             ' what ShowLayer counts.
             SQL = "Insert Into t_menu_nvg_layer(FLayerID)" & _
@@ -160,6 +163,11 @@ Imports Easy.Win.EasyUser
             Next
             dt.Dispose()
             dt = Nothing
+            Cnn.CommitTrans()
+            Catch ex As Exception
+                Cnn.RollbackTrans()
+                Throw
+            End Try
         End If
         Cnn.Dispose()
         Cnn = Nothing
@@ -349,6 +357,10 @@ Imports Easy.Win.EasyUser
         e.LayerID = LayerID
         IEventHandler._OnLoadNavigation(Me, e)
         If e.ShowForm IsNot Nothing Then
+            DisposeDataFormContainer(Page)
+            Do While Page.Controls.Count > 0
+                If TypeOf Page.Controls(0) Is Form Then Page.Controls.RemoveAt(0) Else Page.Controls(0).Dispose()
+            Loop
             Page.Controls.Clear()
             lvwCorrelative.Items.Clear()
             e.ShowForm.FormBorderStyle = Windows.Forms.FormBorderStyle.None
@@ -377,6 +389,10 @@ Imports Easy.Win.EasyUser
             lvwCorrelative.Visible = m_ShowCorrelativeList
             Splitter1.Visible = m_ShowCorrelativeList
             DisposeDataFormContainer(Page)
+            Do While Page.Controls.Count > 0
+                ' A form handed in through ShowForm belongs to the caller and is only removed.
+                If TypeOf Page.Controls(0) Is Form Then Page.Controls.RemoveAt(0) Else Page.Controls(0).Dispose()
+            Loop
             Page.Controls.Clear()
             lvwCorrelative.Items.Clear()
             Dim FontConverter As New System.Drawing.FontConverter
@@ -674,6 +690,7 @@ Imports Easy.Win.EasyUser
                 dt = LayerCnn.GetDataTable("Select * from t_menu_nvg_layer_correlative Where FLayerID='" & SQLEncode(LayerID) & "' Order by FIndex")
                 For Each dr In dt.Rows
                     Dim SkipItem As Boolean = False
+                    ImageIndex = -1
                     CommandText = Mid(dr("FActiveCommandID"), InStr(dr("FActiveCommandID"), ":") + 1)
                     Select Case Microsoft.VisualBasic.Left(dr("FActiveCommandID"), InStr(dr("FActiveCommandID"), ":") - 1)
                         Case ""
@@ -713,12 +730,14 @@ Imports Easy.Win.EasyUser
                                 Dim ms As System.IO.MemoryStream = New System.IO.MemoryStream(Bytes)
                                 ' The icon is appended, so its index is the last one. The loop
                                 ' above removes it again on the next load.
-                                ImageList_lvw.Images.Add(New System.Drawing.Icon(ms, 16, 16))
+                                Dim ico As New System.Drawing.Icon(ms, 16, 16)
+                                ImageList_lvw.Images.Add(ico)
+                                ico.Dispose()
                                 Bytes = Nothing
                                 ms = Nothing
                                 ImageIndex = ImageList_lvw.Images.Count - 1
                             Else
-                                ImageIndex = -2
+                                ImageIndex = -1
                             End If
                         Case "FilterExpand"
                             ' The third character of the ID, read as a number, picks the icon.
@@ -766,6 +785,10 @@ Imports Easy.Win.EasyUser
             ' message. The page keeps whatever was built before the error.
             MsgBox("装载导航图时出错，错误信息：" & ex.Message, MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
         End Try
+        If LocalCnn IsNot Nothing Then
+            LocalCnn.Dispose()
+            LocalCnn = Nothing
+        End If
         Page.ResumeLayout()
     End Sub
 
@@ -1005,18 +1028,18 @@ Imports Easy.Win.EasyUser
                 Case "User2"
                     AcctiveLayerID = EasyUser.ReadUserPrivateValue("EasyMenu.MyReportActLayerID", "")
                 Case Else
-                    ' FActiveNodeID holds a comma-separated list of node tags. The two LIKE
-                    ' patterns match the tag followed by a comma or standing at the end. For
-                    ' example, "A,B" matches tag "A" through the first pattern and "B" through
-                    ' the second.
-                    AcctiveLayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID like '%" & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%" & SQLEncode(e.Node.Tag) & "'")
+                    ' FActiveNodeID holds a comma-separated list of node tags. The patterns
+                    ' match the tag as a whole entry: alone, first, in the middle or last. For
+                    ' example, "A,B" matches tag "A" through the second pattern and "B" through
+                    ' the fourth.
+                    AcctiveLayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID='" & SQLEncode(e.Node.Tag) & "' Or FActiveNodeID like '" & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(e.Node.Tag) & "'")
             End Select
         Else
             Select Case True
                 Case e.Node.Tag = "UserMgr" Or e.Node.Tag = "UserEntrustMgr" Or e.Node.Tag = "AccountMgr" Or e.Node.Tag = "CodeFormatSet" Or e.Node.Tag = "BasicSet" Or e.Node.Tag = "Bas" Or e.Node.Tag = "Ass" Or Microsoft.VisualBasic.Left(e.Node.Tag, 6) = "Basic:" Or Microsoft.VisualBasic.Left(e.Node.Tag, 4) = "Ass:"
                     Select Case True
                         Case e.Node.Tag = "UserMgr" Or e.Node.Tag = "UserEntrustMgr" Or e.Node.Tag = "AccountMgr" Or e.Node.Tag = "CodeFormatSet" Or e.Node.Tag = "BasicSet" Or e.Node.Tag = "Bas" Or e.Node.Tag = "Ass"
-                            AcctiveLayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID like '%" & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%" & SQLEncode(e.Node.Tag) & "'")
+                            AcctiveLayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID='" & SQLEncode(e.Node.Tag) & "' Or FActiveNodeID like '" & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(e.Node.Tag) & "'")
                         Case Microsoft.VisualBasic.Left(e.Node.Tag, 6) = "Basic:" Or Microsoft.VisualBasic.Left(e.Node.Tag, 4) = "Ass:"
                             ' Basic and auxiliary data items take the layer of the nearest
                             ' ancestor group that has one.
@@ -1054,7 +1077,7 @@ Imports Easy.Win.EasyUser
     Private Function GetGroupActiveLayerID(ByVal Node As TreeNode) As String
         Dim LayerID As String
         If Node IsNot Nothing Then
-            LayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID like '%" & SQLEncode(Node.Tag) & ",%' Or FActiveNodeID like '%" & SQLEncode(Node.Tag) & "'")
+            LayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID='" & SQLEncode(Node.Tag) & "' Or FActiveNodeID like '" & SQLEncode(Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(Node.Tag) & "'")
             If LayerID <> "" Then
                 Return LayerID
             Else
