@@ -33,7 +33,7 @@ Partial Class frmSelSQLTable
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Size = New System.Drawing.Size(75, 23)
         Me.btnOK.TabIndex = 0
-        Me.btnOK.Text = "确定(O)"
+        Me.btnOK.Text = "确定(&O)"
         Me.btnOK.UseVisualStyleBackColor = True
         '
         'btnCancel

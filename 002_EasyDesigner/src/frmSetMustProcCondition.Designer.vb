@@ -103,7 +103,7 @@ Partial Class frmSetMustProcCondition
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Size = New System.Drawing.Size(75, 23)
         Me.btnOK.TabIndex = 1
-        Me.btnOK.Text = "确定(O)"
+        Me.btnOK.Text = "确定(&O)"
         Me.btnOK.UseVisualStyleBackColor = True
         '
         'btnCancel
