@@ -460,4 +460,25 @@ Public Class EasyReportTests
         Assert.Empty(Storage3)
     End Sub
 
+    ' The report is subtotalled by a column whose caption is found nowhere, so the subtotal dialog cannot offer it:
+    ' the dialog still opens, with the column in neither list.
+    <Fact>
+    Public Sub TheSubtotalDialogOpensWhenTheSubtotalColumnIsNotOffered()
+        ReportDefinitions.AddStockReport(m_Cnn, "R11", "Select s.FStorageID as FStore,m.FCode,s.FStockNumber from Materiel_Stock s inner join Base_Materiel m on m.FID=s.FMaterielID @ Order by s.FStorageID,m.FCode")
+        m_Cnn.Execute("Update t_r_main Set FSubtotalFields='FStore' Where FReportID='R11'")
+        Dim Offered As Integer = -1, Chosen As Integer = -1
+        Using d As New FormDriver
+            d.On("frmSubtotalFieldSet", Sub(f, n)
+                                            Offered = Ui.Find(Of Easy.Win.Input.ListBox)(f, "List1").Items.Count
+                                            Chosen = Ui.Find(Of Easy.Win.Input.ListBox)(f, "List2").Items.Count
+                                            f.Close()
+                                        End Sub)
+            Assert.Empty(Run("R11", d, Sub(f, n)
+                                           If n = 0 Then Ui.ClickCommand(f, "cmdSubtotalFieldSet") Else f.Close()
+                                       End Sub))
+        End Using
+        Assert.Equal(0, Offered)
+        Assert.Equal(0, Chosen)
+    End Sub
+
 End Class

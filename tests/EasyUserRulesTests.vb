@@ -205,4 +205,16 @@ Public Class EasyUserRulesTests
         Assert.Equal(Environment.MachineName & "," & m_Db.Port, eu.GetDBServerName())
     End Sub
 
+    ' A record whose code has an apostrophe is edited and keeps its code: the code is its own, so it is not refused as
+    ' used.
+    <Fact>
+    Public Sub AnEditedRecordKeepsItsCodeWithAnApostrophe()
+        Dim eu = m_Db.LoginAsAdmin()
+        m_Db.Connect().Execute("Insert into Base_Client(FID,FParentID,FCode,FName,FDisabled) Values(71,0,'O''Neil',N'奥尼尔',0)")
+        Using d As New FormDriver
+            Assert.Equal("O'Neil", eu.GetDBKey("Base_Client", "FCode", DBKeyDataType.String, "O'Neil", AddOrEdit:=DBKeyAddOrEdit.recEdit, OldDBKey:="O'Neil"))
+            Assert.Empty(d.Messages)
+        End Using
+    End Sub
+
 End Class
