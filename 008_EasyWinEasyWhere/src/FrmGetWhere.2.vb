@@ -275,6 +275,10 @@ Partial Friend Class FrmGetWhere
                         ZFixedFilter = "dbo.OperateAllow(" & Zb2("FSrcTable") & ".FViewableUsers," & UserID & ")=1"
                     End If
                     If ZFixedFilter <> "" Then
+                        If ZHasWhere Then
+                            Zsql = Strings.Left(Zsql, ZInStrN + 6) & "(" & Mid(Zsql, ZInStrN + 7) & ")"
+                            Zsql2 = Zsql
+                        End If
                         Zsql = Zsql & IIf(ZHasWhere, " And ", " Where ") & ZFixedFilter
                         Zsql2 = Zsql2 & IIf(ZHasWhere, " And ", " Where ") & ZFixedFilter
                         ZHasWhere = True

@@ -292,6 +292,10 @@ Partial Friend Class FrmGetWhere
                         DYN_FIXED_FILTER = "dbo.OperateAllow(" & drField("FSrcTable") & ".FViewableUsers," & UserID & ")=1"
                 End Select
                 If DYN_FIXED_FILTER <> "" Then
+                    If Use_Where Then
+                        SrcQuerySQL = Strings.Left(SrcQuerySQL, StartPos + 6) & "(" & Mid(SrcQuerySQL, StartPos + 7) & ")"
+                        TestWhere = SrcQuerySQL
+                    End If
                     SrcQuerySQL = SrcQuerySQL & IIf(Use_Where, " And ", " Where ") & DYN_FIXED_FILTER
                     TestWhere = TestWhere & IIf(Use_Where, " And ", " Where ") & DYN_FIXED_FILTER
                     Use_Where = True

@@ -1080,6 +1080,10 @@ Public Class ParasFilter
                 ViewFilter = "dbo.OperateAllow(" & dr("FSrcTable") & ".FViewableUsers," & UserID & ")=1"
         End Select
         If ViewFilter <> "" Then
+            If blnWhere Then
+                SourceString = Strings.Left(SourceString, i + 6) & "(" & Mid(SourceString, i + 7) & ")"
+                strWhere = SourceString
+            End If
             SourceString = SourceString & IIf(blnWhere, " And ", " Where ") & ViewFilter
             strWhere = strWhere & IIf(blnWhere, " And ", " Where ") & ViewFilter
             blnWhere = True
