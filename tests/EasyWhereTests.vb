@@ -273,4 +273,26 @@ Public Class EasyWhereTests
         Assert.Equal("s.FStorageID=1 And m.FName Like '%螺%'", m_Where.WhereString)
     End Sub
 
+    <Fact>
+    Public Sub AProtectedParameterListKeepsTheOrOfItsSourceInsideTheViewFilter()
+        ReportDefinitions.AddParameter(m_Cnn, "Q02D", 0, 1, "m.FCode", "编码", 1, "等于", "", "Select FCode,FName from Base_Materiel Where FParentID=0 Or FDisabled=0")
+        m_Cnn.Execute("Update t_r_sql_para_field Set FSrcTable='Base_Materiel' Where FQueryID='Q02D'")
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@P", m_Cnn.GetSingleValue("Select FRecordViewProtect from t_ItemClass Where FItemClassID='04'"), SqlDbType.Int)
+        m_Cnn.Execute("Update t_ItemClass Set FRecordViewProtect=2 Where FItemClassID='04'")
+        Dim Source As String = ""
+        Try
+            Using d As New FormDriver
+                d.On("FrmGetParameter", Sub(f, n)
+                                            Source = CStr(Grid(f, "Grid").Item(0, "SourceString"))
+                                            FormDriver.Click(f, "btnCancel")
+                                        End Sub)
+                m_Where.GetParameter("Q02D", ParameterTypeEnum.Report)
+            End Using
+        Finally
+            m_Cnn.Execute("Update t_ItemClass Set FRecordViewProtect=@P Where FItemClassID='04'", p)
+        End Try
+        Assert.Equal("Select FCode,FName from Base_Materiel Where (FParentID=0 Or FDisabled=0) And dbo.OperateAllow(Base_Materiel.FViewableUsers,2)=1", Source)
+    End Sub
+
 End Class
