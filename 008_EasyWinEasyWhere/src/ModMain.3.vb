@@ -31,7 +31,7 @@ Partial Module ModMain
                     DynFilter = Left$(DynFilter, st - 1) + mk + vl + mk + Mid$(DynFilter, stp + 1)
                 End If
 
-                st = InStr(st + Len(vl), DynFilter, "[")
+                If fd <> "" Then st = InStr(st + Len(mk) * 2 + Len(vl), DynFilter, "[") Else st = InStr(stp + 1, DynFilter, "[")
             End While
         Catch e As Exception
             MsgBox("动态过滤条件定义错误，信息：" & e.Message, MsgBoxStyle.OkOnly)
