@@ -140,6 +140,7 @@ Public Class MultiSelector
 
     Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
         Me.m_Value = ""
+        Me.Descript = ""
         Me.TextBox1.Text = ""
         RaiseEvent ValueChanged(Me, e)
 
