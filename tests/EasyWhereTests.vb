@@ -295,4 +295,27 @@ Public Class EasyWhereTests
         Assert.Equal("Select FCode,FName from Base_Materiel Where (FParentID=0 Or FDisabled=0) And dbo.OperateAllow(Base_Materiel.FViewableUsers,2)=1", Source)
     End Sub
 
+    <Fact>
+    Public Sub AValueSetOnTheQuickFilterBarIsTheValueItHandsBack()
+        ReportDefinitions.AddParameter(m_Cnn, "Q03B", 0, 1, "m.FName", "名称", 1, "等于", "", "", "Use:1")
+        Using f As New Form
+            Dim bar As New ParasFilter With {.QueryID = "Q03B", .QueryType = QueryTypeEnum.Report, .Dock = DockStyle.Fill}
+            f.Controls.Add(bar)
+            bar.InitFastFilter()
+            f.Show()
+            m_Where.ParameterValue(bar, "m.FName") = "螺母"
+            Assert.Equal("螺母", CStr(m_Where.ParameterValue(bar, "m.FName")))
+            Assert.True(bar.GetValues())
+        End Using
+        Assert.Equal("m.FName='螺母'", m_Where.WhereString)
+    End Sub
+
+    <Fact>
+    Public Sub ADescriptionFormatWithAnUnclosedBracketIsKeptAsWritten()
+        ReportDefinitions.AddParameter(m_Cnn, "Q02E", 0, 1, "s.FStorageID", "仓库", 2, "等于", "1")
+        Dim Paras As New ParameterCollection
+        m_Where.SetInitParameter("Q02E", ParameterTypeEnum.Report, Paras)
+        Assert.Equal("仓库 1 [备注", m_Where.ExplainParameterInDescString("仓库 [s.FStorageID] [备注", Paras))
+    End Sub
+
 End Class
