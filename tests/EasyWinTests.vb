@@ -94,4 +94,9 @@ Public Class EasyWinTests
         Assert.Equal("7", CStr(EasyFC.Evaluate("1+2*3")))
     End Sub
 
+    <Fact>
+    Public Sub ToRMBKeepsTheYuanOfAnAmountWithZeroTenths()
+        Assert.Equal("伍圆零伍分", EasyFC.ToRMB(5.05))
+    End Sub
+
 End Class
