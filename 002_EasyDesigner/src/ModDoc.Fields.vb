@@ -9,7 +9,7 @@ Partial Module ModDoc
         If Doc Is Nothing Then Return List
         Try
             For i As Integer = 1 To Doc.Fields.Count
-                If CInt(Doc.Fields.Item(i).Type) = 70 Then List.Add(CStr(Doc.FormFields(i).Name))
+                If CInt(Doc.Fields.Item(i).Type) = 70 Then List.Add(CStr(Doc.Fields.Item(i).FormField.Name))
             Next
         Catch ex As Exception
         End Try

@@ -26,7 +26,7 @@ Partial Module ModOffic
         For i = 1 To n
             ' 70 is a text input form field, as in DocCheckPnl.
             If doc.Fields.Item(i).Type = 70 Then
-                ff = doc.FormFields(i)
+                ff = doc.Fields.Item(i).FormField
                 rows = dt.Select("FFieldName='" & Replace(ff.Name, "'", "''") & "'")
                 If rows.Length > 0 Then ff.Result = GetText(rows(0))
             End If
