@@ -169,6 +169,10 @@ Partial Module ModOffic
             End If
             dlg.Dispose()
             dlg = Nothing
+        Else
+            ExcelApp = New Microsoft.Office.Interop.Excel.ApplicationClass
+            ExcelApp.Workbooks.Open(NewFileName)
+            Sheet = ExcelApp.Sheets(1)
         End If
         ' Empty when the save dialog was cancelled.
         If FileName = "" Then
