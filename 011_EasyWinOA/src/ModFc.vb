@@ -66,15 +66,18 @@ Module ModFc
             EventArgs.m_QueryType = QueryTypeEnum.BillBase
             EventArgs.m_QueryID = QueryID
             Dim bf As New BillDataWindow
-            bf.LoadTemplate(QueryID)
-            bf.SetReadOnly(True)
-            bf.MoveToRecord(ID)
-            EventArgs.m_DataForm = bf
-            EventArgs.m_FromID = Cnn.GetSingleValue("Select FSenderID from t_OA_TaskMsg Where FDocPackID='" + SQLEncode(QueryID) + "' And FFlowID='" & ID & "' And FReceiverID='G" & OrgGroupID & "U" & OrgEID & "'")
-            EventArgs.m_FromName = Cnn.GetSingleValue("Select FSenderName from t_OA_TaskMsg Where FDocPackID='" + SQLEncode(QueryID) + "' And FFlowID='" & ID & "' And FReceiverID='G" & OrgGroupID & "U" & OrgEID & "'")
-            IEventHandler._AfterExaminePass(EventArgs)
-            EventArgs = Nothing
-            bf.Dispose() : bf = Nothing
+            Try
+                bf.LoadTemplate(QueryID)
+                bf.SetReadOnly(True)
+                bf.MoveToRecord(ID)
+                EventArgs.m_DataForm = bf
+                EventArgs.m_FromID = Cnn.GetSingleValue("Select FSenderID from t_OA_TaskMsg Where FDocPackID='" + SQLEncode(QueryID) + "' And FFlowID='" & ID & "' And FReceiverID='G" & OrgGroupID & "U" & OrgEID & "'")
+                EventArgs.m_FromName = Cnn.GetSingleValue("Select FSenderName from t_OA_TaskMsg Where FDocPackID='" + SQLEncode(QueryID) + "' And FFlowID='" & ID & "' And FReceiverID='G" & OrgGroupID & "U" & OrgEID & "'")
+                IEventHandler._AfterExaminePass(EventArgs)
+                EventArgs = Nothing
+            Finally
+                bf.Dispose() : bf = Nothing
+            End Try
 
             Cnn.CommitTrans()
             ExamineOKAndFinish = True
@@ -178,9 +181,6 @@ Module ModFc
         Else
             LeaderID = Cnn.GetSingleValue("Select FLeaderID from t_UserGroup Where FID=" & Val(Mid(ID, 2)))
         End If
-        If InStr(LeaderID, "U") > 0 Then
-            retLeaderName = Cnn.GetSingleValue("Select e.FName from t_User a Inner Join t_Employee e on a.FEmpID=e.FID Where a.FID=" & Mid(LeaderID, InStr(LeaderID, "U") + 1))
-        End If
         If LeaderID <> "" Then
             If LeaderID = ID Then Exit Sub
             If Left(LeaderID, 1) = "U" Then
@@ -224,6 +224,8 @@ Module ModFc
         Next
         tb.Dispose() : tb = Nothing
 
+        If Not Cnn.TransBegined Then Cnn.BeginTrans()
+        Try
         Cnn.Execute("Update t_OA_TaskMsg set FMsgState='Finish',FFinishTime=getdate() Where FDocPackID='" + SQLEncode(QueryID) + "' And FFlowID='" & ID & "' And FMsgType='BillExaming' And FReceiverID='" & SQLEncode(OrgID) & "'")
         Cnn.Execute("Insert Into t_OA_FileExamines(FFileID,FDocInfoID,FCheckResult,FCheckerID,FCheckerName,FCheckTime,FCheckComment,FCheckStep)" & _
             "Values('" & SQLEncode(FileID) & "','" & DocInfoID & "',1,'" & SQLEncode(OrgID) & "','" & SQLEncode(EasyUser.GetLoginUserRealName) & _
@@ -265,6 +267,12 @@ Module ModFc
         IEventHandler._AfterExamineSubmit(EventArgs)
         EventArgs = Nothing
         bf.Dispose() : bf = Nothing
+        Cnn.CommitTrans()
+        ExamineReferToNextStep = True
+        Catch exp As Exception
+            Cnn.RollbackTrans()
+            ReturnMsg = "审批错误，信息：" & exp.Message
+        End Try
     End Function
 
     Public Function ExamineReturn(ByVal QueryType As QueryTypeEnum, ByVal QueryID As String, ByVal ID As Integer, _
