@@ -383,4 +383,39 @@ Public Class OATests
         End Using
     End Sub
 
+    ' O02: a bill of two approval steps is submitted to the approver of the first, who refers it on to the next
+    ' approver: the referral succeeds, the file goes to the next approver at the next step and he gets the message.
+    <Fact>
+    Public Sub ABillReferredToTheNextStepGoesToTheNextApprover()
+        m_Cnn.Execute("create table Bill_Trip (FBillID int not null primary key, FDays int)")
+        m_Cnn.Execute("Insert into Bill_Trip(FBillID,FDays) Values(1,2)")
+        InsertDesignRow("t_m_form", "FTemplateID", "Trip", "FTemplateName", "出差单", "FUpdateTableName", "Bill_Trip", "FSourceString", "Select Bill_Trip.* From Bill_Trip",
+                        "FWidth", 400, "FHeight", 300, "FPageWidth", 380, "FPageHeight", 280, "FVisible", 1, "FIndex", 10)
+        m_Cnn.Execute("Insert into t_OA_DocInfo(FDocInfoID,FDocInfoName,FSrcType,FSrcID,FNodeType) Values('D07',N'出差单'," & CInt(QueryTypeEnum.BillBase) & ",'Trip','form')")
+        For s As Integer = 0 To 1
+            m_Cnn.Execute("Insert into t_OA_DocChkStep(FDocInfoID,FStep,FStepName,FMustProc,FOptional,FIntoDoc,FDirectlyLeader) Values('D07'," & s & ",N'审批" & s & "',1,0,0,0)")
+        Next
+        m_Cnn.Execute("Insert into t_OA_DocChkStepOrg(FDocInfoID,FStep,FOrgnizeID,FOrgnizeType,FIndex) Values('D07',0,'3','G',1)")
+        Using d As New FormDriver
+            d.On("frmSelExamineLeader", Sub(f, n)
+                                            Dim t = Ui.Find(Of TreeView)(f, "tvwOperator")
+                                            t.SelectedNode = t.Nodes.Find("G3U3", True)(0)
+                                            FormDriver.Click(f, "btnOK")
+                                        End Sub)
+            Assert.True(EasyOA.OASubmit("Trip", "1"), String.Join("|", d.Messages))
+        End Using
+
+        Dim Msg As String = ""
+        Try
+            Assert.True(m_OA.ExamineReferToNextStep(QueryTypeEnum.BillBase, "Trip", 1, "请审批", "G3U3", "G2U2", Msg), Msg)
+            Assert.Equal("G2U2|1", Value("Select FCheckerID+'|'+cast(FCheckStep as varchar(10)) from t_OA_Files Where FFileID='Trip-1'"))
+            Assert.Equal("Finish", Value("Select FMsgState from t_OA_TaskMsg Where FMsgType='BillExaming' And FDocPackID='Trip' And FReceiverID='G3U3'"))
+            Assert.Equal("NotArrive", Value("Select FMsgState from t_OA_TaskMsg Where FMsgType='BillExaming' And FDocPackID='Trip' And FReceiverID='G2U2'"))
+            Assert.Equal("请审批", Value("Select FCheckComment from t_OA_FileExamines Where FFileID='Trip-1' And FCheckResult=1"))
+        Finally
+            ' the administrator's task list is left as the other tests expect it
+            m_Cnn.Execute("Delete from t_OA_TaskMsg Where FDocPackID='Trip'")
+        End Try
+    End Sub
+
 End Class
