@@ -170,7 +170,7 @@ Partial Public Class frmDocInfo
             If InStr(ID, "U") = 0 Then
                 dr = Cnn.GetSingleRow("Select FType=0,FParentID,FGroupName As FName from t_UserGroup Where FID=" & Val(Mid(ID, 2)))
             Else
-                dr = Cnn.GetSingleRow("Select FType=1,FParentID=" & Val(Mid(ID, 2)) & ",a.FUserName+case when not e.FName is null and a.FUserName<>e.FName then '['+e.FName+']' else '' end As FName from t_User a left outer join t_Employee e on a.FEmpID=e.FID Where a.FID=" & Val(Mid(ID, InStr(ID, "U") + 1)))
+                dr = Cnn.GetSingleRow("Select FType=1,FParentID=" & Val(Mid(ID, 2, InStr(ID, "U") - 1)) & ",a.FUserName+case when not e.FName is null and a.FUserName<>e.FName then '['+e.FName+']' else '' end As FName from t_User a left outer join t_Employee e on a.FEmpID=e.FID Where a.FID=" & Val(Mid(ID, InStr(ID, "U") + 1)))
             End If
             If dr IsNot Nothing Then
                 Dim ParentNodes() As TreeNode = tvwOperator.Nodes.Find(dr("FParentID"), True)
