@@ -418,4 +418,28 @@ Public Class OATests
         End Try
     End Sub
 
+    ' O01: a file of a document pack whose delete list names only its creator, without a sharing level (as the share
+    ' form stores it with 删除 unticked), is refused to another user, and stays in the pack.
+    <Fact>
+    Public Sub AFileWhoseDeleteListNamesOnlyItsCreatorIsNotRemovedByAnother()
+        m_Cnn.Execute("Insert into t_OA_DocPacks(FDocPackID,FDocPackName,FCreatorID,FCreatorName,FCurOwnerID,FCurOwnerName) Values('PF1',N'收文','G2U2','admin','G2U2','admin')")
+        m_Cnn.Execute("Insert into t_OA_Func(FFuncID,FFuncName,FParentID,FNodeType,FIndex) Values('FF1',N'收文','','func',4)")
+        m_Cnn.Execute("Insert into t_OA_Files(FDocPackID,FFileID,FParentID,FFileDesc,FFileExtension,FFileType,FNodeType,FIntoFolder,FIndex,FCreatorID,FCreatorName,FViewableUsers,FEditableUsers,FDelableUsers) Values('PF1','PF1-1','',N'通知','.txt','file',0,1,1,'G2U2','admin','Level:4;;','2;','2;')")
+        Assert.True(New Easy.Win.EasyUser.EasyUser().Login(3, "127.0.0.1," & m_Db.Port, "sa", "sa", Easy.Win.EasyUser.SQLConnectType.SQLServer身份, "EasyStockMgr", False))
+        Using d As New FormDriver
+            d.On("frmDocPackProc", Sub(f, n)
+                                       If n = 0 Then
+                                           Dim t = Ui.Find(Of TreeView)(f, "tvwFiles")
+                                           t.SelectedNode = t.Nodes.Find("PF1-1", True)(0)
+                                           Command(f, "cmdRemoveFile")
+                                       Else
+                                           Command(f, "cmdClose")
+                                       End If
+                                   End Sub)
+            m_OA.OpenDocPack("PF1", "FF1")
+            Assert.Equal({"对不起，您无权删除该文书文件！"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal("1", Value("Select cast(FIntoFolder as varchar(1)) from t_OA_Files Where FFileID='PF1-1'"))
+    End Sub
+
 End Class
