@@ -877,4 +877,30 @@ Public Class MiriBexTests
         Assert.Equal({"RunC", "RunB"}, CType(Menu, ToolStripMenuItem).DropDownItems.Cast(Of ToolStripItem)().Select(Function(i) i.Text).Take(2).ToArray())
         Assert.Equal({"RunC", "RunB"}, CType(f.Controls.Find("C1ToolBar1", True)(0), ToolStrip).Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text).Take(2).ToArray())
     End Sub
+
+    ' A grid whose key is two columns saves a changed row whose key parts differ from another row's but run together
+    ' into the same text (11,2 beside 1,12): the update was refused as a duplicate key.
+    <Fact>
+    Public Sub AGridRowWhoseKeyPartsRunTogetherLikeAnotherRowsIsSaved()
+        m_Cnn.Execute("create table Grid_TwoKeys (FA int not null, FB int not null, primary key (FA, FB))")
+        m_Cnn.Execute("insert into Grid_TwoKeys values (1, 12)")
+        m_Cnn.Execute("insert into Grid_TwoKeys values (11, 3)")
+        Using d As New FormDriver, f As New Form
+            Dim g As New EasyGrid
+            f.Controls.Add(g)
+            For Each c In {"FA", "FB"}
+                With g.Cols.Add
+                    .Name = c : .FieldName = c : .FieldType = EasyGrid.Column.FieldTypeEnum.Numeric : .DBKey = True : .Update = True
+                End With
+            Next
+            g.Connection = m_Cnn
+            g.UpdateTableName = "Grid_TwoKeys"
+            g.Fill(m_Cnn.GetDataTable("select FA, FB from Grid_TwoKeys order by FA"))
+            f.Show()
+            g.Item(1, "FB") = 2
+            Assert.True(g.Update())
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(1, CInt(m_Cnn.GetSingleValue("select count(*) from Grid_TwoKeys where FA=11 and FB=2")))
+    End Sub
 End Class
