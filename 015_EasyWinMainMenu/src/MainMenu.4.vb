@@ -268,7 +268,9 @@ Partial Public Class MainMenu
                     Dim mstream As MemoryStream = New MemoryStream(byt)
                     ' The stored icon is appended to the image list, so its index is the new
                     ' last position, Count - 1.
-                    ImageList1.Images.Add(New Icon(mstream, 16, 16))
+                    Dim ico As New Icon(mstream, 16, 16)
+                    ImageList1.Images.Add(ico)
+                    ico.Dispose()
                     byt = Nothing
                     mstream = Nothing
                     Member.ImageIndex = ImageList1.Images.Count - 1

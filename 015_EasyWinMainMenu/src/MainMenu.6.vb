@@ -186,7 +186,9 @@ NextRow:
                                         Dim ms As New System.IO.MemoryStream(bytes)
                                         ' The icon is read at 16x16 and appended, so the new image
                                         ' is always the last index of ImageList1.
-                                        ImageList1.Images.Add(New System.Drawing.Icon(ms, 16, 16))
+                                        Dim ico As New System.Drawing.Icon(ms, 16, 16)
+                                        ImageList1.Images.Add(ico)
+                                        ico.Dispose()
                                         bytes = Nothing
                                         ms = Nothing
                                         .ImageIndex = ImageList1.Images.Count - 1
