@@ -305,6 +305,49 @@ Public Class MainMenuTests
         End Try
     End Sub
 
+    ' M03: a work group cannot be moved under one of its own subgroups; it keeps its parent.
+    <Fact>
+    Public Sub AWorkGroupCannotBeMovedUnderItsOwnSubgroup()
+        Login(2)
+        Cnn.Execute("Insert Into t_menu_tvw_user_group(FID,FUserID,FClass,FCode,FName,FParentID,FNodeKey)Values(61,2,1,'61',N'甲组',0,'061')")
+        Cnn.Execute("Insert Into t_menu_tvw_user_group(FID,FUserID,FClass,FCode,FName,FParentID,FNodeKey)Values(62,2,1,'6101',N'乙组',61,'061001')")
+        Using d As New FormDriver, f As New Form, m As New Easy.Win.MainMenu.MainMenu
+            f.Controls.Add(m)
+            f.Show()
+            EasyWinTests.Pump()
+            d.On("frmWorkGroupEdit", Sub(w, n)
+                                         If n = 0 Then CType(w.Controls.Find("txtParentCode", True)(0), Easy.Win.Input.EasyComboBox).Value(True) = 62
+                                         FormDriver.Click(w, If(n = 0, "btnOk", "btnCancel"))
+                                     End Sub)
+            Dim Work = Child(m.TreeView.Nodes, "我的工作")
+            Work.Expand()
+            m.TreeView.SelectedNode = Child(Work.Nodes, "甲组")
+            RunCommand(m, "cmdEditWorkGroup")
+            Assert.Equal({"不能将自身设为上级组！"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal(0, CInt(Cnn.GetSingleValue("Select FParentID from t_menu_tvw_user_group Where FID=61")))
+    End Sub
+
+    ' M04: a layer's related-commands list holds one of the program's own commands, stored without an icon: the
+    ' layer shows with the command listed.
+    <Fact>
+    Public Sub ALayersRelatedListShowsAProgramCommandWithoutAnIcon()
+        Login(2)
+        Cnn.Execute("Insert Into t_menu_nvg_layer(FLayerID,FLayerName,FIndex,FActiveNodeID,FShowCorrelative)Values('udf',N'辅助',5,'udf',1)")
+        NvgControl("udf", "Label", "FText", "辅助")
+        Cnn.Execute("Insert Into t_menu_nvg_layer_correlative(FLayerID,FIndex,FActiveCommandID)Values('udf',1,'UDF:SetPeriod')")
+        Using d As New FormDriver, f As New Form, Nvg As New NavigationPanel
+            Nvg.Dock = DockStyle.Fill
+            f.Controls.Add(Nvg)
+            f.Show()
+            EasyWinTests.Pump()
+            Nvg.ShowLayer("udf")
+            Dim List = CType(Nvg.Controls.Find("lvwCorrelative", True)(0), ListView)
+            Assert.Equal({"期间设置"}, List.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+            Assert.Empty(d.Messages)
+        End Using
+    End Sub
+
 End Class
 
 ' The libraries' connections and user, as the warehouse program hands them out after its login (001 ModMain.Main).
