@@ -194,7 +194,7 @@ Partial Friend Class FrmGetParameter
                         End If
                         If var_filterSQL <> "" Then
                             If var_HasWhere Then
-                                var_sql = Strings.Left(var_sql, I + 6) & "(" & Mid(var_sql, I + 7) & ")"
+                                var_sql = BracketSQLWhere(var_sql, I)
                                 var_sql2 = var_sql
                             End If
                             var_sql = var_sql & IIf(var_HasWhere, " And ", " Where ") & var_filterSQL

@@ -276,7 +276,7 @@ Partial Friend Class FrmGetWhere
                     End If
                     If ZFixedFilter <> "" Then
                         If ZHasWhere Then
-                            Zsql = Strings.Left(Zsql, ZInStrN + 6) & "(" & Mid(Zsql, ZInStrN + 7) & ")"
+                            Zsql = BracketSQLWhere(Zsql, ZInStrN)
                             Zsql2 = Zsql
                         End If
                         Zsql = Zsql & IIf(ZHasWhere, " And ", " Where ") & ZFixedFilter

@@ -193,7 +193,7 @@ Partial Friend Class FrmGetWhere
                         ' with And or Where according to FixFilter. FixedFilter is left as it was.
                         If GroupSQL <> "" Then
                             If FixFilter Then
-                                STR = Microsoft.VisualBasic.Left(STR, i + 6) & "(" & Mid(STR, i + 7) & ")"
+                                STR = BracketSQLWhere(STR, i)
                                 FullFilter = STR
                             End If
                             STR = STR & IIf(FixFilter, " And ", " Where ") & GroupSQL
@@ -355,7 +355,7 @@ Partial Friend Class FrmGetWhere
 
                         If GroupSQL <> "" Then
                             If FixFilter Then
-                                STR = Microsoft.VisualBasic.Left(STR, i + 6) & "(" & Mid(STR, i + 7) & ")"
+                                STR = BracketSQLWhere(STR, i)
                                 FullFilter = STR
                             End If
                             STR = STR & IIf(FixFilter, " And ", " Where ") & GroupSQL
@@ -731,7 +731,7 @@ Partial Friend Class FrmGetWhere
                                         ' be True while FullFilter is still False. The permission
                                         ' clause must then start FullAdd with Where.
                                         If FindSQLWhere(ST) > 0 Then
-                                            ST = Microsoft.VisualBasic.Left(ST, FindSQLWhere(ST) + 6) & "(" & Mid(ST, FindSQLWhere(ST) + 7) & ")"
+                                            ST = BracketSQLWhere(ST, FindSQLWhere(ST))
                                             FixFilter = True
                                             FullFilter = True
                                         End If
@@ -1110,7 +1110,7 @@ BillDetail:
                         ' reaches STR only, so FullFilter alone decides whether FullAdd gets And
                         ' or Where.
                         If FindSQLWhere(STR) > 0 Then
-                            STR = Microsoft.VisualBasic.Left(STR, FindSQLWhere(STR) + 6) & "(" & Mid(STR, FindSQLWhere(STR) + 7) & ")"
+                            STR = BracketSQLWhere(STR, FindSQLWhere(STR))
                             FixFilter = True
                             FullFilter = True
                         End If

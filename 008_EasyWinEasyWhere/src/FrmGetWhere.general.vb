@@ -293,7 +293,7 @@ Partial Friend Class FrmGetWhere
                 End Select
                 If DYN_FIXED_FILTER <> "" Then
                     If Use_Where Then
-                        SrcQuerySQL = Strings.Left(SrcQuerySQL, StartPos + 6) & "(" & Mid(SrcQuerySQL, StartPos + 7) & ")"
+                        SrcQuerySQL = BracketSQLWhere(SrcQuerySQL, StartPos)
                         TestWhere = SrcQuerySQL
                     End If
                     SrcQuerySQL = SrcQuerySQL & IIf(Use_Where, " And ", " Where ") & DYN_FIXED_FILTER

@@ -416,6 +416,12 @@ Partial Module ModMain
         Return FindSQLWord(strSQL, "where")
     End Function
 
+    ' Puts what follows the WHERE at WherePos (as FindSQLWhere gives it) into brackets, so that an
+    ' Or in it stays apart from a condition appended with And.
+    Public Function BracketSQLWhere(ByVal strSQL As String, ByVal WherePos As Integer) As String
+        Return Left(strSQL, WherePos + 6) & "(" & Mid(strSQL, WherePos + 7) & ")"
+    End Function
+
     '找第一个不在括号和引号中的关键字（如 from、order、group by）的位置：返回关键字前面的空白字符的位置，0 为没有
     Public Function FindSQLWord(ByVal strSQL As String, ByVal Word As String) As Integer
         Dim Text As String = LCase(strSQL & "")

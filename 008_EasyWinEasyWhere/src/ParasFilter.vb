@@ -1081,7 +1081,7 @@ Public Class ParasFilter
         End Select
         If ViewFilter <> "" Then
             If blnWhere Then
-                SourceString = Strings.Left(SourceString, i + 6) & "(" & Mid(SourceString, i + 7) & ")"
+                SourceString = BracketSQLWhere(SourceString, i)
                 strWhere = SourceString
             End If
             SourceString = SourceString & IIf(blnWhere, " And ", " Where ") & ViewFilter
