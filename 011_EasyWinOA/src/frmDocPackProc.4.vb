@@ -88,7 +88,6 @@ Partial Friend Class frmDocPackProc
 
     Friend Function OpenFile(ByVal FileID As String) As Object
         Dim File As DataRow = Cnn.GetSingleRow("Select * from t_OA_Files Where FFileID='" & FileID & "'")
-        Dim myFile As System.IO.FileStream
         Dim myBytes() As Byte
         Dim FilePath As String
         Dim ScreenBound As Rectangle
@@ -181,19 +180,12 @@ Partial Friend Class frmDocPackProc
                         End With
                     Case Else
                         FilePath = GetFilePathInFolder(Environment.GetFolderPath(Environment.SpecialFolder.InternetCache), File("FFileDesc") & File("FFileExtension"))
-                        myFile = New System.IO.FileStream(FilePath, IO.FileMode.Create)
-                        Try
-                            If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
-                                myBytes = File("FFileContent")
-                            Else
-                                myBytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath & "/" & File("FFileID") & File("FFileExtension"))
-                            End If
-                            myFile.Write(myBytes, 0, myBytes.Length)
-                        Finally
-                            myFile.Close()
-                        End Try
-                        myFile.Dispose()
-                        myFile = Nothing
+                        If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
+                            myBytes = File("FFileContent")
+                        Else
+                            myBytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath & "/" & File("FFileID") & File("FFileExtension"))
+                        End If
+                        System.IO.File.WriteAllBytes(FilePath, myBytes)
                         Proc = Process.Start(FilePath)
                         If Proc Is Nothing Then Return Nothing
                         With Proc
@@ -341,19 +333,12 @@ Partial Friend Class frmDocPackProc
         SaveFileDlg.FileName = MyFileInfo("FFileDesc")
         If SaveFileDlg.ShowDialog = DialogResult.OK Then
             Dim myBytes() As Byte
-            Dim myFile As System.IO.FileStream = New System.IO.FileStream(SaveFileDlg.FileName, IO.FileMode.Create)
-            Try
-                If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
-                    myBytes = MyFileInfo("FFileContent")
-                Else
-                    myBytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath & "/" & MyFileInfo("FFileID") & MyFileInfo("FFileExtension"))
-                End If
-                myFile.Write(myBytes, 0, myBytes.Length)
-            Finally
-                myFile.Close()
-            End Try
-            myFile.Dispose()
-            myFile = Nothing
+            If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
+                myBytes = MyFileInfo("FFileContent")
+            Else
+                myBytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath & "/" & MyFileInfo("FFileID") & MyFileInfo("FFileExtension"))
+            End If
+            System.IO.File.WriteAllBytes(SaveFileDlg.FileName, myBytes)
         End If
         SaveFileDlg.Dispose()
         SaveFileDlg = Nothing

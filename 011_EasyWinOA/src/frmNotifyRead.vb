@@ -110,20 +110,13 @@ DocFile:
                         If Not String.Equals(Path.GetDirectoryName(FileName), CacheFolder, StringComparison.OrdinalIgnoreCase) Then
                             Return Nothing
                         End If
-                        Dim fs As New FileStream(FileName, FileMode.Create)
                         Dim bytes() As Byte
-                        Try
-                            If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
-                                bytes = Row("FFileContent")
-                            Else
-                                bytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath + "/" & Row("FFileID") & Row("FFileExtension"))
-                            End If
-                            fs.Write(bytes, 0, bytes.Length)
-                        Finally
-                            fs.Close()
-                        End Try
-                        fs.Dispose()
-                        fs = Nothing
+                        If OA_DocPack_File_StoreType = FileStoreTypeEnum.Binary Then
+                            bytes = Row("FFileContent")
+                        Else
+                            bytes = EasyFC.GetServerFileBytes(Cnn, OA_DocPack_File_StorePath + "/" & Row("FFileID") & Row("FFileExtension"))
+                        End If
+                        IO.File.WriteAllBytes(FileName, bytes)
                         Dim Process As Process
                         Process = System.Diagnostics.Process.Start(FileName)
                         If Process Is Nothing Then
