@@ -344,6 +344,17 @@ Imports Easy.Win.EasyUser
         Next
     End Sub
 
+    ''' <summary>
+    ''' Empties the page: its data forms are released and its controls disposed, except a form
+    ''' handed in through ShowForm, which belongs to the caller and is only removed.
+    ''' </summary>
+    Private Sub ClearPage()
+        DisposeDataFormContainer(Page)
+        Do While Page.Controls.Count > 0
+            If TypeOf Page.Controls(0) Is Form Then Page.Controls.RemoveAt(0) Else Page.Controls(0).Dispose()
+        Loop
+    End Sub
+
     Private Sub NavigationPanel_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         DisposeDataFormContainer(Page)
     End Sub
@@ -357,11 +368,7 @@ Imports Easy.Win.EasyUser
         e.LayerID = LayerID
         IEventHandler._OnLoadNavigation(Me, e)
         If e.ShowForm IsNot Nothing Then
-            DisposeDataFormContainer(Page)
-            Do While Page.Controls.Count > 0
-                If TypeOf Page.Controls(0) Is Form Then Page.Controls.RemoveAt(0) Else Page.Controls(0).Dispose()
-            Loop
-            Page.Controls.Clear()
+            ClearPage()
             lvwCorrelative.Items.Clear()
             e.ShowForm.FormBorderStyle = Windows.Forms.FormBorderStyle.None
             e.ShowForm.ShowInTaskbar = False
@@ -388,12 +395,7 @@ Imports Easy.Win.EasyUser
             m_ShowCorrelativeList = Cnn.GetSingleValue("Select FShowCorrelative from t_menu_nvg_layer Where FLayerID='" & SQLEncode(LayerID) & "'")
             lvwCorrelative.Visible = m_ShowCorrelativeList
             Splitter1.Visible = m_ShowCorrelativeList
-            DisposeDataFormContainer(Page)
-            Do While Page.Controls.Count > 0
-                ' A form handed in through ShowForm belongs to the caller and is only removed.
-                If TypeOf Page.Controls(0) Is Form Then Page.Controls.RemoveAt(0) Else Page.Controls(0).Dispose()
-            Loop
-            Page.Controls.Clear()
+            ClearPage()
             lvwCorrelative.Items.Clear()
             Dim FontConverter As New System.Drawing.FontConverter
             ' A stored value of 1 makes the local Access cache the layout source. Only 0
@@ -736,8 +738,6 @@ Imports Easy.Win.EasyUser
                                 Bytes = Nothing
                                 ms = Nothing
                                 ImageIndex = ImageList_lvw.Images.Count - 1
-                            Else
-                                ImageIndex = -1
                             End If
                         Case "FilterExpand"
                             ' The third character of the ID, read as a number, picks the icon.
@@ -1028,18 +1028,14 @@ Imports Easy.Win.EasyUser
                 Case "User2"
                     AcctiveLayerID = EasyUser.ReadUserPrivateValue("EasyMenu.MyReportActLayerID", "")
                 Case Else
-                    ' FActiveNodeID holds a comma-separated list of node tags. The patterns
-                    ' match the tag as a whole entry: alone, first, in the middle or last. For
-                    ' example, "A,B" matches tag "A" through the second pattern and "B" through
-                    ' the fourth.
-                    AcctiveLayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID='" & SQLEncode(e.Node.Tag) & "' Or FActiveNodeID like '" & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(e.Node.Tag) & "'")
+                    AcctiveLayerID = GetNodeLayerID(e.Node.Tag)
             End Select
         Else
             Select Case True
                 Case e.Node.Tag = "UserMgr" Or e.Node.Tag = "UserEntrustMgr" Or e.Node.Tag = "AccountMgr" Or e.Node.Tag = "CodeFormatSet" Or e.Node.Tag = "BasicSet" Or e.Node.Tag = "Bas" Or e.Node.Tag = "Ass" Or Microsoft.VisualBasic.Left(e.Node.Tag, 6) = "Basic:" Or Microsoft.VisualBasic.Left(e.Node.Tag, 4) = "Ass:"
                     Select Case True
                         Case e.Node.Tag = "UserMgr" Or e.Node.Tag = "UserEntrustMgr" Or e.Node.Tag = "AccountMgr" Or e.Node.Tag = "CodeFormatSet" Or e.Node.Tag = "BasicSet" Or e.Node.Tag = "Bas" Or e.Node.Tag = "Ass"
-                            AcctiveLayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID='" & SQLEncode(e.Node.Tag) & "' Or FActiveNodeID like '" & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(e.Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(e.Node.Tag) & "'")
+                            AcctiveLayerID = GetNodeLayerID(e.Node.Tag)
                         Case Microsoft.VisualBasic.Left(e.Node.Tag, 6) = "Basic:" Or Microsoft.VisualBasic.Left(e.Node.Tag, 4) = "Ass:"
                             ' Basic and auxiliary data items take the layer of the nearest
                             ' ancestor group that has one.
@@ -1071,13 +1067,22 @@ Imports Easy.Win.EasyUser
     End Sub
 
     ''' <summary>
+    ''' FActiveNodeID holds a comma-separated list of node tags. The patterns match the tag as
+    ''' a whole entry: alone, first, in the middle or last. For example, "A,B" matches tag "A"
+    ''' through the second pattern and "B" through the fourth.
+    ''' </summary>
+    Private Function GetNodeLayerID(ByVal Tag As String) As String
+        Return Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID='" & SQLEncode(Tag) & "' Or FActiveNodeID like '" & SQLEncode(Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(Tag) & "'")
+    End Function
+
+    ''' <summary>
     ''' Walks up from Node until an ancestor's tag is listed in some layer's FActiveNodeID. Past
     ''' the root it returns Nothing, which callers compare equal to "".
     ''' </summary>
     Private Function GetGroupActiveLayerID(ByVal Node As TreeNode) As String
         Dim LayerID As String
         If Node IsNot Nothing Then
-            LayerID = Cnn.GetSingleValue("Select FLayerID from t_menu_nvg_layer Where FActiveNodeID='" & SQLEncode(Node.Tag) & "' Or FActiveNodeID like '" & SQLEncode(Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(Node.Tag) & ",%' Or FActiveNodeID like '%," & SQLEncode(Node.Tag) & "'")
+            LayerID = GetNodeLayerID(Node.Tag)
             If LayerID <> "" Then
                 Return LayerID
             Else
