@@ -5,7 +5,7 @@ Imports Easy.Win.EasyUser
 Imports Easy.Designer
 Imports Xunit
 
-' The designer (part 002, EasyDesigner.exe): its jobs (/work/shared/jobs.md B) driven through its main window, the
+' The designer (part 002, EasyDesigner.exe): its jobs driven through its main window, the
 ' root browser and the designers they open, on the warehouse database. The designer's modules are Friend: its
 ' globals (ModMain) are reached by reflection, its forms and their public members directly.
 Public Class DesignerTests
@@ -23,7 +23,7 @@ Public Class DesignerTests
         Next
     End Sub
 
-    ' D01: the designer starts with its login form; after the administrator logs in, its main window opens with the
+    ' The designer starts with its login form; after the administrator logs in, its main window opens with the
     ' root browser, whose tree lists every kind of design object of the database.
     <Fact>
     Public Sub TheDesignerOpensItsObjectTreeAfterTheLogin()
@@ -40,7 +40,7 @@ Public Class DesignerTests
         Assert.Equal(New String() {"基础资料", "辅助资料", "单据模板", "数据查询", "查询条件", "查询参数", "报表", "打印模板", "图形导航"}, Kinds.ToArray())
     End Sub
 
-    ' D02: a row dragged before another in the root browser's list keeps its new place (FIndex of its table).
+    ' A row dragged before another in the root browser's list keeps its new place (FIndex of its table).
     <Fact>
     Public Sub ARowDraggedInTheRootBrowserKeepsItsNewPlace()
         AddBlankTemplate("Drag1", "甲")
@@ -62,7 +62,7 @@ Public Class DesignerTests
         Assert.Equal("乙", m_Cnn.GetSingleValue("Select FTemplateName from t_m_form Where FTemplateID='Drag2'"))
     End Sub
 
-    ' D03: a group added on the basic-data classes' node is stored as their group and appears in the tree.
+    ' A group added on the basic-data classes' node is stored as their group and appears in the tree.
     <Fact>
     Public Sub AGroupAddedOnAKindsNodeIsStoredAsItsGroup()
         Using d As New FormDriver
@@ -80,7 +80,7 @@ Public Class DesignerTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='Basic' And FName='原料类'")))
     End Sub
 
-    ' D03: groups are numbered within their kind, so a kind's first group may share its number with another kind's.
+    ' Groups are numbered within their kind, so a kind's first group may share its number with another kind's.
     <Fact>
     Public Sub AGroupOfAnotherKindMayShareAGroupsNumber()
         m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Nvg',1,'01','门户',0,'001')")
@@ -98,7 +98,7 @@ Public Class DesignerTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select FID from t_menu_tvw_group Where FClass='Query' And FName='库存查询组'")))
     End Sub
 
-    ' D03: a group cannot be moved under one of its own subgroups; it keeps its parent.
+    ' A group cannot be moved under one of its own subgroups; it keeps its parent.
     <Fact>
     Public Sub AGroupCannotBeMovedUnderItsOwnSubgroup()
         m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Basic',91,'91','成品类',0,'091')")
@@ -117,7 +117,7 @@ Public Class DesignerTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='Basic' And FID=91")))
     End Sub
 
-    ' D04: a new basic-data class is stored with its standard properties and its data table is created.
+    ' A new basic-data class is stored with its standard properties and its data table is created.
     <Fact>
     Public Sub ANewBasicDataClassIsStoredWithItsDataTable()
         NewClass("客户", "t_CustomerX")
@@ -127,7 +127,7 @@ Public Class DesignerTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(FCode) from t_CustomerX")))
     End Sub
 
-    ' D05: a new auxiliary-data type is stored and listed under the auxiliary data.
+    ' A new auxiliary-data type is stored and listed under the auxiliary data.
     <Fact>
     Public Sub ANewAuxiliaryDataTypeIsStoredAndListed()
         Dim Listed As Boolean
@@ -150,7 +150,7 @@ Public Class DesignerTests
         Assert.Equal("颜色", m_Cnn.GetSingleValue("Select FName from t_SubMesType Where FTypeID='Colour' And FParentID=0"))
     End Sub
 
-    ' D09: a data synchronisation between two bills, added in the tools' relation manager, is stored.
+    ' A data synchronisation between two bills, added in the tools' relation manager, is stored.
     <Fact>
     Public Sub ABillSynchronisationAddedInTheRelationManagerIsStored()
         AddBlankTemplate("RelSrc", "同步源单")
@@ -182,7 +182,7 @@ Public Class DesignerTests
         Assert.Equal("RelTag", m_Cnn.GetSingleValue("Select FTagBillType from t_bill_relsyn Where FSrcBillType='RelSrc' And FSrcRelField='FBillNo' And FTagRelField='FOrderNo'"))
     End Sub
 
-    ' D10: a new data query made with "new" on the queries' node is stored and opens in the query designer.
+    ' A new data query made with "new" on the queries' node is stored and opens in the query designer.
     <Fact>
     Public Sub ANewDataQueryIsStoredAndOpensInTheQueryDesigner()
         Dim Opened As frmReportQuery = Nothing
@@ -203,7 +203,7 @@ Public Class DesignerTests
         Assert.Equal("库存查询", m_Cnn.GetSingleValue("Select FQueryName from t_r_sql_query Where FQueryID='Q1' And FQueryType=1 And FParentID=0"))
     End Sub
 
-    ' D11: a new query-parameter table gets a parameter in its designer; the main window's "save" stores it.
+    ' A new query-parameter table gets a parameter in its designer; the main window's "save" stores it.
     <Fact>
     Public Sub AParameterAddedToANewParameterTableIsSavedByTheMainWindow()
         Using d As New FormDriver
@@ -230,7 +230,7 @@ Public Class DesignerTests
         Assert.Equal("日期", m_Cnn.GetSingleValue("Select FCaption from t_r_sql_para_field Where FQueryID='P1' And FParaName='FDate'"))
     End Sub
 
-    ' D06: a blank bill template made with "new" on the bill templates' node is stored and opens in the bill designer.
+    ' A blank bill template made with "new" on the bill templates' node is stored and opens in the bill designer.
     <Fact>
     Public Sub ANewBillTemplateIsStoredAndOpensInTheBillDesigner()
         Dim Opened As frmBillDesigner = Nothing
@@ -277,7 +277,7 @@ Public Class DesignerTests
         Return MiriBex.ShowBill(TemplateID, True, Nothing, FormBorderStyle.Sizable, Nothing, FormShowConstants.vbModeless, Easy.Win.MiriBex.OperateModeEnum.Brow, BillID)
     End Function
 
-    ' D07: in the bill designer a field is put on the second page of a tab control and a lines grid gets two columns;
+    ' In the bill designer a field is put on the second page of a tab control and a lines grid gets two columns;
     ' saved, the template holds the queries the designer builds, and the bill window lays the field out on that page.
     <Fact>
     Public Sub ADesignedBillTemplateIsSavedWithItsQueriesAndTheBillWindowShowsIt()
@@ -331,7 +331,7 @@ Public Class DesignerTests
         End Using
     End Sub
 
-    ' D08: a command added in the basic-data class editor (its command grid's "add" dialog) is saved with the class.
+    ' A command added in the basic-data class editor (its command grid's "add" dialog) is saved with the class.
     <Fact>
     Public Sub ACommandAddedInTheClassEditorIsSavedWithTheClass()
         Using d As New FormDriver
@@ -364,7 +364,7 @@ Public Class DesignerTests
         Assert.Equal("", m_Cnn.GetSingleValue("Select FCommandDefined from t_ItemCommand Where FItemClassID='" & ID & "' And FCommandName='cmdAudit'"))
     End Sub
 
-    ' D07: 撤消 after a grid's columns were edited (a column added; a column's caption changed in the property window)
+    ' 撤消 after a grid's columns were edited (a column added; a column's caption changed in the property window)
     ' brings back the columns as they were.
     <Fact>
     Public Sub UndoAfterEditingGridColumnsKeepsTheGridsColumns()
@@ -400,7 +400,7 @@ Public Class DesignerTests
         Assert.Equal("数量", Caption)
     End Sub
 
-    ' D02: 复制代码 on a basic-data class, 描述(E) on a bill template and 测试(T) on the auxiliary data run on the
+    ' 复制代码 on a basic-data class, 描述(E) on a bill template and 测试(T) on the auxiliary data run on the
     ' picked row of the root browser.
     <Fact>
     Public Sub TheRootBrowsersRowActionsRunOnThePickedRow()
@@ -424,7 +424,7 @@ Public Class DesignerTests
         Assert.Equal("Desc1", Described)
     End Sub
 
-    ' D15: a row picked by a click on one of its data cells is the row 删除 deletes.
+    ' A row picked by a click on one of its data cells is the row 删除 deletes.
     <Fact>
     Public Sub ARowPickedByClickingADataCellIsDeleted()
         m_Cnn.Execute("Insert into t_SubMesType(FParentID,FTypeID,FIndex,FName,FVisible) values(0,'Keep1',1,'留',1)")
@@ -444,7 +444,7 @@ Public Class DesignerTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_SubMesType Where FTypeID='Keep1'")))
     End Sub
 
-    ' D06: a group picked from 上级组 in the new-template dialog becomes the template's group.
+    ' A group picked from 上级组 in the new-template dialog becomes the template's group.
     <Fact>
     Public Sub AGroupPickedInTheNewTemplateDialogIsTheTemplatesGroup()
         m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Bill',5,'05','采购',0,'005')")
@@ -464,7 +464,7 @@ Public Class DesignerTests
         Assert.Equal(5, CInt(m_Cnn.GetSingleValue("Select FParentID from t_m_form Where FTemplateID='Grp1'")))
     End Sub
 
-    ' D07/D24: a table of the database is registered as a custom table from the Tools menu (twice: the head and
+    ' A table of the database is registered as a custom table from the Tools menu (twice: the head and
     ' the lines table, on the designer's own connection), its fields entered; 生成对象 then builds the bill's field
     ' and its lines grid from them.
     <Fact>
@@ -521,7 +521,7 @@ Public Class DesignerTests
         Assert.Equal({"FNumber"}, GridFields)
     End Sub
 
-    ' D07: 全选 in a reopened bill design (nothing selected) selects every placed control, one of them main.
+    ' 全选 in a reopened bill design (nothing selected) selects every placed control, one of them main.
     <Fact>
     Public Sub SelectAllSelectsEveryControl()
         AddBlankTemplate("Sel", "选择单")
@@ -542,7 +542,7 @@ Public Class DesignerTests
         Assert.Equal(2, Selected)
     End Sub
 
-    ' D07: 生成对象 on the shipped loss bill's tables (registered in t_m_DBTable) builds each head field as its type
+    ' 生成对象 on the shipped loss bill's tables (registered in t_m_DBTable) builds each head field as its type
     ' gives it, and the lines grid with them.
     <Fact>
     Public Sub TheObjectBuilderBuildsFromTheShippedBillTables()
@@ -565,7 +565,7 @@ Public Class DesignerTests
         Assert.Contains("FNumber", GridFields)
     End Sub
 
-    ' D07: 生成全部 on a bill template whose update table is a basic-data class's table (goods) builds the fields the
+    ' 生成全部 on a bill template whose update table is a basic-data class's table (goods) builds the fields the
     ' builder lists from the class's properties (they were looked up among the registered bill tables).
     <Fact>
     Public Sub TheObjectBuilderBuildsFromAClassTable()
@@ -585,14 +585,14 @@ Public Class DesignerTests
         Assert.Equal("FCode,FDisabled,FID,FName,FName_Spell,FParentID", Built)
     End Sub
 
-    ' D04: a second class on the departments' table is saved (the table's code rule row, which it has, was added again).
+    ' A second class on the departments' table is saved (the table's code rule row, which it has, was added again).
     <Fact>
     Public Sub ASecondClassOnATableIsSaved()
         NewClass("部门二", "Base_Dept")
         Assert.Equal(2, CInt(m_Cnn.GetSingleValue("Select count(*) from t_ItemClass Where FSQLTableName='Base_Dept'")))
     End Sub
 
-    ' D04: a class made in the designer is deleted from the root browser (it was stored as a preset class).
+    ' A class made in the designer is deleted from the root browser (it was stored as a preset class).
     <Fact>
     Public Sub AClassMadeInTheDesignerIsDeleted()
         Using d As New FormDriver
@@ -609,7 +609,7 @@ Public Class DesignerTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_ItemClass Where FSQLTableName='Base_GoodsV2'")))
     End Sub
 
-    ' D08/X08: a command added in the bill designer's 附加命令 window is saved with the template and runs in the
+    ' A command added in the bill designer's 附加命令 window is saved with the template and runs in the
     ' bill window (class 6 sets the bill's check flag and checker).
     <Fact>
     Public Sub ACommandDesignedOnABillRunsInTheBillWindow()
@@ -651,7 +651,7 @@ Public Class DesignerTests
         Assert.Equal("admin", m_Cnn.GetSingleValue("Select FChecker1 from Bill_Loss_Base Where FBillID=31"))
     End Sub
 
-    ' B06/D07: on the shipped sale bill the storage box becomes a 下拉框 on Base_Storage whose 下拉列 are typed in the
+    ' On the shipped sale bill the storage box becomes a 下拉框 on Base_Storage whose 下拉列 are typed in the
     ' property window's text editor; it saves without a question, and the bill window shows a saved sale's storage by
     ' the name from the list.
     <Fact>

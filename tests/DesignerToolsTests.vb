@@ -6,7 +6,7 @@ Imports Easy.Win.EasyUser
 Imports Easy.Designer
 Imports Xunit
 
-' The designer's jobs D12-D24 (/work/shared/jobs.md B: reports, print templates, navigation layers, deleting,
+' The designer's jobs (reports, print templates, navigation layers, deleting,
 ' save-as, event scripts, OA definitions, skins, languages, maintenance, SQL objects, view mappings), driven
 ' through its main window as DesignerTests drives it, on the warehouse database.
 Public Class DesignerToolsTests
@@ -37,7 +37,7 @@ Public Class DesignerToolsTests
         m_Cnn.Execute("Insert into t_r_main(FIndex,FReportID,FReportName,FComment,FReportStyle,FParentID,FSourceString,FVisible,FProtect,FRetrieveAtSelectedBasicNode,FViewableUsers,FSystemID) values(1,@ID,@Name,'',0,0,@SQL,1,1,1,'2',0)", p)
     End Sub
 
-    ' D12: a new SQL report made with "new" on the reports' node opens in the report designer; its SQL written by
+    ' A new SQL report made with "new" on the reports' node opens in the report designer; its SQL written by
     ' hand is saved with the main window's Save.
     <Fact>
     Public Sub ANewReportOpensInTheReportDesignerAndSavesItsSQL()
@@ -58,7 +58,7 @@ Public Class DesignerToolsTests
         Assert.Equal("Select FItemID from t_Item @", m_Cnn.GetSingleValue("Select FSourceString from t_r_main Where FReportID='Rpt1' And FReportStyle=0"))
     End Sub
 
-    ' D13: a print template made for a bill template opens in the print designer; a label put on it is saved.
+    ' A print template made for a bill template opens in the print designer; a label put on it is saved.
     <Fact>
     Public Sub ANewBillPrintTemplateIsSavedWithItsLabel()
         m_Cnn.Execute("Insert into t_m_form(FTemplateID,FTemplateName,FComment,FClass,FParentID,FWidth,FHeight,FPageName,FPageDirection,FPageWidth,FPageHeight,FScaleControlStyle,FModel,FMultiData,FCodeFormat,FModification,FViewableUsers,FVisible,FProtect,FIndex,FModiDate)" &
@@ -83,7 +83,7 @@ Public Class DesignerToolsTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_pnt_ctl_label Where FClass=0 And FParentID='Dlv' And FFormatID='P1'")))
     End Sub
 
-    ' D14: a new navigation layer opens in the layer designer; a label put on it is saved with the layer.
+    ' A new navigation layer opens in the layer designer; a label put on it is saved with the layer.
     <Fact>
     Public Sub ANewNavigationLayerIsSavedWithItsLabel()
         Using d As New FormDriver
@@ -106,7 +106,7 @@ Public Class DesignerToolsTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_menu_nvg_layer_ctl Where FLayerID='L1'")))
     End Sub
 
-    ' D15: deleting a report from the root browser (answered yes) removes it with its query fields.
+    ' Deleting a report from the root browser (answered yes) removes it with its query fields.
     <Fact>
     Public Sub DeletingAReportRemovesItsDefinition()
         AddReport("RptDel", "待删报表", "Select 1 @")
@@ -124,7 +124,7 @@ Public Class DesignerToolsTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_r_sql_query_field Where FQueryID='RptDel'")))
     End Sub
 
-    ' D16: "save as" of the main window copies the open report under a new code and name.
+    ' "save as" of the main window copies the open report under a new code and name.
     <Fact>
     Public Sub SaveAsCopiesTheOpenReportUnderANewCode()
         AddReport("RptSrc", "原报表", "Select FItemID from t_Item @")
@@ -148,7 +148,7 @@ Public Class DesignerToolsTests
         Assert.Equal("原报表", m_Cnn.GetSingleValue("Select FReportName from t_r_main Where FReportID='RptSrc'"))
     End Sub
 
-    ' D17: an AfterLogin event script, rebuilt into the desktop script module with "rebuild event scripts" of the Tools
+    ' An AfterLogin event script, rebuilt into the desktop script module with "rebuild event scripts" of the Tools
     ' menu, runs when the warehouse program (its Sub Main, the login form) logs the administrator in.
     <Fact>
     Public Sub ARebuiltAfterLoginScriptRunsAtTheWarehouseLogin()
@@ -194,7 +194,7 @@ Public Class DesignerToolsTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_DevelopLog Where FDevelopLog='AfterLogin 2'")))
     End Sub
 
-    ' D18: in the OA document types (Tools menu) a folder with a document of two approval steps is saved, the first
+    ' In the OA document types (Tools menu) a folder with a document of two approval steps is saved, the first
     ' step's operator chosen in the operators' dialog (its buttons in view); opened again, the folder lists the
     ' document, and a click on it shows both steps.
     <Fact>
@@ -240,7 +240,7 @@ Public Class DesignerToolsTests
         Assert.Equal("G2U", m_Cnn.GetSingleValue("Select FOrgnizeType from t_OA_DocChkStepOrg Where FStep=0 And FOrgnizeID=2 And FDocInfoID='" & Doc & "'"))
     End Sub
 
-    ' D19: in the OA functions (Tools menu) a unit made in a new organisation, with a document attached, is saved;
+    ' In the OA functions (Tools menu) a unit made in a new organisation, with a document attached, is saved;
     ' opened again, a click on the organisation and then on its unit shows the unit's document.
     <Fact>
     Public Sub AnOAFunctionUnitIsSavedWithItsDocumentAndShownAgain()
@@ -277,7 +277,7 @@ Public Class DesignerToolsTests
         Assert.Equal("{LEAVE}", m_Cnn.GetSingleValue("Select FDocInfoID from t_OA_FuncDocs Where FFuncID='" & Unit & "'"))
     End Sub
 
-    ' D19: an OA function organisation deleted and then saved by answering Yes when the form closes is gone from the
+    ' An OA function organisation deleted and then saved by answering Yes when the form closes is gone from the
     ' database.
     <Fact>
     Public Sub AnOAFunctionDeletedAndSavedOnClosingIsGone()
@@ -295,7 +295,7 @@ Public Class DesignerToolsTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_OA_Func Where FFuncID='{DROPME}'")))
     End Sub
 
-    ' D20: the skin manager (Tools menu) deletes a scheme with its settings; the other scheme stays.
+    ' The skin manager (Tools menu) deletes a scheme with its settings; the other scheme stays.
     <Fact>
     Public Sub DeletingASkinSchemeRemovesItsSettings()
         For Each Name In {"蓝色", "绿色"}
@@ -317,7 +317,7 @@ Public Class DesignerToolsTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_skindetail Where FProjName='蓝色'")))
     End Sub
 
-    ' D20: "new" in the skin manager (Tools menu) opens the skin settings, which ask for the scheme's name; the menu
+    ' "new" in the skin manager (Tools menu) opens the skin settings, which ask for the scheme's name; the menu
     ' colour and the grid's highlight colour picked there are saved with the default editor border, and the manager
     ' lists the scheme.
     <Fact>
@@ -370,7 +370,7 @@ Public Class DesignerToolsTests
         Assert.Equal(CInt(BorderStyle.Fixed3D), CInt(m_Cnn.GetSingleValue("Select FIntValue1 from t_skindetail Where FProjName='海蓝' And FKey='ControlStyle'")))
     End Sub
 
-    ' D21: two language objects added with "add language object" of the Tools menu are stored in their order; the
+    ' Two language objects added with "add language object" of the Tools menu are stored in their order; the
     ' second, moved up in "sort language objects", comes first.
     <Fact>
     Public Sub LanguageObjectsAreAddedAndSorted()
@@ -399,7 +399,7 @@ Public Class DesignerToolsTests
         Assert.Equal({"Msg.Bye", "Msg.Hello"}, m_Cnn.GetDataTable("Select FKey from t_LanguageObject Where FParent='' Order by FIndex").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray())
     End Sub
 
-    ' D22: a system parameter added in the system parameters (Tools menu) is stored visible.
+    ' A system parameter added in the system parameters (Tools menu) is stored visible.
     <Fact>
     Public Sub ASystemParameterAddedInTheToolIsStored()
         Using d As New FormDriver
@@ -416,7 +416,7 @@ Public Class DesignerToolsTests
         Assert.Equal("东方商贸", m_Cnn.GetSingleValue("Select FValue from t_r_syspara Where FKey='CompanyName' And FName='公司名称' And FVisible=1"))
     End Sub
 
-    ' D22: a line added in the development log (Tools menu) is stored with its text; opened again, the log's "load"
+    ' A line added in the development log (Tools menu) is stored with its text; opened again, the log's "load"
     ' shows it and its export writes it into the Excel file.
     <Fact>
     Public Sub ADevelopmentLogLineIsShownAgainAndExported()
@@ -450,7 +450,7 @@ Public Class DesignerToolsTests
         End Using
     End Sub
 
-    ' D23: the SQL Server objects tool (Tools menu) drops the view selected on its views page.
+    ' The SQL Server objects tool (Tools menu) drops the view selected on its views page.
     <Fact>
     Public Sub TheSQLObjectsToolDropsTheSelectedView()
         m_Cnn.Execute("create view v_DropMe as select FID from t_Item")
@@ -468,7 +468,7 @@ Public Class DesignerToolsTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from sysobjects Where name='v_DropMe'")))
     End Sub
 
-    ' D24: a view registered in the view mappings (Tools menu) is stored with the basic-data table it stands for (the
+    ' A view registered in the view mappings (Tools menu) is stored with the basic-data table it stands for (the
     ' common item table).
     <Fact>
     Public Sub AViewMappingIsRegisteredForABasicDataTable()

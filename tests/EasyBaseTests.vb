@@ -186,7 +186,7 @@ Public Class EasyBaseTests
     End Class
 #End Region
 
-    ' B03: a new goods item typed into the editor is saved with the next code, its spell code filled by the
+    ' A new goods item typed into the editor is saved with the next code, its spell code filled by the
     ' warehouse program's BasicItemPropChanged handler, and kept in t_Item as well.
     <Fact>
     Public Sub NewGoodsItemIsSavedWithNextCodeAndSpellCode()
@@ -220,7 +220,7 @@ Public Class EasyBaseTests
         End Try
     End Sub
 
-    ' B01: the management centre lists the classes under "基础资料"; choosing the goods class lists its items, and
+    ' The management centre lists the classes under "基础资料"; choosing the goods class lists its items, and
     ' disabling the chosen item (with the user's yes) disables it in both tables.
     <Fact>
     Public Sub ManagementCentreListsTheGoodsOfTheChosenClassAndDisablesOne()
@@ -253,7 +253,7 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
-    ' B02: the list of the goods class shows its items; deleting the chosen one removes it from both tables.
+    ' The list of the goods class shows its items; deleting the chosen one removes it from both tables.
     <Fact>
     Public Sub GoodsListDeletesTheChosenItem()
         Dim ID = AddGoods("B0201", "钳子")
@@ -279,7 +279,7 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
-    ' B04: an auxiliary item typed into its editor is kept under its type with the next code; the same name twice is
+    ' An auxiliary item typed into its editor is kept under its type with the next code; the same name twice is
     ' refused.
     <Fact>
     Public Sub AuxiliaryItemIsAddedUnderItsTypeOnce()
@@ -304,7 +304,7 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
-    ' B05: a category gets the next node key of its level and a sub-category its parent's key plus its own; a
+    ' A category gets the next node key of its level and a sub-category its parent's key plus its own; a
     ' category that holds goods is not deleted.
     <Fact>
     Public Sub CategoriesGetNodeKeysUnderTheirParentAndACategoryInUseStays()
@@ -351,7 +351,7 @@ Public Class EasyBaseTests
         Assert.Equal({"frmNodeDataListSel"}, Shown.Distinct())
     End Sub
 
-    ' B06: another screen picks goods from the class's list: the chosen row comes back.
+    ' Another screen picks goods from the class's list: the chosen row comes back.
     <Fact>
     Public Sub PickingGoodsReturnsTheChosenRow()
         Dim ID = AddGoods("B0601", "卷尺")
@@ -373,7 +373,7 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
-    ' B08: a command the designer gave the goods list (class 13, run a program with its arguments) runs the program
+    ' A command the designer gave the goods list (class 13, run a program with its arguments) runs the program
     ' from the list's toolbar.
     <Fact>
     Public Sub ADesignedCommandOfTheGoodsListRunsItsProgram()
@@ -421,7 +421,7 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
-    ' Issue 46: an item entered before its class got approval (its FCheck still null) opens for editing and is saved
+    ' An item entered before its class got approval (its FCheck still null) opens for editing and is saved
     ' (the null approval state could not be read, so the item did not open).
     <Fact>
     Public Sub AnItemEnteredBeforeApprovalWasTurnedOnIsEdited()
@@ -447,7 +447,7 @@ Public Class EasyBaseTests
         Assert.Equal("钢锯", CStr(Cnn.GetSingleValue("select FName from Base_Tool46 where FID=" & ID)))
     End Sub
 
-    ' Issue 46: a field taken from a source table and marked unique keeps a second item with its value from being saved
+    ' A field taken from a source table and marked unique keeps a second item with its value from being saved
     ' (such fields were left out of the check): a class whose items each need a group of their own.
     <Fact>
     Public Sub ASecondItemInTheGroupOfAClassWithAUniqueGroupIsRefused()
@@ -515,7 +515,7 @@ Public Class EasyBaseTests
         End Try
     End Sub
 
-    ' B07: a goods item is exported to PDF through the print format the designer gave its class (class 2, no XML
+    ' A goods item is exported to PDF through the print format the designer gave its class (class 2, no XML
     ' layout: the data window branch); OnFormatPrint sees the item's values in the format before the output.
     <Fact>
     Public Sub AGoodsItemIsExportedToPdfThroughItsPrintFormat()
@@ -547,7 +547,7 @@ Public Class EasyBaseTests
         End Try
     End Sub
 
-    ' Issue 25 B05: a class made in the designer with the group code rule "##>###" gets node keys three wide: its
+    ' A class made in the designer with the group code rule "##>###" gets node keys three wide: its
     ' categories are added in the warehouse program (the node key length was written as 0, which ended the program).
     <Fact>
     Public Sub ACategoryOfAClassMadeInTheDesignerGetsTheNodeKeyLengthOfItsRule()
@@ -580,7 +580,7 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
-    ' Issue 25 B03: a code typed into a new item stays when an empty name is refused, and the item is saved with it
+    ' A code typed into a new item stays when an empty name is refused, and the item is saved with it
     ' once named (it was saved with the next automatic code).
     <Fact>
     Public Sub ATypedCodeStaysWhenAnEmptyNameIsRefused()
@@ -602,7 +602,7 @@ Public Class EasyBaseTests
         End Using
     End Sub
 
-    ' Issue 25 B02: items added one after another in the editor opened from the list join the list and its count, and
+    ' Items added one after another in the editor opened from the list join the list and its count, and
     ' an item edited right after being added changes its own row, not the list's first one.
     <Fact>
     Public Sub ItemsAddedFromTheListJoinItAndKeepItsFirstRow()
@@ -647,7 +647,7 @@ Public Class EasyBaseTests
         Assert.DoesNotContain("B02乙", Names)
     End Sub
 
-    ' Issue 25 B07: a print format of the goods class made with the designer's 新建 and saved in its print designer is
+    ' A print format of the goods class made with the designer's 新建 and saved in its print designer is
     ' offered when an item is printed from its editor (the save wrote it hidden), and the item printed through it
     ' reaches the printer with its text and its field's label (the template's own page is not one the printer lists; the
     ' label's colour is left unset).
@@ -705,7 +705,7 @@ Public Class EasyBaseTests
         Assert.True(Printed, "no printed page shows " & Item & " with its label")
     End Sub
 
-    ' B02: two goods imported from an .xlsx workbook (导入) are enabled (the shipped table gave FDisabled no default and
+    ' Two goods imported from an .xlsx workbook (导入) are enabled (the shipped table gave FDisabled no default and
     ' the import leaves it out) and show in the list on 刷新 (the tree read again chose no node, so the list stayed).
     <Fact>
     Public Sub ImportedGoodsShowInTheRefreshedList()

@@ -139,7 +139,7 @@ Public Class EasyPrintTests
         Return Nothing
     End Function
 
-    ' P01: a grid printed on the (PDF) printer comes out with its title and cells as text, not only its lines.
+    ' A grid printed on the (PDF) printer comes out with its title and cells as text, not only its lines.
     <Fact>
     Public Sub APrintedGridHasItsTextOnThePage()
         Dim Marker = "Stock" & (Now.Ticks Mod 100000000).ToString()
@@ -158,7 +158,7 @@ Public Class EasyPrintTests
         Assert.Contains("A001", Text)
     End Sub
 
-    ' P01: a print scheme saved as shared (in the server's database) is chosen with 选定 in the next preview, whose
+    ' A print scheme saved as shared (in the server's database) is chosen with 选定 in the next preview, whose
     ' page then takes its settings; page setup works on a grid whose filter row was shown and hidden.
     <Fact>
     Public Sub ASharedPrintSchemeIsSavedAndChosenInTheNextPreview()
@@ -275,7 +275,7 @@ Public Class EasyPrintTests
         Assert.Equal("", Again)
     End Sub
 
-    ' X06: a form printed on the default template (its controls where they stand) puts a field's label on the line of
+    ' A form printed on the default template (its controls where they stand) puts a field's label on the line of
     ' its value: on the page the label (same text and font as the value) has its ink as high as the value's.
     <Fact>
     Public Sub AFieldsLabelIsPrintedOnTheLineOfItsValue()
@@ -300,7 +300,7 @@ Public Class EasyPrintTests
         Assert.InRange(Top(Left, Left + 45) - Top(Left + 55, Left + 120), -3, 3)
     End Sub
 
-    ' X06: a form whose multi-line memo field (no grid on the form) runs past the page bottom goes on with the memo's
+    ' A form whose multi-line memo field (no grid on the form) runs past the page bottom goes on with the memo's
     ' remaining lines on the next page.
     <Fact>
     Public Sub AMemoFieldRunningPastThePageBottomGoesOnOnTheNextPage()

@@ -362,7 +362,7 @@ Public Class EasyReportTests
         Assert.Equal("M01", Header)
     End Sub
 
-    ' R02: a chart over a column of every row, with two columns to choose from, opens on the grid's first data cell
+    ' A chart over a column of every row, with two columns to choose from, opens on the grid's first data cell
     ' (the current column is a data column, not the row-number column) and no error is shown.
     <Fact>
     Public Sub AColumnChartWithTwoColumnsOpensWithoutAnError()
@@ -390,7 +390,7 @@ Public Class EasyReportTests
         Assert.Equal(4, Count)
     End Sub
 
-    ' R03: a double-click on a row opens the related report marked for it, with no prompts about the bill and
+    ' A double-click on a row opens the related report marked for it, with no prompts about the bill and
     ' basic-data columns the row lacks; a command designed for the report (class 8) opens its report.
     <Fact>
     Public Sub ADoubleClickOpensTheMarkedRelatedReportAndADesignedCommandItsReport()
@@ -429,7 +429,7 @@ Public Class EasyReportTests
         Assert.Equal(3, Opened.Count)
     End Sub
 
-    ' Q03: 刷新 reads the value typed into the quick filter bar (the rows of storage 2, then none of storage 3, with
+    ' 刷新 reads the value typed into the quick filter bar (the rows of storage 2, then none of storage 3, with
     ' the chart of a new report's row shown).
     <Fact>
     Public Sub RefreshTakesTheQuickFilterValue()

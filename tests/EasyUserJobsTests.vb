@@ -5,7 +5,7 @@ Imports Easy.Win
 Imports Easy.Win.EasyUser
 Imports Xunit
 
-' EasyUser (part 007): the administrator's jobs (/work/shared/jobs.md D, U01-U13), each driven through EasyUser and
+' EasyUser (part 007): the administrator's jobs, each driven through EasyUser and
 ' the forms it opens, on the warehouse database; the jobs the warehouse program's main window joins (help, skins,
 ' languages, lock, registration, update, the navigation cache, opening stock) through the program itself (001
 ' ModMain.Main and frmMain). The first start and the first login are in EasyUserTests.
@@ -140,7 +140,7 @@ Public Class EasyUserJobsTests
         Return eu.Login()
     End Function
 
-    ' U01: in the login form a user changes his password (old one first); then only the new one logs him in.
+    ' In the login form a user changes his password (old one first); then only the new one logs him in.
     <Fact>
     Public Sub ChangingThePasswordInTheLoginFormLetsOnlyTheNewOneIn()
         Dim eu = m_Db.LoginAsAdmin()
@@ -172,7 +172,7 @@ Public Class EasyUserJobsTests
         Assert.Equal(20, eu.LoginUserID)
     End Sub
 
-    ' U01: the login form unfolds its data-source panel whole (测试连接 inside the form) and folds it away again.
+    ' The login form unfolds its data-source panel whole (测试连接 inside the form) and folds it away again.
     <Fact>
     Public Sub TheLoginFormShowsItsDataSourcePanelWholeWhenUnfolded()
         Dim eu = m_Db.LoginAsAdmin()
@@ -193,7 +193,7 @@ Public Class EasyUserJobsTests
         Assert.Equal({True, True, True}, Whole)
     End Sub
 
-    ' U02: the administrator adds a user in the user list (new user, password twice); that user then logs in.
+    ' The administrator adds a user in the user list (new user, password twice); that user then logs in.
     <Fact>
     Public Sub AnAdministratorAddsAUserWhoThenLogsInWithHisPassword()
         Dim eu = m_Db.LoginAsAdmin()
@@ -212,7 +212,7 @@ Public Class EasyUserJobsTests
         Assert.Equal("keeper", eu.LoginUserName)
     End Sub
 
-    ' U02: in the rights form of a user the administrator lets him view all protected classes; he then may view one,
+    ' In the rights form of a user the administrator lets him view all protected classes; he then may view one,
     ' and still not add to it.
     <Fact>
     Public Sub GrantingARightInTheRightsFormLetsTheUserUseIt()
@@ -239,7 +239,7 @@ Public Class EasyUserJobsTests
         Assert.False(eu.CheckEnabledBasicClass("90", Operate1Enum.Add, False, False, Clerk))
     End Sub
 
-    ' U02: in 按功能模块授权 the administrator picks a class's 查看 and grants it to a user with < (his menu then opens the
+    ' In 按功能模块授权 the administrator picks a class's 查看 and grants it to a user with < (his menu then opens the
     ' class), copies those rights onto 新增, and takes 查看 away again with >.
     <Fact>
     Public Sub TheModuleRightsFormGrantsCopiesAndTakesRights()
@@ -275,7 +275,7 @@ Public Class EasyUserJobsTests
         Assert.True(eu.CheckEnabledBasicClass("92", Operate1Enum.Add, False, False, Clerk))
     End Sub
 
-    ' U03: a buyer entrusts his rights to a deputy for a month (from now), after 确定 without a user is refused; the
+    ' A buyer entrusts his rights to a deputy for a month (from now), after 确定 without a user is refused; the
     ' deputy may then do what the buyer may.
     <Fact>
     Public Sub EntrustingRightsLetsTheDeputyDoWhatTheEntrusterMay()
@@ -298,7 +298,7 @@ Public Class EasyUserJobsTests
         Assert.True(eu.CheckEnabledBasicClass("91", Operate1Enum.View, False, False, Deputy))
     End Sub
 
-    ' U04: what a user does is written to the operation log, and the log form lists it.
+    ' What a user does is written to the operation log, and the log form lists it.
     <Fact>
     Public Sub TheOperationLogListsWhatWasDone()
         Dim eu = m_Db.LoginAsAdmin()
@@ -321,7 +321,7 @@ Public Class EasyUserJobsTests
         Assert.Contains("盘点仓库 A|admin", Listed)
     End Sub
 
-    ' U04: with the error log of the connection on, a statement the database refuses is logged, and the database log
+    ' With the error log of the connection on, a statement the database refuses is logged, and the database log
     ' form lists it among the errors.
     <Fact>
     Public Sub TheDatabaseLogListsAStatementTheDatabaseRefused()
@@ -346,7 +346,7 @@ Public Class EasyUserJobsTests
         Assert.Contains("Update t_NoSuchTable Set FName='x'", Listed)
     End Sub
 
-    ' U04: a record another computer is editing is reported as locked, until the administrator unlocks it in the
+    ' A record another computer is editing is reported as locked, until the administrator unlocks it in the
     ' lock manager of the user list.
     <Fact>
     Public Sub ALockedRecordIsRefusedUntilTheAdministratorUnlocksIt()
@@ -370,7 +370,7 @@ Public Class EasyUserJobsTests
         Assert.False(eu.IsDataLocked("Bill_Loss_Base", "7", False))
     End Sub
 
-    ' U05: the administrator restores a backup as a new account set in the account manager; it is registered with
+    ' The administrator restores a backup as a new account set in the account manager; it is registered with
     ' the dates its database holds, and listed.
     <Fact>
     Public Sub RestoringABackupAsANewAccountSetRegistersAndListsIt()
@@ -409,7 +409,7 @@ Public Class EasyUserJobsTests
         Assert.Equal(1, CInt(m_Db.Connect("Stock2025").GetSingleValue("Select count(*) from t_User Where FUserName='admin'")))
     End Sub
 
-    ' U06: the account database is backed up to a file in the folder the backup form offers (the server's data folder);
+    ' The account database is backed up to a file in the folder the backup form offers (the server's data folder);
     ' the file restores to the same data.
     <Fact>
     Public Sub BackingUpTheAccountDatabaseWritesAFileThatRestoresIt()
@@ -432,7 +432,7 @@ Public Class EasyUserJobsTests
         Assert.Equal(CInt(m_Db.Connect().GetSingleValue("Select count(*) from t_User")), CInt(m_Db.Connect("StockCopy").GetSingleValue("Select count(*) from t_User")))
     End Sub
 
-    ' U08: the administrator gives the clients' codes a new format and last code in the code format list; the next
+    ' The administrator gives the clients' codes a new format and last code in the code format list; the next
     ' automatic code follows them.
     <Fact>
     Public Sub ChangingACodeFormatChangesTheNextAutomaticCode()
@@ -453,7 +453,7 @@ Public Class EasyUserJobsTests
         Assert.Equal("C-006", eu.GetDBKey("Base_Client", "FCode"))
     End Sub
 
-    ' U09: in the grid settings a user renames one column and hides another; a grid opened afterwards shows them so.
+    ' In the grid settings a user renames one column and hides another; a grid opened afterwards shows them so.
     <Fact>
     Public Sub ColumnsRenamedAndHiddenInTheGridSettingsStaySoInTheNextGrid()
         Dim eu = m_Db.LoginAsAdmin()
@@ -483,7 +483,7 @@ Public Class EasyUserJobsTests
         End Using
     End Sub
 
-    ' U10: with the user list open, the user picks a skin and then a language in the main window's 系统 menu: the main
+    ' With the user list open, the user picks a skin and then a language in the main window's 系统 menu: the main
     ' window and the list take the skin's colours, the list the language's texts, and both choices are kept.
     <Fact>
     Public Sub PickingASkinAndALanguageInTheSystemMenuAppliesThem()
@@ -522,7 +522,7 @@ Public Class EasyUserJobsTests
         End Try
     End Sub
 
-    ' U10: updating the skins clears the copy of the skin details kept in the local settings.
+    ' Updating the skins clears the copy of the skin details kept in the local settings.
     <Fact>
     Public Sub UpdatingTheSkinsClearsTheirLocalCopy()
         Dim eu = m_Db.LoginAsAdmin()
@@ -535,7 +535,7 @@ Public Class EasyUserJobsTests
         Local.Dispose()
     End Sub
 
-    ' U11: in the main window's 帮助 menu the administrator sets the update mode to local (kept in Start.ini beside the
+    ' In the main window's 帮助 menu the administrator sets the update mode to local (kept in Start.ini beside the
     ' program); 在线升级 then starts the updater beside the program (Start.exe, here the stand-in the build puts in out/)
     ' with the update server's settings (Upgrade.ini), and the update mode is saved again after it.
     <Fact>
@@ -574,7 +574,7 @@ Public Class EasyUserJobsTests
         End Try
     End Sub
 
-    ' U12: without the USB key nothing registers, and the trial runs: the login tells the days left, and the
+    ' Without the USB key nothing registers, and the trial runs: the login tells the days left, and the
     ' registration box says the program is not registered.
     <Fact>
     Public Sub WithoutTheUsbKeyNothingRegistersAndTheTrialRuns()
@@ -598,7 +598,7 @@ Public Class EasyUserJobsTests
         End Using
     End Sub
 
-    ' U12: 锁定系统 in the main window's 系统 menu locks the system until the logged-in user's password is typed, and 注册
+    ' 锁定系统 in the main window's 系统 menu locks the system until the logged-in user's password is typed, and 注册
     ' in its 帮助 menu tells that the program is not registered (no USB key).
     <Fact>
     Public Sub TheMainWindowLocksTheSystemUntilThePasswordAndShowsTheRegistration()
@@ -618,7 +618,7 @@ Public Class EasyUserJobsTests
         End Using
     End Sub
 
-    ' W15/U12: help in the main window (its 帮助 command, also on the toolbar and F1) and in a library's window (whose
+    ' Help in the main window (its 帮助 command, also on the toolbar and F1) and in a library's window (whose
     ' help command raises OnHelpClick, which the program answers) opens the library's help once each, and the program
     ' goes on (here the help page is missing, which the library says).
     <Fact>
@@ -635,7 +635,7 @@ Public Class EasyUserJobsTests
         End Using
     End Sub
 
-    ' M05: in the main window's 系统 menu the user keeps the navigation layers locally (导航保存设置), and 重新下载导航
+    ' In the main window's 系统 menu the user keeps the navigation layers locally (导航保存设置), and 重新下载导航
     ' drops the local copy, so the layers are read from the server again.
     <Fact>
     Public Sub TheSystemMenuKeepsTheNavigationLocallyAndDownloadsItAgain()
@@ -665,7 +665,7 @@ Public Class EasyUserJobsTests
         End Try
     End Sub
 
-    ' W11: the administrator types an opening amount with decimals (25.5) into 期初数据录入 (辅助模块 of the main window's
+    ' The administrator types an opening amount with decimals (25.5) into 期初数据录入 (辅助模块 of the main window's
     ' menu tree) and saves: it is kept, and the storage's stock moves by it.
     <Fact>
     Public Sub AnOpeningAmountWithDecimalsIsSaved()
@@ -697,7 +697,7 @@ Public Class EasyUserJobsTests
         Assert.Equal(25.5D, CDec(Cnn.GetSingleValue("Select FStockMoney from Materiel_Stock Where FStorageID=1 And FMaterielID=11")))
     End Sub
 
-    ' U13: the application start script stored in the database runs, with the objects the program hands it.
+    ' The application start script stored in the database runs, with the objects the program hands it.
     <Fact>
     Public Sub TheApplicationStartScriptRunsWithTheProgramsObjects()
         Dim eu = m_Db.LoginAsAdmin()

@@ -49,7 +49,7 @@ Public Class MainMenuTests
         Return Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).ToArray()
     End Function
 
-    ' M02: a double click on a command node runs it through the library of its kind: a report opens in the report
+    ' A double click on a command node runs it through the library of its kind: a report opens in the report
     ' window, a basic-data class in its manager, a bill list in the list window, the program's own command reaches
     ' the host's CommandClick handler.
     <Fact>
@@ -78,7 +78,7 @@ Public Class MainMenuTests
         RemoveHandler EasyMenu.EventHandler.CommandClick, h
     End Sub
 
-    ' M03: on "我的报表" the user adds a report group (the group editor), then a report into it (the items manager);
+    ' On "我的报表" the user adds a report group (the group editor), then a report into it (the items manager);
     ' the tree then holds the group with the report, which opens from there.
     <Fact>
     Public Sub AReportPutIntoANewGroupOfMyReportsOpensFromThere()
@@ -117,7 +117,7 @@ Public Class MainMenuTests
         End Using
     End Sub
 
-    ' M04: the navigation panel shows the default layer: its label and tiles (a tile without text shows its command's
+    ' The navigation panel shows the default layer: its label and tiles (a tile without text shows its command's
     ' name) and the related-commands list; a tile's "Layer:" command switches the panel to that layer, whose tile
     ' runs the program's own command; a list entry opens its report as a dialog.
     <Fact>
@@ -161,7 +161,7 @@ Public Class MainMenuTests
         RemoveHandler EasyMenu.EventHandler.CommandClick, h
     End Sub
 
-    ' M05: in the menu's options the user keeps the navigation layers locally: a layer is then read from the local
+    ' In the menu's options the user keeps the navigation layers locally: a layer is then read from the local
     ' copy made the first time it shows, so a later change on the server shows only after EasyMenu.ReDownloadNvgMenu.
     <Fact>
     Public Sub WithTheLocalNavigationCacheALayerChangesOnlyAfterItIsDownloadedAgain()
@@ -198,7 +198,7 @@ Public Class MainMenuTests
         End Using
     End Sub
 
-    ' W03/M04: the program's navigation window closed and opened again from its toolbar: a node of the menu tree shows
+    ' The program's navigation window closed and opened again from its toolbar: a node of the menu tree shows
     ' its layer, with the task grid, in the new window only (the closed one, whose grid is never loaded, shows none).
     <Fact>
     Public Sub AfterTheNavigationWindowIsOpenedAgainTheTreeShowsItsLayerThere()
@@ -261,7 +261,7 @@ Public Class MainMenuTests
         GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(m.TreeView, New Object() {EventArgs.Empty})
     End Sub
 
-    ' M05: the menu tree's own toolbar shows its buttons (选项, 刷新, 关闭) on the bar, and 选项 opens the menu's options.
+    ' The menu tree's own toolbar shows its buttons (选项, 刷新, 关闭) on the bar, and 选项 opens the menu's options.
     <Fact>
     Public Sub TheMenusToolbarShowsItsButtonsAndItsOptionsOpen()
         Dim eu = Login(2)
@@ -281,7 +281,7 @@ Public Class MainMenuTests
         End Using
     End Sub
 
-    ' M01: with the rights filter on, the clerk's tree holds the fixed roots, and under "报表查询" only the reports
+    ' With the rights filter on, the clerk's tree holds the fixed roots, and under "报表查询" only the reports
     ' dbo.OperateAllow lets him view (by his ID or his group) and the groups that hold one; texts in his language.
     <Fact>
     Public Sub TheMenuTreeShowsTheUsersRootsAndOnlyTheReportsHeMayView()
@@ -305,7 +305,7 @@ Public Class MainMenuTests
         End Try
     End Sub
 
-    ' M03: a work group cannot be moved under one of its own subgroups; it keeps its parent.
+    ' A work group cannot be moved under one of its own subgroups; it keeps its parent.
     <Fact>
     Public Sub AWorkGroupCannotBeMovedUnderItsOwnSubgroup()
         Login(2)
@@ -328,7 +328,7 @@ Public Class MainMenuTests
         Assert.Equal(0, CInt(Cnn.GetSingleValue("Select FParentID from t_menu_tvw_user_group Where FID=61")))
     End Sub
 
-    ' M04: a layer's related-commands list holds one of the program's own commands, stored without an icon: the
+    ' A layer's related-commands list holds one of the program's own commands, stored without an icon: the
     ' layer shows with the command listed.
     <Fact>
     Public Sub ALayersRelatedListShowsAProgramCommandWithoutAnIcon()

@@ -242,7 +242,7 @@ Public Class MiriBexTests
     End Function
 #End Region
 
-    ' X01: a new bill is entered in the bill window (its head and two lines), saved under the template's next number,
+    ' A new bill is entered in the bill window (its head and two lines), saved under the template's next number,
     ' and its head and lines are in the bill's tables; BeforeSave saw the bill as entered.
     <Fact>
     Public Sub ABillEnteredInItsWindowIsSavedWithItsHeadLinesAndNumber()
@@ -318,7 +318,7 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-    ' X02: checking level 1 asks for the checker's comment (frmCheckComment) and, as the template's check settings
+    ' Checking level 1 asks for the checker's comment (frmCheckComment) and, as the template's check settings
     ' say, checks level 2 with it; unchecking level 1 takes level 2 and the comment back too. BeforeCheck1/AfterCheck1/
     ' BeforeUnCheck1 see the bill, its head and its lines.
     <Fact>
@@ -372,7 +372,7 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-    ' X03: a stock-in bill a return bill refers to is voided, restored, voided again, and not deleted while the
+    ' A stock-in bill a return bill refers to is voided, restored, voided again, and not deleted while the
     ' return exists; once the return is voided and deleted, the stock-in bill is deleted with its lines.
     <Fact>
     Public Sub AVoidedBillIsDeletedOnlyWhenNoOtherBillRefersToIt()
@@ -423,7 +423,7 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-    ' X04: the bill management centre shows the template; a new bill added from it is saved; the template's list shows
+    ' The bill management centre shows the template; a new bill added from it is saved; the template's list shows
     ' the bills and checks the ones selected in it (a batch: the program's handlers are told so, and no more after).
     <Fact>
     Public Sub TheManagementCentreAndTheListAddAndCheckBills()
@@ -489,7 +489,7 @@ Public Class MiriBexTests
         End Try
     End Sub
 
-    ' X05: a return bill's own command (its handler, as the program's "PointStock") picks lines of the stock-in bill
+    ' A return bill's own command (its handler, as the program's "PointStock") picks lines of the stock-in bill
     ' it refers to (SelBillDetail) and fills its grid with them (FillGrid); the return is saved with those lines.
     <Fact>
     Public Sub LinesPickedFromAnotherBillFillTheGrid()
@@ -513,7 +513,7 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-    ' X05: a bill is picked from the template's bills (SelBill, the selection dialog), with its head fields.
+    ' A bill is picked from the template's bills (SelBill, the selection dialog), with its head fields.
     <Fact>
     Public Sub ABillIsPickedFromTheSelectionDialog()
         Dim id = NewBill("pick me")
@@ -555,7 +555,7 @@ Public Class MiriBexTests
         End Try
     End Sub
 
-    ' X06: a bill is exported to PDF through its print format; BeforePrint sees the bill and the format; the format's
+    ' A bill is exported to PDF through its print format; BeforePrint sees the bill and the format; the format's
     ' fields are filled from the bill.
     <Fact>
     Public Sub ABillIsExportedToPdfThroughItsPrintFormat()
@@ -574,7 +574,7 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-    ' X07: lines of an Excel sheet are imported into a new bill (ImportData: its window and the import dialog, the
+    ' Lines of an Excel sheet are imported into a new bill (ImportData: its window and the import dialog, the
     ' sheet's columns matched to the grid's by caption) and saved with it.
     <Fact>
     Public Sub LinesImportedFromAnExcelSheetAreSavedWithTheBill()
@@ -611,7 +611,7 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-    ' X08: the template's command "cmdMark" (class 6) marks the bill with the user and the time (and "cmdMarkLine" a
+    ' The template's command "cmdMark" (class 6) marks the bill with the user and the time (and "cmdMarkLine" a
     ' line); the hub's CommandClick
     ' sees it first, and a handler that does the command itself (UnDoDefault) stops the class's work.
     <Fact>
@@ -659,7 +659,7 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-#Region "Issue 25"
+#Region "A bill as its users fill it"
     ' StockPick: StockIn's design with its store (FStorageID) a list of Base_StoreB06 shown by name, as a basic-data
     ' field the designer binds to its table (value FID, text FName, no list columns; a click opens the list).
     Private Sub MakePickTemplate()
@@ -684,7 +684,7 @@ Public Class MiriBexTests
         Next
     End Sub
 
-    ' X04: 批量处理 opens a bill list modeless with the program's window as owner and MDI parent: it opens in that window
+    ' 批量处理 opens a bill list modeless with the program's window as owner and MDI parent: it opens in that window
     ' (an MDI child shown as an owned window ended the program).
     <Fact>
     Public Sub ABillListOpensInTheProgramsWindow()
@@ -703,7 +703,7 @@ Public Class MiriBexTests
         End Try
     End Sub
 
-    ' X07: lines of an .xlsx workbook (read through the Excel stand-in) are imported into a new bill and saved with it
+    ' Lines of an .xlsx workbook (read through the Excel stand-in) are imported into a new bill and saved with it
     ' (releasing the stand-in's workbook as a COM object ended the program).
     <Fact>
     Public Sub LinesImportedFromAnXlsxWorkbookAreSavedWithTheBill()
@@ -737,7 +737,7 @@ Public Class MiriBexTests
         End Using
     End Sub
 
-    ' X03: a voided bill whose tables are not registered in t_m_DBTable (the designer registers none) is deleted from
+    ' A voided bill whose tables are not registered in t_m_DBTable (the designer registers none) is deleted from
     ' the tables it saves to, head and lines (the delete's query had no group and failed).
     <Fact>
     Public Sub AVoidedBillWhoseTablesAreNotRegisteredIsDeleted()
@@ -761,7 +761,7 @@ Public Class MiriBexTests
         End Try
     End Sub
 
-    ' X06: a bill previews with the default template (its head text boxes have no line spacing: "" read as a number
+    ' A bill previews with the default template (its head text boxes have no line spacing: "" read as a number
     ' failed), and the preview window's close button is labelled and closes it.
     <Fact>
     Public Sub ABillPreviewsWithTheDefaultTemplateAndItsPreviewCloses()
@@ -788,7 +788,7 @@ Public Class MiriBexTests
         Assert.False(Application.OpenForms.Cast(Of Form)().Any(Function(x) x.GetType().Name = "frmPreview" AndAlso x.Visible))
     End Sub
 
-    ' B06: a store picked into a bill's basic-data field (value FID, text FName) is shown again by name when the saved
+    ' A store picked into a bill's basic-data field (value FID, text FName) is shown again by name when the saved
     ' bill is opened (the field was blank).
     <Fact>
     Public Sub ABasicDataValuePickedIntoABillIsShownAgain()
@@ -811,7 +811,7 @@ Public Class MiriBexTests
         Assert.Equal(New Object() {2, "西库"}, New Object() {CInt(MiriBex.DataWindow(g)("FStorageID").Value), MiriBex.DataWindow(g)("FStorageID").Text})
     End Sub
 
-    ' B06/X01: a click into a bill's list box opens its list and the bill keeps the focus in the box (StartEditing):
+    ' A click into a bill's list box opens its list and the bill keeps the focus in the box (StartEditing):
     ' a name typed there is the value when Tab leaves the box, and the list closes (the name was dropped and the list
     ' stayed open); Up then moves on in the list, which Enter picks from.
     <Fact>
@@ -866,7 +866,7 @@ Public Class MiriBexTests
     End Sub
 #End Region
 
-    ' D08: two of the template's own commands put in order (顺序) with no place given (the designer writes 0) show in
+    ' Two of the template's own commands put in order (顺序) with no place given (the designer writes 0) show in
     ' that order on the bill's toolbar and in its menu.
     <Fact>
     Public Sub TheTemplatesOwnCommandsShowInTheirOrder()

@@ -55,7 +55,7 @@ Public Class OATests
         Return CStr(m_Cnn.GetSingleValue(Sql))
     End Function
 
-    ' O01: in the window of a document pack a root folder is made, and a child folder under it.
+    ' In the window of a document pack a root folder is made, and a child folder under it.
     <Fact>
     Public Sub ADocPackGetsARootFolderAndAChildFolderUnderIt()
         m_Cnn.Execute("Insert into t_OA_DocPacks(FDocPackID,FDocPackName,FCreatorID,FCreatorName,FCurOwnerID,FCurOwnerName) Values('P01',N'收文一','G2U2','admin','G2U2','admin')")
@@ -79,7 +79,7 @@ Public Class OATests
         Assert.Equal("新子文件夹", Value("Select FFileDesc from t_OA_Files Where FDocPackID='P01' And FParentID='" & Root & "' And FNodeType=1"))
     End Sub
 
-    ' O01/O02: a picture added to a document pack in its window is submitted (提交审批, enabled once the grid holds the
+    ' A picture added to a document pack in its window is submitted (提交审批, enabled once the grid holds the
     ' file) to the approver the administrator chooses, the leader of his group (his own leader column is the shipped
     ' default); the approver, logged in, opens the pack, where the file awaiting him opens with the approval panel,
     ' and passes it.
@@ -138,7 +138,7 @@ Public Class OATests
         Assert.Equal("G3U3|同意", Value("Select e.FCheckerID+'|'+e.FCheckComment from t_OA_FileExamines e inner join t_OA_Files f on e.FFileID=f.FFileID Where f.FDocPackID='P27' And e.FCheckResult=1"))
     End Sub
 
-    ' I02/O01: with the files kept on an FTP server that cannot be reached, a file added to a document pack is refused
+    ' With the files kept on an FTP server that cannot be reached, a file added to a document pack is refused
     ' with the connection message and the add error, and its row is rolled back.
     <Fact>
     Public Sub WithoutAReachableFileServerAnAddedFileIsRefusedAndRolledBack()
@@ -170,7 +170,7 @@ Public Class OATests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_OA_Files Where FDocPackID='P28'")))
     End Sub
 
-    ' O02: a bill is submitted to the approver of its one step, who passes it: the file is passed, the approval is
+    ' A bill is submitted to the approver of its one step, who passes it: the file is passed, the approval is
     ' written into the bill and the approver's message is finished.
     <Fact>
     Public Sub ABillSubmittedForApprovalIsPassedAndTheApprovalIsWrittenIntoIt()
@@ -201,7 +201,7 @@ Public Class OATests
         Assert.Equal("1|admin", Value("Select cast(FOAState as varchar(10))+'|'+FChecker from Bill_Leave Where FBillID=1"))
     End Sub
 
-    ' O03: an urge written and sent goes to its receiver's task list as an "Urge" message.
+    ' An urge written and sent goes to its receiver's task list as an "Urge" message.
     <Fact>
     Public Sub AnUrgeSentGoesToTheReceiversTaskList()
         Using d As New FormDriver
@@ -218,7 +218,7 @@ Public Class OATests
         Assert.Equal("Urge|NotArrive|G3U3", Value("Select FMsgType+'|'+FMsgState+'|'+FReceiverID from t_OA_TaskMsg Where FTaskMsgID='" & UrgeID & "'"))
     End Sub
 
-    ' O03: a login puts the user on the online list of this machine, once however often the user logs in.
+    ' A login puts the user on the online list of this machine, once however often the user logs in.
     <Fact>
     Public Sub ALoginKeepsOneOnlineRowForTheUserOnThisMachine()
         m_Db.LoginAsAdmin()
@@ -226,7 +226,7 @@ Public Class OATests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_OA_OnlineUser Where FUserID=2 And FLoginMachine='" & Environment.MachineName.Replace("'", "''") & "'")))
     End Sub
 
-    ' O04: a released notice written for the office's user becomes a "Notify" message to that user, and reads back.
+    ' A released notice written for the office's user becomes a "Notify" message to that user, and reads back.
     <Fact>
     Public Sub ANoticeIsWrittenForItsReceiversAndReadBack()
         Dim Title As String = ""
@@ -251,7 +251,7 @@ Public Class OATests
         Assert.Equal("盘点通知", Title)
     End Sub
 
-    ' O04: in the notices' list a published notice shows as published, its edit form shows 发布 ticked, and after an
+    ' In the notices' list a published notice shows as published, its edit form shows 发布 ticked, and after an
     ' edit it stays published.
     <Fact>
     Public Sub APublishedNoticeStaysPublishedAfterAnEdit()
@@ -289,7 +289,7 @@ Public Class OATests
         Assert.Equal({"放假通知|已发布", "放假通知（改）|已发布"}, States.ToArray())
     End Sub
 
-    ' O03: the task grid a navigation layer holds (refreshing every second as designed) shows the logged-in user's
+    ' The task grid a navigation layer holds (refreshing every second as designed) shows the logged-in user's
     ' received messages, newest first, and a message that comes later without a click; placed as the layer designer
     ' places it, the grid refreshes every 60 seconds.
     <Fact>
@@ -328,7 +328,7 @@ Public Class OATests
         End Using
     End Sub
 
-    ' O05: the user's own mail account set from the e-mail form is kept (the password not as typed) and used to send.
+    ' The user's own mail account set from the e-mail form is kept (the password not as typed) and used to send.
     <Fact>
     Public Sub TheMailAccountSetFromTheMailFormIsKeptAndUsedToSend()
         Using d As New FormDriver
@@ -356,7 +356,7 @@ Public Class OATests
         Assert.Equal("secret", New Easy.Win.EasyUser.EasyUser().Cryptogram(Psw))
     End Sub
 
-    ' O06: a basic-data item's editor is exported to the Excel template of its class, saved under the given name: the
+    ' A basic-data item's editor is exported to the Excel template of its class, saved under the given name: the
     ' template's text stays and its marked cell is filled.
     <Fact>
     Public Sub ABasicItemIsExportedToItsClassesExcelTemplate()
@@ -383,7 +383,7 @@ Public Class OATests
         End Using
     End Sub
 
-    ' O02: a bill of two approval steps is submitted to the approver of the first, who refers it on to the next
+    ' A bill of two approval steps is submitted to the approver of the first, who refers it on to the next
     ' approver: the referral succeeds, the file goes to the next approver at the next step and he gets the message.
     <Fact>
     Public Sub ABillReferredToTheNextStepGoesToTheNextApprover()
@@ -418,7 +418,7 @@ Public Class OATests
         End Try
     End Sub
 
-    ' O01: a file of a document pack whose delete list names only its creator, without a sharing level (as the share
+    ' A file of a document pack whose delete list names only its creator, without a sharing level (as the share
     ' form stores it with 删除 unticked), is refused to another user, and stays in the pack.
     <Fact>
     Public Sub AFileWhoseDeleteListNamesOnlyItsCreatorIsNotRemovedByAnother()

@@ -4,7 +4,7 @@ Imports Easy.Win
 Imports Easy.Designer
 Imports Xunit
 
-' The designer's report, query, parameter, bill-relation and print-template screens (issue 24), driven as
+' The designer's report, query, parameter, bill-relation and print-template screens, driven as
 ' DesignerTests drives the designer, on the warehouse database.
 Public Class ReportDesignerTests
     Inherits DesignerTestBase
@@ -29,7 +29,7 @@ Public Class ReportDesignerTests
         Grid.FinishEditing()
     End Sub
 
-    ' D12: a SQL report made in the report designer, its tables and fields picked from the lists, shows its SQL with
+    ' A SQL report made in the report designer, its tables and fields picked from the lists, shows its SQL with
     ' the join on the SQL tab, is saved with a parameter and test-run from the root browser; its row takes the
     ' chart's default binding.
     <Fact>
@@ -88,7 +88,7 @@ Public Class ReportDesignerTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select FChartDataBindType from t_r_main Where FReportID='RS1'")))
     End Sub
 
-    ' D10: the query designer checks an unsaved query again after a first check (the check's rolled-back save
+    ' The query designer checks an unsaved query again after a first check (the check's rolled-back save
     ' leaves the rows to be written again).
     <Fact>
     Public Sub AnUnsavedQueryIsCheckedTwice()
@@ -113,7 +113,7 @@ Public Class ReportDesignerTests
         End Using
     End Sub
 
-    ' D11: editing a parameter's name and hiding it in the parameter-table designer asks nothing and keeps the
+    ' Editing a parameter's name and hiding it in the parameter-table designer asks nothing and keeps the
     ' designer open (its grid has the quick-filter columns the designer's rules read).
     <Fact>
     Public Sub AParameterCellIsEditedAndHidden()
@@ -168,7 +168,7 @@ Public Class ReportDesignerTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='PC2' And FParaName='FStorageID'")))
     End Sub
 
-    ' D09: picking a bill in the project relation settings lists its related items; a link deleted and then cancelled
+    ' Picking a bill in the project relation settings lists its related items; a link deleted and then cancelled
     ' stays through a later save.
     <Fact>
     Public Sub PickingABillListsItsRelatedItems()
@@ -198,7 +198,7 @@ Public Class ReportDesignerTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_m_Rel_BillSet Where FTemplateID='Ord2'")))
     End Sub
 
-    ' R01/D12: a grid report (复杂自定义) of two columns with only a 标题 (no 列名, no 字段), one row (nothing typed) and
+    ' A grid report (复杂自定义) of two columns with only a 标题 (no 列名, no 字段), one row (nothing typed) and
     ' a cell in each column with its text at the row and column numbers the designer shows, saved and test-run, shows
     ' the texts in their cells, in black, and the same texts after 刷新.
     <Fact>
@@ -240,7 +240,7 @@ Public Class ReportDesignerTests
         Assert.Equal("Hello|World|ff000000|Hello|World", Shown)
     End Sub
 
-    ' D13: a report's print template with a text box, a bar code and a grid column bound to a field in the
+    ' A report's print template with a text box, a bar code and a grid column bound to a field in the
     ' property window is saved and opens again.
     <Fact>
     Public Sub APrintTemplateWithATextBoxBarCodeAndBoundColumnOpensAgain()
@@ -281,7 +281,7 @@ Public Class ReportDesignerTests
         Assert.Equal("FCode", m_Cnn.GetSingleValue("Select FFieldName from t_pnt_ctl_gridcol Where FClass=1 And FParentID='RP1' And FFormatID='PT1'"))
     End Sub
 
-    ' D12: a table name typed into the report editor's 数据表 cell lands in the cell (the key that opens the cell's
+    ' A table name typed into the report editor's 数据表 cell lands in the cell (the key that opens the cell's
     ' table picker is sent to it) and the picker's button shows its arrow. Keys go as the message loop hands them
     ' to the control with the focus.
     <Fact>

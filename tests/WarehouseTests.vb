@@ -5,7 +5,7 @@ Imports Easy.Win
 Imports Easy.Win.MiriBex
 Imports Xunit
 
-' The warehouse program (part 001; /work/shared/jobs.md A, W01-W15) run as its users run it: ModMain.Main logs the
+' The warehouse program (part 001) run as its users run it: ModMain.Main logs the
 ' administrator in through the login form on the server that LogInfo.ini in the program folder names, and shows
 ' frmMain; each job is then done in the main window: its menu tree, the bill windows of the program's MiriBex, the
 ' program's own forms. The rules of ModMain's bill handlers are seen through real saves and checks of bills.
@@ -215,7 +215,7 @@ Public Class WarehouseTests
     End Sub
 #End Region
 
-    ' W01: the program starts, the administrator logs in through the login form, and the main window shows the menu
+    ' The program starts, the administrator logs in through the login form, and the main window shows the menu
     ' tree, hosts the libraries' windows and names the operator in its status bar.
     <Fact>
     Public Sub TheProgramStartsAfterLoginWithItsMenuTreeAndOperator()
@@ -236,7 +236,7 @@ Public Class WarehouseTests
         Assert.Equal(2, CInt(Field("UserID")))
     End Sub
 
-    ' W03: the main window's menu tree lists the program's own commands under 辅助模块; the navigation window, closed
+    ' The main window's menu tree lists the program's own commands under 辅助模块; the navigation window, closed
     ' and opened again from the window menu, sets the status bar back to ready.
     <Fact>
     Public Sub TheMenuTreeListsTheProgramsCommandsAndTheNavigationWindowComesBack()
@@ -261,7 +261,7 @@ Public Class WarehouseTests
         Assert.Equal("就绪", State)
     End Sub
 
-    ' W05: a stock bill dated in the open period is saved with its lines; the same bill dated before the period's
+    ' A stock bill dated in the open period is saved with its lines; the same bill dated before the period's
     ' start is refused.
     <Fact>
     Public Sub AStockBillIsSavedInTheOpenPeriodButNotBeforeIt()
@@ -338,7 +338,7 @@ Public Class WarehouseTests
         Return Val(Bills.DataWindow(b)("FCheck1").Value & "")
     End Function
 
-    ' W06: a sale within the stock is approved and un-approved in its window.
+    ' A sale within the stock is approved and un-approved in its window.
     <Fact>
     Public Sub ASaleWithinTheStockIsApprovedAndUnapproved()
         Dim AfterCheck As Integer, AfterUnCheck As Integer, BillID As Integer
@@ -358,7 +358,7 @@ Public Class WarehouseTests
         Assert.Equal(0, AfterUnCheck)
     End Sub
 
-    ' X01: 删除行 under 修改 of the shipped sale bill removes the current line (the shipped grids select by row), and the
+    ' 删除行 under 修改 of the shipped sale bill removes the current line (the shipped grids select by row), and the
     ' saved bill no longer has it.
     <Fact>
     Public Sub DeleteRowRemovesTheCurrentLineOfAShippedBill()
@@ -381,7 +381,7 @@ Public Class WarehouseTests
         Assert.Equal(1, CInt(Value("select count(*) from Bill_SaleOutput_Detail where FBillID=" & BillID)))
     End Sub
 
-    ' X01/B06: with the sale bill's 商品 made a drop-down (下拉数据源, type String, as the designer saves it), Tab typed
+    ' With the sale bill's 商品 made a drop-down (下拉数据源, type String, as the designer saves it), Tab typed
     ' in that cell moves to the next cell of the line, where the code typed next lands; the head's 仓库 keeps its value
     ' (the Tab went to the head's next control: the combo's text box did not pass on its PreviewKeyDown). A goods ID
     ' that is not in the list is refused when 保存 finishes the cell (it was written), and on Tab, where it holds its
@@ -434,7 +434,7 @@ Public Class WarehouseTests
         Assert.Equal(Store1, CInt(Storage))
     End Sub
 
-    ' X04: 查询列表 of the shipped sale bill, 重取 and 确定: the list shows the saved sale and moves the bill to it by
+    ' 查询列表 of the shipped sale bill, 重取 and 确定: the list shows the saved sale and moves the bill to it by
     ' its key (the list's columns are the bill's head fields; the key was not one of them: "无效的列：FBillID").
     <Fact>
     Public Sub TheSaleBillsSearchListFindsTheSavedSale()
@@ -527,7 +527,7 @@ Public Class WarehouseTests
         Assert.Equal(1, StillChecked)
     End Sub
 
-    ' W12: the period setting moves the open period's start; a bill dated before it can then not be approved.
+    ' The period setting moves the open period's start; a bill dated before it can then not be approved.
     <Fact>
     Public Sub ThePeriodSettingMovesTheStartBillsAreApprovedAgainst()
         Dim NewStart = PeriodStart.AddDays(10), Approved As Integer = -1
@@ -550,7 +550,7 @@ Public Class WarehouseTests
         Assert.Equal(0, Approved)
     End Sub
 
-    ' W13: month-end is refused while a bill of the month is not approved; once it is, the month is closed: its bills
+    ' Month-end is refused while a bill of the month is not approved; once it is, the month is closed: its bills
     ' carry the period, the month is kept in Period and the open period starts on the next month's first day.
     <Fact>
     Public Sub MonthEndClosesTheMonthOnlyWhenItsBillsAreApproved()
@@ -573,7 +573,7 @@ Public Class WarehouseTests
         Assert.Equal(PeriodStart.AddMonths(1), CDate(Value("select FStartDate from Period where FYear=0")))
     End Sub
 
-    ' W07/W08: a stock count (8 screws found of 10 in the book) approved makes a checked loss bill for the margin and
+    ' A stock count (8 screws found of 10 in the book) approved makes a checked loss bill for the margin and
     ' links it; the generated loss bill can't be deleted by hand; un-approving the count un-approves it.
     <Fact>
     Public Sub AnApprovedStockCountMakesAProtectedLossBill()
@@ -605,7 +605,7 @@ Public Class WarehouseTests
         Assert.Equal(-10D, CDec(Value("select FMoney from Bill_Loss_Detail where FBillID=" & LossID)))
     End Sub
 
-    ' W09/W07: the stock of storage 1 is pushed out for a count date; a count bill of that date takes the nails from
+    ' The stock of storage 1 is pushed out for a count date; a count bill of that date takes the nails from
     ' the pushed stock (cmdGetPointStock: the custom data PointStock), the screws counted in an approved count-input
     ' bill (cmdReadInput), and then the book figures of both (cmdReadAccount).
     <Fact>
@@ -647,7 +647,7 @@ Public Class WarehouseTests
         Assert.Equal({Nail & ",4,0", Screw & ",10,9"}, Lines.Where(Function(l) Not l.StartsWith("0,")).ToArray())
     End Sub
 
-    ' W13: month-end needs the extended right "01"; a user who is not given it can't close a month.
+    ' Month-end needs the extended right "01"; a user who is not given it can't close a month.
     <Fact>
     Public Sub AUserWithoutTheMonthEndRightCanNotCloseAMonth()
         Cnn.Execute("Insert into t_User(FID,FUserName,FPwd,FEmpID,FComment,FDisabled) Values(7,'clerk','" & Easy.ET99MOD.Cryptogram("clerk") & "',0,'',0)")
@@ -663,7 +663,7 @@ Public Class WarehouseTests
         Assert.False(Shown)
     End Sub
 
-    ' W10: system initialisation deletes the bills, sets the stock back to the opening figures, forgets the closed
+    ' System initialisation deletes the bills, sets the stock back to the opening figures, forgets the closed
     ' months and starts the open period on the given date.
     <Fact>
     Public Sub SystemInitialisationStartsTheWarehouseOver()
@@ -690,7 +690,7 @@ Public Class WarehouseTests
         Assert.Equal(NewStart, CDate(Value("select FStartDate from Period where FYear=0")))
     End Sub
 
-    ' W11: an opening quantity typed for the goods of a storage is saved; the stock moves by the same difference.
+    ' An opening quantity typed for the goods of a storage is saved; the stock moves by the same difference.
     <Fact>
     Public Sub AnOpeningStockEnteredMovesTheStock()
         Using d As New FormDriver
@@ -708,7 +708,7 @@ Public Class WarehouseTests
         Assert.Equal(13D, CDec(Value("select FStockNumber from Materiel_Stock where FStorageID=1 and FMaterielID=11")))
     End Sub
 
-    ' W15: About in a bill window shows the program's own About box (the program's name and version), not the library's.
+    ' About in a bill window shows the program's own About box (the program's name and version), not the library's.
     <Fact>
     Public Sub AboutInABillWindowShowsTheProgramsAboutBox()
         Dim Shown As String = ""
@@ -721,7 +721,7 @@ Public Class WarehouseTests
         End Using
         Assert.Equal(Users.ProgramName & "|版本号：" & Users.ProgramVersion, Shown)
     End Sub
-    ' W04: the goods list opens from the menu tree (基础设置, 基础资料, 商品: the shipped class "04"); a goods item named
+    ' The goods list opens from the menu tree (基础设置, 基础资料, 商品: the shipped class "04"); a goods item named
     ' in the editor of its 新增 gets its spell code from the program's handler (Chinese code page of the locale).
     <Fact>
     Public Sub ANewGoodsItemGetsTheSpellCodeOfItsName()
@@ -756,7 +756,7 @@ Public Class WarehouseTests
                              End Sub)
     End Sub
 
-    ' W14: the carry-over to a new start date, once the month before it is closed and its bills approved: the account
+    ' The carry-over to a new start date, once the month before it is closed and its bills approved: the account
     ' is copied to a history database, the earlier bills leave the working account, and each goods' stock before the
     ' date (the dated stock row, else the opening figure) becomes the history's closing and the working account's
     ' opening stock.
