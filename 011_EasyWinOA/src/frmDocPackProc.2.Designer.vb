@@ -1,4 +1,0 @@
-Partial Class frmDocPackProc
-    Inherits System.Windows.Forms.Form
-
-End Class
