@@ -245,7 +245,7 @@ Partial Friend Class frmGridSet
 
     ''' <summary>
     ''' The colours saved with a scheme: one equal to the current skin's is saved as the value that, read back, means
-    ''' "the skin's colour" (the defaults frmGridSet.2's reading compares with).
+    ''' "the skin's colour" (the defaults frmGridSet.ReadGridInfo's reading compares with).
     ''' </summary>
     Private Function SkinColor(ByVal Value As Color, ByVal SkinValue As Color, ByVal DefaultArgb As Integer) As Color
         If Value.ToArgb = SkinValue.ToArgb Then Return Color.FromArgb(DefaultArgb)
