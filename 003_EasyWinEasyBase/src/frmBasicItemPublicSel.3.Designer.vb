@@ -1,4 +1,0 @@
-Partial Class frmBasicItemPublicSel
-    Inherits System.Windows.Forms.Form
-
-End Class
