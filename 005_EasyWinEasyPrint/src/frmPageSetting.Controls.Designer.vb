@@ -1,5 +1,5 @@
 ' The part of frmPageSetting's designer code that declares the controls InitializeComponent
-' (frmPageSetting.3.Designer.vb) creates and the other parts do not declare, with the
+' (frmPageSetting.Layout.Designer.vb) creates and the other parts do not declare, with the
 ' constructor and Dispose of a designer-made form.
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmPageSetting
