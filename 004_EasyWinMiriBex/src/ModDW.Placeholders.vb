@@ -37,46 +37,46 @@ Partial Module ModDW
             Exit Sub
         End If
         ea = Nothing
-        Dim Char_Renamed As Char
-        Dim i2, Left_Renamed As Integer
+        Dim Letter As Char
+        Dim i2, AtPos As Integer
         Dim FieldName, value, SourceString As String
         SourceString = obj.SourceString
 
-        Left_Renamed = InStr(SourceString, "@")
-        While Left_Renamed > 0
-            For i2 = Left_Renamed To Len(SourceString)
-                Char_Renamed = CChar(Mid(SourceString, i2, 1))
-                If CStr(Char_Renamed) = "'" Then Exit For  ' 如果是单引号，强制退出
-                If CStr(Char_Renamed) = " " Then Exit For
-                If CStr(Char_Renamed) = "%" Then Exit For
-                If CStr(Char_Renamed) = "," Then Exit For
-                If CStr(Char_Renamed) = ")" Then Exit For
-                If CStr(Char_Renamed) = "=" Then Exit For
-                If CStr(Char_Renamed) = vbCr Then Exit For
-                If CStr(Char_Renamed) = "+" Then Exit For
-                If CStr(Char_Renamed) = "-" Then Exit For
-                If CStr(Char_Renamed) = "*" Then Exit For
-                If CStr(Char_Renamed) = "/" Then Exit For
+        AtPos = InStr(SourceString, "@")
+        While AtPos > 0
+            For i2 = AtPos To Len(SourceString)
+                Letter = CChar(Mid(SourceString, i2, 1))
+                If Letter = "'" Then Exit For  ' 如果是单引号，强制退出
+                If Letter = " " Then Exit For
+                If Letter = "%" Then Exit For
+                If Letter = "," Then Exit For
+                If Letter = ")" Then Exit For
+                If Letter = "=" Then Exit For
+                If Letter = vbCr Then Exit For
+                If Letter = "+" Then Exit For
+                If Letter = "-" Then Exit For
+                If Letter = "*" Then Exit For
+                If Letter = "/" Then Exit For
             Next i2
             i2 = i2 - 1
 
-            If i2 = Left_Renamed Then  '单头主键变量
+            If i2 = AtPos Then  '单头主键变量
                 FieldName = dw.DBPrimaryKey
                 value = CStr(dw.CurDataID)
 
-                SourceString = Left(SourceString, Left_Renamed - 1) & value & Mid(SourceString, i2 + 1)
+                SourceString = Left(SourceString, AtPos - 1) & value & Mid(SourceString, i2 + 1)
             Else
-                FieldName = Mid(SourceString, Left_Renamed + 1, i2 - Left_Renamed)
+                FieldName = Mid(SourceString, AtPos + 1, i2 - AtPos)
                 Dim Item As Object = dw(FieldName)
                 If Not Item Is Nothing Then
                     value = Replace(CStr(Item.Value), "'", "''")
-                    SourceString = Left(SourceString, Left_Renamed - 1) & value & Mid(SourceString, i2 + 1)
+                    SourceString = Left(SourceString, AtPos - 1) & value & Mid(SourceString, i2 + 1)
                 Else
                     MsgBox("表格数据源语句需要的参数不在表外项集合中！", MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                     Exit Sub
                 End If
             End If
-            Left_Renamed = InStr(Left_Renamed + Len(value), SourceString, "@")
+            AtPos = InStr(AtPos + Len(value), SourceString, "@")
         End While
         obj.Fill(SourceString, False, False, True)
     End Sub
