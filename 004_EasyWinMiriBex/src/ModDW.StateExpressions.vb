@@ -14,7 +14,7 @@ Partial Friend Module ModDW
     ''' </summary>
     Public Sub SetStateWithExpress(ByVal dw As DataWindow)
         For Each objControl As Object In dw.ControlsX
-            If (True = ((TypeOf objControl Is Input.EasyTextBox) Or _
+            If ((TypeOf objControl Is Input.EasyTextBox) Or _
                 (TypeOf objControl Is Input.EasyComboBox) Or _
                 (TypeOf objControl Is Input.EasyDatePicker) Or _
                 (TypeOf objControl Is Input.EasyCheckBox) Or _
@@ -22,7 +22,7 @@ Partial Friend Module ModDW
                 (TypeOf objControl Is Input.EasyNumericBox) Or _
                 (TypeOf objControl Is Input.EasyImage) Or _
                 (TypeOf objControl Is Input.EasyDocument) Or _
-                (TypeOf objControl Is Input.EasyColor))) Then
+                (TypeOf objControl Is Input.EasyColor)) Then
                 '*******************************************************************************************************************************
                 'ReadOnly
                 '*******************************************************************************************************************************
@@ -37,7 +37,7 @@ Partial Friend Module ModDW
                     'Nếu có VisibleExpression thì xét từng điều kiện trong Expression
                     objControl.Visible = GetBaseItemExpressionValue(dw, objControl.DB_VisibleExpress)
                 End If
-            ElseIf (True = (TypeOf objControl Is EasyGrid)) Then
+            ElseIf (TypeOf objControl Is EasyGrid) Then
                 '*******************************************************************************************************************************
                 'AllowEditing
                 '*******************************************************************************************************************************
@@ -107,19 +107,19 @@ Partial Friend Module ModDW
                 If (objControl.DB_Visible > 0) AndAlso (objControl.DB_VisibleExpress <> "") Then
                     objControl.Visible = GetBaseItemExpressionValue(dw, objControl.DB_VisibleExpress)
                 End If
-            ElseIf (True = ((TypeOf objControl Is Input.EasyLabel) Or _
+            ElseIf ((TypeOf objControl Is Input.EasyLabel) Or _
                 (TypeOf objControl Is Input.Line) Or _
                 (TypeOf objControl Is Input.GroupBox) Or _
                 (TypeOf objControl Is Input.Panel) Or _
                 (TypeOf objControl Is Input.TabControl) Or _
-                (TypeOf objControl Is Input.SplitContainer))) Then
+                (TypeOf objControl Is Input.SplitContainer)) Then
                 '*******************************************************************************************************************************
                 'Visible
                 '*******************************************************************************************************************************
                 If (objControl.DB_Visible > 0) AndAlso (objControl.DB_VisibleExpress <> "") Then
                     objControl.Visible = GetBaseItemExpressionValue(dw, objControl.DB_VisibleExpress)
                 End If
-            ElseIf (True = (TypeOf objControl Is Input.Button)) Then
+            ElseIf (TypeOf objControl Is Input.Button) Then
                 '*******************************************************************************************************************************
                 'Visible
                 '*******************************************************************************************************************************
@@ -138,7 +138,7 @@ Partial Friend Module ModDW
                         objControl.Enabled = GetBaseItemExpressionValue(dw, objControl.DB_EnabledExpress)
                     End If
                 End If
-            ElseIf (True = (TypeOf objControl Is C1.Win.C1Command.C1DockingTab)) Then
+            ElseIf (TypeOf objControl Is C1.Win.C1Command.C1DockingTab) Then
             End If
         Next
     End Sub
