@@ -4,7 +4,7 @@ Partial Friend Class FrmGetParameter
 #Region " 危险 "
     Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         ' The help topic key is the numeric enum value, a dash, then QueryID, e.g. "2-Q1".
-        ModMain.EasyUser.Help(CType(Me, Form), "EasyWhere", Me.Name, CType(QueryType, String) & "-" & QueryID, Me.Text)
+        ModMain.EasyUser.Help(Me, "EasyWhere", Me.Name, CType(QueryType, String) & "-" & QueryID, Me.Text)
     End Sub
 #End Region
 
