@@ -268,12 +268,12 @@ Partial Public Class frmNvgLayerProperty
         C1DropDownControl1.Value = C1DropDownControl1.Tag
     End Sub
 
-    Private Sub frmProperty_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmNvgLayerProperty_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' Tag is "Actived" only while this form is the active window.
         Me.Tag = "Actived"
     End Sub
 
-    Private Sub frmProperty_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
+    Private Sub frmNvgLayerProperty_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         Me.Tag = ""
     End Sub
 

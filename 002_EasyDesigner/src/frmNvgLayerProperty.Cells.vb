@@ -121,7 +121,7 @@ Partial Public Class frmNvgLayerProperty
         End With
     End Sub
 
-    Private Sub frmProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub frmNvgLayerProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' Drops both module references so neither keeps pointing at a disposed form.
         ModNvgLayerDesign.PropForm = Nothing
         ModDesign.PropForm = Nothing

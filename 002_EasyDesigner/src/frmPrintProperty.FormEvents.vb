@@ -10,11 +10,11 @@ Partial Public Class frmPrintProperty
         PropGrid.Height = e.Y - PropGrid.Top
     End Sub
 
-    Private Sub frmProperty_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmPrintProperty_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         Me.Tag = "Actived"
     End Sub
 
-    Private Sub frmProperty_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
+    Private Sub frmPrintProperty_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         Me.Tag = ""
     End Sub
 

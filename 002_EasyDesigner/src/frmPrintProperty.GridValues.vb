@@ -46,7 +46,7 @@ Partial Public Class frmPrintProperty
         End With
     End Sub
 
-    Private Sub frmProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub frmPrintProperty_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' Both module references are cleared so neither keeps pointing at the disposed panel.
         ModPrintDesign.PropForm = Nothing
         ModDesign.PropForm = Nothing

@@ -19,7 +19,7 @@ Partial Public Class frmSkinsSet
             If Win.EasyUser.ModUpdate.ImportSkin(oFile.FileName) Then
                 MsgBox("导入成功！", MsgBoxStyle.Information, "提示")
                 ' Reloading the form fills the samples again so the imported skin shows at once.
-                Me.frmSkinSet_Load(Me, e)
+                Me.frmSkinsSet_Load(Me, e)
             End If
             ' The status text is reset after any chosen file, whether or not the import worked.
             ModMain.MainWin.stbState.Text = "就绪"

@@ -115,7 +115,7 @@ Partial Public Class frmSkinsSet
         Dlg.Dispose()
         Dlg = Nothing
         ' Reloads the form so that changes made in the manager dialog show up here.
-        Me.frmSkinSet_Load(Me, e)
+        Me.frmSkinsSet_Load(Me, e)
     End Sub
 
     ''' <summary>

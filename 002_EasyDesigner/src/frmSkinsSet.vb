@@ -88,7 +88,7 @@ Partial Public Class frmSkinsSet
     Me.Close()
   End Sub
 
-  Private Sub frmSkinSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub frmSkinsSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     Dim FileInfo As System.IO.FileInfo()
     Dim i As Integer
     Dim DataRow As DataRow
