@@ -31,7 +31,7 @@ Public Class frmReportStyle3_GridSrc
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
-        Dim sType As Object = CType(Me.EasyRadioButton1.Value, Object)
+        Dim sType As Object = Me.EasyRadioButton1.Value
         If sType = 0 Then
             ' Tabs are stripped from the saved value. Plain SQL gets no prefix, so SQL that starts
             ' with "queryid:" would reload as a query code.
@@ -52,7 +52,7 @@ Public Class frmReportStyle3_GridSrc
     ''' Each option shows exactly one input. Only the SQL option shows the test button.
     ''' </summary>
     Private Sub EasyRadioButton1_ValueChanged(ByVal sender As Object, ByVal e As Easy.Win.Input.ValueChangedEventArgs) Handles EasyRadioButton1.ValueChanged
-        Dim nType As Object = CType(Me.EasyRadioButton1.Value, Object)
+        Dim nType As Object = Me.EasyRadioButton1.Value
         If nType = 0 Then
             txtSQL.Visible = True
             Me.cmbSpList.Visible = False

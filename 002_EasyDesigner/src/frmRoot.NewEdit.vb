@@ -128,9 +128,9 @@ Partial Public Class frmRoot
                 ' For a basic classification only its SQL is shown. OK is hidden and Cancel
                 ' becomes Close, so nothing is saved.
                 Dim frm As New frmReportTextEditor
-                CType(frm, Form).Text = Grid.Item("", "FName") & "的SQL语句"
+                frm.Text = Grid.Item("", "FName") & "的SQL语句"
                 frm.btnOk.Visible = False
-                CType(frm.btnCancel, Button).Text = "关闭(&C)"
+                frm.btnCancel.Text = "关闭(&C)"
                 frm.TextBox1.Text = EasyBase.GetBasicSQL(Grid.Item("", "FItemClassID"), False)
                 frm.ShowDialog()
                 frm.Dispose()
