@@ -291,7 +291,7 @@ Module ModReportDesign
             Try
             ' Only a connection type of 0 adds the source database's own tables. Other types
             ' list custom tables alone, in FIndex order.
-            If SrcCnn.ConnectionType = 0 Then
+            If SrcCnn.ConnectionType = ConnectionTypeEnum.SqlClient Then
                 sql = "Select Type=1,FSQLTableName,FComment as FName from t_CustomTable Where FSystemID=" & SystemID
                 dt = New DataTable
                 Cnn.GetDataTable(dt, sql)

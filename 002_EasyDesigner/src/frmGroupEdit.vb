@@ -144,13 +144,13 @@ Public Class frmGroupEdit
         Const msg As String = "此代码已使用！"
 
         If Trim(Me.txtCode.Text) = "" Then
-            MsgBox("请输入组代码！", 48, "提示")
+            MsgBox("请输入组代码！", MsgBoxStyle.Exclamation, "提示")
             Me.txtCode.Focus()
             Exit Sub
         End If
 
         If Trim(Me.txtName.Text) = "" Then
-            MsgBox("请输入组名称！", 48, "提示")
+            MsgBox("请输入组名称！", MsgBoxStyle.Exclamation, "提示")
             Me.txtName.Focus()
             Exit Sub
         End If
@@ -161,13 +161,13 @@ Public Class frmGroupEdit
                 ' The parent must exist within the same FClass.
                 DR = Cnn.GetSingleRow("Select FID,FNodeKey From t_menu_tvw_group Where FClass='" & FClass & "' And FCode='" & Win.EasyFC.SQLEncode(Trim(Me.txtParentCode.Field("FCode"))) & "'")
                 If DR Is Nothing Then
-                    MsgBox("指定上级组不存在，请仔细检查！", 48, "提示")
+                    MsgBox("指定上级组不存在，请仔细检查！", MsgBoxStyle.Exclamation, "提示")
                     Me.txtParentCode.Focus()
                     Exit Sub
                 Else
                     If LCase(Trim(Me.txtParentCode.Field("FCode"))) = LCase(Trim(Me.txtCode.Text)) OrElse _
                         (Me.FNodeKey <> "" AndAlso Trim(DR("FNodeKey")).StartsWith(Me.FNodeKey)) Then
-                        MsgBox("不能将自身设为上级组！", 48, "提示")
+                        MsgBox("不能将自身设为上级组！", MsgBoxStyle.Exclamation, "提示")
                         Exit Sub
                     End If
                     Me.FParentID = CInt(DR("FID"))
@@ -217,7 +217,7 @@ Public Class frmGroupEdit
         '不可利用默认菜单项目限定的命令代码
         If FClass = "UDFCmd" And (UCase(DBKey) = "S1" Or UCase(DBKey) = "S2" Or UCase(DBKey) = "S3") Then
             ' The match ignores case, so s1, s2 and s3 are refused too.
-            MsgBox(msg, 48, "提示") : Me.txtCode.Focus()
+            MsgBox(msg, MsgBoxStyle.Exclamation, "提示") : Me.txtCode.Focus()
             Exit Sub
         End If
 
@@ -265,7 +265,7 @@ Public Class frmGroupEdit
         Catch ex As Exception
             Cnn.RollbackTrans()
             ' Inside the Catch, Err.Description holds the caught exception's message.
-            MsgBox(Err.Description, 48)
+            MsgBox(Err.Description, MsgBoxStyle.Exclamation)
         End Try
 
     End Sub
