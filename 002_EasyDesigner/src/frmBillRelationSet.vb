@@ -20,7 +20,7 @@ Public Class frmBillRelationSet
         SetCmdState(False)
     End Sub
 
-    Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As Win.Input.ValueChangedEventArgs) Handles cmbTemplate.ValueChanged
+    Private Sub cmbTemplate_ValueChanged(ByVal sender As Object, ByVal e As Win.Input.ValueChangedEventArgs) Handles cmbTemplate.ValueChanged
         ' The first argument is 0 for documents and 1 for master data, the same FType values that
         ' SetItemSrc filters t_m_Rel_BillSet on.
         Grid.Retrieve(IIf(RadioButton1.Checked, 0, 1), cmbTemplate.Value)

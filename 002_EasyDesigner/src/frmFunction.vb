@@ -621,7 +621,7 @@ Public Class frmFunction
         End If
     End Sub
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Private Sub cmdShareLevel_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbShareLevel.SelectedIndexChanged
+    Private Sub cmbShareLevel_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbShareLevel.SelectedIndexChanged
         If IsLoading = False Then
             Dim FuncInfo As FuncInfo = tvwFunction.SelectedNode.Tag, Doc As Doc = FuncInfo.Docs(tvwUnit.SelectedNode.Name)
 
@@ -657,7 +657,7 @@ Public Class frmFunction
         End If
     End Sub
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Private Sub tvwDocInfo_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles tvwFunction.DragDrop
+    Private Sub tvwFunction_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles tvwFunction.DragDrop
         ' This restores the colours of the node highlighted by DragOver.
         If Not LastDragToNode Is Nothing Then
             LastDragToNode.BackColor = Color.White
@@ -684,7 +684,7 @@ Public Class frmFunction
         cmdSave.Enabled = True
     End Sub
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Private Sub tvwDocInfo_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles tvwFunction.DragOver
+    Private Sub tvwFunction_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles tvwFunction.DragOver
         If Not LastDragToNode Is Nothing Then
             LastDragToNode.BackColor = Color.White
             LastDragToNode.ForeColor = Color.Black
@@ -721,7 +721,7 @@ Public Class frmFunction
         LastDragToNode = toNode
     End Sub
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Private Sub tvwDocInfo_ItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles tvwFunction.ItemDrag
+    Private Sub tvwFunction_ItemDrag(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemDragEventArgs) Handles tvwFunction.ItemDrag
         ' Drag-drop always moves SelectedNode, so the selection is first set to the node under the
         ' cursor.
         Dim pt As Point = sender.PointToClient(Control.MousePosition)

@@ -55,13 +55,13 @@ Public Class frmRelSynBillSet
         Return EasyFC.SQLEncode(Convert.ToString(value))
     End Function
 
-    Private Sub cmbSrcTemplateID_ValueChanged(ByVal sender As Object, ByVal e As Easy.Win.Input.ValueChangedEventArgs) Handles cmbSrcBillType.ValueChanged
+    Private Sub cmbSrcBillType_ValueChanged(ByVal sender As Object, ByVal e As Easy.Win.Input.ValueChangedEventArgs) Handles cmbSrcBillType.ValueChanged
         ' The field list shows only fields of the chosen template with FDataType 2, and it is
         ' rebuilt whenever the template changes.
         Me.cmbSrcRelField.SourceString = "Select FFieldName,FFieldDesc=FLabelText from t_m_ctl_base Where FTemplateID='" & SqlText(e.NewValue) & "' And FDataType=2"
     End Sub
 
-    Private Sub cmdTrgTemplateID_ValueChanged(ByVal sender As Object, ByVal e As Easy.Win.Input.ValueChangedEventArgs) Handles cmdTrgBillType.ValueChanged
+    Private Sub cmdTrgBillType_ValueChanged(ByVal sender As Object, ByVal e As Easy.Win.Input.ValueChangedEventArgs) Handles cmdTrgBillType.ValueChanged
         Me.cmbTagRelField.SourceString = "Select FFieldName,FFieldDesc=FLabelText from t_m_ctl_base Where FTemplateID='" & SqlText(e.NewValue) & "' And FDataType=2"
     End Sub
 
