@@ -22,7 +22,6 @@ Partial Module ModMain
         End If
 
         ' 拼将用来筛选记录的参数条件部分
-        'UPGRADE_WARNING: 对象 CI 的默认属性的设置可能会影响到它的集合 UDT Parameters。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
         For	Each CI In Parameters
             If CI.Visible AndAlso CStr(CI.InputValue) <> "" Then
                 If Left(CI.Name, 1) <> "@" Then
@@ -126,27 +125,21 @@ Partial Module ModMain
                     ' 2003-5-21 删除形成的01=01条件
                     Select Case LCase(ParameterName)
                         Case "@basicfilter", "@customfilter"
-                            'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                             If Parameters(ParameterName).Value = "" Then
                                 SQL = Left(SQL, StratIndex - 1) & "1=1" & Mid(SQL, J + 1)
                             Else
-                                'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                                 SQL = CStr(Left(SQL, StratIndex - 1) & Parameters(ParameterName).Value & Mid(SQL, J + 1))
                             End If
                         Case Else
                             If Left(ParameterName, 2) = "@@" Then
-                                'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                                 SQL = CStr(Left(SQL, StratIndex - 1) & Parameters(ParameterName).Value & Mid(SQL, J + 1))
                             Else
                                 Select Case Parameters(ParameterName).DataType
                                     Case FieldType.Date, FieldType.String
-                                        'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                                         SQL = CStr(Left(SQL, StratIndex - 1) & "'" & Replace(CStr(Parameters(ParameterName).Value), "'", "''") & "'" & Mid(SQL, J + 1))
                                     Case FieldType.Numeric, FieldType.Numeric
-                                        'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                                         SQL = CStr(Left(SQL, StratIndex - 1) & Parameters(ParameterName).Value & Mid(SQL, J + 1))
                                     Case FieldType.Boolean  '布尔值的特殊处理
-                                        'UPGRADE_WARNING: 无法解析对象 Parameters().Value 的默认属性。 单击以获得更多信息: '"ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                                         SQL = CStr(Left(SQL, StratIndex - 1) & Parameters(ParameterName).Value & Mid(SQL, J + 1))
                                 End Select
                             End If
