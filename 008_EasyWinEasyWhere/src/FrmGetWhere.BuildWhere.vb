@@ -312,7 +312,7 @@ Partial Friend Class FrmGetWhere
     Private Shared Function IsNumericList(ByVal Value As String) As Boolean
         ' Every comma-separated part must be numeric on its own. IsNumeric("") is False, so
         ' "1,,2", "1," and an empty value all fail.
-        For Each Part As String In CStr(Value).Split(","c)
+        For Each Part As String In Value.Split(","c)
             If Not IsNumeric(Trim(Part)) Then Return False
         Next
         Return True
@@ -322,7 +322,7 @@ Partial Friend Class FrmGetWhere
     Private Shared Function IsLiteralList(ByVal Value As String) As Boolean
         ' Each item is either a quoted string or numeric text, and items are separated by commas.
         ' For example, "N'a''b', 3" passes, while "'a' 'b'" and "1," fail.
-        Dim Text As String = Trim(CStr(Value))
+        Dim Text As String = Trim(Value)
         Dim Pos As Integer = 0
         Do
             While Pos < Text.Length AndAlso Char.IsWhiteSpace(Text(Pos))

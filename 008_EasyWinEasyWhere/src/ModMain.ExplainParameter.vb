@@ -136,7 +136,7 @@ Partial Module ModMain
                             Else
                                 Select Case Parameters(ParameterName).DataType
                                     Case FieldType.Date, FieldType.String
-                                        SQL = CStr(Left(SQL, StratIndex - 1) & "'" & Replace(CStr(Parameters(ParameterName).Value), "'", "''") & "'" & Mid(SQL, J + 1))
+                                        SQL = Left(SQL, StratIndex - 1) & "'" & Replace(CStr(Parameters(ParameterName).Value), "'", "''") & "'" & Mid(SQL, J + 1)
                                     Case FieldType.Numeric, FieldType.Numeric
                                         SQL = CStr(Left(SQL, StratIndex - 1) & Parameters(ParameterName).Value & Mid(SQL, J + 1))
                                     Case FieldType.Boolean  '布尔值的特殊处理
