@@ -13,7 +13,7 @@ Partial Module ModPrint
         Static GenerateTableName As String = ""
         Static RowCount As Integer = 0
         Dim TableName As String
-        TableName = CType(Grid, System.Windows.Forms.Control).Name
+        TableName = Grid.Name
         If TableName = "" Then TableName = Grid.UpdateTableName
 
 
@@ -123,7 +123,7 @@ Partial Module ModPrint
         Dim DefColWidths As Integer = 0
         Dim FoundColCount As Integer = 0
 
-        TableName = CType(Grid, System.Windows.Forms.Control).Name
+        TableName = Grid.Name
         If TableName = "" Then TableName = Grid.UpdateTableName
 
         AutoWidth = Grid.PrintAutoWidth
