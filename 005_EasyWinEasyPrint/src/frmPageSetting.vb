@@ -46,7 +46,7 @@ Partial Friend Class frmPageSetting
 
     '系统输出设置
 
-    Private Sub frmOptionSet_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmPageSetting_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         EasyUser.SetSkin(Me)
 

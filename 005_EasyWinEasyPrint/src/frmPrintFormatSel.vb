@@ -4,7 +4,7 @@ Friend Class frmPrintFormatSel
     Friend DefaultFormatID As String
     Friend ShowDefaultFormat As Boolean
     Friend Key As String
-Private Sub frmFormatPrint_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+Private Sub frmPrintFormatSel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
     Dim oi As ListViewItem
     EasyUser.SetSkin(Me)
     EasyUser.SetFormLanguage("Basic.frmPrintFormatSel", Me)
