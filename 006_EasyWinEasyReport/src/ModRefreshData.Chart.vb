@@ -81,7 +81,7 @@ Partial Friend Module ModRefreshData
             ' With no configured columns, every visible column whose FieldType is 2 is charted.
             If colsname = "" Then
                 For i = 0 To Grid.Cols.Count - 1
-                    If Grid.Cols.Item(i).Visible And Grid.Cols.Item(i).FieldType = 2 Then
+                    If Grid.Cols.Item(i).Visible And Grid.Cols.Item(i).FieldType = EasyGrid.Column.FieldTypeEnum.Numeric Then
                         cols = cols & IIf(cols = "", "", "|") & Grid.Cols.Item(i).FieldName
                     End If
                 Next
