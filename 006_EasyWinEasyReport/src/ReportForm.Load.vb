@@ -18,7 +18,7 @@ Partial Public Class ReportForm
     Inherits System.Windows.Forms.Form
 
 #Region "事件处理"
-    Private Sub frmReport_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ReportForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.SuspendLayout()
 
         '皮肤

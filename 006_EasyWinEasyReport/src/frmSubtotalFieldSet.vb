@@ -6,7 +6,7 @@ Friend Class frmSubtotalFieldSet
     Friend Grid As EasyGrid
     Private SubtotalField_Collection As New Collection
 
-    Private Sub frmSubtotalSet_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSubtotalFieldSet_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         EasyUser.SetSkin(Me)
 
         EasyUser.SetFormLanguage("Report.frmSubtotalFieldSet", Me)
