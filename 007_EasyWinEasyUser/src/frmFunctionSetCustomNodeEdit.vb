@@ -46,7 +46,7 @@ Friend Class frmFunctionSetCustomNodeEdit
         SetSkin(Me, ModSkin.Skin)
         Me.Text = IIf(EditFunction, "功能", "分组") & "－" & IIf(EditMode = DBKeyAddOrEdit.recAdd, "新增", "修改")
         If EditMode = DBKeyAddOrEdit.recEdit Then
-            Dim Row As DataRow = m_Cnn.GetSingleRow("Select FCode,FName,FParentID from t_CustomFunctions Where FID=" & CInt(ID))
+            Dim Row As DataRow = m_Cnn.GetSingleRow("Select FCode,FName,FParentID from t_CustomFunctions Where FID=" & ID)
             If Row IsNot Nothing Then
                 txtCode.Text = IsNullValue(Row("FCode"))
                 txtName.Text = IsNullValue(Row("FName"))

@@ -40,7 +40,7 @@ Friend Class frmFunctionSetCustomNodeMgr
 
     Private Sub frmFunctionSetCustomNodeMgr_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetSkin(Me, ModSkin.Skin)
-        For Each Row As DataRow In m_Cnn.GetDataTable("Select FID,FCode,FName from t_CustomFunctions Where FParentID=" & CInt(ParentID) & " Order by FIndex,FCode").Rows
+        For Each Row As DataRow In m_Cnn.GetDataTable("Select FID,FCode,FName from t_CustomFunctions Where FParentID=" & ParentID & " Order by FIndex,FCode").Rows
             IDs.Add(Row("FID"))
             ListBox1.Items.Add(Row("FCode") & " " & Row("FName"))
         Next

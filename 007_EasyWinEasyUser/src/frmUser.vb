@@ -417,7 +417,7 @@ Friend Class frmUser
                 GetNode = Node
                 Exit Function
             End If
-            RNodes = GetNode(Node.Nodes, CStr(nodeTag))
+            RNodes = GetNode(Node.Nodes, nodeTag)
             If Not RNodes Is Nothing Then
                 GetNode = RNodes
                 Exit Function

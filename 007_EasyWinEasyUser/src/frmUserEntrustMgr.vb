@@ -46,7 +46,7 @@ Friend Class frmUserEntrustMgr
         Next
         Grid.Connection = m_Cnn
         Grid.SourceString = "Select a.FEntrustUserID,u.FUserName+case when not e.FName is null then ' ['+e.FName+']' else '' end as FEntrustUserName,a.FSetDate,a.FStartDate,a.FEndDate,a.FComment" & _
-            " from t_UserEntrust a left outer join t_User u on a.FEntrustUserID=u.FID left outer join t_Employee e on u.FEmpID=e.FID Where a.FUserID=" & CInt(m_LoginUserID) & " Order by a.FStartDate"
+            " from t_UserEntrust a left outer join t_User u on a.FEntrustUserID=u.FID left outer join t_Employee e on u.FEmpID=e.FID Where a.FUserID=" & m_LoginUserID & " Order by a.FStartDate"
         Grid.Retrieve()
     End Sub
 

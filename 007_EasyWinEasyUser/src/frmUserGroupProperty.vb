@@ -46,7 +46,7 @@ Friend Class frmUserGroupProperty
         SetFormLanguage("User.frmUserGroupProperty", LanguageName, Me)
         SetSkin(Me, ModSkin.Skin)
         If GroupID <> 0 Then
-            Dim Row As DataRow = m_Cnn.GetSingleRow("Select FGroupName,IsNull(FComment,'') as FComment,IsNull(FParentID,0) as FParentID from t_UserGroup Where FID=" & CInt(GroupID))
+            Dim Row As DataRow = m_Cnn.GetSingleRow("Select FGroupName,IsNull(FComment,'') as FComment,IsNull(FParentID,0) as FParentID from t_UserGroup Where FID=" & GroupID)
             If Row Is Nothing Then Exit Sub
             txtGroupName.Text = Row("FGroupName")
             txtComment.Text = Row("FComment")

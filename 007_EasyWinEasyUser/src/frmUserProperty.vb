@@ -75,7 +75,7 @@ Friend Class frmUserProperty
             cmbEmployee.SelectedIndex = 0
         Else
             Me.Text &= "—" & GetLanguageText("User.frmUserProperty.Edit", "修改")
-            Dim Row As DataRow = m_Cnn.GetSingleRow("Select FUserName,IsNull(FPwd,'') as FPwd,IsNull(FEmpID,0) as FEmpID,IsNull(FComment,'') as FComment,FDisabled from t_User Where FID=" & CInt(UserID))
+            Dim Row As DataRow = m_Cnn.GetSingleRow("Select FUserName,IsNull(FPwd,'') as FPwd,IsNull(FEmpID,0) as FEmpID,IsNull(FComment,'') as FComment,FDisabled from t_User Where FID=" & UserID)
             If Row Is Nothing Then Exit Sub
             txtUserName.Text = Row("FUserName")
             OldPwd = Row("FPwd")
