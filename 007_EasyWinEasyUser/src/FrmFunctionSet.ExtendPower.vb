@@ -201,7 +201,7 @@ Partial Friend Class FrmFunctionSet
         MsgBox("已将权限代码(" & FunctionID & ")复制到剪贴板！", MsgBoxStyle.Information, GetLanguageText("MsgBoxTitle", "提示"))
     End Sub
 
-    Private Sub tvwOtherPower_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvwExtendPower.BeforeCheck
+    Private Sub tvwExtendPower_BeforeCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvwExtendPower.BeforeCheck
         ' SteelBlue marks a right that comes from a group or a parent group. It cannot be
         ' unchecked here, only by changing that group.
         If e.Node.ForeColor.Equals(Color.SteelBlue) Then
@@ -267,7 +267,7 @@ Partial Friend Class FrmFunctionSet
         End If
     End Sub
 
-    Private Sub tvwOtherPower_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwExtendPower.AfterCheck
+    Private Sub tvwExtendPower_AfterCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvwExtendPower.AfterCheck
         ' Checks made from code arrive with TreeViewAction.Unknown. Skipping them keeps the
         ' cascades below from re-entering this handler on every child and parent they touch.
         If e.Action <> TreeViewAction.Unknown Then

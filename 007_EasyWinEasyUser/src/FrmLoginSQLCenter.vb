@@ -19,7 +19,7 @@ Friend Class FrmLoginSQLCenter
         Me.ClientSize = New Size(Me.ClientSize.Width, GroupBox1.Bottom + 5)
     End Sub
 
-    Private Sub FrmLogin2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrmLoginSQLCenter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '设置背景色
         Me.BackColor = m_LoginWindowBackColor
         lblClientName.Visible = ClientNameShow

@@ -6,7 +6,7 @@ Public Class frmActRestore
         InitializeComponent()
     End Sub
 
-    Private Sub frmDBProperty_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmActRestore_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetFormLanguage("User.frmActRestore", LanguageName, Me)
         SetSkin(Me, ModSkin.Skin)
 
@@ -17,7 +17,7 @@ Public Class frmActRestore
         TxtDBPWD.Text = m_DBPWD
     End Sub
 
-    Private Sub frmDBProperty_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub frmActRestore_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         Select Case e.KeyCode
             Case Keys.Enter
                 ' Enter moves focus to the next control. KeyPreview lets the form see the key

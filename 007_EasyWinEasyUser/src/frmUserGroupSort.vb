@@ -5,7 +5,7 @@ Friend Class frmUserGroupSort
     ''' </summary>
     Friend ParentID As Integer
 
-    Private Sub frmNodeSort_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmUserGroupSort_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SetSkin(Me, ModSkin.Skin)
         SetFormLanguage("User.frmUserGroupSort", LanguageName, Me)
         ' Groups with FID 1 or 2 are never listed, so their FIndex stays untouched.
