@@ -68,19 +68,19 @@ Partial Public Class EasyGrid
         ' is used whole as the expression.
         If Trim(m_Cols.Item(Me.Col).ValidationExpression) <> "" Then
             Select Case True
-                Case CStr(LCase(Strings.Left(m_Cols.Item(Me.Col).ValidationExpression, 7))) = "prompt:", _
-                CStr(LCase(m_Cols.Item(Me.Col).ValidationExpression)) Like "*v*-prompt:*"
+                Case LCase(Strings.Left(m_Cols.Item(Me.Col).ValidationExpression, 7)) = "prompt:", _
+                LCase(m_Cols.Item(Me.Col).ValidationExpression) Like "*v*-prompt:*"
                     PromptMsg = Mid(m_Cols.Item(Me.Col).ValidationExpression, InStr(m_Cols.Item(Me.Col).ValidationExpression, ":") + 1)
                     Prompt = 0
-                Case CStr(LCase(Strings.Left(m_Cols.Item(Me.Col).ValidationExpression, 8))) = "prompt1:", _
-            CStr(LCase(m_Cols.Item(Me.Col).ValidationExpression)) Like "*v*-prompt1:*"
+                Case LCase(Strings.Left(m_Cols.Item(Me.Col).ValidationExpression, 8)) = "prompt1:", _
+            LCase(m_Cols.Item(Me.Col).ValidationExpression) Like "*v*-prompt1:*"
                     PromptMsg = Mid(m_Cols.Item(Me.Col).ValidationExpression, InStr(m_Cols.Item(Me.Col).ValidationExpression, ":") + 1)
                     Prompt = 1
-                Case CStr(LCase(Strings.Left(m_Cols.Item(Me.Col).ValidationExpression, 8))) = "prompt2:", _
-            CStr(LCase(m_Cols.Item(Me.Col).ValidationExpression)) Like "*v*-prompt2:*"
+                Case LCase(Strings.Left(m_Cols.Item(Me.Col).ValidationExpression, 8)) = "prompt2:", _
+            LCase(m_Cols.Item(Me.Col).ValidationExpression) Like "*v*-prompt2:*"
                     PromptMsg = Mid(m_Cols.Item(Me.Col).ValidationExpression, InStr(m_Cols.Item(Me.Col).ValidationExpression, ":") + 1)
                     Prompt = 2
-                Case CStr(LCase(m_Cols.Item(Me.Col).ValidationExpression)) Like "*-prompt*:*"
+                Case LCase(m_Cols.Item(Me.Col).ValidationExpression) Like "*-prompt*:*"
                     Prompt = -1
                 Case Else
                     Prompt = 0
