@@ -95,11 +95,11 @@ Partial Friend Class frmDocPackProc
         ' Only handles events from a bill window opened from this form's tree node, where the
         ' node's Tag holds the sender. Bill windows owned by other forms are ignored. The other
         ' BillEvent handlers use the same check.
-        If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
+        If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             ' File ids are the bill type, a dash and the bill id. For example, type "SO" and bill
             ' 42 give "SO-42".
-            Dim FileID As String = CStr(CType(e.DataWindow, Easy.Win.MiriBex.DataWindow).BaseItemValue("FBillType") & "-" & e.BillID)
-            ShowBillCheckState(sender, CStr(CType(e.DataWindow, Control).Tag.Name), FileID, False)
+            Dim FileID As String = CStr(e.DataWindow.BaseItemValue("FBillType") & "-" & e.BillID)
+            ShowBillCheckState(sender, CStr(e.DataWindow.Tag.Name), FileID, False)
         End If
     End Sub
 
@@ -130,7 +130,7 @@ Partial Friend Class frmDocPackProc
     End Sub
 
     Private Sub BillEvent_BeforeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs) Handles BillEvent.BeforeEdit
-        If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
+        If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             ' The order of checks is dossier read-only flag, then per-function editability, then
             ' review state. The first failure cancels and exits, so at most one message is shown.
             If isReadOnly Then
@@ -138,12 +138,12 @@ Partial Friend Class frmDocPackProc
                 MsgBox("卷宗只读！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End If
-            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(CType(e.DataWindow, Control).Tag.Name), "'", "''") & "'") Then
+            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(e.DataWindow.Tag.Name), "'", "''") & "'") Then
                 MsgBox("卷宗不能修改！", MsgBoxStyle.Exclamation, "提示")
                 e.Cancel = True
                 Exit Sub
             End If
-            Dim FileID As String = CStr(CType(e.DataWindow, Easy.Win.MiriBex.DataWindow).BaseItemValue("FBillType") & "-" & e.BillID)
+            Dim FileID As String = CStr(e.DataWindow.BaseItemValue("FBillType") & "-" & e.BillID)
             ' A file under review ("Examing") cannot be edited by anyone here, including the
             ' checker.
             If ModMain.Cnn.GetSingleValue("Select count(*) from t_OA_Files Where FFileID='" & Replace(FileID, "'", "''") & "' And FCheckState = 'Examing'") > 0 Then
@@ -154,8 +154,8 @@ Partial Friend Class frmDocPackProc
     End Sub
 
     Private Sub BillEvent_BeforeUnCheck1(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeUnCheckEventArgs) Handles BillEvent.BeforeUnCheck1
-        If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
-            Dim FileID As String = CStr(CType(e.DataWindow, Easy.Win.MiriBex.DataWindow).BaseItemValue("FBillType") & "-" & e.BillID)
+        If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
+            Dim FileID As String = CStr(e.DataWindow.BaseItemValue("FBillType") & "-" & e.BillID)
             ' Only the review state is checked here. The read-only and editability checks are not
             ' applied.
             If ModMain.Cnn.GetSingleValue("Select count(*) from t_OA_Files Where FFileID='" & Replace(FileID, "'", "''") & "' And FCheckState = 'Examing'") > 0 Then
@@ -174,13 +174,13 @@ Partial Friend Class frmDocPackProc
     End Sub
 
     Private Sub BillEvent_BeforeCheck(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CheckEventArgs) Handles BillEvent.BeforeCheck
-        If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
+        If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
                 MsgBox("卷宗只读！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End If
-            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(CType(e.DataWindow, Control).Tag.Name), "'", "''") & "'") Then
+            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(e.DataWindow.Tag.Name), "'", "''") & "'") Then
                 MsgBox("卷宗不能修改！", MsgBoxStyle.Exclamation, "提示")
                 e.Cancel = True
                 Exit Sub
@@ -189,13 +189,13 @@ Partial Friend Class frmDocPackProc
     End Sub
 
     Private Sub BillEvent_BeforeUnCheck(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeUnCheckEventArgs) Handles BillEvent.BeforeUnCheck
-        If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
+        If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
                 MsgBox("卷宗只读！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End If
-            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(CType(e.DataWindow, Control).Tag.Name), "'", "''") & "'") Then
+            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(e.DataWindow.Tag.Name), "'", "''") & "'") Then
                 MsgBox("卷宗不能修改！", MsgBoxStyle.Exclamation, "提示")
                 e.Cancel = True
                 Exit Sub
@@ -204,13 +204,13 @@ Partial Friend Class frmDocPackProc
     End Sub
 
     Private Sub BillEvent_BeforeDisable(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs) Handles BillEvent.BeforeDisable
-        If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
+        If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
                 MsgBox("卷宗只读！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End If
-            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(CType(e.DataWindow, Control).Tag.Name), "'", "''") & "'") Then
+            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(e.DataWindow.Tag.Name), "'", "''") & "'") Then
                 MsgBox("卷宗不能修改！", MsgBoxStyle.Exclamation, "提示")
                 e.Cancel = True
                 Exit Sub
@@ -219,13 +219,13 @@ Partial Friend Class frmDocPackProc
     End Sub
 
     Private Sub BillEvent_BeforeUnDisable(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs) Handles BillEvent.BeforeUnDisable
-        If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
+        If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
                 MsgBox("卷宗只读！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End If
-            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(CType(e.DataWindow, Control).Tag.Name), "'", "''") & "'") Then
+            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(e.DataWindow.Tag.Name), "'", "''") & "'") Then
                 MsgBox("卷宗不能修改！", MsgBoxStyle.Exclamation, "提示")
                 e.Cancel = True
                 Exit Sub
@@ -234,13 +234,13 @@ Partial Friend Class frmDocPackProc
     End Sub
 
     Private Sub BillEvent_BeforeDelete(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeDeleteEventArgs) Handles BillEvent.BeforeDelete
-        If TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender Then
+        If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             If isReadOnly Then
                 e.Cancel = True
                 MsgBox("卷宗只读！", MsgBoxStyle.Exclamation, "提示")
                 Exit Sub
             End If
-            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(CType(e.DataWindow, Control).Tag.Name), "'", "''") & "'") Then
+            If Not ModMain.Cnn.GetSingleValue("Select FEditable from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(e.DataWindow.Tag.Name), "'", "''") & "'") Then
                 MsgBox("卷宗不能修改！", MsgBoxStyle.Exclamation, "提示")
                 e.Cancel = True
                 Exit Sub
@@ -266,12 +266,12 @@ Partial Friend Class frmDocPackProc
         ' DocPackClosing stops this handler from closing the form again while the dossier is
         ' already closing. FCloseDocPack decides whether closing this bill should close the whole
         ' dossier.
-        If Not DocPackClosing AndAlso TypeOf CType(e.DataWindow, Control).Tag Is TreeNode AndAlso CType(e.DataWindow, Control).Tag.Tag Is sender AndAlso ModMain.Cnn.GetSingleValue("Select FCloseDocPack from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(CType(e.DataWindow, Control).Tag.Name), "'", "''") & "'") Then
+        If Not DocPackClosing AndAlso TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender AndAlso ModMain.Cnn.GetSingleValue("Select FCloseDocPack from t_OA_FuncDocs Where FFuncID='" & Replace(FuncID, "'", "''") & "' And FDocInfoID='" & Replace(CStr(e.DataWindow.Tag.Name), "'", "''") & "'") Then
             ' Clearing the node's Tag makes the ownership check fail for events raised while this
             ' form closes, so this handler is not re-entered.
-            CType(e.DataWindow, Control).Tag.Tag = Nothing
+            e.DataWindow.Tag.Tag = Nothing
             Close()
-            CType(e.DataWindow, Control).Tag.Tag = Me
+            e.DataWindow.Tag.Tag = Me
         End If
     End Sub
 
