@@ -99,7 +99,7 @@ Partial Public Class EasyGrid
                                 End If
                             End If
                         ElseIf m_Cols(j).FieldType = Column.FieldTypeEnum.Document Then
-                            If m_Cols(j).DB_EditorType = 0 Then
+                            If m_Cols(j).DB_EditorType = Column.EditorTypeEnum.Standard Then
                                 If IsDBNull([DataTable].DefaultView.Item(i).Item(m_Cols(j).FieldName)) Then
                                     k = ""
                                 Else
@@ -151,7 +151,7 @@ Partial Public Class EasyGrid
                             End If
                         ElseIf m_Cols(j).FieldType = Column.FieldTypeEnum.Image Then
                             k = [DataTable].DefaultView.Item(i).Item(m_Cols(j).FieldName)
-                            If m_Cols(j).DB_EditorType = 0 Then 'Neu luu trong database
+                            If m_Cols(j).DB_EditorType = Column.EditorTypeEnum.Standard Then 'Neu luu trong database
                                 If Not IsDBNull(k) Then
                                     If k.Length > 0 Then
                                         ' The stream is not closed here, because an image made by

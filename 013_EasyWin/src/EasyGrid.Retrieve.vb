@@ -96,7 +96,7 @@ Partial Public Class EasyGrid
                                 objValue = dr.Item(i)
                             End If
                         ElseIf m_Cols(ColIndex).FieldType = Column.FieldTypeEnum.Document Then
-                            If m_Cols(ColIndex).DB_EditorType = 0 Then
+                            If m_Cols(ColIndex).DB_EditorType = Column.EditorTypeEnum.Standard Then
                                 If IsDBNull(dr.Item(i)) Then
                                     objValue = ""
                                 Else
@@ -132,7 +132,7 @@ Partial Public Class EasyGrid
                             End If
                         ElseIf m_Cols(ColIndex).FieldType = Column.FieldTypeEnum.Image Then
                             objValue = dr.Item(i)
-                            If m_Cols(ColIndex).DB_EditorType = 0 Then
+                            If m_Cols(ColIndex).DB_EditorType = Column.EditorTypeEnum.Standard Then
                                 If Not IsDBNull(objValue) Then
                                     If objValue.Length > 0 Then
                                         Dim ms As New System.IO.MemoryStream(CType(objValue, Byte()))

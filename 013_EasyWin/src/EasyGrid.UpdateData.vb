@@ -243,7 +243,7 @@ FirstFlag:
                                     ElseIf m_Cols(j).FieldType = Column.FieldTypeEnum.Date And IsDate(Item(i, j, BufferNameEnum.PrimaryBuffer, True)) = False Then  '空的日期格式
                                         sqlStr &= m_Cols(j).FieldName & "=Null,"
                                     ElseIf m_Cols(j).FieldType = Column.FieldTypeEnum.Document Then   '文件输出
-                                        If Me.m_Cols(j).DB_EditorType = 0 Then '保存于数据库
+                                        If Me.m_Cols(j).DB_EditorType = Column.EditorTypeEnum.Standard Then '保存于数据库
                                             sqlStr &= m_Cols(j).FieldName & "=@" & m_Cols(j).FieldName & ","
                                             objImg = m_Connection.NewParameter("@" & m_Cols(j).FieldName, SqlDbType.Image)
                                             objImg.Value = Item(i, j, BufferNameEnum.PrimaryBuffer, True)
@@ -267,7 +267,7 @@ FirstFlag:
                                             Me.Item(i, j, BufferNameEnum.PrimaryBuffer, True) = strDocFileName
                                         End If
                                     ElseIf m_Cols(j).FieldType = Column.FieldTypeEnum.Image Then
-                                        If Me.m_Cols(j).DB_EditorType = 0 Then  '直接保存于数据库
+                                        If Me.m_Cols(j).DB_EditorType = Column.EditorTypeEnum.Standard Then  '直接保存于数据库
                                             sqlStr &= m_Cols(j).FieldName & "=@" & m_Cols(j).FieldName & ","
                                             prmImg = m_Connection.NewParameter("@" & m_Cols(j).FieldName, SqlDbType.Image)
                                             bytImg = Me.FlexGrid.GetUserData(i + Me.FlexGrid.Rows.Fixed, j + 1)
