@@ -54,7 +54,7 @@ Partial Module ModOffic
             sSql = sSql & " Where "
         End If
         ' QueryType 3 keys the record by FID; every other type keys it by FBillID.
-        sSql = sSql & dw.UpdateTableName & "." & IIf(QueryType = 3, "FID", "FBillID") & "=" & dw.CurDataID
+        sSql = sSql & dw.UpdateTableName & "." & IIf(QueryType = QueryTypeEnum.Basic, "FID", "FBillID") & "=" & dw.CurDataID
         drBill = ModMain.Cnn.GetSingleRow(sSql)
         Dim sTempPath As String
 
@@ -88,7 +88,7 @@ Partial Module ModOffic
                         ' Store type 0 keeps the picture in memory. Other types load it from
                         ' ImageLocation when nothing is loaded yet or only the initial placeholder
                         ' is shown.
-                        If ebImage.DB_StoreType = 0 Then
+                        If ebImage.DB_StoreType = EasyImage.StoreTypeEnum.SingleField Then
                             If Not photo Is Nothing Then
                                 s = sTempPath & Guid.NewGuid.ToString & ".jpg"
                                 photo.Save(s, ImageFormat.Jpeg)

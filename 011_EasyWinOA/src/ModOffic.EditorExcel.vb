@@ -18,7 +18,7 @@ Partial Module ModOffic
         ' An editor with a grid window is exported through the grid path instead of field by
         ' field.
         If DataEditor.BasicDataWindow IsNot Nothing Then
-            ExportToExcelForDataWindow(ItemClassID, 3, DataEditor.BasicDataWindow, "", True, "", True)
+            ExportToExcelForDataWindow(ItemClassID, Easy.Win.EasyWhere.QueryTypeEnum.Basic, DataEditor.BasicDataWindow, "", True, "", True)
             Exit Sub
         End If
 
@@ -203,7 +203,7 @@ A:
                         Dim Iamge As Image = ImageCtrl.Image
                         ' A store type of 0 means the image is already in memory. Otherwise it is
                         ' loaded from ImageLocation when it is absent or still the placeholder.
-                        If ImageCtrl.DB_StoreType = 0 Then
+                        If ImageCtrl.DB_StoreType = EasyImage.StoreTypeEnum.SingleField Then
                             If Iamge IsNot Nothing Then
                                 TempFileName = TempPath & Guid.NewGuid.ToString & ".jpg"
                                 Iamge.Save(TempFileName, System.Drawing.Imaging.ImageFormat.Jpeg)

@@ -57,7 +57,7 @@ Partial Module ModOffic
     ''' </summary>
     Public Sub SetWordForDataWindow(ByVal QueryID As String, ByVal QueryType As Short, ByVal DocInfoID As String, ByVal doc As Object, ByVal dw As MiriBex.DataWindow)
         Dim sSql As String = ModMain.MiriBex.GetBillBaseSQL(QueryID, True)
-        sSql &= IIf(ModMain.EasyWhere.FindSQLWhere(sSql) > 0, " And ", " Where ") & dw.UpdateTableName & "." & IIf(QueryType = 3, "FID", "FBillID") & "=@p0"
+        sSql &= IIf(ModMain.EasyWhere.FindSQLWhere(sSql) > 0, " And ", " Where ") & dw.UpdateTableName & "." & IIf(QueryType = QueryTypeEnum.Basic, "FID", "FBillID") & "=@p0"
         Dim dt As DataTable = GetTable(Cnn, sSql, CInt(Val(dw.CurDataID & "")))
         If dt.Rows.Count = 0 Then dt.Dispose() : Exit Sub
         Dim drBill As DataRow = dt.Rows(0)
@@ -84,10 +84,10 @@ Partial Module ModOffic
     ''' </summary>
     Public Sub ExportToWordForBasicEditor(ByVal ItemClassID As String, ByVal DataEditor As BasicDataEditor, ByVal DocInfoID As String, ByVal ShowSaveAsDialog As Boolean, ByVal FileName As String, ByVal OpenPrompt As Boolean)
         If DataEditor.BasicDataWindow IsNot Nothing Then
-            ExportToWordForDataWindow(ItemClassID, 3, DataEditor.BasicDataWindow, DocInfoID, ShowSaveAsDialog, FileName, OpenPrompt)
+            ExportToWordForDataWindow(ItemClassID, QueryTypeEnum.Basic, DataEditor.BasicDataWindow, DocInfoID, ShowSaveAsDialog, FileName, OpenPrompt)
             Exit Sub
         End If
-        ExportToWord(ItemClassID, 3, DocInfoID, ShowSaveAsDialog, FileName, OpenPrompt, Sub(doc As Object, TemplateID As String) SetWordForBasicEditor(TemplateID, doc, DataEditor))
+        ExportToWord(ItemClassID, QueryTypeEnum.Basic, DocInfoID, ShowSaveAsDialog, FileName, OpenPrompt, Sub(doc As Object, TemplateID As String) SetWordForBasicEditor(TemplateID, doc, DataEditor))
     End Sub
 
     ''' <summary>
