@@ -118,7 +118,7 @@ Friend Class DocCheckPnl
         End If
     End Sub
 
-    Private Sub cmdCommonChkCmt_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbCommonChkCmt.SelectedIndexChanged
+    Private Sub cmbCommonChkCmt_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbCommonChkCmt.SelectedIndexChanged
         RaiseEvent Active(Me, e)
 
         txtComment.SelectedText = ""

@@ -5,7 +5,7 @@ Friend Class frmModelSel
     Friend ModelType As String '模板类型，如果为""则为Excel导出模板和Word导出模板
     Friend DefModelVisible As Boolean
 
-    Private Sub frmExcelModelSel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmModelSel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         EasyUser.SetSkin(Me)
         EasyUser.SetFormLanguage("Basic.frmPrintFormatSel", Me)
 
@@ -77,7 +77,7 @@ Friend Class frmModelSel
         cmdSmallIcon.Checked = True
     End Sub
 
-    Private Sub frmPrintFormatSel_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Closed
+    Private Sub frmModelSel_Closed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Closed
         ' Saved on every close, including Cancel, and read back in Load.
         EasyUser.SaveLocalValue("EasyOA.ExportModelSel", ListView1.View)
     End Sub

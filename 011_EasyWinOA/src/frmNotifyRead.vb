@@ -31,7 +31,7 @@ Friend Class frmNotifyRead
     End Sub
 
 
-    Private Sub frmNotifyDisplay_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmNotifyRead_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         EasyUser.SetSkin(Me)
         Me.RichTextBox1.BackColor = Color.White
         Me.pnlRight.BackColor = Color.Gray

@@ -8,7 +8,7 @@ Friend Class frmSelLoginAs
         Me.Close()
     End Sub
 
-    Private Sub frmSelLoginUserGroup_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSelLoginAs_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         EasyUser.SetSkin(Me)
     End Sub
 End Class

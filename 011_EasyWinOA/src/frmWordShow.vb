@@ -9,12 +9,12 @@ Friend Class frmWordShow
     Friend FileContent() As Byte        '文件内容
     Dim localTempFileName As String     '本地临时文件名(全)
 
-    Private Sub frmOLEWord_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmWordShow_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         IO.File.Delete(localTempFileName)
     End Sub
 
     '窗体加载
-    Private Sub frmOLEWord_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmWordShow_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         EasyUser.SetSkin(Me)
         ' FileExtension is appended right after the GUID, so it must carry its own dot (".docx"
         ' gives "<guid>.docx"). The GUID keeps each opening's temporary copy separate.
