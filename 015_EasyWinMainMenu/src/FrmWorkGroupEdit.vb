@@ -279,7 +279,7 @@ Friend Class frmWorkGroupEdit
 
     End Sub
 
-    Private Sub FrmTemplateType_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
+    Private Sub frmWorkGroupEdit_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         If e.KeyCode = Keys.Enter Then
             ' Enter moves focus to the next control instead of acting as a button press.
             Me.SelectNextControl(Me.ActiveControl, True, True, True, True)

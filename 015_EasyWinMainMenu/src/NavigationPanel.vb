@@ -1140,7 +1140,7 @@ Imports Easy.Win.EasyUser
     ''' every layer and the active layer is reloaded, which caches it again when the cache is
     ''' on. Cnn here is the local connection and hides the shared one.
     ''' </summary>
-    Private Sub SkinEvent_LanguageChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.LanguageChangedEventArgs) Handles UserEvent.LanguageChanged
+    Private Sub UserEvent_LanguageChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.LanguageChangedEventArgs) Handles UserEvent.LanguageChanged
         Dim Cnn As New Easy.Win.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
         If EasyUser.GetLocalConfigConnection(Cnn) Then
             If Cnn.TableExists("t_menu_nvg_layer") Then
@@ -1154,7 +1154,7 @@ Imports Easy.Win.EasyUser
         ShowLayer(m_ActiveLayerID)
     End Sub
 
-    Private Sub SkinEvent_SkinChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.SkinChangedEventArgs) Handles UserEvent.SkinChanged
+    Private Sub UserEvent_SkinChanged(ByVal sender As Object, ByVal e As Easy.Win.EasyUser.EventHandler.SkinChangedEventArgs) Handles UserEvent.SkinChanged
         Me.BackColor = e.NewSkin.ContainerBackColor
         Page.BorderStyle = e.NewSkin.ControlBorderStyle
         lvwCorrelative.BorderStyle = e.NewSkin.ControlBorderStyle
