@@ -199,7 +199,7 @@ Partial Public Class ComboBox
 #End Region
 
 
-    Private Sub UserControl1_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+    Private Sub ComboBox_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
         _value = Nothing
     End Sub
 End Class

@@ -13,7 +13,7 @@ Partial Public Class EasyComboBoxDropDownForm
         End If
     End Sub
 
-    Private Sub C1FlexGrid1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlexGrid1.Click
+    Private Sub FlexGrid1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlexGrid1.Click
         ' Row 0 is not a data row and keeps the panel open; -1 is empty space.
         If FlexGrid1.Row > 0 Or FlexGrid1.Row = -1 Then
             CloseDropDown()
