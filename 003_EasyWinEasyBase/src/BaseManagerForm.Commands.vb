@@ -104,7 +104,7 @@ Partial Public Class BaseManagerForm
             For i = 0 To ExpandedNodeArr.Length - 1
                 ' Tags were stored parent before child, so each parent is expanded, and its
                 ' children loaded, before a deeper tag is searched for.
-                TreeNode = GetNode(TreeView1.Nodes, CStr(ExpandedNodeArr(i)))
+                TreeNode = GetNode(TreeView1.Nodes, ExpandedNodeArr(i))
                 If TreeNode IsNot Nothing Then
                     TreeNode.Expand()
                 End If

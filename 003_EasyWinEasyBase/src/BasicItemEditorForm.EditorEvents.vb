@@ -106,7 +106,7 @@ Partial Public Class BasicItemEditorForm
         Dim Grd As EasyGrid
         ' Expects the selected tab's Tag to hold the EasyGrid being edited; the same text is
         ' written to all four columns of the current row.
-        Grd = CType(CType(PropPage.SelectedTab, C1.Win.C1Command.C1DockingTabPage).Tag, EasyGrid)
+        Grd = CType(PropPage.SelectedTab.Tag, EasyGrid)
         Grd.Item(Grd.Row, "SrcField", , False) = sender.Text
         Grd.Item(Grd.Row, "FilterField", , False) = sender.Text
         Grd.Item(Grd.Row, "DisplayField", , False) = sender.Text
@@ -123,7 +123,7 @@ Partial Public Class BasicItemEditorForm
 
     Private Sub EasyDocument_ValueChanged(ByVal sender As Object, ByVal e As Win.Input.ValueChangedEventArgs)
         Dim Grd As EasyGrid
-        Grd = CType(CType(PropPage.SelectedTab, C1.Win.C1Command.C1DockingTabPage).Tag, EasyGrid)
+        Grd = CType(PropPage.SelectedTab.Tag, EasyGrid)
         Grd.Item(Grd.Row, "SrcField", , False) = sender.Text
         Grd.Item(Grd.Row, "FilterField", , False) = sender.Text
         Grd.Item(Grd.Row, "DisplayField", , False) = sender.Text
@@ -141,7 +141,7 @@ Partial Public Class BasicItemEditorForm
     Private Sub EasyColor_ValueChanged(ByVal sender As Object, ByVal e As ValueChangedEventArgs)
         Dim Grd As EasyGrid
         Dim Style As C1.Win.C1FlexGrid.CellStyle
-        Grd = CType(CType(PropPage.SelectedTab, C1.Win.C1Command.C1DockingTabPage).Tag, EasyGrid)
+        Grd = CType(PropPage.SelectedTab.Tag, EasyGrid)
         Grd.Item(Grd.Row, "SrcField", , False) = e.NewValue
         Style = Grd.Cell(Grd.Row, "Value").Style
         ' The style is created once per cell and named after the row's SQLColumnName, so later
@@ -298,9 +298,9 @@ Dim FilterString As Boolean
 cea._DataEditor = bde
 cea._ItemClassID = ItemClassID
 cea._ItemID = ItemID
-cea._SrcTable = CType(CType(PropPage.SelectedTab, C1.Win.C1Command.C1DockingTabPage).Tag, EasyGrid).Item(, "SrcTable", , True)
+cea._SrcTable = CType(PropPage.SelectedTab.Tag, EasyGrid).Item(, "SrcTable", , True)
 cea._ComboBox = CType(sender, Win.Input.EasyComboBox)
-cea._FieldName = CType(CType(PropPage.SelectedTab, C1.Win.C1Command.C1DockingTabPage).Tag, EasyGrid).Item(, "SQLColumnName", , True)
+cea._FieldName = CType(PropPage.SelectedTab.Tag, EasyGrid).Item(, "SQLColumnName", , True)
 ' The event handler may preset DynamicFixedFilter and DynamicTempFilter before the
 ' configured filters are combined with them.
 ModMain.IEventHandler._BasicItemSetDynamicFilter(Me, cea)

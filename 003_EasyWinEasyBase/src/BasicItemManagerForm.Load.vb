@@ -179,9 +179,9 @@ Partial Public Class BasicItemManagerForm
                     ' does not go past the end. For example, index 5 with 3 links present
                     ' inserts at position 3. The final order therefore depends on the row
                     ' order of the query.
-                    DirectCast(C1ContextMenu1, C1.Win.C1Command.C1CommandMenu).CommandLinks.Insert(IIf(drCommand("FContextMenuIndex") <= DirectCast(C1ContextMenu1, C1.Win.C1Command.C1CommandMenu).CommandLinks.Count, _
+                    C1ContextMenu1.CommandLinks.Insert(IIf(drCommand("FContextMenuIndex") <= C1ContextMenu1.CommandLinks.Count, _
                                                                                  drCommand("FContextMenuIndex"), _
-                                                                                 DirectCast(C1ContextMenu1, C1.Win.C1Command.C1CommandMenu).CommandLinks.Count), imnu)
+                                                                                 C1ContextMenu1.CommandLinks.Count), imnu)
                 End If
 
                 If Trim(drCommand("FButtonText")) <> "" Then
@@ -348,7 +348,7 @@ Partial Public Class BasicItemManagerForm
             Dim imnu As New C1.Win.C1Command.C1CommandLink(cmdActive)
 
             If dt.Rows(i).Item("FFormButtonText") = "" Then
-                DirectCast(cmdFilterExpandMenu, C1.Win.C1Command.C1CommandMenu).CommandLinks.Insert(0, imnu)
+                cmdFilterExpandMenu.CommandLinks.Insert(0, imnu)
             Else
                 Dim imnuTool As New C1.Win.C1Command.C1CommandLink(cmdActive)
                 imnuTool.Text = dt.Rows(i).Item("FFormButtonText")
@@ -363,7 +363,7 @@ Partial Public Class BasicItemManagerForm
 
         ' Projects that become toolbar buttons add no menu link, so a form with only button
         ' projects hides the arrow.
-        cmdFilterExpandMenu.Visible = DirectCast(cmdFilterExpandMenu, C1.Win.C1Command.C1CommandMenu).CommandLinks.Count > 0 '没有方案时，不显示查询下箭头
+        cmdFilterExpandMenu.Visible = cmdFilterExpandMenu.CommandLinks.Count > 0 '没有方案时，不显示查询下箭头
     End Sub
 
     ''' <summary>

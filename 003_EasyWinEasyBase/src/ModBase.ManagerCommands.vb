@@ -698,7 +698,7 @@ Partial Module ModBase
                     End If
 
                     If CType(Command.UserData, Form) Is Nothing OrElse CType(Command.UserData, Form).IsDisposed Then
-                        Command.UserData = EasyReport.ShowRelationData(intRelationType, strClassID, Grid.Item(, strKeyFieldName), CType(Grid, ContainerControl).ParentForm, Grid, strKeyFieldName)
+                        Command.UserData = EasyReport.ShowRelationData(intRelationType, strClassID, Grid.Item(, strKeyFieldName), Grid.ParentForm, Grid, strKeyFieldName)
                     Else
                         CType(Command.UserData, Form).Activate()
                     End If

@@ -30,7 +30,7 @@ Partial Module ModBase
                         PrintFormatedRow(RecData, ItemClassID, FormatID, True)
                     End If
                 Else
-                    PrintDataWindow = CType(MiriBex.GetPrintDataWindow(PrintTemplateClassEnum.ExportFormat, ItemClassID, FormatID), MiriBex.DataWindow)
+                    PrintDataWindow = MiriBex.GetPrintDataWindow(PrintTemplateClassEnum.ExportFormat, ItemClassID, FormatID)
 
                     ' The format's window reads the item's record from the class's table.
                     PrintDataWindow.m_SourceString = GetBasicSQL(ItemClassID, False, False, False)
@@ -67,7 +67,7 @@ Partial Module ModBase
 
                     ' The data window is hosted on a form, so that form is disposed once
                     ' output is done.
-                    CType(PrintDataWindow, ContainerControl).ParentForm.Dispose()
+                    PrintDataWindow.ParentForm.Dispose()
                     PrintDataWindow = Nothing
                 End If
             Else
