@@ -140,13 +140,11 @@ Friend Class frmCam
         ''' This returns the driver's success flag; the form does not check it.
         ''' </summary>
         Function capDlgVideoFormat() As Boolean
-            Dim res As Boolean = SendMessage(hWndC, WM_CAP_DLG_VIDEOFORMAT, 0, 0)
-            Return res
+            Return SendMessage(hWndC, WM_CAP_DLG_VIDEOFORMAT, 0, 0)
         End Function
 
         Function capDlgVideoSource() As Boolean
-            Dim res As Boolean = SendMessage(hWndC, WM_CAP_DLG_VIDEOSOURCE, 0, 0)
-            Return res
+            Return SendMessage(hWndC, WM_CAP_DLG_VIDEOSOURCE, 0, 0)
         End Function
 
 
