@@ -145,7 +145,7 @@ Partial Public Class BasicItemEditorForm
                                     ' Store type 0 clears the value to Nothing; other types hold a
                                     ' file name, so the value and original file name are cleared
                                     ' to "".
-                                    If Doc2.DB_StoreType = 0 Then
+                                    If Doc2.DB_StoreType = EasyDocument.StoreTypeEnum.SingleField Then
                                         Doc2.Value(False) = Nothing
                                     Else
                                         Doc2.Value(False) = ""
@@ -159,7 +159,7 @@ Partial Public Class BasicItemEditorForm
                             ' When copying a document stored on the server, its bytes are loaded
                             ' into the value, so the new record holds the content instead of the
                             ' old file name.
-                            If Doc.DB_StoreType = 1 Then
+                            If Doc.DB_StoreType = EasyDocument.StoreTypeEnum.MultiField Then
                                 If TypeOf Doc.Value(True) Is String AndAlso Doc.Value(True) <> "" Then
                                     Doc.Value(False) = GetServerFileBytes(CnnMain, Doc.DB_ServerStorePath & "/" & Doc.Value(True))
                                 End If
@@ -179,7 +179,7 @@ Partial Public Class BasicItemEditorForm
                     EasyImage1.DB_ImageUrl = ""
                     EasyImage1.StoreFileData = Nothing
                 Else
-                    If EasyImage1.DB_StoreType = 1 Then
+                    If EasyImage1.DB_StoreType = EasyImage.StoreTypeEnum.MultiField Then
                         If EasyImage1.StoreFileData Is Nothing Then
                             EasyImage1.StoreFileData = GetServerFileBytes(CnnMain, EasyImage1.DB_ServerStorePath & "/" & Path.GetFileName(EasyImage1.ImageLocation))
                         End If

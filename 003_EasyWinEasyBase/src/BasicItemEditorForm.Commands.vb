@@ -265,7 +265,7 @@ Partial Public Class BasicItemEditorForm
                     MyImage.StoreFileData = FileData
                     MyMemoryStream = Nothing
                     ' Store type 1 keeps the source path as the image URL.
-                    If MyImage.DB_StoreType = 1 Then MyImage.DB_ImageUrl = .FileName
+                    If MyImage.DB_StoreType = EasyImage.StoreTypeEnum.MultiField Then MyImage.DB_ImageUrl = .FileName
                     cmdSave.Enabled = True
                 End If
             End With
@@ -298,7 +298,7 @@ Partial Public Class BasicItemEditorForm
         MyImage.StoreFileData = MyMemoryStream.ToArray
         MyMemoryStream = Nothing
         ' A clipboard image has no path, so a fixed name is stored as its URL.
-        If MyImage.DB_StoreType = 1 Then MyImage.DB_ImageUrl = "ClipBoard.jpg"
+        If MyImage.DB_StoreType = EasyImage.StoreTypeEnum.MultiField Then MyImage.DB_ImageUrl = "ClipBoard.jpg"
         cmdSave.Enabled = True
     End Sub
 
@@ -319,7 +319,7 @@ Partial Public Class BasicItemEditorForm
         If MyfrmCamera.ShowDialog = Windows.Forms.DialogResult.OK Then
             MyImage.Image = MyfrmCamera.Image
             MyImage.StoreFileData = MyfrmCamera.ImageData
-            If MyImage.DB_StoreType = 1 Then MyImage.DB_ImageUrl = "Camera.jpg"
+            If MyImage.DB_StoreType = EasyImage.StoreTypeEnum.MultiField Then MyImage.DB_ImageUrl = "Camera.jpg"
             cmdSave.Enabled = True
         End If
         ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
@@ -379,7 +379,7 @@ Partial Public Class BasicItemEditorForm
             ' The size mode is always taken back. The picture and its data are taken back only
             ' when getting images is allowed.
             If cmdGetImageMenu.Visible Then
-                If MyImage.DB_StoreType = 1 Then
+                If MyImage.DB_StoreType = EasyImage.StoreTypeEnum.MultiField Then
                     ' The URL comes from the Tag of the manager's picture box.
                     MyImage.DB_ImageUrl = MyfrmImageMgr.PictureBox1.Tag
                     MyImage.ImageLocation = ""

@@ -182,7 +182,7 @@ Partial Public Class BasicItemEditorForm
                                             strNames = strNames & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                             Dim objDocument As Easy.Win.Input.EasyDocument = .Cell(intRowIndex, "Value").Tag
                                             Dim ParaX As Object, strValue As String
-                                            If objDocument.DB_StoreType = 0 Then
+                                            If objDocument.DB_StoreType = EasyDocument.StoreTypeEnum.SingleField Then
                                                 strValues = strValues & ",@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                                 ParaX = CnnAccount.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True), SqlDbType.Image)
                                                 If objDocument.Value(True) Is Nothing Then
@@ -222,7 +222,7 @@ Partial Public Class BasicItemEditorForm
                                         Case "文档"
                                             Dim objDocument As Easy.Win.Input.EasyDocument = .Cell(intRowIndex, "Value").Tag
                                             Dim ParaX As Object, strValue As String
-                                            If objDocument.DB_StoreType = 0 Then
+                                            If objDocument.DB_StoreType = EasyDocument.StoreTypeEnum.SingleField Then
                                                 strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "=@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                                                 ParaX = CnnAccount.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True), SqlDbType.Image)
                                                 If objDocument.Value(True) Is Nothing Then
@@ -258,7 +258,7 @@ Partial Public Class BasicItemEditorForm
             Else
                 With CType(PropPage.TabPages(GridRow).Tag, EasyImage)
                     strNames = strNames & "," & .DB_FieldName
-                    If .DB_StoreType = 0 Then
+                    If .DB_StoreType = EasyImage.StoreTypeEnum.SingleField Then
                         strValues = strValues & ",@" & .DB_FieldName
                         If .DataModified Then strSetKeyWord = strSetKeyWord & "," & .DB_FieldName & "=@" & .DB_FieldName
                         Dim ParaX As Object
@@ -406,7 +406,7 @@ Partial Public Class BasicItemEditorForm
                                 For intRowIndex = 0 To .Rows.Count - 1
                                     If .Item(intRowIndex, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "文档" Then
                                         Dim objDocument As Easy.Win.Input.EasyDocument = .Cell(intRowIndex, "Value").Tag
-                                        If objDocument.DB_StoreType = 1 Then
+                                        If objDocument.DB_StoreType = EasyDocument.StoreTypeEnum.MultiField Then
                                             If objDocument.StoreFileName <> "" Then
                                                 If TypeOf objDocument.Value(True) Is System.Array Then
                                                     If objDocument.OriginalFileName <> "" Then
@@ -426,7 +426,7 @@ Partial Public Class BasicItemEditorForm
                             End With
                         Else
                             With CType(PropPage.TabPages(GridRow).Tag, EasyImage)
-                                If .DB_StoreType = 1 Then
+                                If .DB_StoreType = EasyImage.StoreTypeEnum.MultiField Then
                                     If .StoreFileName <> "" Then
                                         If Not .StoreFileData Is Nothing Then
                                             If .OriginalFileName <> "" Then

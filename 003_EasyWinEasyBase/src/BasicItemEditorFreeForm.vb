@@ -819,7 +819,7 @@ Partial Public Class BasicItemEditorFreeForm
 
     Private Sub cmdCheck_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdCheck.Click
         ' Approval works only on saved data.
-        If cmdSave.Enabled Or DataWindow1.OperateMode = 1 Then
+        If cmdSave.Enabled Or DataWindow1.OperateMode = OperateModeEnum.Add Then
             MsgBox(EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt17", "请先保存数据！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
             Exit Sub
         Else
@@ -841,7 +841,7 @@ Partial Public Class BasicItemEditorFreeForm
 
     Private Sub cmdUnCheck_Click(ByVal sender As Object, ByVal e As C1.Win.C1Command.ClickEventArgs) Handles cmdUnCheck.Click
         If MsgBox(EasyUser.GetLanguageText("Basic.BasicItemEditorForm.Prompt14", "确定反审批当前") & DataWindow1.TemplateName & "？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
-            If DataWindow1.OperateMode = 0 Then
+            If DataWindow1.OperateMode = OperateModeEnum.Brow Then
                 Dim LockCompName, LockMsg, LockOperator As String
                 ' A lock reported by IsDataLocked stops unapproval.
                 If EasyUser.IsDataLocked(DataWindow1.UpdateTableName, DataWindow1.CurDataID, True, LockCompName, LockMsg, LockOperator) Then

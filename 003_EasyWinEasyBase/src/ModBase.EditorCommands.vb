@@ -708,7 +708,7 @@ Partial Friend Module ModBase
                 End If
             Case 16
                 If Command Is Nothing OrElse Command.UserData Is Nothing OrElse Command.UserData.IsDisposed Then
-                    QueryType = IIf(EasyFC.GetSubString(DefinedText, vbTab, 1) = "0", CType(4, Easy.Win.EasyWhere.QueryTypeEnum), CType(3, Easy.Win.EasyWhere.QueryTypeEnum))
+                    QueryType = IIf(EasyFC.GetSubString(DefinedText, vbTab, 1) = "0", Easy.Win.EasyWhere.QueryTypeEnum.BillBase, Easy.Win.EasyWhere.QueryTypeEnum.Basic)
                     RelItemClassID = EasyFC.GetSubString(DefinedText, vbTab, 2)
                     If RelItemClassID = "" Then RelItemClassID = ItemClassID
                     FieldName = EasyFC.GetSubString(DefinedText, vbTab, 3)
