@@ -400,7 +400,7 @@ Partial Public Class BasicDataWindow
 
     End Function
 
-    Private Sub BillDataWindow_GridAfterDeleteRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterDeleteRowEventArgs) Handles Me.GridAfterDeleteRow
+    Private Sub BasicDataWindow_GridAfterDeleteRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterDeleteRowEventArgs) Handles Me.GridAfterDeleteRow
         Dim Parm As New EventHandler.GridAfterDeleteRowEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -412,7 +412,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridAfterInsertRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterInsertRowEventArgs) Handles Me.GridAfterInsertRow
+    Private Sub BasicDataWindow_GridAfterInsertRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterInsertRowEventArgs) Handles Me.GridAfterInsertRow
         Dim Parm As New EventHandler.GridAfterInsertRowEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -424,7 +424,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridAfterRowColChange(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterRowColChangeEventArgs) Handles Me.GridAfterRowColChange
+    Private Sub BasicDataWindow_GridAfterRowColChange(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterRowColChangeEventArgs) Handles Me.GridAfterRowColChange
         Dim Parm As New EventHandler.GridAfterRowColChangeEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -439,7 +439,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridBeforeDeleteRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridBeforeDeleteRowEventArgs) Handles Me.GridBeforeDeleteRow
+    Private Sub BasicDataWindow_GridBeforeDeleteRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridBeforeDeleteRowEventArgs) Handles Me.GridBeforeDeleteRow
         Dim Parm As New EventHandler.GridBeforeDeleteRowEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -452,7 +452,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridBeforeInsertRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridBeforeInsertRowEventArgs) Handles Me.GridBeforeInsertRow
+    Private Sub BasicDataWindow_GridBeforeInsertRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridBeforeInsertRowEventArgs) Handles Me.GridBeforeInsertRow
         Dim Parm As New EventHandler.GridBeforeInsertRowEventArgs
         Parm._DataWindow = Me
         Parm._ItemID = CType(CurDataID, Integer)
@@ -464,7 +464,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridBeforeRowColChange(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridBeforeRowColChangeEventArgs) Handles Me.GridBeforeRowColChange
+    Private Sub BasicDataWindow_GridBeforeRowColChange(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridBeforeRowColChangeEventArgs) Handles Me.GridBeforeRowColChange
         Dim Parm As New EventHandler.GridBeforeRowColChangeEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -480,7 +480,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridClick
+    Private Sub BasicDataWindow_GridClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridClick
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -493,7 +493,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridDoubleClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridDoubleClick
+    Private Sub BasicDataWindow_GridDoubleClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridDoubleClick
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -506,7 +506,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridEnterCell(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridEnterCell
+    Private Sub BasicDataWindow_GridEnterCell(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridEnterCell
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -519,7 +519,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemBeforeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemBeforeEditEventArgs) Handles Me.GridItemBeforeEdit
+    Private Sub BasicDataWindow_GridItemBeforeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemBeforeEditEventArgs) Handles Me.GridItemBeforeEdit
         Dim Parm As New EventHandler.GridItemBeforeEditEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -533,7 +533,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemChanged(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemChangedEventArgs) Handles Me.GridItemChanged
+    Private Sub BasicDataWindow_GridItemChanged(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemChangedEventArgs) Handles Me.GridItemChanged
         Dim Parm As New EventHandler.GridItemChangedEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -549,7 +549,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemChangeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridItemChangeEdit
+    Private Sub BasicDataWindow_GridItemChangeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridItemChangeEdit
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -562,7 +562,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemKeyDownEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyEventArgs) Handles Me.GridItemKeyDownEdit
+    Private Sub BasicDataWindow_GridItemKeyDownEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyEventArgs) Handles Me.GridItemKeyDownEdit
         Dim Parm As New EventHandler.GridItemKeyEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -581,7 +581,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemKeyPressEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyPressEventArgs) Handles Me.GridItemKeyPressEdit
+    Private Sub BasicDataWindow_GridItemKeyPressEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyPressEventArgs) Handles Me.GridItemKeyPressEdit
         Dim Parm As New EventHandler.GridItemKeyPressEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -595,7 +595,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemKeyUpEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyEventArgs) Handles Me.GridItemKeyUpEdit
+    Private Sub BasicDataWindow_GridItemKeyUpEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyEventArgs) Handles Me.GridItemKeyUpEdit
         Dim Parm As New EventHandler.GridItemKeyEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -612,7 +612,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemSetDynamicFilter(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemSetDynamicFilterEventArgs) Handles Me.GridItemSetDynamicFilter
+    Private Sub BasicDataWindow_GridItemSetDynamicFilter(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemSetDynamicFilterEventArgs) Handles Me.GridItemSetDynamicFilter
         Dim Parm As New EventHandler.GridItemSetDynamicFilterEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -628,7 +628,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemValidate(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemValidateEventArgs) Handles Me.GridItemValidate
+    Private Sub BasicDataWindow_GridItemValidate(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemValidateEventArgs) Handles Me.GridItemValidate
         Dim Parm As New EventHandler.GridItemValidateEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -644,7 +644,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridLeaveCell(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridLeaveCell
+    Private Sub BasicDataWindow_GridLeaveCell(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridLeaveCell
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -657,7 +657,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridRetrieve(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRetrieveEventArgs) Handles Me.GridRetrieve
+    Private Sub BasicDataWindow_GridRetrieve(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRetrieveEventArgs) Handles Me.GridRetrieve
         Dim Parm As New EventHandler.GridRetrieveEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -669,7 +669,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridCellButtonClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridCellButtonClick
+    Private Sub BasicDataWindow_GridCellButtonClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridCellButtonClick
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
         Parm._ItemClassID = TemplateID
@@ -682,7 +682,7 @@ Partial Public Class BasicDataWindow
         Parm = Nothing
     End Sub
 
-    Private Sub BillDataWindow_GridItemDoubeClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemDoubleClickEventArgs) Handles Me.GridItemDoubeClick
+    Private Sub BasicDataWindow_GridItemDoubeClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemDoubleClickEventArgs) Handles Me.GridItemDoubeClick
         Dim Parm As New EventHandler.GridItemDoubleClickEventArgs
         Parm._DataWindow = Me
         Parm.m_ItemClassID = TemplateID

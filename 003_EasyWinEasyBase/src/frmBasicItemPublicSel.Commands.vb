@@ -238,7 +238,7 @@ Partial Public Class frmBasicItemPublicSel
     End Sub
 #End Region
 
-    Private Sub FrmBasicItemManager_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+    Private Sub frmBasicItemPublicSel_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         ' Width and height are saved only in the Normal state, so a maximized size does not
         ' replace the restore size. Minimized is never saved, so the form does not reopen
         ' minimized.

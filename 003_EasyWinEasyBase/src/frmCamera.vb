@@ -181,7 +181,7 @@ Friend Class frmCamera
         If old IsNot Nothing Then old.Dispose()
     End Sub
 
-    Private Sub frmImageMgr_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
+    Private Sub frmCamera_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
         Dim zoomPct As Int16
         Dim StartTop, StartLeft, StartWidth, StartHeight As Integer
 
