@@ -123,7 +123,7 @@ Partial Module ModBillList
         If EasyUser.IsDefaultLanguage Then
             SQLStr = "Select * from t_m_Command Where FTemplateID='" & SQLTemplateID & "' And FCommandName='cmdNew'"
         Else
-            Dim SQLLanguage As String = Replace(CStr(EasyUser.Language), "'", "''")
+            Dim SQLLanguage As String = Replace(EasyUser.Language, "'", "''")
             SQLStr = "Select a.*,isnull(l.FText,'') as FCommandText_l,isnull(l1.FText,'') as FMenuText_l from t_m_Command a left outer join t_LanguageData l on 't_m_Command." & SQLTemplateID & ".'+FCommandName+'.FCommandText'=l.FKey And l.FLanguageName='" & SQLLanguage & "' left outer join t_LanguageData l1 on 't_m_Command." & SQLTemplateID & ".'+FCommandName+'.FMenuText'=l1.FKey And l1.FLanguageName='" & SQLLanguage & "' Where a.FTemplateID='" & SQLTemplateID & "' And FCommandName='cmdNew' Order by a.FIndex"
         End If
         Dr = CnnMain.GetSingleRow(SQLStr)

@@ -184,7 +184,7 @@ Partial Module ModDW
                                         ' with marks and doubled quotes. All others use the
                                         ' expression syntax below.
                                         If Left(strExpression, 4) <> "@DB:" Then
-                                            Select Case CType(edtItem, Object).DataType
+                                            Select Case edtItem.DataType
                                                 Case EasyComboBox.FieldTypeEnum.String, EasyComboBox.FieldTypeEnum.String
                                                     strData = edtItem.Value
                                                 Case EasyComboBox.FieldTypeEnum.Date
@@ -196,12 +196,12 @@ Partial Module ModDW
                                                         strData = """"""
                                                     End If
                                                 Case Else
-                                                    strData = """" & EasyFC.ExprEncode(CType(edtItem, Object).Value) & """"
+                                                    strData = """" & EasyFC.ExprEncode(edtItem.Value) & """"
                                             End Select
                                             strExpression = Left(strExpression, p - 1) & strData & Mid(strExpression, q + 1)
                                         Else
-                                            strMark = EasyFC.GetMark(CType(edtItem, Object).DataType)
-                                            strData = strMark & Replace(CStr(CType(edtItem, Object).Value), "'", "''") & strMark
+                                            strMark = EasyFC.GetMark(edtItem.DataType)
+                                            strData = strMark & Replace(CStr(edtItem.Value), "'", "''") & strMark
                                             strExpression = Left(strExpression, p - 1) & strData & Mid(strExpression, q + 1)
                                         End If
                                     Else
