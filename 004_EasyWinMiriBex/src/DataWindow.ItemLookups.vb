@@ -330,41 +330,31 @@ Partial Public Class DataWindow
 
     Public ReadOnly Property [TabControl](ByVal Name As String) As C1.Win.C1Command.C1DockingTab
         Get
-            Dim Control As Object
-            Control = ModDW.TabControl(Me, Name)
-            Return Control
+            Return ModDW.TabControl(Me, Name)
         End Get
     End Property
 
     Public ReadOnly Property [GroupBox](ByVal Name As String) As System.Windows.Forms.GroupBox
         Get
-            Dim Control As Object
-            Control = ModDW.GroupBox(Me, Name)
-            Return Control
+            Return ModDW.GroupBox(Me, Name)
         End Get
     End Property
 
     Public ReadOnly Property [Button](ByVal Name As String) As Easy.Win.Input.Button
         Get
-            Dim Control As Object
-            Control = ModDW.Button(Me, Name)
-            Return Control
+            Return ModDW.Button(Me, Name)
         End Get
     End Property
 
     Public ReadOnly Property [Panel](ByVal Name As String) As System.Windows.Forms.Panel
         Get
-            Dim Control As Object
-            Control = ModDW.Panel(Me, Name)
-            Return Control
+            Return ModDW.Panel(Me, Name)
         End Get
     End Property
 
     Public ReadOnly Property [SplitContainer](ByVal Name As String) As System.Windows.Forms.SplitContainer
         Get
-            Dim Control As Object
-            Control = ModDW.SplitContainer(Me, Name)
-            Return Control
+            Return ModDW.SplitContainer(Me, Name)
         End Get
     End Property
 

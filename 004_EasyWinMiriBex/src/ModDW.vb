@@ -66,8 +66,7 @@ Partial Friend Module ModDW
             If TypeOf Obj Is EasyGrid Then Return Obj
             If TypeOf Obj Is System.Windows.Forms.SplitContainer Then
                 If TypeOf Obj.ActiveControl Is EasyGrid AndAlso (Not MustEditable OrElse Obj.ActiveControl.AllowEditing) Then Return Obj.ActiveControl
-                Dim EasyGrid As EasyGrid = GetActiveGrid(dw, Obj, MustEditable)
-                Return EasyGrid
+                Return GetActiveGrid(dw, Obj, MustEditable)
             End If
 
             ' Fallback scan: the first visible grid in ControlsX order, and it must also be
