@@ -826,7 +826,7 @@ Partial Module ModFunctionLibs
                     dw.RefreshData()
                 End If
             Case 16 '显示单据关联数据
-                iQueryType = IIf(EasyFC.GetSubString(strCommandDefine, vbTab, 1) = "1", CType(3, Easy.Win.EasyWhere.QueryTypeEnum), CType(4, Easy.Win.EasyWhere.QueryTypeEnum))
+                iQueryType = IIf(EasyFC.GetSubString(strCommandDefine, vbTab, 1) = "1", Easy.Win.EasyWhere.QueryTypeEnum.Basic, Easy.Win.EasyWhere.QueryTypeEnum.BillBase)
                 sTemplateID = EasyFC.GetSubString(strCommandDefine, vbTab, 2)
                 If sTemplateID = "" Then
                     sTemplateID = dw.TemplateID
