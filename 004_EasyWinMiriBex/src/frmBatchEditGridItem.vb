@@ -38,7 +38,7 @@ Friend Class frmBatchEditGridItem
         BaseEvent = Easy.Win.EasyBase.ModMain.IEventHandler
     End Sub
 
-    Private Sub frmBasicItemBatchModi_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmBatchEditGridItem_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         Grid.SelectionMode = SelectionMode
         BaseEvent = Nothing
 
