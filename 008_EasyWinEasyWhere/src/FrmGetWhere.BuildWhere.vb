@@ -28,12 +28,12 @@ Partial Friend Class FrmGetWhere
         For I = 0 To Grid.Rows.Count - 1
             ' A row with an empty Item or "000-无" is a bracket-only row. It adds no condition,
             ' only the bracket in its Join.
-            If Not Trim(Grid.ItemDisplay(I, "Item")) = "" And Not Trim(Grid.Item(I, "Item", 0, True)) = "000-无" Then
+            If Not Trim(Grid.ItemDisplay(I, "Item")) = "" And Not Trim(Grid.Item(I, "Item", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "000-无" Then
                 ' The first and last rows are not checked. Any other condition row needs an
                 ' And/Or, and a bare "(" or ")" does not count as one.
                 If I > 0 And I < Grid.Rows.Count - 1 Then  '循环至倒数第二行如果Join为空，或只有“(”，则提示操作员输入错误
-                    If Trim(Grid.Item(I, "Join", 0, True)) = "" Or Trim(Grid.Item(I, "Join", 0, True)) = "(" _
-                        Or Trim(Grid.Item(I, "Join", 0, True)) = ")" Then
+                    If Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "" Or Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "(" _
+                        Or Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = ")" Then
                         MsgBox(EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt1", "输入时缺少连接符") + Chr(13) & _
                                EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt2", "请重输入条件！"), _
                                MsgBoxStyle.Exclamation, _
@@ -44,13 +44,13 @@ Partial Friend Class FrmGetWhere
                 StrTemp = ""
                 StrTemp1 = ""
                 '生成Where语名及描述
-                Select Case Grid.Item(I, "DataType", 0, True)
+                Select Case Grid.Item(I, "DataType", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
                     ' The date check runs only when InputValue is filled in. An empty value is
                     ' allowed only with 等于 (Is Null) or 不等于 (Not ... Is Null); any other operator
                     ' is rejected.
                     Case 3  '如果为日期型
-                        If Trim(Grid.Item(I, "InputValue", 0, True)) <> "" Then  '当条件值不为空，构造条件语句
-                            If Not IsDate(Grid.Item(I, "ReturnValue", 0, True)) Then
+                        If Trim(Grid.Item(I, "InputValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) <> "" Then  '当条件值不为空，构造条件语句
+                            If Not IsDate(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) Then
                                 MsgBox(Grid.ItemDisplay(I, "Item") & EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt3", "必须为日期！"), _
                                        MsgBoxStyle.Exclamation, _
                                        EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
@@ -59,21 +59,21 @@ Partial Friend Class FrmGetWhere
                                 Grid.Row = I
                                 Exit Function
                             End If
-                            StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " " & _
-                                      IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                      IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & _
-                                      GetOperater(Grid.Item(I, "Operater", 0, True)) & _
-                                      "'" & EasyFC.SQLEncode(Grid.Item(I, "ReturnValue", 0, True)) & "'"
-                            StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & Grid.Item(I, "DescriptValue", 0, True)
-                        ElseIf Grid.Item(I, "Operater", 0, True) = "等于" Then  '当条件值为空，且操作符为等于，构造条件语句
-                            StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " " & _
-                                      IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                      IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & " Is Null"
+                            StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " " & _
+                                      IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                      IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & _
+                                      GetOperater(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & _
+                                      "'" & EasyFC.SQLEncode(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "'"
+                            StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & Grid.Item(I, "DescriptValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
+                        ElseIf Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "等于" Then  '当条件值为空，且操作符为等于，构造条件语句
+                            StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " " & _
+                                      IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                      IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & " Is Null"
                             StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & EasyUser.GetLanguageText("Report.CustomFilter.Operator.=", "等于") & " " & EasyUser.GetLanguageText("Report.CustomFilter.Null", "空")
-                        ElseIf Grid.Item(I, "Operater", 0, True) = "不等于" Then  '当条件值为空，且操作符为不等于，构造条件语句
-                            StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " Not " & _
-                                      IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                      IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & " Is Null"
+                        ElseIf Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "不等于" Then  '当条件值为空，且操作符为不等于，构造条件语句
+                            StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " Not " & _
+                                      IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                      IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & " Is Null"
                             StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & EasyUser.GetLanguageText("Report.CustomFilter.Operator.<>", "不等于") & " " & EasyUser.GetLanguageText("Report.CustomFilter.Null", "空")
                         Else
                             MsgBox(EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt4", "请输入条件值！如要查询空值，请将操作符设为等于或不等于！"), _
@@ -83,81 +83,81 @@ Partial Friend Class FrmGetWhere
                         End If
                     Case 2  '如果为数值型
                         ' "不包括" also contains "包括", so both list operators take the list branch.
-                        If InStr(Grid.Item(I, "Operater", 0, True), "包括") = 0 Then  '处理一般操作符
+                        If InStr(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True), "包括") = 0 Then  '处理一般操作符
                             ' An empty value is allowed. Val("") gives 0, and IsNull(field,0)
                             ' makes NULL compare as 0, so an empty value matches NULL and zero
                             ' alike.
-                            If Grid.Item(I, "ReturnValue", 0, True) <> "" And Not IsNumeric(Grid.Item(I, "ReturnValue", 0, True)) Then
+                            If Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "" And Not IsNumeric(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) Then
                                 MsgBox(Grid.ItemDisplay(I, "Item") & EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt5", "必须为数字！"), _
                                        MsgBoxStyle.Information, _
                                        EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                 Grid.Row = I
                                 Exit Function
                             Else
-                                StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " IsNull(" & _
-                                          IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & ",0)" & _
-                                          GetOperater(Grid.Item(I, "Operater", 0, True)) & _
-                                          Trim(Str(If(Grid.Item(I, "ReturnValue", 0, True) = "", 0, CDbl(Grid.Item(I, "ReturnValue", 0, True)))))
+                                StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " IsNull(" & _
+                                          IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & ",0)" & _
+                                          GetOperater(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & _
+                                          Trim(Str(If(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "", 0, CDbl(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)))))
                                 StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & _
-                                           IIf(Not Trim(Grid.Item(I, "InputValue", 0, True)) = "", Grid.Item(I, "DescriptValue", 0, True), EasyUser.GetLanguageText("Report.CustomFilter.Null", "空"))
+                                           IIf(Not Trim(Grid.Item(I, "InputValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "", Grid.Item(I, "DescriptValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True), EasyUser.GetLanguageText("Report.CustomFilter.Null", "空"))
                             End If
                         Else
                             ' List operators need a value. The list passes IsNumericList, for
                             ' example "1, 2,3", and is then placed unquoted inside the
                             ' parentheses.
-                            If Grid.Item(I, "ReturnValue", 0, True) = "" Then
+                            If Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "" Then
                                 MsgBox(Grid.ItemDisplay(I, "Item") & EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt6", "的操作符为包括(不包括)时，条件值不能空！"), MsgBoxStyle.Information, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                 Grid.Row = I
                                 Exit Function
-                            ElseIf Not IsNumericList(Grid.Item(I, "ReturnValue", 0, True)) Then
+                            ElseIf Not IsNumericList(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) Then
                                 MsgBox(Grid.ItemDisplay(I, "Item") & EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt5", "必须为数字！"), _
                                        MsgBoxStyle.Information, _
                                        EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                 Grid.Row = I
                                 Exit Function
                             Else  '处理包括 操作符
-                                StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " " & _
-                                          IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & _
-                                          GetOperater(Grid.Item(I, "Operater", 0, True)) & _
-                                          "(" & Grid.Item(I, "ReturnValue", 0, True) & ")"
-                                StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " (" & Grid.Item(I, "DescriptValue", 0, True) & ")"
+                                StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " " & _
+                                          IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & _
+                                          GetOperater(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & _
+                                          "(" & Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ")"
+                                StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " (" & Grid.Item(I, "DescriptValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ")"
                             End If
                         End If
                     Case 1, 5  '如果为字符型
                         ' '@' is refused in any string condition, whatever the operator.
-                        If InStr(1, Grid.Item(I, "ReturnValue", 0, True), "@") > 0 Then
+                        If InStr(1, Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True), "@") > 0 Then
                             MsgBox(Grid.ItemDisplay(I, "FieldAlias") & EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt7", "条件内容中不能具有'@'符号！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                             Grid.Row = I
                             Exit Function
                         End If
 
-                        If InStr(Grid.Item(I, "Operater", 0, True), "包括") = 0 Then  '处理一般操作符
+                        If InStr(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True), "包括") = 0 Then  '处理一般操作符
                             ' Wildcards are added only when InputValue has no "%" of its own. The
                             ' encoded ReturnValue is what goes between the two "%" signs.
-                            If InStr(Grid.Item(I, "Operater", 0, True), "相似") > 0 AndAlso InStr(1, Grid.Item(I, "InputValue", 0, True), "%") = 0 Then '如果操作符为相似，且条件值中没有 "%"符号，则前后自动加%号
-                                StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " " & _
-                                          IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & _
-                                          GetOperater(Grid.Item(I, "Operater", 0, True)) & "'%" & EasyFC.SQLEncode(Grid.Item(I, "ReturnValue", 0, True)) & "%'"
-                                StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & "%" & Grid.Item(I, "DescriptValue", 0, True) & "%"
+                            If InStr(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True), "相似") > 0 AndAlso InStr(1, Grid.Item(I, "InputValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True), "%") = 0 Then '如果操作符为相似，且条件值中没有 "%"符号，则前后自动加%号
+                                StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " " & _
+                                          IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & _
+                                          GetOperater(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "'%" & EasyFC.SQLEncode(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "%'"
+                                StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & "%" & Grid.Item(I, "DescriptValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "%"
                             Else  '其他情况，直接生成语句
                                 ' IsNull(field,'') makes NULL compare as an empty string, so an
                                 ' empty value matches NULL and '' alike.
-                                StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " IsNull(" & _
-                                          IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & ",'')" & _
-                                          GetOperater(Grid.Item(I, "Operater", 0, True)) & "'" & EasyFC.SQLEncode(Grid.Item(I, "ReturnValue", 0, True)) & "'"
+                                StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " IsNull(" & _
+                                          IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & ",'')" & _
+                                          GetOperater(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "'" & EasyFC.SQLEncode(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "'"
                                 StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & _
-                                           IIf(Not Trim(Grid.Item(I, "InputValue", 0, True)) = "", Grid.Item(I, "DescriptValue", 0, True), EasyUser.GetLanguageText("Report.CustomFilter.Null", "空"))
+                                           IIf(Not Trim(Grid.Item(I, "InputValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "", Grid.Item(I, "DescriptValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True), EasyUser.GetLanguageText("Report.CustomFilter.Null", "空"))
                             End If
                         Else
-                            If Grid.Item(I, "ReturnValue", 0, True) = "" Then
+                            If Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "" Then
                                 MsgBox(Grid.ItemDisplay(I, "Item") & EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt6", "的操作符为包括(不包括)时，条件值不能空！"), MsgBoxStyle.Information, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                                 Grid.Row = I
                                 Exit Function
-                            ElseIf Not IsLiteralList(Grid.Item(I, "ReturnValue", 0, True)) Then
+                            ElseIf Not IsLiteralList(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) Then
                                 MsgBox(EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt11", "查询条件语法不正确") & Chr(13) & _
                                        EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt12", "请重输入！"), _
                                        MsgBoxStyle.Exclamation, _
@@ -165,39 +165,39 @@ Partial Friend Class FrmGetWhere
                                 Grid.Row = I
                                 Exit Function
                             Else  '处理包括 (不包括) 操作符
-                                StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " IsNull(" & _
-                                          IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & ",'')" & _
-                                          GetOperater(Grid.Item(I, "Operater", 0, True)) & " (" & _
-                                      Grid.Item(I, "ReturnValue", 0, True) & ")"
+                                StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " IsNull(" & _
+                                          IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & ",'')" & _
+                                          GetOperater(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " (" & _
+                                      Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ")"
                                 StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " (" & _
-                                           Grid.Item(I, "DescriptValue", 0, True) & ")"
+                                           Grid.Item(I, "DescriptValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ")"
                             End If
                         End If
                     ' Only "1" counts as true. Any other ReturnValue, including empty, becomes 0,
                     ' and NULL fields compare as 0.
                     Case 4  '如果为布尔型或逻辑型
-                        StrTemp = GetJoin(Grid.Item(I, "Join", 0, True)) & " IsNull(" & _
-                                          IIf(Grid.Item(I, "TableAlias", 0, True) <> "", Grid.Item(I, "TableAlias", 0, True) & ".", "") & _
-                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", 0, True), Grid.Cell(I, "FieldAlias").Tag) & ",0)" & _
-                                          GetOperater(Grid.Item(I, "Operater", 0, True)) & _
-                                          IIf(Grid.Item(I, "ReturnValue", 0, True) = "1", 1, 0)
-                        StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & IIf(Grid.Item(I, "ReturnValue", 0, True) = "1", EasyUser.GetLanguageText("Report.CustomFilter.Yes", "是"), EasyUser.GetLanguageText("Report.CustomFilter.No", "否"))
+                        StrTemp = GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " IsNull(" & _
+                                          IIf(Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) <> "", Grid.Item(I, "TableAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & ".", "") & _
+                                          IIf(Grid.Cell(I, "FieldAlias").Tag = "", Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True), Grid.Cell(I, "FieldAlias").Tag) & ",0)" & _
+                                          GetOperater(Grid.Item(I, "Operater", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & _
+                                          IIf(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "1", 1, 0)
+                        StrTemp1 = Grid.ItemDisplay(I, "Join") & " " & Grid.ItemDisplay(I, "Item") & " " & Grid.ItemDisplay(I, "Operater") & " " & IIf(Grid.Item(I, "ReturnValue", EasyGrid.BufferNameEnum.PrimaryBuffer, True) = "1", EasyUser.GetLanguageText("Report.CustomFilter.Yes", "是"), EasyUser.GetLanguageText("Report.CustomFilter.No", "否"))
                 End Select
 
                 '赋值给Having 或 Where 语名
-                If InStr(LCase(Grid.Item(I, "FieldAlias", 0, True)), "sum(") > 0 Or _
-                   InStr(LCase(Grid.Item(I, "FieldAlias", 0, True)), "avg(") > 0 Or _
-                   InStr(LCase(Grid.Item(I, "FieldAlias", 0, True)), "count(") > 0 Then  '计算字段
+                If InStr(LCase(Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "sum(") > 0 Or _
+                   InStr(LCase(Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "avg(") > 0 Or _
+                   InStr(LCase(Grid.Item(I, "FieldAlias", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "count(") > 0 Then  '计算字段
                     BuildHavingString = BuildHavingString & " " & StrTemp
                     ' Each condition row adds text to both clauses. The clause that does not get
                     ' the condition receives the join plus "1=1", which is always true, so the
                     ' joins in both strings stay in step.
-                    BuildWhereString = BuildWhereString & " " & GetJoin(Grid.Item(I, "Join", 0, True)) & " 1=1"
+                    BuildWhereString = BuildWhereString & " " & GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " 1=1"
                     IsExitHaving = True
                 Else  '条件字段
                     BuildWhereString = BuildWhereString & " " & StrTemp
-                    BuildHavingString = BuildHavingString & " " & GetJoin(Grid.Item(I, "Join", 0, True)) & " 1=1"
+                    BuildHavingString = BuildHavingString & " " & GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & " 1=1"
                     IsExitWhere = True
                 End If
 
@@ -208,11 +208,11 @@ Partial Friend Class FrmGetWhere
             Else
                 ' A row with no field only contributes its bracket. That bracket goes into the
                 ' WHERE text, the HAVING text and the description.
-                If InStr(1, GetJoin(Grid.Item(I, "Join", 0, True)), "(") <> 0 Then
+                If InStr(1, GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "(") <> 0 Then
                     BuildWhereString = BuildWhereString & "("
                     BuildHavingString = BuildHavingString & "("
                     BuildWhereDepiction = BuildWhereDepiction & "("
-                ElseIf InStr(1, GetJoin(Grid.Item(I, "Join", 0, True)), ")") <> 0 Then
+                ElseIf InStr(1, GetJoin(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), ")") <> 0 Then
                     BuildWhereString = BuildWhereString & ")"
                     BuildHavingString = BuildHavingString & ")"
                     BuildWhereDepiction = BuildWhereDepiction & ")"
@@ -221,11 +221,11 @@ Partial Friend Class FrmGetWhere
 
             ' Brackets are counted on the raw Join text of every row, condition rows included.
             ' Only the totals are compared, so two "(" and one ")" report one missing ")".
-            If Trim(Grid.Item(I, "Join", 0, True)) = "(" Or Trim(Grid.Item(I, "Join", 0, True)) = "或者(" Or _
-                Trim(Grid.Item(I, "Join", 0, True)) = "并且(" Then
+            If Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "(" Or Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "或者(" Or _
+                Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "并且(" Then
                 GroupOperaterCount = GroupOperaterCount + 1
-            ElseIf Trim(Grid.Item(I, "Join", 0, True)) = ")" Or Trim(Grid.Item(I, "Join", 0, True)) = ")或者" Or _
-                   Trim(Grid.Item(I, "Join", 0, True)) = ")并且" Then
+            ElseIf Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = ")" Or Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = ")或者" Or _
+                   Trim(Grid.Item(I, "Join", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = ")并且" Then
                 GroupOperaterCount1 = GroupOperaterCount1 + 1
             End If
         Next
