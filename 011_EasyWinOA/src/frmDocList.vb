@@ -45,11 +45,11 @@ Friend Class frmDocList
             If Index >= 0 Then
                 ' "sys" stays in the GridFiles Tag only while the row is scrolled to and opened,
                 ' and is cleared once OpenFile returns.
-                CType(frm.GridFiles, Control).Tag = "sys"
+                frm.GridFiles.Tag = "sys"
 
                 frm.GridFiles.ScrollToRow(Index)
                 frm.GridFiles.Rows(Index).Tag = frm.OpenFile(EasyGrid1.Item("FFileID"))
-                CType(frm.GridFiles, Control).Tag = ""
+                frm.GridFiles.Tag = ""
             Else
                 Dim Node As TreeNode = Nothing
                 Dim nodes As TreeNode() = frm.tvwFiles.Nodes.Find(EasyGrid1.Item("FFileID"), True)

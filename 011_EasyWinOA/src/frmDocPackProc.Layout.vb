@@ -30,15 +30,15 @@ Partial Friend Class frmDocPackProc
     ''' document count. Any failure cancels the add.
     ''' </summary>
     Private Sub BillEvent_BeforeAddNew(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.BeforeAddNewEventArgs) Handles BillEvent.BeforeAddNew
-        If TypeOf DirectCast(e.DataWindow, Control).Tag Is TreeNode Then
-            If DirectCast(e.DataWindow, Control).Tag.Tag Is sender Then
+        If TypeOf e.DataWindow.Tag Is TreeNode Then
+            If e.DataWindow.Tag.Tag Is sender Then
                 If isReadOnly Then
                     e.Cancel = True
                     MsgBox("卷宗只读！", MsgBoxStyle.Exclamation, "提示")
                     Exit Sub
                 End If
                 Dim sCmd As String
-                sCmd = "Select FAddable,FMustHaveDoc,FMaxDocs from t_OA_FuncDocs Where FFuncID='" & SqlStr(FuncID) & "' And FDocInfoID='" & SqlStr(DirectCast(e.DataWindow, Control).Tag.Name) & "'"
+                sCmd = "Select FAddable,FMustHaveDoc,FMaxDocs from t_OA_FuncDocs Where FFuncID='" & SqlStr(FuncID) & "' And FDocInfoID='" & SqlStr(e.DataWindow.Tag.Name) & "'"
                 Dim oRow As DataRow = Cnn.GetSingleRow(sCmd)
                 If Not oRow("FAddable") Then
                     MsgBox("卷宗不能新增！", MsgBoxStyle.Exclamation, "提示")
@@ -72,8 +72,8 @@ Partial Friend Class frmDocPackProc
                 End If
                 '检查公文份数
                 If oRow("FMaxDocs") > 0 Then
-                    If Cnn.FieldExists(DirectCast(e.DataWindow, DataWindow).UpdateTableName, "FDocPackID") Then
-                        If Cnn.GetSingleValue("Select count(*) from " & DirectCast(e.DataWindow, DataWindow).UpdateTableName & " Where FDocPackID='" & SqlStr(Me.DocPackID) & "'") >= oRow("FMaxDocs") Then
+                    If Cnn.FieldExists(e.DataWindow.UpdateTableName, "FDocPackID") Then
+                        If Cnn.GetSingleValue("Select count(*) from " & e.DataWindow.UpdateTableName & " Where FDocPackID='" & SqlStr(Me.DocPackID) & "'") >= oRow("FMaxDocs") Then
                             MsgBox("已达到或超过最大公文数！", MsgBoxStyle.Information, "提示")
                             e.Cancel = True
                         End If
@@ -86,9 +86,9 @@ Partial Friend Class frmDocPackProc
     ''' Stamps the new record with this pack's ID, but only on forms that have a FDocPackID field.
     ''' </summary>
     Private Sub BillEvent_BeginAddNew(ByVal sender As Object, ByVal e As BeginAddNewEventArgs) Handles BillEvent.BeginAddNew
-        If TypeOf DirectCast(e.DataWindow, Control).Tag Is TreeNode Then
-            If DirectCast(e.DataWindow, Control).Tag.Tag Is sender Then
-                Dim oField As Object = DirectCast(e.DataWindow, DataWindow).BaseItemEditor("FDocPackID")
+        If TypeOf e.DataWindow.Tag Is TreeNode Then
+            If e.DataWindow.Tag.Tag Is sender Then
+                Dim oField As Object = e.DataWindow.BaseItemEditor("FDocPackID")
                 If Not oField Is Nothing Then
                     oField.Value = Me.DocPackID
                 End If
@@ -106,7 +106,7 @@ Partial Friend Class frmDocPackProc
         If e.TemplateID = tvwFuncDoc.Tag Then
             CurProcNode.Tag = sender
             sender.Tag = e.DataWindow
-            DirectCast(e.DataWindow, Control).Tag = CurProcNode
+            e.DataWindow.Tag = CurProcNode
             Dim oRow As DataRow = Cnn.GetSingleRow("Select FAddable,FEditable,FDelable from t_OA_FuncDocs Where FFuncID='" & SqlStr(FuncID) & "' And FDocInfoID='" & SqlStr(CurProcNode.Name) & "'")
             If Not oRow Is Nothing Then
                 With MiriBex.Commands(CType(sender, BillManagerForm))

@@ -142,10 +142,10 @@ Partial Friend Class frmDocPackProc
     Private Sub BillEvent_AfterDelete(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.EventHandler.CancelEventArgs) Handles BillEvent.AfterDelete
         If TypeOf e.DataWindow.Tag Is TreeNode AndAlso e.DataWindow.Tag.Tag Is sender Then
             '判断数据是否已全部删除
-            If Cnn.FieldExists(CType(e.DataWindow, DataWindow).UpdateTableName, "FDocPackID") Then
+            If Cnn.FieldExists(e.DataWindow.UpdateTableName, "FDocPackID") Then
                 ' The plain icon comes back only when no row of this dossier remains in the table.
                 ' Tables without FDocPackID never reset the icon.
-                If Cnn.GetSingleValue("Select count(*) from " & CType(e.DataWindow, DataWindow).UpdateTableName & " Where FDocPackID='" & EasyFC.SQLEncode(DocPackID) & "'") = 0 Then
+                If Cnn.GetSingleValue("Select count(*) from " & e.DataWindow.UpdateTableName & " Where FDocPackID='" & EasyFC.SQLEncode(DocPackID) & "'") = 0 Then
                     With CType(e.DataWindow.Tag, TreeNode) : .ImageKey = .StateImageKey : .SelectedImageKey = .ImageKey : End With
                 End If
             End If
@@ -160,7 +160,7 @@ Partial Friend Class frmDocPackProc
                     Dim sDocInfoID As String = e.DataWindow.Tag.Name
                     ' The file ID is the bill type and bill ID joined by "-", e.g. type "X" and
                     ' bill 15 give "X-15".
-                    Dim sFileID As String = CType(e.DataWindow, DataWindow).BaseItemValue("FBillType") & "-" & e.BillID
+                    Dim sFileID As String = e.DataWindow.BaseItemValue("FBillType") & "-" & e.BillID
                     ' On first submission the bill is registered as a file of this dossier.
                     If Cnn.GetSingleValue("Select count(*) from t_OA_Files Where FFileID='" & EasyFC.SQLEncode(sFileID) & "'") = 0 Then
                         Cnn.Execute("Insert Into t_OA_Files(FFileID,FDocPackID,FDocInfoID,FFileType)Values('" & EasyFC.SQLEncode(sFileID) & "','" & EasyFC.SQLEncode(DocPackID) & "','" & EasyFC.SQLEncode(sDocInfoID) & "','Bill')")
