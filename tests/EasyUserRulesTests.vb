@@ -217,4 +217,32 @@ Public Class EasyUserRulesTests
         End Using
     End Sub
 
+    ' The settings of the update server may hold a section header and blank lines: online update passes over them and
+    ' starts the updater (Start.exe, here the stand-in the build puts in out/) with the server's settings.
+    <Fact>
+    Public Sub OnlineUpdateReadsSettingsWithASectionHeaderAndBlankLines()
+        Dim eu = m_Db.LoginAsAdmin()
+        Dim Dir = Application.StartupPath
+        Dim Files = {"Start.ini", "Upgrade.ini", "Start.exe", "Start.log"}
+        Dim Before = Files.ToDictionary(Function(x) x, Function(x) If(File.Exists(Path.Combine(Dir, x)), File.ReadAllBytes(Path.Combine(Dir, x)), Nothing))
+        Try
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Start.exe"), Path.Combine(Dir, "Start.exe"), True)
+            File.WriteAllLines(Path.Combine(Dir, "Start.ini"), {"UpdateMode=Local"})
+            File.WriteAllLines(Path.Combine(Dir, "Upgrade.ini"), {"[Upgrade]", "Server=127.0.0.1", "", "Dir=/stock/update", "User=upduser"})
+            File.Delete(Path.Combine(Dir, "Start.log"))
+            eu.UpdateOnLine()
+            Dim Log = Path.Combine(Dir, "Start.log")
+            For i As Integer = 1 To 100
+                If File.Exists(Log) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Threading.Thread.Sleep(300)
+            Assert.Equal({"Server: 127.0.0.1", "User: upduser", "Folder: /stock/update"}, File.ReadAllLines(Log).Skip(1).ToArray())
+        Finally
+            For Each x In Files
+                If Before(x) Is Nothing Then File.Delete(Path.Combine(Dir, x)) Else File.WriteAllBytes(Path.Combine(Dir, x), Before(x))
+            Next
+        End Try
+    End Sub
+
 End Class

@@ -32,7 +32,8 @@ Public Module ModUpdate
                 StrRead = SR.ReadLine()
                 Do Until StrRead Is Nothing
                     CharPos = InStr(StrRead, "=")
-                    Keyword = LCase(Left(StrRead, CharPos - 1))
+                    ' A line with no "=" (a blank line or a [section] header) gets an empty keyword and is skipped.
+                    If CharPos > 0 Then Keyword = LCase(Left(StrRead, CharPos - 1)) Else Keyword = ""
                     If Keyword = "updatemode" Then
                         UpdateMode = LCase(Trim(Mid(StrRead, CharPos + 1)))
                         Exit Do
@@ -63,7 +64,8 @@ Cnt0:
                 StrRead = SR.ReadLine()
                 Do Until StrRead Is Nothing
                     CharPos = InStr(StrRead, "=")
-                    Keyword = LCase(Left(StrRead, CharPos - 1))
+                    ' A line with no "=" (a blank line or a [section] header) gets an empty keyword and is skipped.
+                    If CharPos > 0 Then Keyword = LCase(Left(StrRead, CharPos - 1)) Else Keyword = ""
                     If Keyword = "server" Then
                         ProxyServer = Mid(StrRead, CharPos + 1)
                     ElseIf Keyword = "dir" Then
