@@ -245,4 +245,24 @@ Public Class EasyUserRulesTests
         End Try
     End Sub
 
+    ' The global script stored in the database runs its Active at every login, also when it was stored after an
+    ' earlier login.
+    <Fact>
+    Public Sub TheGlobalScriptRunsAtEveryLoginAlsoWhenStoredAfterAnEarlierOne()
+        Dim eu = m_Db.LoginAsAdmin()
+        eu.ScriptEnable = True
+        Try
+            Using d As New FormDriver
+                Assert.True(Login(eu, m_Db, 2))
+                m_Db.Connect().Execute("Insert Into t_script(FClass,FEventName,FIndex,FScript)Values(-1,'',1,'Public Sub Active()" & vbLf & "MsgBox(""script active"")" & vbLf & "End Sub')")
+                Assert.True(Login(eu, m_Db, 2))
+                Assert.True(Login(eu, m_Db, 2))
+                Assert.Equal(2, d.Messages.Where(Function(m) m = "script active").Count())
+            End Using
+        Finally
+            eu.ScriptEnable = False
+            m_Db.Connect().Execute("Delete From t_script Where FClass=-1")
+        End Try
+    End Sub
+
 End Class

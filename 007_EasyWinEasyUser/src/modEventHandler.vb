@@ -4,12 +4,6 @@ Module modEventHandler
 
     Public ScriptEnable As Boolean
 
-    ''' <summary>
-    ''' Becomes True after the first CompileScript call that gets past the ScriptEnable check, even
-    ''' when no script was found. Later calls then skip AddSourceCode.
-    ''' </summary>
-    Private engineCodeAdd As Boolean
-
     Public Function CompileScript() As Boolean
         Dim result As Boolean = True
         ' Scripting switched off counts as success. False is returned only when stored code fails
@@ -19,9 +13,8 @@ Module modEventHandler
         Dim engine As New VBAEngineBase
         Dim ScriptCode As String = m_Cnn.GetSingleValue("Select FScript from t_script Where FClass=-1 And FEventName=''")
         If ScriptCode <> "" Then
-            If Not engineCodeAdd Then
-                engine.AddSourceCode("ModDynScript", ScriptCode)
-            End If
+            ' Every call compiles a new engine, so the stored code is added each time.
+            engine.AddSourceCode("ModDynScript", ScriptCode)
 
             If engine.CompileAndRun Then
                 engine.RunScriptMethod("Active")
@@ -31,7 +24,6 @@ Module modEventHandler
 
         End If
         engine = Nothing
-        engineCodeAdd = True
         Return result
     End Function
 
