@@ -311,6 +311,21 @@ Public Class EasyWhereTests
     End Sub
 
     <Fact>
+    Public Sub AnOperatorChosenOnAFilterOfTheMergedSecondQueryRebuildsItsValueEditor()
+        ReportDefinitions.AddParameter(m_Cnn, "Q03C", 0, 1, "m.FName", "名称", 1, "等于", "", "", "Use:1")
+        ReportDefinitions.AddParameter(m_Cnn, "Q03D", 0, 1, "m.FCode", "编码", 1, "等于", "", "Select FCode,FName from Base_Materiel", "Use:1")
+        m_Cnn.Execute("Update t_r_sql_para_field Set FSrcField='FCode',FFilterField='FCode',FDisplayField='FCode',FColumnInfo='Name:FCode' Where FQueryID='Q03D'")
+        Using f As New Form
+            Dim bar As New ParasFilter With {.QueryID = "Q03C", .QueryType = QueryTypeEnum.Report, .QueryID2 = "Q03D", .QueryType2 = QueryTypeEnum.Report, .Dock = DockStyle.Fill}
+            f.Controls.Add(bar)
+            bar.InitFastFilter()
+            f.Show()
+            bar.Controls.OfType(Of Easy.Win.Input.ComboBox)().Single(Function(c) CStr(c.Tag) = "1").SelectedValue = "包括"
+            Assert.Single(bar.Controls.OfType(Of MultiSelector)().Where(Function(m) CStr(m.Tag) = "1"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ADescriptionFormatWithAnUnclosedBracketIsKeptAsWritten()
         ReportDefinitions.AddParameter(m_Cnn, "Q02E", 0, 1, "s.FStorageID", "仓库", 2, "等于", "1")
         Dim Paras As New ParameterCollection

@@ -894,8 +894,16 @@ Public Class ParasFilter
             Width = FastFilter.ValueEditor.Width
             Me.Controls.Remove(FastFilter.ValueEditor)
         End If
-        ' The row is looked up by FIndex = Index + 1 under the first query's ID and type only.
-        FilterRow = CnnMain.GetSingleRow("Select * from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID, "'", "''") & "' And FQueryType=" & CStr(m_QueryType) & " And FIndex=" & CStr(FastFilter.Index + 1))
+        ' The row is looked up by FIndex = Index + 1 under the first query. A filter of the merged
+        ' second query has its Index shifted by the first query's row count (see InitFastFilter),
+        ' so it is looked up under the second query with that shift taken off.
+        Dim SQLParaFieldCount As Integer
+        If m_QueryID2 <> "" Then SQLParaFieldCount = CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID, "'", "''") & "' And FQueryType=" & CStr(m_QueryType))
+        If m_QueryID2 <> "" AndAlso FastFilter.Index >= SQLParaFieldCount Then
+            FilterRow = CnnMain.GetSingleRow("Select * from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID2, "'", "''") & "' And FQueryType=" & CStr(m_QueryType2) & " And FIndex=" & CStr(FastFilter.Index + 1 - SQLParaFieldCount))
+        Else
+            FilterRow = CnnMain.GetSingleRow("Select * from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID, "'", "''") & "' And FQueryType=" & CStr(m_QueryType) & " And FIndex=" & CStr(FastFilter.Index + 1))
+        End If
         bySysChanged = SysChanged
         SysChanged = True
         FastFilter.ValueEditor = BuildValueEditor(FastFilter, FilterRow, sender.SelectedValue)
