@@ -311,6 +311,43 @@ Public Class EasyWhereTests
     End Sub
 
     <Fact>
+    Public Sub ARenamedParameterSchemeBringsItsValuesBackWhenChosenAgain()
+        ReportDefinitions.AddParameter(m_Cnn, "Q02F", 0, 1, "m.FName", "名称", 1, "等于", "")
+        Using d As New FormDriver
+            d.On("frmSaveAsProj", Sub(f, n)
+                                      FormDriver.SetText(f, "txtProjName", "螺母方案")
+                                      Ui.Find(Of RadioButton)(f, "RadioButton2").Checked = True
+                                      FormDriver.Click(f, "btnOk")
+                                  End Sub)
+            ' the input box that asks for the new scheme name
+            d.On("Form", Sub(f, n)
+                             f.Controls.OfType(Of TextBox)().Single().Text = "紧固件"
+                             f.DialogResult = DialogResult.OK
+                         End Sub)
+            d.On("FrmGetParameter", Sub(f, n)
+                                        Dim g = Grid(f, "Grid"), t = Ui.Find(Of TreeView)(f, "TreeView1")
+                                        If n = 0 Then
+                                            g.Item(0, "InputValue") = "螺母"
+                                            Ui.ClickCommand(f, "cmdSaveAsProj")
+                                        ElseIf n = 1 Then
+                                            t.Nodes(1).Expand()
+                                            t.SelectedNode = t.Nodes(1).Nodes("螺母方案")
+                                            ' the rename command of the tree's context menu
+                                            Dim Cmd = f.GetType().GetProperty("cmdEditProjName", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)
+                                            f.BeginInvoke(New MethodInvoker(Sub() GetType(C1.Win.C1Command.C1Command).GetMethod("Invoke", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Cmd, New Object() {C1.Win.C1Command.ClickSourceEnum.Mouse, Nothing})))
+                                        Else
+                                            g.Item(0, "InputValue") = "垫圈"
+                                            t.SelectedNode = t.Nodes(0).Nodes(0)
+                                            t.SelectedNode = t.Nodes(1).Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "紧固件")
+                                            FormDriver.Click(f, "btnOk")
+                                        End If
+                                    End Sub)
+            Assert.True(m_Where.GetParameter("Q02F", ParameterTypeEnum.Report))
+        End Using
+        Assert.Equal("螺母", CStr(m_Where.Parameters.Item("m.FName").Value))
+    End Sub
+
+    <Fact>
     Public Sub AnOperatorChosenOnAFilterOfTheMergedSecondQueryRebuildsItsValueEditor()
         ReportDefinitions.AddParameter(m_Cnn, "Q03C", 0, 1, "m.FName", "名称", 1, "等于", "", "", "Use:1")
         ReportDefinitions.AddParameter(m_Cnn, "Q03D", 0, 1, "m.FCode", "编码", 1, "等于", "", "Select FCode,FName from Base_Materiel", "Use:1")

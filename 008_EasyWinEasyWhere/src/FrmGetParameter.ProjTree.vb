@@ -348,6 +348,8 @@ Partial Friend Class FrmGetParameter
                 CnnMain.Execute("Update t_filterprojSortFields set FProjName='" + EasyFC.SQLEncode(ProjName) + "' Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
             End If
         End If
+        ' Selecting a scheme loads it by the node key, so the key is renamed along with the text.
+        TreeView1.SelectedNode.Name = ProjName
         TreeView1.SelectedNode.Text = ProjName
     End Sub
 
