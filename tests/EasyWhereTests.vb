@@ -348,6 +348,46 @@ Public Class EasyWhereTests
     End Sub
 
     <Fact>
+    Public Sub ChoosingASchemeWithoutSortFieldsAfterOneWithAllOfThemLetsFieldsBeAddedAgain()
+        ReportDefinitions.AddStockReport(m_Cnn, "Q01F")
+        Dim Names As New Queue(Of String)({"无排序", "全排序"})
+        Dim AddEnabled, RemoveEnabled As Boolean
+        Using d As New FormDriver
+            d.On("frmSaveAsProj", Sub(f, n)
+                                      FormDriver.SetText(f, "txtProjName", Names.Dequeue())
+                                      Ui.Find(Of RadioButton)(f, "RadioButton2").Checked = True
+                                      FormDriver.Click(f, "btnOk")
+                                  End Sub)
+            d.On("FrmGetWhere", Sub(f, n)
+                                    Dim t = Ui.Find(Of TreeView)(f, "TreeView1")
+                                    Dim AddOrder = Ui.Find(Of Button)(f, "btnAddOrder"), RemoveOrder = Ui.Find(Of Button)(f, "btnRemoveOrder")
+                                    If n = 0 Then
+                                        Ui.ClickCommand(f, "cmdSaveAsProj")
+                                    ElseIf n = 1 Then
+                                        CType(f.Controls.Find("TabControl1", True)(0), Object).SelectedIndex = 1
+                                        Dim fields = Grid(f, "gridFields")
+                                        For r = 0 To fields.Rows.Count - 1
+                                            fields.Row = r
+                                            AddOrder.PerformClick()
+                                        Next
+                                        Ui.ClickCommand(f, "cmdSaveAsProj")
+                                    Else
+                                        t.Nodes(1).Expand()
+                                        t.SelectedNode = t.Nodes(1).Nodes("全排序")
+                                        t.SelectedNode = t.Nodes(1).Nodes("无排序")
+                                        AddEnabled = AddOrder.Enabled
+                                        RemoveEnabled = RemoveOrder.Enabled
+                                        FormDriver.Click(f, "btnCancel")
+                                    End If
+                                End Sub)
+            m_Where.GetWhere("Q01F", QueryTypeEnum.Report)
+        End Using
+        Assert.Equal(5, CInt(m_Cnn.GetSingleValue("Select count(*) from t_filterprojSortFields Where FFilterID='w-0-Q01F' And FProjName=N'全排序'")))
+        Assert.True(AddEnabled)
+        Assert.False(RemoveEnabled)
+    End Sub
+
+    <Fact>
     Public Sub AnOperatorChosenOnAFilterOfTheMergedSecondQueryRebuildsItsValueEditor()
         ReportDefinitions.AddParameter(m_Cnn, "Q03C", 0, 1, "m.FName", "名称", 1, "等于", "", "", "Use:1")
         ReportDefinitions.AddParameter(m_Cnn, "Q03D", 0, 1, "m.FCode", "编码", 1, "等于", "", "Select FCode,FName from Base_Materiel", "Use:1")

@@ -271,8 +271,10 @@ Partial Friend Class FrmGetWhere
             For i = 0 To TabControlWhere.TabPages.Count - 1
                 SetGridFilterMark(i)
             Next
+            ' Both order buttons follow the scheme just read, not the one selected before it.
             If gridOrderByFields.Rows.Count = 0 Then
                 tbpOrderBy.Text = EasyUser.GetLanguageText("Report.CustomFilter.TabControl1.tbpOrderBy", "排序")
+                btnRemoveOrder.Enabled = False
             Else
                 tbpOrderBy.Text = EasyUser.GetLanguageText("Report.CustomFilter.TabControl1.tbpOrderBy", "排序") & "(*)"
                 btnRemoveOrder.Enabled = True
@@ -285,6 +287,8 @@ Partial Friend Class FrmGetWhere
             Next
             If Count = 0 Then
                 btnAddOrder.Enabled = False
+            Else
+                btnAddOrder.Enabled = True
             End If
         End If
 NextLoop:
