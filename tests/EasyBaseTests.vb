@@ -739,4 +739,38 @@ Public Class EasyBaseTests
         Assert.Equal(2, CInt(Cnn.GetSingleValue("select count(*) from Base_Materiel where FName in (N'导入甲',N'导入乙') and FDisabled=0")))
     End Sub
 
+    ' A class whose items are edited on a form of its own (its data window, template FClass 1) starts no new item
+    ' for a user without the right to add to it: he is told so (the window went on adding after the message).
+    <Fact>
+    Public Sub AClassOwnFormStartsNoNewItemWithoutTheRightToAdd()
+        If CInt(Cnn.GetSingleValue("select count(*) from t_ItemClass where FItemClassID='48'")) = 0 Then
+            Cnn.Execute("Create table Base_Tool48(FID int not null primary key,FParentID int,FCode nvarchar(50),FName nvarchar(255),FDisabled bit default 0)")
+            AddClass("48", "工具48", "Base_Tool48")
+            Cnn.Execute("Update t_ItemClass set FUseFreeEditForm=1,FProtect=1,FAddableUsers='' where FItemClassID='48'")
+            Cnn.Execute("Insert into t_User(FID,FUserName,FPwd,FEmpID,FComment,FDisabled) Values(48,'keeper','',0,'',0)")
+            Cnn.Execute("Insert into t_m_form(FTemplateID,FTemplateName,FClass,FUpdateTableName,FSourceString,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) " &
+                "Values('48',N'工具48',1,'Base_Tool48','Select Base_Tool48.* From Base_Tool48',400,300,400,300," & Drawing.SystemColors.Control.ToArgb & ")")
+            Cnn.Execute("Insert into t_m_ctl_base(FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FFont,FLabelFont,FForeColor,FLabelForeColor," &
+                "FBackColor,FDataType,FVisible,FEditable,FEnabled,FUpdate,FValue1,FValue2) Values('48','TextBox','FCode','FCode',N'代码',1,10,10,215,21,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1,1,1,1,1,1,'32767','0')")
+            ' the designer's save leaves no column empty
+            For Each t In {"t_m_form", "t_m_ctl_base"}
+                For Each c As DataColumn In Cnn.GetDataTable("select * from " & t & " where 1=0").Columns
+                    If c.DataType Is GetType(String) OrElse c.DataType.IsPrimitive Then Cnn.Execute("Update " & t & " set " & c.ColumnName & "=" & If(c.DataType Is GetType(String), "''", "0") & " where FTemplateID='48' and " & c.ColumnName & " is null")
+                Next
+            Next
+        End If
+        Dim eu = m_Db.LoginAsAdmin()
+        Try
+            Using d As New FormDriver
+                Dim dw As New BasicDataWindow
+                dw.LoadTemplate("48")
+                eu.LoginUserID = 48
+                Assert.False(dw.AddNew())
+                Assert.Contains("对不起，您没有此操作的权限！", d.Messages)
+            End Using
+        Finally
+            eu.LoginUserID = 2
+        End Try
+    End Sub
+
 End Class

@@ -191,7 +191,7 @@ Partial Public Class BasicDataWindow
 
     Private Sub BasicDataWindow_BeforeAddNew(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.BeforeAddNewEventArgs) Handles Me.BeforeAddNew
         Dim Parm As EventHandler.BasicBeforeAddEventArgs
-        If Not EasyUser.CheckEnabledBasicClass(TemplateID, Easy.Win.EasyUser.Operate1Enum.Add, False, True, 0) Then Exit Sub
+        If Not EasyUser.CheckEnabledBasicClass(TemplateID, Easy.Win.EasyUser.Operate1Enum.Add, False, True, 0) Then e.Cancel = True : Exit Sub
         Parm = New EventHandler.BasicBeforeAddEventArgs
         Parm.ItemClassID = Me.TemplateID
         Parm.ParentID = ParentID
