@@ -773,4 +773,37 @@ Public Class EasyBaseTests
         End Try
     End Sub
 
+    ' A command the designer gave the goods list (class 4, add an item of a class) opens the new item with the
+    ' values its field pairs take from the chosen row (they were gathered and not handed on).
+    <Fact>
+    Public Sub ANewItemOpenedByADesignedCommandGetsTheValuesOfTheChosenRow()
+        Dim ID = AddGoods("B1701", "锯条")
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@Defined", "04" & vbTab & "1" & vbTab & "FName_Spell" & vbTab & "FName" & vbTab & "0" & vbTab & "0", SqlDbType.NVarChar)
+        Cnn.Execute("Insert into t_ItemCommand(FItemClassID,FForm,FIndex,FCommandName,FCommandText,FCommandClass,FCommandDefined,FShortCut,FUsed,FInMenuBar,FMenuText,FMenuIndex,FMenuDelimiter," &
+            "FButtonText,FButtonIndex,FButtonIndexName,FButtonDelimiter,FToolTipText,FContextMenuText,FContextMenuIndex,FContextMenuIndexName,FContextMenuDelimiter,FEnabledExpress,FDisabledPrompt," &
+            "FVisibleExpress,FBatchProcessable,FProtect,FDoableUsers,FFunctionID) Values('04',0,2,'cmdAddLike',N'同名新增',4,@Defined,0,1,0,'',0,0,N'同名新增',0,'',0,'','',0,'',0,'','','',0,0,'','')", p)
+        Dim Preset As String = ""
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.No
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            Dim g = PropGrid(f)
+                                            If n = 0 Then Preset = CStr(g.Item(g.FindRow("FName_Spell", 0, "SQLColumnName", False, True, True), "Value"))
+                                            CloseForm(f)
+                                        End Sub)
+            d.On("BasicItemManagerForm", Sub(f, n)
+                                             If n = 0 Then
+                                                 Press(f, "cmdRefresh")
+                                             ElseIf n = 1 Then
+                                                 Choose(Find(Of EasyGrid)(f, "Grid"), ID)
+                                                 Press(f, "cmdAddLike")
+                                             Else
+                                                 CloseForm(f)
+                                             End If
+                                         End Sub)
+            Base.BaseManager("Base_Materiel", FormModal:=FormShowConstants.vbModal)
+        End Using
+        Assert.Equal("锯条", Preset)
+    End Sub
+
 End Class

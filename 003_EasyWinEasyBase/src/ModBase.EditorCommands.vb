@@ -277,10 +277,10 @@ Partial Friend Module ModBase
                         If BillID > 0 Then
                             BasicItemEdit(ItemClassID, BillID, Nothing, False, True)
                         Else
-                            BasicItemAdd(ItemClassID, 0, Nothing, True, Nothing)
+                            BasicItemAdd(ItemClassID, 0, Nothing, True, InitParas)
                         End If
                     Else
-                        BasicItemAdd(ItemClassID, 0, Nothing, True, Nothing)
+                        BasicItemAdd(ItemClassID, 0, Nothing, True, InitParas)
                     End If
                 End If
             Case 6

@@ -254,10 +254,10 @@ Partial Module ModBase
                                 '如果存在则以编辑方式打开，编辑数据时自动查看是否有流程在进行
                                 BasicItemEdit(strTemplateID, lngInstanceID, Nothing, False, True)
                             Else
-                                BasicItemAdd(strTemplateID, 0, Nothing, True, Nothing)
+                                BasicItemAdd(strTemplateID, 0, Nothing, True, objInitParas)
                             End If
                         Else
-                            BasicItemAdd(strTemplateID, 0, Nothing, True, Nothing)
+                            BasicItemAdd(strTemplateID, 0, Nothing, True, objInitParas)
                         End If
 
                         If GetSubString(strCommand, Chr(9), intCheckFieldPairCount * 2 + 4) = "1" Then
