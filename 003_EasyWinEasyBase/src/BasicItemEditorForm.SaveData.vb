@@ -184,13 +184,13 @@ Partial Public Class BasicItemEditorForm
                                             Dim ParaX As Object, strValue As String
                                             If objDocument.DB_StoreType = EasyDocument.StoreTypeEnum.SingleField Then
                                                 strValues = strValues & ",@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
-                                                ParaX = CnnAccount.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True), SqlDbType.Image)
+                                                ParaX = CnnMain.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True), SqlDbType.Image)
                                                 If objDocument.Value(True) Is Nothing Then
                                                     ParaX.Value = DBNull.Value
                                                 Else
                                                     ParaX.Value = objDocument.Value(True)
                                                 End If
-                                                CnnAccount.Command.Parameters.Add(ParaX)
+                                                CnnMain.Command.Parameters.Add(ParaX)
                                                 ParaX = Nothing
                                             Else
                                                 If (TypeOf objDocument.Value(True) Is System.Array AndAlso Not objDocument.Value(True) Is Nothing) OrElse objDocument.Value(True) <> "" Then
@@ -224,13 +224,13 @@ Partial Public Class BasicItemEditorForm
                                             Dim ParaX As Object, strValue As String
                                             If objDocument.DB_StoreType = EasyDocument.StoreTypeEnum.SingleField Then
                                                 strSetKeyWord = strSetKeyWord & "," & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "=@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
-                                                ParaX = CnnAccount.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True), SqlDbType.Image)
+                                                ParaX = CnnMain.NewParameter("@" & .Item(intRowIndex, "SQLColumnName", EasyGrid.BufferNameEnum.PrimaryBuffer, True), SqlDbType.Image)
                                                 If objDocument.Value(True) Is Nothing Then
                                                     ParaX.Value = DBNull.Value
                                                 Else
                                                     ParaX.Value = objDocument.Value(True)
                                                 End If
-                                                CnnAccount.Command.Parameters.Add(ParaX)
+                                                CnnMain.Command.Parameters.Add(ParaX)
                                                 ParaX = Nothing
                                             Else
                                                 If (TypeOf objDocument.Value(True) Is System.Array AndAlso Not objDocument.Value(True) Is Nothing) OrElse objDocument.Value(True) <> "" Then
