@@ -89,6 +89,21 @@ Public Class EasyWinTests
         End Using
     End Sub
 
+    ' A name with an apostrophe, looked up through the quoted "@" of the grid's source, finds its row.
+    <Fact>
+    Public Sub GridRetrieveFindsANameWithAnApostrophe()
+        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
+        Cnn.ConnectionString = "Data Source=:memory:"
+        Cnn.Execute("create table t_Name (FID int, FName varchar(50))")
+        Cnn.Execute("insert into t_Name values (1, 'O''Brien')")
+        Using g As New EasyGrid
+            g.Connection = Cnn
+            g.SourceString = "Select FID,FName from t_Name Where FName='@'"
+            Assert.Equal(1, g.Retrieve("O'Brien"))
+        End Using
+        Cnn.Dispose()
+    End Sub
+
     <Fact>
     Public Sub EvaluateComputesTheExpressionsThatReportsBuild()
         Assert.Equal("7", CStr(EasyFC.Evaluate("1+2*3")))

@@ -214,7 +214,9 @@ Partial Public Class EasyGrid
                 MsgBox("检索参数太少！", MsgBoxStyle.Exclamation)
                 Return RetrieveRowCount
             End If
-            GridSourceString = Strings.Left(GridSourceString, pos - 1) & arglist(j) & Mid(GridSourceString, pos + 1)
+            ' An "@" after an odd number of quotes stands inside a quoted literal, so the argument's
+            ' quotes are doubled (O'Brien gives O''Brien); a bare "@" takes the argument as SQL text.
+            GridSourceString = Strings.Left(GridSourceString, pos - 1) & IIf(UBound(Split(Strings.Left(GridSourceString, pos - 1), "'")) Mod 2 = 1, Replace(arglist(j) & "", "'", "''"), arglist(j)) & Mid(GridSourceString, pos + 1)
             pos = InStr(1, GridSourceString, "@")
             j = j + 1
         Loop
