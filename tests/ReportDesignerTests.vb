@@ -313,4 +313,35 @@ Public Class ReportDesignerTests
         Assert.True(Arrow > 0)
     End Sub
 
+    ' A basic-data class with its own edit form, imported on the 基础资料 tab of 引入系统查询定义, brings the fields
+    ' of its form (the template of the class's code), not those of the bill the 单据 tab shows selected.
+    <Fact>
+    Public Sub AClassWithItsOwnEditFormIsImportedFromItsForm()
+        m_Cnn.Execute("Insert into t_ItemClass(FItemClassID,FParentID,FIndex,FName,FSQLTableName,FVisible,FUseFreeEditForm) Values('FE1',0,99,N'库位','Base_Storage',1,1)")
+        m_Cnn.Execute("Insert into t_m_form(FTemplateID,FTemplateName,FClass,FParentID,FIndex,FVisible,FModel,FUpdateTableName) Values('FE1',N'库位',1,0,99,1,0,'Base_Storage')")
+        m_Cnn.Execute("Insert into t_m_ctl_base(FTemplateID,FFieldName,FUpdate,FSrcTable,FSrcField,FSourceString,FDescript,FLabelText,FExpression,FTabIndex) Values('FE1','FName',1,'','','',N'名称','','',1)")
+        Dim Imported As String = Nothing
+        Using d As New FormDriver
+            d.Answer = Function(Text) If(Text.StartsWith("确定导入"), DialogResult.Yes, DialogResult.None)
+            OnNewReport(d, "RI1", "库位")
+            OnDialog(d, "FrmReportStyle1_ImportSQLDefine", Sub(f)
+                                                               Find(Of TabControl)(f, "TabControl1").SelectedIndex = 1
+                                                               Dim Classes = Find(Of EasyGrid)(f, "Grid_Basic")
+                                                               Classes.Row = Enumerable.Range(0, Classes.Rows.Count).First(Function(r) CStr(Classes.Item(r, "FItemClassID")) = "FE1")
+                                                               ClickButton(f, "btnImportBasic")
+                                                           End Sub)
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "R0")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of FrmReportStyle1)().Single()
+                              Command(f, "cmdImportSysQuery")
+                              Dim Tables = Find(Of EasyGrid)(f, "GridTable"), Fields = Find(Of EasyGrid)(f, "GridField")
+                              Imported = String.Join(",", Enumerable.Range(0, Tables.Rows.Count).Select(Function(r) CStr(Tables.Item(r, "FTableName")))) & "|" &
+                                         String.Join(",", Enumerable.Range(0, Fields.Rows.Count).Select(Function(r) CStr(Fields.Item(r, "FFieldName"))))
+                          End Sub)
+            Assert.Equal(New String() {"确定导入选定基础资料SQL定义？"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal("Base_Storage|FName", Imported)
+    End Sub
+
 End Class

@@ -67,7 +67,7 @@ Public Class FrmReportStyle1_ImportSQLDefine
                 BillBaseTableName = Cnn.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" & SqlText(Me.Grid_BillBase.Item(, "FTemplateID")) & "'")
                 ' Val turns the grid id into a number, so it can go into the SQL without quotes.
                 BillDetailTableName = Cnn.GetSingleValue("Select FUpdateTableName from t_m_ctl_grid Where FTemplateID='" & SqlText(Me.Grid_BillBase.Item(, "FTemplateID")) & "' And FGridID=" & Val(Me.Grid_BillDetail.Item(, "FGridID")))
-                ImportBillBase()
+                ImportBillBase(Grid_BillBase.Item(, "FTemplateID"))
                 With GridRelation.Rows.Add()
                     .Item("FTableAlias1", False) = BillBaseTableName
                     ' FClass 0 is a bill and joins on FBillID; any other class here joins on FID.
@@ -95,7 +95,7 @@ Public Class FrmReportStyle1_ImportSQLDefine
                 GridTable.Rows.DeleteAll()
                 GridRelation.Rows.DeleteAll()
                 GridField.Rows.DeleteAll()
-                ImportBillBase()
+                ImportBillBase(Grid_BillBase.Item(, "FTemplateID"))
                 GridTable.AllowEditing = True
                 GridRelation.AllowEditing = True
                 GridField.AllowEditing = True
@@ -105,16 +105,16 @@ Public Class FrmReportStyle1_ImportSQLDefine
     End Sub
 
     ''' <summary>
-    ''' Appends the header fields of the template in the current Grid_BillBase row, read from
-    ''' t_m_ctl_base in FTabIndex order.
+    ''' Appends the header fields of the template TemplateID (the current Grid_BillBase row's, or a
+    ''' free-edit-form class's own), read from t_m_ctl_base in FTabIndex order.
     ''' </summary>
-    Private Sub ImportBillBase()
+    Private Sub ImportBillBase(ByVal TemplateID As String)
         Dim BillBaseTableName, FieldCaption As String
         Dim DetailTableIndex, TableIndex, StartIndex, EndIndex As Integer
         Dim drField As DataRow
         Dim dtField As DataTable
 
-        BillBaseTableName = Cnn.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" & SqlText(Grid_BillBase.Item(, "FTemplateID")) & "'")
+        BillBaseTableName = Cnn.GetSingleValue("Select FUpdateTableName from t_m_form Where FTemplateID='" & SqlText(TemplateID) & "'")
         ' Writes with the row left out go to the current row. Here and below, the row just
         ' inserted or added is taken to be current.
         GridTable.Rows.Insert()
@@ -122,11 +122,11 @@ Public Class FrmReportStyle1_ImportSQLDefine
         ' Set for the duration of the fill and reset to empty at the end of the method; any new
         ' exit path must reset them too.
         GridField.DB_SourceString = BillBaseTableName
-        GridField.DB_SourceFilter = Grid_BillBase.Item(, "FTemplateID")
+        GridField.DB_SourceFilter = TemplateID
         ' FCaption is FDescript if not empty. Otherwise it is FLabelText with one trailing
         ' full-width or ASCII colon cut, e.g. Name: gives Name. If FLabelText is also empty, it is
         ' FFieldName.
-        dtField = Cnn.GetDataTable("Select *,FCaption=case FDescript when '' then case FLabelText when '' then FFieldName else case when right(FLabelText,1)='：' or right(FLabelText,1)=':' then left(FLabelText,len(FLabelText)-1) else FLabelText end end else FDescript end from t_m_ctl_base Where FTemplateID='" & SqlText(Grid_BillBase.Item(, "FTemplateID")) & "' Order by FTabIndex")
+        dtField = Cnn.GetDataTable("Select *,FCaption=case FDescript when '' then case FLabelText when '' then FFieldName else case when right(FLabelText,1)='：' or right(FLabelText,1)=':' then left(FLabelText,len(FLabelText)-1) else FLabelText end end else FDescript end from t_m_ctl_base Where FTemplateID='" & SqlText(TemplateID) & "' Order by FTabIndex")
         For Each drField In dtField.Rows
             ' Rows with an empty FFieldName are skipped.
             If drField.Item("FFieldName") <> "" Then
@@ -478,9 +478,9 @@ Public Class FrmReportStyle1_ImportSQLDefine
                 GridRelation.Rows.DeleteAll()
                 GridField.Rows.DeleteAll()
                 ' Classes flagged FUseFreeEditForm are imported through the header import instead
-                ' of from t_ItemPropDesc.
+                ' of from t_ItemPropDesc, from their edit form, whose template ID is the class ID.
                 If CBool(Cnn.GetSingleValue("Select FUseFreeEditForm from t_ItemClass Where FItemClassID='" & SqlText(Grid_Basic.Item(, "FItemClassID")) & "'")) Then
-                    ImportBillBase()
+                    ImportBillBase(Grid_Basic.Item(, "FItemClassID"))
                 Else
                     ImportBasic()
                 End If
