@@ -65,7 +65,7 @@ Partial Friend Module ModData
                         & "FToolTipText, FCommandClass, FCommandDefined, FUsed, FEnabledExpress, FDisabledPrompt, FVisibleExpress, FBatchProcessable, " _
                         & "FProtect, FDoableUsers, FFunctionID,FIcon) Values('" _
                         & Replace(dr("FTemplateID").ToString(), "'", "''") & "',0,'cmdViewRelation'," _
-                        & Cnn.GetSingleValue("Select isnull(max(FIndex),0)+1 From t_m_Command Where FTemplateID='" & Replace(dr("FTemplateID").ToString(), "'", "''") & "'") _
+                        & Cnn.GetSingleValue("Select isnull(max(FIndex),0)+1 From t_ItemCommand Where FItemClassID='" & Replace(dr("FTemplateID").ToString(), "'", "''") & "'") _
                         & ",'关联项',0,0,0,'',0,'关联项',10,'cmdUnCheck',1,17,'cmdSelect','关联项',0,''," _
                         & "16,'',1,'','','',0,0,'','',@FIcon)"
                         Cnn.Execute(strSql, para)
