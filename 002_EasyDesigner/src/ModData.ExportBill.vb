@@ -37,6 +37,8 @@ Partial Module ModData
         Dim MyCn As New Win.EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
         Dim tblID As Integer, tFormClass As Short
         Dim i As Integer, j As Integer, k As Integer
+        ' Set once the open grids' row states are kept in Tag, so the Catch restores only those.
+        Dim StatesSaved As Boolean
         Try
             MyCn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             MyCn.Open()
@@ -89,6 +91,7 @@ Partial Module ModData
                             .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                         Next
                     End With
+                    StatesSaved = True
                 End If
                 If DesignerForm.frmChkExpandSet Is Nothing Then
                     Cnn.CopyData("t_m_chkexpand", MyCn, "FTemplateID='" & Replace(DesignerForm.TemplateID, "'", "''") & "'")
@@ -99,6 +102,7 @@ Partial Module ModData
                             .ItemState(i, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                         Next
                     End With
+                    StatesSaved = True
                 End If
 
                 ' Writes the designer's current, possibly unsaved, layout into the new file inside
@@ -140,9 +144,9 @@ Partial Module ModData
             MyCn.Close()
             MyCn.Dispose()
             MyCn = Nothing
-            ' Also restores the row states on failure, so a failed export leaves the open designer
-            ' grids as they were.
-            If DesignerForm IsNot Nothing Then
+            ' Also restores the row states on failure once they were kept in Tag, so a failed export
+            ' leaves the open designer grids as they were.
+            If StatesSaved Then
                 If DesignerForm.frmCmdMgr IsNot Nothing Then
                     With CType(DesignerForm, frmBillDesigner).frmCmdMgr.Grid
                         For k = 0 To .Rows.Count - 1
