@@ -27,6 +27,9 @@ Partial Module ModData
             Exit Function
         End Try
         Dim cnn1 As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.OleDB)
+        ' Each is set once that group of designer grids has its row states kept in Tag, so the Catch
+        ' restores only those.
+        Dim GridsSaved, ColSetSaved, RelSaved, CmdSaved As Boolean
         Try
             cnn1.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;User ID=Admin;Data Source=" & FileName
             cnn1.Open()
@@ -121,6 +124,7 @@ Partial Module ModData
                                 .ItemState(i) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
+                        GridsSaved = True
                     Case TypeOf DesignerForm Is FrmReportStyle2
                         With CType(DesignerForm, FrmReportStyle2).GridField
                             For nCurRow_EasyFC As Integer = 0 To .Rows.Count - 1
@@ -128,6 +132,7 @@ Partial Module ModData
                                 .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
+                        GridsSaved = True
                         ' For style 2 the script comes from the procedure picked in cmbSpList, and
                         ' an empty selection exports no script.
                         If DesignerForm.cmbSpList.Text <> "" Then
@@ -151,6 +156,7 @@ Partial Module ModData
                                     .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                                 Next
                             End With
+                            ColSetSaved = True
                         Else
                             ' When the column-setting window is not open, the stored column
                             ' settings are copied from the database.
@@ -163,6 +169,7 @@ Partial Module ModData
                                 .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                             Next
                         End With
+                        GridsSaved = True
                 End Select
 
                 ' The related-reports grid is written by SaveReport only when its manager form
@@ -174,6 +181,7 @@ Partial Module ModData
                             .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                         Next
                     End With
+                    RelSaved = True
                 Else
                     ' When the related-reports manager is not open, the stored related reports are
                     ' copied from the database.
@@ -187,6 +195,7 @@ Partial Module ModData
                             .ItemState(nCurRow_EasyFC) = Easy.Win.EasyGrid.ModifiedStateEnum.NewModified
                         Next
                     End With
+                    CmdSaved = True
                 Else
                     ' When the command manager is not open, the stored commands are copied from
                     ' the database.
@@ -265,8 +274,9 @@ Partial Module ModData
             cnn1.Close()
             cnn1.Dispose()
             cnn1 = Nothing
-            ' States are restored only in designer mode, since ReportID mode changes no grid.
-            If Not DesignerForm Is Nothing Then
+            ' States are restored only for the grids whose states were kept in Tag above, so never in
+            ' ReportID mode, which changes no grid.
+            If GridsSaved Then
                 Select Case True
                     Case TypeOf DesignerForm Is FrmReportStyle1
                         With CType(DesignerForm, FrmReportStyle1).GridTable
@@ -295,7 +305,7 @@ Partial Module ModData
                                 .ItemState(i) = .Rows(i).Tag
                             Next
                         End With
-                        If DesignerForm.DataColumnSet IsNot Nothing Then
+                        If ColSetSaved Then
                             With CType(DesignerForm, FrmReportStyle2).DataColumnSet.EasyGrid1
                                 For i As Integer = 0 To .Rows.Count - 1
                                     .ItemState(i) = .Rows(i).Tag
@@ -309,14 +319,14 @@ Partial Module ModData
                             Next
                         End With
                 End Select
-                If DesignerForm.frmRelReportsMgr IsNot Nothing Then
+                If RelSaved Then
                     With CType(DesignerForm.frmRelReportsMgr, Easy.Designer.frmRelationReportsMgr).EasyGrid1
                         For i As Integer = 0 To .Rows.Count - 1
                             .ItemState(i) = .Rows(i).Tag
                         Next
                     End With
                 End If
-                If DesignerForm.frmCommandMgr IsNot Nothing Then
+                If CmdSaved Then
                     With CType(DesignerForm.frmCommandMgr, frmReportCommandMgr).Grid
                         For i As Integer = 0 To .Rows.Count - 1
                             .ItemState(i) = .Rows(i).Tag
