@@ -166,7 +166,7 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     With .GridTable
                         ' Points the grid at the export file, so the Update below writes into the
-                        ' new file and not into the main database.
+                        ' new file and not into the main database. The restore points it back.
                         .Connection = Cnn
                         ' Each row's current edit state is kept in its Tag. The row is then marked
                         ' Updated, so Update(False) treats every row as changed. Unedited rows are
@@ -230,10 +230,12 @@ Partial Module ModData
                         ' Puts back the state saved in Tag. Without this, every row would stay
                         ' marked Updated, and the next save in the designer would treat the whole
                         ' grid as changed. CInt works because Tag holds the enum value taken from
-                        ' ItemState.
+                        ' ItemState. The grid is then pointed back at the main database, since the
+                        ' export connection is disposed below.
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                     '-----------------------------------------------------------
                     '还原查询数据源关联关系定义数据
@@ -242,6 +244,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                     '-----------------------------------------------------------
                     '还原查询字段定义数据
@@ -250,6 +253,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                     '-----------------------------------------------------------
                     '还原查询参数定义数据
@@ -258,6 +262,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                     '-------------------------------------------------------------------
                     '6）命令配置数据
@@ -285,6 +290,7 @@ Partial Module ModData
                             For Index = 0 To .Rows.Count - 1
                                 .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                             Next
+                            .Connection = ModMain.Cnn
                         End With
                     End If
                     '-----------------------------------------------------------
@@ -332,6 +338,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                     '-----------------------------------------------------------
                     '还原查询数据源关联关系定义数据
@@ -340,6 +347,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                     '-----------------------------------------------------------
                     '还原查询字段定义数据
@@ -348,6 +356,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                     '-----------------------------------------------------------
                     '还原查询参数定义数据
@@ -356,6 +365,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                     ' The command grid is touched only when the command manager window exists,
                     ' mirroring the branch that exported it.
@@ -367,6 +377,7 @@ Partial Module ModData
                             For Index = 0 To .Rows.Count - 1
                                 .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                             Next
+                            .Connection = ModMain.Cnn
                         End With
                     End If
                 End With
@@ -468,6 +479,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                 End With
             End If
@@ -488,6 +500,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                 End With
             End If
@@ -588,6 +601,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                 End With
             End If
@@ -608,6 +622,7 @@ Partial Module ModData
                         For Index = 0 To .Rows.Count - 1
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
                         Next
+                        .Connection = ModMain.Cnn
                     End With
                 End With
             End If
