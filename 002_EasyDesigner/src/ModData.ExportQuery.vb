@@ -34,6 +34,9 @@ Partial Module ModData
         Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
         ' Cnn is the export file. ModMain.Cnn is the main database and is the source for every
         ' CopyData call below.
+        ' How many of the window's grids, in the order they are written below, have their row
+        ' states kept in Tag; the Catch restores only those.
+        Dim StatesSaved As Integer
         Try
             '-------------------------------------------------------------------
             '连接数据库
@@ -178,8 +181,10 @@ Partial Module ModData
                             .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
+                        StatesSaved = 1
                         ' Every grid is written before any state is restored. A failure in a later
-                        ' grid therefore reaches the Catch block, which restores all of them.
+                        ' grid therefore reaches the Catch block, which restores the grids marked
+                        ' so far.
                         .Update(False)
                     End With
                     '-----------------------------------------------------------
@@ -193,6 +198,7 @@ Partial Module ModData
                             .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
+                        StatesSaved = 2
                         .Update(False)
                     End With
                     '-----------------------------------------------------------
@@ -206,6 +212,7 @@ Partial Module ModData
                             .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
+                        StatesSaved = 3
                         .Update(False)
                     End With
                     '-----------------------------------------------------------
@@ -219,6 +226,7 @@ Partial Module ModData
                             .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
+                        StatesSaved = 4
                         .Update(False)
                     End With
                     '-----------------------------------------------------------
@@ -285,6 +293,7 @@ Partial Module ModData
                                 .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
                                 .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                             Next
+                            StatesSaved = 5
                             .Update(False)
                             ' Restores the command grid's states right after its own Update.
                             For Index = 0 To .Rows.Count - 1
@@ -331,7 +340,9 @@ Partial Module ModData
             '-------------------------------------------------------------------
             '还原查询数据源定义数据
             '-------------------------------------------------------------------
-            If Not DesignerForm Is Nothing Then
+            ' Only the grids whose states this export kept in Tag are restored, none when it
+            ' failed before the first one.
+            If StatesSaved >= 1 Then
                 With DesignerForm
                     Dim Index As Integer '循环Index
                     With .GridTable
@@ -343,33 +354,39 @@ Partial Module ModData
                     '-----------------------------------------------------------
                     '还原查询数据源关联关系定义数据
                     '-----------------------------------------------------------
-                    With .GridRelation
-                        For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
-                        Next
-                        .Connection = ModMain.Cnn
-                    End With
+                    If StatesSaved >= 2 Then
+                        With .GridRelation
+                            For Index = 0 To .Rows.Count - 1
+                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
+                            Next
+                            .Connection = ModMain.Cnn
+                        End With
+                    End If
                     '-----------------------------------------------------------
                     '还原查询字段定义数据
                     '-----------------------------------------------------------
-                    With .GridField
-                        For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
-                        Next
-                        .Connection = ModMain.Cnn
-                    End With
+                    If StatesSaved >= 3 Then
+                        With .GridField
+                            For Index = 0 To .Rows.Count - 1
+                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
+                            Next
+                            .Connection = ModMain.Cnn
+                        End With
+                    End If
                     '-----------------------------------------------------------
                     '还原查询参数定义数据
                     '-----------------------------------------------------------
-                    With .GridParas
-                        For Index = 0 To .Rows.Count - 1
-                            .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
-                        Next
-                        .Connection = ModMain.Cnn
-                    End With
-                    ' The command grid is touched only when the command manager window exists,
-                    ' mirroring the branch that exported it.
-                    If Not .frmCommandMgr Is Nothing Then
+                    If StatesSaved >= 4 Then
+                        With .GridParas
+                            For Index = 0 To .Rows.Count - 1
+                                .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = CInt(.Rows(Index).Tag)
+                            Next
+                            .Connection = ModMain.Cnn
+                        End With
+                    End If
+                    ' The command grid is touched only when the command manager window exists and
+                    ' its states were kept in Tag, mirroring the branch that exported it.
+                    If StatesSaved = 5 Then
                         '-------------------------------------------------------
                         '还原命令配置数据
                         '-------------------------------------------------------
@@ -415,6 +432,8 @@ Partial Module ModData
         '将定义数据从数据库导出到文件
         '----------------------------------------------------------------------
         Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
+        ' Set once the field grid's row states are kept in Tag, so the Catch restores only then.
+        Dim StatesSaved As Boolean
         Try
             '-------------------------------------------------------------------
             '连接数据库
@@ -469,6 +488,7 @@ Partial Module ModData
                             .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
+                        StatesSaved = True
                         .Update(False)
                     End With
                     '-----------------------------------------------------------
@@ -489,8 +509,9 @@ Partial Module ModData
         Catch ex As Exception
             Cnn.Dispose()
             Cnn = Nothing
-            ' On failure, the field grid states are restored using the same saved Tags.
-            If Not DesignerForm Is Nothing Then
+            ' On failure, the field grid states are restored using the same saved Tags, once they
+            ' were saved.
+            If StatesSaved Then
                 With DirectCast(DesignerForm, frmReportQueryFilter)
                     Dim Index As Integer '循环Index
                     '-----------------------------------------------------------
@@ -537,6 +558,8 @@ Partial Module ModData
         '将定义数据从数据库导出到文件
         '----------------------------------------------------------------------
         Dim Cnn As New Easy.Win.EasyDBConnection(Easy.Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
+        ' Set once the field grid's row states are kept in Tag, so the Catch restores only then.
+        Dim StatesSaved As Boolean
         Try
             '-------------------------------------------------------------------
             '连接数据库
@@ -591,6 +614,7 @@ Partial Module ModData
                             .Rows(Index).Tag = .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer)
                             .ItemState(Index, Easy.Win.EasyGrid.BufferNameEnum.PrimaryBuffer) = Easy.Win.EasyGrid.ModifiedStateEnum.DataModified
                         Next
+                        StatesSaved = True
                         .Update(False)
                     End With
                     '-----------------------------------------------------------
@@ -611,8 +635,9 @@ Partial Module ModData
         Catch ex As Exception
             Cnn.Dispose()
             Cnn = Nothing
-            ' On failure, the field grid states are restored using the same saved Tags.
-            If Not DesignerForm Is Nothing Then
+            ' On failure, the field grid states are restored using the same saved Tags, once they
+            ' were saved.
+            If StatesSaved Then
                 With DirectCast(DesignerForm, frmReportParameter)
                     Dim Index As Integer '循环Index
                     '-----------------------------------------------------------
