@@ -258,6 +258,21 @@ Public Class EasyReportTests
         Assert.Equal(New String() {"M01", "M03"}, Rows)
     End Sub
 
+    ' A text parameter's value with an apostrophe, placed by its number inside the SQL's own quotes.
+    <Fact>
+    Public Sub ATextParameterWithAnApostropheIsReadIntoTheReportSQLByItsNumber()
+        ReportDefinitions.AddStockReport(m_Cnn, "R10B", "Select m.FCode from Materiel_Stock s inner join Base_Materiel m on m.FID=s.FMaterielID Where s.FStorageID=1 And m.FName<>'[1]' @ Order by m.FCode")
+        ReportDefinitions.AddParameter(m_Cnn, "R10B", 0, 1, "@Name", "名称", 1, "等于", "O'Brien")
+        Dim Rows As String() = Nothing
+        Using d As New FormDriver
+            Assert.Empty(Run("R10B", d, Sub(f, n)
+                                           Rows = Codes(f)
+                                           f.Close()
+                                       End Sub))
+        End Using
+        Assert.Equal(New String() {"M01", "M02", "M03"}, Rows)
+    End Sub
+
     <Fact>
     Public Sub DrillingThroughOpensTheRelatedReportForTheStorageOfTheCurrentRow()
         ReportDefinitions.AddStockReport(m_Cnn, "R03", "Select s.FStorageID,count(*) as FCount,sum(s.FStockNumber) as FQty from Materiel_Stock s @ Group by s.FStorageID Order by s.FStorageID")

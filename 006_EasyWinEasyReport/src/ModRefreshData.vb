@@ -98,12 +98,13 @@ Partial Module ModRefreshData
             If p2 = 0 Then Exit Do
             para = Mid(strSQL, p + 1, p2 - p - 1)
             If para <> "" Then  '说明两者之间的内容是有意义的
+                ' The value's quotes are doubled, as for the text values above: the SQL quotes the [..] itself.
                 If Parameters.IndexOf(para) >= 0 Then  '说明已经定义
-                    strSQL = Left(strSQL, p - 1) & Parameters.Item(para).Value & Mid(strSQL, p2 + 1)
+                    strSQL = Left(strSQL, p - 1) & Replace("" & Parameters.Item(para).Value, "'", "''") & Mid(strSQL, p2 + 1)
                 ElseIf Trim(Str(Val(para))) = para Then '说明是一个数字
                     para = Val(para) - 1
                     If para >= 0 AndAlso para < Parameters.Count Then '说明这个参数是定义合理的
-                        strSQL = Left(strSQL, p - 1) & Parameters.Item(CInt(para)).Value & Mid(strSQL, p2 + 1)
+                        strSQL = Left(strSQL, p - 1) & Replace("" & Parameters.Item(CInt(para)).Value, "'", "''") & Mid(strSQL, p2 + 1)
                     End If
                 End If
             End If
