@@ -300,6 +300,35 @@ Public Class EasyReportTests
         Assert.Equal("范围：仓库 等于 2", Desc)
     End Sub
 
+    ' The related report's parameter takes a list (包括) from a source and has a default: the drilled value replaces it.
+    <Fact>
+    Public Sub DrillingThroughReplacesTheDefaultOfARelatedListParameter()
+        ReportDefinitions.AddStockReport(m_Cnn, "R03L", "Select s.FStorageID,count(*) as FCount from Materiel_Stock s @ Group by s.FStorageID Order by s.FStorageID")
+        ReportDefinitions.AddStockReport(m_Cnn, "R03LD")
+        m_Cnn.Execute("Update t_r_main Set FReportName=N'库存清单' Where FReportID='R03LD'")
+        ReportDefinitions.AddParameter(m_Cnn, "R03LD", 0, 1, "s.FStorageID", "仓库", 2, "包括", "1", "Select distinct FStorageID from Materiel_Stock")
+        m_Cnn.Execute("Update t_r_sql_para_field Set FSrcField='FStorageID',FDisplayField='FStorageID',FFilterField='FStorageID' Where FQueryID='R03LD'")
+        m_Cnn.Execute("Insert into t_r_relreports(FReportID,FRelReportID,FIndex,FMenuText,FButtonText,FActiveCondition,FDblClickActive,FToFilterSQL,FToFilterDesc,FToParas) Values('R03L','R03LD',1,'',N'清单','',0,'','','s.FStorageID' + char(9) + '[FStorageID]')")
+        Dim Detail As String() = Nothing, Desc As String = Nothing
+        Using d As New FormDriver
+            Assert.Empty(Run("R03L", d, Sub(f, n)
+                                           If f.Text = "报表-库存清单" Then
+                                               Detail = Codes(f)
+                                               Desc = Ui.Find(Of Label)(f, "lblFilterDesc").Text
+                                               f.Owner.Close()
+                                           ElseIf n = 0 Then
+                                               ' the user clicks the row of storage 2
+                                               Dim g = Ui.Find(Of EasyGrid)(f, "Grid")
+                                               g.Col = 0
+                                               g.Row = 1
+                                               Ui.ClickCommandText(f, "清单")
+                                           End If
+                                       End Sub))
+        End Using
+        Assert.Equal(New String() {"M01"}, Detail)
+        Assert.Equal("范围：仓库 包括 (2)", Desc)
+    End Sub
+
     <Fact>
     Public Sub ASavedFilterSchemeOnTheToolbarReadsTheReportAgainWithItsFilterAndOrder()
         ReportDefinitions.AddStockReport(m_Cnn, "R05")

@@ -205,6 +205,9 @@ Partial Public Class ReportForm
                                                             Parameter.Descript = sAddDisp
                                                         End If
                                                     Else
+                                                        ' The list replaces the default the parameter was given, so it starts empty.
+                                                        Parameter.Value = ""
+                                                        Parameter.Descript = ""
                                                         For m = 1 To GetSubStringN(Parameter.InputValue, ",")
                                                             TempSQL = "select a.* from (" & SrcSQL & ") a Where " & _
                                                                 ParaRow("FFilterField") & "='" & Replace(GetSubString(Parameter.InputValue, ",", m), "'", "''") & "'"
