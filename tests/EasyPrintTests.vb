@@ -211,6 +211,43 @@ Public Class EasyPrintTests
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("Select count(*) from t_print_proj Where FPrintID='P01C' And FProjName=N'共享横向'")))
     End Sub
 
+    ' A shared scheme renamed to the name of another one is refused, and its node keeps the name the database keeps.
+    <Fact>
+    Public Sub ASharedSchemeRenamedToATakenNameKeepsItsName()
+        m_Cnn.Execute("Insert into t_print_proj(FPrintID,FProjName,FIndex) Values('P01E',N'方案A',1)")
+        m_Cnn.Execute("Insert into t_print_proj(FPrintID,FProjName,FIndex) Values('P01E',N'方案B',2)")
+        Dim Names As String() = Nothing
+        Using Host As New Form
+            Dim g = StockGrid(Host)
+            Host.Show()
+            Using d As New FormDriver
+                d.On("FrmAbout", Sub(f, n) f.Close())
+                ' the input box of the new name
+                d.On("Form", Sub(f, n)
+                                 If f Is Host Then Exit Sub
+                                 f.Controls.OfType(Of TextBox)().Single().Text = "方案A"
+                                 f.BeginInvoke(New MethodInvoker(Sub() f.AcceptButton.PerformClick()))
+                             End Sub)
+                d.On("frmProjMgr", Sub(f, n)
+                                       Dim Tree = Ui.Find(Of TreeView)(f, "TreeView1")
+                                       If n = 0 Then
+                                           Tree.Nodes(1).Expand()
+                                           Tree.SelectedNode = Tree.Nodes(1).Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "方案B")
+                                           Dim c = CType(f.GetType().GetProperty("cmdEditProjName", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(f, Nothing), C1.Win.C1Command.C1Command)
+                                           f.BeginInvoke(New MethodInvoker(Sub() GetType(C1.Win.C1Command.C1Command).GetMethod("Invoke", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, New Object() {C1.Win.C1Command.ClickSourceEnum.Mouse, Nothing})))
+                                       Else
+                                           Names = Tree.Nodes(1).Nodes.Cast(Of TreeNode)().Select(Function(x) x.Text).OrderBy(Function(x) x, StringComparer.Ordinal).ToArray()
+                                           FormDriver.Click(f, "btnCancel")
+                                       End If
+                                   End Sub)
+                d.On("frmPreview", Sub(f, n) Ui.ClickPreviewButton(f, If(n = 0, "c1pBtnProjMgr", "c1pBtnClose")))
+                m_Print.Preview("P01E", g, "物料清单")
+                Assert.Equal(New String() {"该方案名称已存在！"}, d.Messages.ToArray())
+            End Using
+        End Using
+        Assert.Equal(New String() {"方案A", "方案B"}, Names)
+    End Sub
+
     <Fact>
     Public Sub AChosenPrintFormatIsRememberedAsDefaultAndRendersTheRecordsPaddedToItsRows()
         Dim Xml = "<Reports><Report><Name>入库单</Name><Section><Name>Header</Name><Field><Name>T</Name><Text>入库单</Text><Left>0</Left><Top>0</Top><Width>2880</Width><Height>400</Height></Field></Section>" &

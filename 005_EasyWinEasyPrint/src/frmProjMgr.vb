@@ -240,6 +240,8 @@ Friend Class frmProjMgr
                     CNNLocal.Execute("Update t_print_grid set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")
                     CNNLocal.Execute("Update t_print_gridcolInfo set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")
                     CNNLocal.Execute("Update t_print_printerlist set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")
+                    ' Renamed only once the rows are, and after the updates, which use the node text as the old name.
+                    Me.TreeView1.SelectedNode.Text = strNewProjName
 
                 End If
             End If
@@ -251,12 +253,11 @@ Friend Class frmProjMgr
                 ModMain.CnnMain.Execute("Update t_print_grid set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")
                 ModMain.CnnMain.Execute("Update t_print_gridcolInfo set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")
                 ModMain.CnnMain.Execute("Update t_print_printerlist set FProjName='" & SqlText(strNewProjName) & "' Where FPrintID='" & SqlText(ModPrint.PrintID) & "' And FProjName='" & SqlText(Me.TreeView1.SelectedNode.Text) & "'")
+                ' Renamed only once the rows are, and after the updates, which use the node text as the old name.
+                Me.TreeView1.SelectedNode.Text = strNewProjName
 
             End If
         End If
-        ' Must stay after the updates, which use the node text as the old name in their WHERE
-        ' clauses.
-        Me.TreeView1.SelectedNode.Text = strNewProjName
     End Sub
 
 End Class
