@@ -52,7 +52,7 @@ Partial Friend Module ModData
                         & "FStateCommandName, FInMenuBar, FMenuIndex, FMenuText, FMenuDelimiter, FButtonIndex, FButtonText, FButtonDelimiter, FBatchProcessable, " _
                         & "FProtect, FDoableUsers, FEnabledExpress, FDisabledPrompt, FVisibleExpress, FCommandClass, FCommandDefined,FIcon) Values('" _
                         & Replace(dr("FTemplateID").ToString(), "'", "''") & "','cmdViewRelation'," _
-                        & Cnn.GetSingleValue("Select max(FIndex)+1 From t_m_Command Where FTemplateID='" & Replace(dr("FTemplateID").ToString(), "'", "''") & "'") _
+                        & Cnn.GetSingleValue("Select isnull(max(FIndex),0)+1 From t_m_Command Where FTemplateID='" & Replace(dr("FTemplateID").ToString(), "'", "''") & "'") _
                         & ",'关联项管理','',0,1,1," _
                         & "'',2,0,'关联项管理',0,25,'关联项',0,0,0,'','FCheck1=1','','',16,'',@FIcon)"
                         Cnn.Execute(strSql, para)
