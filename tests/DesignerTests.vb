@@ -117,6 +117,25 @@ Public Class DesignerTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='Basic' And FID=91")))
     End Sub
 
+    ' A bill-template group cannot be moved under one of its own subgroups; it keeps its parent.
+    <Fact>
+    Public Sub ABillTemplateGroupCannotBeMovedUnderItsOwnSubgroup()
+        m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Bill',93,'93','销售',0,'093')")
+        m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('Bill',94,'9301','零售',93,'093001')")
+        Using d As New FormDriver
+            d.On("frmBillTemplateGroup", Sub(f, n)
+                                             If n = 0 Then FormDriver.SetText(f, "txtParentCode", "9301")
+                                             FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
+                                         End Sub)
+            InDesigner(d, Sub(Root)
+                              Dim f As New frmBillTemplateGroup With {.EditMode = DBKeyAddOrEdit.Edit, .FItemID = 93}
+                              f.ShowDialog()
+                          End Sub)
+            Assert.Equal({"不能将自身设为上级组！"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='Bill' And FID=93")))
+    End Sub
+
     ' A new basic-data class is stored with its standard properties and its data table is created.
     <Fact>
     Public Sub ANewBasicDataClassIsStoredWithItsDataTable()

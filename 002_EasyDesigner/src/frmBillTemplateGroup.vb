@@ -15,6 +15,8 @@ Public Class frmBillTemplateGroup
 	Private FParentNodeKey As String
 	Private FParentCode As String
 	Private FOldParentCode As String
+	' The edited group's own node key; its descendants' keys start with it.
+	Private FItemNodeKey As String
 
 	'更新节点下所有子节点的NodeKey Return:True 更新成功 False 更新失败
 	Private Function UpdateNodeKey(ByVal ItemID As Long, ByVal FNewParentNodeKey As String) As Boolean
@@ -70,6 +72,7 @@ Public Class frmBillTemplateGroup
 				FParentID = FDR("Fparentid")
 				txtCode.Text = FDR("FCode")
 				txtName.Text = FDR("FName")
+				FItemNodeKey = Trim(FDR("FNodeKey") & "")
 			End If
 			Me.Text = "单据模板组" & "--修改"
 		End If
@@ -120,7 +123,7 @@ Public Class frmBillTemplateGroup
 					txtParentCode.Focus()
 					Exit Sub
 				End If
-				If LCase(Trim(txtParentCode.Text)) = LCase(Trim(txtCode.Text)) Then
+				If LCase(Trim(txtParentCode.Text)) = LCase(Trim(txtCode.Text)) OrElse (FItemNodeKey <> "" AndAlso Trim(FDR("FNodeKey")).StartsWith(FItemNodeKey)) Then
 					MsgBox("不能将自身设为上级组！", MsgBoxStyle.Exclamation, "提示")
 					Exit Sub
 				End If
