@@ -136,6 +136,25 @@ Public Class DesignerTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='Bill' And FID=93")))
     End Sub
 
+    ' A menu-command group cannot be moved under one of its own subgroups; it keeps its parent.
+    <Fact>
+    Public Sub AMenuCommandGroupCannotBeMovedUnderItsOwnSubgroup()
+        m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('UDFCmd',95,'95','工具',0,'095')")
+        m_Cnn.Execute("Insert into t_menu_tvw_group(FClass,FID,FCode,FName,FParentID,FNodeKey) values('UDFCmd',96,'9501','外部工具',95,'095001')")
+        Using d As New FormDriver
+            d.On("frmUDFMenuGroupEdit", Sub(f, n)
+                                            If n = 0 Then Find(Of Easy.Win.Input.EasyComboBox)(f, "txtParentCode").Value(True) = 96
+                                            FormDriver.Click(f, If(n = 0, "btnOk", "btnCancel"))
+                                        End Sub)
+            InDesigner(d, Sub(Root)
+                              Dim f As New frmUDFMenuGroupEdit With {.EditMode = DBKeyAddOrEdit.Edit, .FItemID = 95}
+                              f.ShowDialog()
+                          End Sub)
+            Assert.Equal({"不能将自身设为上级组！"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='UDFCmd' And FID=95")))
+    End Sub
+
     ' A new basic-data class is stored with its standard properties and its data table is created.
     <Fact>
     Public Sub ANewBasicDataClassIsStoredWithItsDataTable()

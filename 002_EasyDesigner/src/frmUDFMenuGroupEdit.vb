@@ -19,6 +19,8 @@ Public Class frmUDFMenuGroupEdit
     Private FParentNodeKey As String
     Private FParentCode As String
     Private FOldParentCode As String
+    ' The edited group's own node key; its descendants' keys start with it.
+    Private FNodeKey As String
     Private EasyFc As New Win.EasyFC
 
 
@@ -79,6 +81,7 @@ Public Class frmUDFMenuGroupEdit
                 FParentID = TempRow("Fparentid")
                 txtCode.Text = TempRow("FCode")
                 txtName.Text = TempRow("FName")
+                FNodeKey = Trim(TempRow("FNodeKey") & "")
             End If
             Me.Text = "菜单命令组--修改"
         End If
@@ -122,7 +125,7 @@ Public Class frmUDFMenuGroupEdit
                     txtParentCode.Focus()
                     Exit Sub
                 End If
-                If LCase(Trim(txtParentCode.Field("FCode"))) = LCase(Trim(txtCode.Text)) Then
+                If LCase(Trim(txtParentCode.Field("FCode"))) = LCase(Trim(txtCode.Text)) OrElse (FNodeKey <> "" AndAlso Trim(TempRow("FNodeKey")).StartsWith(FNodeKey)) Then
                     MsgBox("不能将自身设为上级组！", MsgBoxStyle.Exclamation, "提示")
                     Exit Sub
                 End If
