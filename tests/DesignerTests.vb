@@ -155,6 +155,25 @@ Public Class DesignerTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select FParentID from t_menu_tvw_group Where FClass='UDFCmd' And FID=95")))
     End Sub
 
+    ' Deleting the last bill template on a storage table offers to drop the table; 是 drops it and its documentation.
+    <Fact>
+    Public Sub DeletingTheLastTemplateOnAStorageTableDropsItOnRequest()
+        AddBlankTemplate("Store1", "存储单")
+        m_Cnn.Execute("Update t_m_form Set FUpdateTableName='t_Store1' Where FTemplateID='Store1'")
+        m_Cnn.Execute("Create table t_Store1(FID int)")
+        m_Cnn.Execute("Insert into t_m_DBTable(FGroupID,FIndex,FTableID,FSQLTableName,FName) values(97,1,97,'t_Store1','存储单')")
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "T0")
+                              SelectRow(Root, "FTemplateID", "Store1")
+                              ClickButton(Root, "btnDelete")
+                          End Sub)
+            Assert.Equal({"确定删除选定模板？", "存储表已经没有被其它单据模板引用，要删除存储表及数据结构文档吗？"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_m_DBTable Where FSQLTableName='t_Store1'")))
+    End Sub
+
     ' A new basic-data class is stored with its standard properties and its data table is created.
     <Fact>
     Public Sub ANewBasicDataClassIsStoredWithItsDataTable()

@@ -209,6 +209,8 @@ Partial Public Class frmRoot
                         ' back together.
                         Cnn.BeginTrans()
                         Try
+                            ' The storage table's name is read before the template's row is deleted.
+                            Dim strTName As String = Cnn.GetSingleValue("Select isnull(FUpdateTableName,'') as FUpdateTableName from t_m_form Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
                             Cnn.Execute("Delete from t_m_form Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
                             Cnn.Execute("Delete from t_m_ctl_base Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
                             Cnn.Execute("Delete from t_m_ctl_label Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
@@ -227,8 +229,6 @@ Partial Public Class frmRoot
                             ' table clean-up below.
                             If Grid.Item(, "FClass", BufferNameEnum.PrimaryBuffer, True) = 0 Then
                                 '关联处理:
-                                Dim strTName As String
-                                strTName = Cnn.GetSingleValue("Select isnull(FUpdateTableName,'') as FUpdateTableName from t_m_form Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
                                 If strTName <> "" Then
                                     ' This runs after this template's t_m_form row was deleted in
                                     ' the same transaction. A count of 0 therefore means no
