@@ -222,12 +222,12 @@ Partial Public Class frmRoot
                             Cnn.Execute("Delete from t_m_ctl_tabControl Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
                             Cnn.Execute("Delete from t_m_Command Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
                             Cnn.Execute("Delete from t_m_chkexpand Where FTemplateID='" & Replace(strTemplateID, "'", "''") & "'")
-                            ' Script objects are removed under two classes derived from the grid's
+                            ' Script objects are removed under two classes derived from the row's
                             ' FClass. For example, FClass 0 clears script rows of FClass 1 and 11.
-                            Cnn.Execute("Delete from t_script_obj Where (FClass=" & Grid.Item(, "FClass", BufferNameEnum.PrimaryBuffer, True) + 1 & " Or FClass=" & Grid.Item(, "FClass", BufferNameEnum.PrimaryBuffer, True) + 11 & ") And FParentID='" & Replace(strTemplateID, "'", "''") & "'")
+                            Cnn.Execute("Delete from t_script_obj Where (FClass=" & Grid.Item(i, "FClass", BufferNameEnum.PrimaryBuffer, True) + 1 & " Or FClass=" & Grid.Item(i, "FClass", BufferNameEnum.PrimaryBuffer, True) + 11 & ") And FParentID='" & Replace(strTemplateID, "'", "''") & "'")
                             ' Only FClass 0 templates own a storage table, so only they get the
                             ' table clean-up below.
-                            If Grid.Item(, "FClass", BufferNameEnum.PrimaryBuffer, True) = 0 Then
+                            If Grid.Item(i, "FClass", BufferNameEnum.PrimaryBuffer, True) = 0 Then
                                 '关联处理:
                                 If strTName <> "" Then
                                     ' This runs after this template's t_m_form row was deleted in
