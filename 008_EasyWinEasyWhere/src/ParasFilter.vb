@@ -33,6 +33,8 @@ Public Class ParasFilter
     Private m_QueryType As QueryTypeEnum
     Private m_QueryID2 As String
     Private m_QueryType2 As QueryTypeEnum
+    ' The first query's row count that InitFastFilter shifts the second query's filters by; 0 without a second query.
+    Private m_SQLParaFieldCount As Integer
     Private m_Parameters As ParameterCollection
     Private m_FilterParaDescFormat As String
     Private m_WhereStringCustom As String
@@ -360,6 +362,7 @@ Public Class ParasFilter
             ' so this shift must match how that collection places the second query's parameters.
             Sql = Sql & " Union All Select FIndex2=FIndex+" & CStr(SQLParaFieldCount) & ",* from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID2, "'", "''") & "' And FQueryType=" & CStr(m_QueryType2) & " And FVisible=1"
         End If
+        m_SQLParaFieldCount = SQLParaFieldCount
         Sql = Sql & " Order By FIndex2"
         dtFilters = CnnMain.GetDataTable(Sql)
 
@@ -897,10 +900,8 @@ Public Class ParasFilter
         ' The row is looked up by FIndex = Index + 1 under the first query. A filter of the merged
         ' second query has its Index shifted by the first query's row count (see InitFastFilter),
         ' so it is looked up under the second query with that shift taken off.
-        Dim SQLParaFieldCount As Integer
-        If m_QueryID2 <> "" Then SQLParaFieldCount = CnnMain.GetSingleValue("Select count(*) from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID, "'", "''") & "' And FQueryType=" & CStr(m_QueryType))
-        If m_QueryID2 <> "" AndAlso FastFilter.Index >= SQLParaFieldCount Then
-            FilterRow = CnnMain.GetSingleRow("Select * from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID2, "'", "''") & "' And FQueryType=" & CStr(m_QueryType2) & " And FIndex=" & CStr(FastFilter.Index + 1 - SQLParaFieldCount))
+        If m_QueryID2 <> "" AndAlso FastFilter.Index >= m_SQLParaFieldCount Then
+            FilterRow = CnnMain.GetSingleRow("Select * from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID2, "'", "''") & "' And FQueryType=" & CStr(m_QueryType2) & " And FIndex=" & CStr(FastFilter.Index + 1 - m_SQLParaFieldCount))
         Else
             FilterRow = CnnMain.GetSingleRow("Select * from t_r_sql_para_field Where FQueryID='" & Replace(m_QueryID, "'", "''") & "' And FQueryType=" & CStr(m_QueryType) & " And FIndex=" & CStr(FastFilter.Index + 1))
         End If
