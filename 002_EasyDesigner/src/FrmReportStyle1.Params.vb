@@ -307,6 +307,8 @@ Partial Public Class FrmReportStyle1
             Exit Sub
         End Try
         Dim vCnn As New Easy.Win.EasyDBConnection(Win.EasyDBConnection.ConnectionTypeEnum.OleDB)
+        ' Set once the rows' states are kept in Tag, so the Catch restores only those.
+        Dim vStatesSaved As Boolean
         Try
             vCnn.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;" & _
                 "User ID=Admin;Data Source=" & vFile
@@ -324,6 +326,7 @@ Partial Public Class FrmReportStyle1
                     .Rows(vI).Tag = .ItemState(vI)
                     .ItemState(vI) = ModifiedStateEnum.NewModified
                 Next
+                vStatesSaved = True
                 .Connection = vCnn
                 .Update(False)
                 For vI = 0 To .Rows.Count - 1
@@ -341,12 +344,14 @@ Partial Public Class FrmReportStyle1
         Catch ex As Exception
             vCnn.Dispose()
             vCnn = Nothing
-            With GridParas
-                Dim vI As Integer
-                For vI = 0 To .Rows.Count - 1
-                    .ItemState(vI) = .Rows(vI).Tag
-                Next
-            End With
+            If vStatesSaved Then
+                With GridParas
+                    Dim vI As Integer
+                    For vI = 0 To .Rows.Count - 1
+                        .ItemState(vI) = .Rows(vI).Tag
+                    Next
+                End With
+            End If
             MsgBox("导出参数定义出错，信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
         End Try
         vFileObj = Nothing
