@@ -269,12 +269,14 @@ Partial Public Class BasicDataWindow
                     If Not ParentIDEditor Is Nothing AndAlso ParentID <> ParentIDEditor.OriginalValue Then
                         If Not UpdateNodeKey(UpdateTableName, CType(e.DataID, Long), ParentNodeKey, NodeKeyLength) Then
                             If CnnMain.TransBegined Then CnnMain.RollbackTrans()
+                            e.Cancel = True
                             Exit Sub
                         End If
                     End If
                     If (Not ParentIDEditor Is Nothing AndAlso ParentID <> ParentIDEditor.OriginalValue) Or Editor2.Value <> Editor2.OriginalValue Then
                         If Not UpdateFullName(UpdateTableName, CType(e.DataID, Integer), CType(FullName & IIf(ParentID > 0, "\", "") & Editor2.Value, String)) Then
                             If CnnMain.TransBegined Then CnnMain.RollbackTrans()
+                            e.Cancel = True
                             Exit Sub
                         End If
                     End If
