@@ -341,6 +341,9 @@ Partial Public Class BasicItemEditorForm
                 Dim strWriteThisField As String
                 If EditMode = OperateModeEnum.Edit AndAlso UpdateType = 0 Then
                     If RecordViewProtect = 2 Then strWriteThisField = CnnMain.GetSingleValue("Select isnull(FViewableUsers,'') from " & Me.SQLTableName & " Where FID=" & Me.ItemID)
+                    ' The item is inserted again under its own node key; a moved item gets its new
+                    ' key from UpdateNodeKey below.
+                    If Me.DataStyle = 1 Then strNodeKey = CnnMain.GetSingleValue("Select FNodeKey from " & Me.SQLTableName & " Where FID=" & Me.ItemID)
                     CnnMain.Execute("Delete from t_Item Where FID=" & Me.ItemID)
                     CnnMain.Execute("Delete from " & Me.SQLTableName & " Where FID=" & Me.ItemID)
                 Else
