@@ -39,7 +39,7 @@ Partial Module ModDW
                         Case Else
                             strInfo = """"
                     End Select
-                    Expression = (Left(Expression, Start - 1) & strInfo) & Grid.Item(Row, strTmp, EasyGrid.BufferNameEnum.PrimaryBuffer, True) & strInfo & Mid(Expression, i)
+                    Expression = (Left(Expression, Start - 1) & strInfo) & EasyFC.ExprEncode(Grid.Item(Row, strTmp, EasyGrid.BufferNameEnum.PrimaryBuffer, True) & "") & strInfo & Mid(Expression, i)
                 End If
                 Start = InStr(Start + 1, Expression, "Row.")
             Loop
