@@ -169,7 +169,7 @@ Partial Module ModFunctionLibs
                             iPos = InStr(sFieldName, ".")
                             If iPos = 0 Then
                                 sMark = EasyFC.GetMark(CnnMain.GetSingleValue("Select FDataType from t_m_ctl_base Where FTemplateID='" & strTemplateID & "' And FFieldName='" & sFieldName & "'"))
-                                strWhere = strWhere & IIf(i > 1, " And ", "") & sUpdateTableName & "." & sFieldName & "=" & sMark & EasyFC.SQLEncode(Convert.ToString(objInitValue)) & sMark
+                                strWhere = strWhere & IIf(strWhere <> "", " And ", "") & sUpdateTableName & "." & sFieldName & "=" & sMark & EasyFC.SQLEncode(Convert.ToString(objInitValue)) & sMark
                             End If
                         End If
                     Next
@@ -309,7 +309,7 @@ Partial Module ModFunctionLibs
                             If iPos = 0 Then
                                 strValue = "'"
 
-                                strWhere = strWhere & IIf(i > 1, " And ", "") & sTableName & "." & sFieldName & "=" & strValue & EasyFC.SQLEncode(Convert.ToString(objInitValue)) & strValue
+                                strWhere = strWhere & IIf(strWhere <> "", " And ", "") & sTableName & "." & sFieldName & "=" & strValue & EasyFC.SQLEncode(Convert.ToString(objInitValue)) & strValue
                             End If
                         End If
                     Next
