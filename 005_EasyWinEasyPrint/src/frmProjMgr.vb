@@ -207,8 +207,8 @@ Friend Class frmProjMgr
         If e.Button = Windows.Forms.MouseButtons.Right Then
 
             ' Right-click selects the node under the pointer so the context menu commands act on
-            ' it; a blank area gives Nothing.
-            Me.TreeView1.SelectedNode = Me.TreeView1.GetNodeAt(e.X, e.Y)
+            ' it; a blank area keeps the current selection.
+            If Me.TreeView1.GetNodeAt(e.X, e.Y) IsNot Nothing Then Me.TreeView1.SelectedNode = Me.TreeView1.GetNodeAt(e.X, e.Y)
         End If
     End Sub
 
