@@ -831,7 +831,7 @@ Public Class ParasFilter
                 Else
                     Keys = sender.Text
                 End If
-                dt = EasyBase.BaseSelect(SrcTable, FastFilter.FixedFilter & IIf(FastFilter.FixedFilter <> "" And FastFilter.DynamicFixedFilter <> "", " And ", "") & FastFilter.DynamicTempFilter, FastFilter.DynamicTempFilter, False, Keys, True, RetrieveAtOpenEnum.NoRetrieve)
+                dt = EasyBase.BaseSelect(SrcTable, FastFilter.FixedFilter & IIf(FastFilter.FixedFilter <> "" And FastFilter.DynamicFixedFilter <> "", " And ", "") & FastFilter.DynamicFixedFilter, FastFilter.DynamicTempFilter, False, Keys, True, RetrieveAtOpenEnum.NoRetrieve)
                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                     sender.Value = dt.Rows(0).Item(sender.ValueField)
                     dt.Dispose()
@@ -839,7 +839,7 @@ Public Class ParasFilter
                 End If
             Case QueryTypeEnum.BillBase
                 Dim dt As DataTable
-                dt = MiriBex.SelBill(s, FastFilter.FixedFilter & IIf(FastFilter.FixedFilter <> "" And FastFilter.DynamicFixedFilter <> "", " And ", "") & FastFilter.DynamicTempFilter, FastFilter.DynamicTempFilter, False)
+                dt = MiriBex.SelBill(s, FastFilter.FixedFilter & IIf(FastFilter.FixedFilter <> "" And FastFilter.DynamicFixedFilter <> "", " And ", "") & FastFilter.DynamicFixedFilter, FastFilter.DynamicTempFilter, False)
                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                     sender.Value = dt.Rows(0).Item(sender.ValueField)
                     dt.Dispose()
