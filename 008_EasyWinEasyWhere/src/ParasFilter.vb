@@ -949,6 +949,8 @@ Public Class ParasFilter
         End If
         FastFilter.DynamicFixedFilter = eventarg.DynamicFixedFilter
         FastFilter.DynamicTempFilter = eventarg.DynamicTempFilter
+        ' FastFilter is a copy of the array's entry, so it is stored back for F2 and double-click.
+        FastFilters(Val(sender.Tag)) = FastFilter
         ' The fixed filter limits both the list and the validation source. The temporary filter
         ' limits only the list. OrderBy is added last so it stays after every appended condition.
         If eventarg.DynamicFixedFilter <> "" Then
