@@ -326,16 +326,16 @@ Partial Friend Class FrmGetParameter
 
         If TreeView1.SelectedNode.Parent Is TreeView1.Nodes(0) Then
             Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal)
+            ' The local store is opened first, since the name check below reads it.
+            If Not EasyUser.GetLocalConfigConnection(Cnn) Then Exit Sub
             ' Edit mode with the current name as the old value lets the scheme keep its own name.
             ' Only a clash with another scheme under the same FilterID fails.
             If EasyUser.IsUnique(Cnn, "t_filterproj", "FProjName", ProjName, Easy.Win.EasyUser.DBKeyAddOrEdit.Edit, TreeView1.SelectedNode.Text, "FFilterID='" + FilterID + "'", EasyUser.GetLanguageText("Report.CustomFilter.StringFolder.Prompt16", "该方案名称已存在！"), Easy.Win.EasyUser.DBKeyDataType.String) Then
-                If EasyUser.GetLocalConfigConnection(Cnn) Then
-                    ' Header, detail and sort-field rows are keyed by FFilterID plus FProjName, so
-                    ' all three tables are renamed together to keep them linked.
-                    Cnn.Execute("Update t_filterproj set FProjName='" + EasyFC.SQLEncode(ProjName) + "' Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
-                    Cnn.Execute("Update t_filterprojDetail set FProjName='" + EasyFC.SQLEncode(ProjName) + "' Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
-                    Cnn.Execute("Update t_filterprojSortFields set FProjName='" + EasyFC.SQLEncode(ProjName) + "' Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
-                End If
+                ' Header, detail and sort-field rows are keyed by FFilterID plus FProjName, so
+                ' all three tables are renamed together to keep them linked.
+                Cnn.Execute("Update t_filterproj set FProjName='" + EasyFC.SQLEncode(ProjName) + "' Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
+                Cnn.Execute("Update t_filterprojDetail set FProjName='" + EasyFC.SQLEncode(ProjName) + "' Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
+                Cnn.Execute("Update t_filterprojSortFields set FProjName='" + EasyFC.SQLEncode(ProjName) + "' Where FFilterID='" + FilterID + "' And FProjName='" + EasyFC.SQLEncode(TreeView1.SelectedNode.Text) + "'")
             Else
                 Exit Sub
             End If
