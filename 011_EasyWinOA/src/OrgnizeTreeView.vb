@@ -57,13 +57,15 @@ Friend Class OrgnizeTreeView
         End Get
         Set(ByVal Value As String)
             ' LoadRoot splices this value into an IN list as written, so it must be
-            ' comma-separated numeric group IDs.
+            ' comma-separated numeric group IDs. The roots loaded by New are loaded again under it.
             m_TopGroupIDFilter = Value
+            If Not Cnn Is Nothing Then LoadRoot()
         End Set
     End Property
 
     
     Private Sub LoadRoot()
+        Me.Nodes.Clear()
         'FID>2 是过滤Root组和集团管理员组
         Dim dt As DataTable = Cnn.GetDataTable("Select FID,FGroupName from t_UserGroup Where FParentID=0 And FID>2" & IIf(m_TopGroupIDFilter = "", "", " And FID In (" & m_TopGroupIDFilter & ")") & _
                                                " Order By FIndex")
