@@ -179,7 +179,7 @@ Partial Friend Class frmDocPackProc
             If Not oObj Is Nothing Then
                 If TypeOf oObj Is System.Diagnostics.Process Then
                     If Not DirectCast(oObj, Process).HasExited Then
-                        SetWindowPos(oObj.MainWindowHandle.ToInt32(), 0, Bounds.X, pnlRight.Top, Bounds.Width, Bounds.Height, &H10)
+                        SetWindowPos(oObj.MainWindowHandle.ToInt32(), 0, Bounds.X, Bounds.Y, Bounds.Width, Bounds.Height, &H10)
                     End If
                 Else
                     oObj.Top = Bounds.Top
