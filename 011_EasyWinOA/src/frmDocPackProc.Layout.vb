@@ -281,9 +281,9 @@ Partial Friend Class frmDocPackProc
                     GoTo L1
                 ElseIf FCheckStep <= MaxChkStep Then
                     '处理直接领导为当前人时
-                    If Cnn.GetSingleValue("Select FDirectlyLeader from t_OA_DocChkStep Where FDocInfoID='" & SqlStr(GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "' And FStep=" & MaxChkStep) Then
-                        ' The flag is read from the last defined step, not from FCheckStep. When
-                        ' it is set, the step-based leader choice is skipped.
+                    If Cnn.GetSingleValue("Select FDirectlyLeader from t_OA_DocChkStep Where FDocInfoID='" & SqlStr(GridFiles.Item(Nothing, "FDocInfoID", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) & "' And FStep=" & FCheckStep) Then
+                        ' The flag is read from the step the file goes to. When it is set, the
+                        ' step-based leader choice is skipped.
                         GoTo L0
                     End If
                     Dim frm As New frmSelExamineLeader
