@@ -166,6 +166,8 @@ Partial Module ModOffic
                     ExcelApp.Workbooks.Open(NewFileName)
                     Sheet = ExcelApp.Sheets(1)
                 End If
+            Else
+                FileName = ""
             End If
             dlg.Dispose()
             dlg = Nothing

@@ -159,6 +159,8 @@ Partial Module ModOffic
                 ExcelApp = New Excel.ApplicationClass
                 ExcelApp.Workbooks.Open(TempFileName)
                 Sheet = CType(ExcelApp.Sheets(1), Excel.Worksheet)
+            Else
+                FileName = ""
             End If
 A:
             DialogSaveAs.Dispose()

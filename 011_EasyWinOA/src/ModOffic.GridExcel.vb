@@ -150,6 +150,8 @@ Partial Module ModOffic
                         ExcelApp.Workbooks.Open(tmpFile)
                         Sheet = ExcelApp.Sheets(1)
                     End If
+                Else
+                    FileName = ""
                 End If
                 saveFileDialog1.Dispose()
                 saveFileDialog1 = Nothing

@@ -88,6 +88,8 @@ Partial Module ModOffic
                         Exit Sub
                     End Try
                 End If
+            Else
+                FileName = ""
             End If
             dlg.Dispose()
             dlg = Nothing
