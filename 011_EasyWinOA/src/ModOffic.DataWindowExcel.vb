@@ -263,6 +263,8 @@ Partial Module ModOffic
                 End If
                 ' "[" with no closing "]" is left in place.
                 Text = Left(Text, st - 1) & FieldText & Mid(Text, ed + 1)
+                ' An empty value leaves the next character at st, so the search starts there.
+                If FieldText = "" Then st = st - 1
             End If
             ' The search resumes right after the old "[" in the rewritten text, so a "[" inside an
             ' inserted value is also treated as a placeholder.

@@ -183,6 +183,8 @@ Partial Module ModOffic
                 End If
                 ' With Text "A[x]B", I=2 and J=4, this gives "A" & Caption & "B".
                 Text = Strings.Left(Text, I - 1) & Caption & Mid(Text, J + 1)
+                ' An empty value leaves the next character at I, so the search starts there.
+                If Caption = "" Then I = I - 1
             End If
             ' The search resumes one character past the old "[", so the inserted value is scanned
             ' too. An unclosed "[" is left as it is.

@@ -168,6 +168,8 @@ Partial Module ModOffic
                 ' The text after the placeholder shifts by Len(cellText) minus the bracket length,
                 ' which is why endPos is found again on every pass.
                 Text = Strings.Left(Text, startPos - 1) & cellText & Mid(Text, endPos + 1)
+                ' An empty value leaves the next character at startPos, so the scan starts there.
+                If cellText = "" Then startPos = startPos - 1
             End If
             ' The scan resumes just after startPos in the rebuilt text, so any "[" inside an
             ' inserted value is scanned as well.

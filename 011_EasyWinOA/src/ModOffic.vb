@@ -335,6 +335,8 @@ Partial Module ModOffic
                     End Select
                 End If
                 Text = Left(Text, p - 1) & v & Mid(Text, q + 1)
+                ' An empty value leaves the next character at p, so the search starts there.
+                If v = "" Then p = p - 1
             End If
             ' The search resumes one past p, so text just inserted at p is also scanned for "[".
             p = InStr(p + 1, Text, "[")
