@@ -253,8 +253,8 @@ Partial Public Class EasyDBConnection
     End Property
 
     ''' <summary>
-    ''' The SqlDbType is passed unchanged to every provider's constructor. No mapping to
-    ''' OdbcType, OracleType or OleDbType happens here.
+    ''' ODBC, Oracle and OLE DB parameters get the DbType that the SqlDbType stands for, which each
+    ''' provider maps to its own type.
     ''' </summary>
     Public Function NewParameter(ByVal parameterName As String, ByVal Value As Object, ByVal dbType As SqlDbType)
         Dim param As Object = Nothing
@@ -263,13 +263,13 @@ Partial Public Class EasyDBConnection
                 param = New SqlClient.SqlParameter(parameterName, dbType)
 
             Case ConnectionTypeEnum.Odbc
-                param = New System.Data.Odbc.OdbcParameter(parameterName, dbType)
+                param = New System.Data.Odbc.OdbcParameter With {.ParameterName = parameterName, .DbType = New SqlClient.SqlParameter(parameterName, dbType).DbType}
 
             Case ConnectionTypeEnum.OracleClient
-                param = New System.Data.OracleClient.OracleParameter(parameterName, dbType)
+                param = New System.Data.OracleClient.OracleParameter With {.ParameterName = parameterName, .DbType = New SqlClient.SqlParameter(parameterName, dbType).DbType}
 
             Case ConnectionTypeEnum.OleDB
-                param = New System.Data.OleDb.OleDbParameter(parameterName, dbType)
+                param = New System.Data.OleDb.OleDbParameter With {.ParameterName = parameterName, .DbType = New SqlClient.SqlParameter(parameterName, dbType).DbType}
 
             Case ConnectionTypeEnum.WebService
                 param = New Parameter(parameterName, dbType)
@@ -296,13 +296,13 @@ Partial Public Class EasyDBConnection
                 Return New SqlClient.SqlParameter(parameterName, dbType)
 
             Case ConnectionTypeEnum.Odbc
-                Return New System.Data.Odbc.OdbcParameter(parameterName, dbType)
+                Return New System.Data.Odbc.OdbcParameter With {.ParameterName = parameterName, .DbType = New SqlClient.SqlParameter(parameterName, dbType).DbType}
 
             Case ConnectionTypeEnum.OracleClient
-                Return New System.Data.OracleClient.OracleParameter(parameterName, dbType)
+                Return New System.Data.OracleClient.OracleParameter With {.ParameterName = parameterName, .DbType = New SqlClient.SqlParameter(parameterName, dbType).DbType}
 
             Case ConnectionTypeEnum.OleDB
-                Return New System.Data.OleDb.OleDbParameter(parameterName, dbType)
+                Return New System.Data.OleDb.OleDbParameter With {.ParameterName = parameterName, .DbType = New SqlClient.SqlParameter(parameterName, dbType).DbType}
 
             Case ConnectionTypeEnum.WebService
                 Return New Parameter(parameterName, dbType)
