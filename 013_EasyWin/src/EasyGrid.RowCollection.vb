@@ -315,6 +315,12 @@ Partial Public Class EasyGrid
                 ' cancelled. Every row is copied to the deleted register.
                 For Row = 0 To Count - 1
                     ReDim Preserve nDeletedRowState(m_DeletedRows).CellState(.Cols.Count - 1)
+                    ' Each row gets the deleted state Delete gives it, so Update removes loaded rows.
+                    If .ItemState(Row, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.NotModified Or .ItemState(Row, BufferNameEnum.PrimaryBuffer) = ModifiedStateEnum.DataModified Then
+                        nDeletedRowState(m_DeletedRows).ModifiedState = ModifiedStateEnum.DataDeleted
+                    Else
+                        nDeletedRowState(m_DeletedRows).ModifiedState = ModifiedStateEnum.NewDeleted
+                    End If
 
                     For Col = 0 To .m_Cols.Count - 1
                         If nRowState(Row).CellState(Col).ModifiedState = ModifiedStateEnum.NotModified Then
