@@ -46,4 +46,13 @@ Public Class EasyDBConnectionTests
         Assert.Contains("Login failed", ex.ToString())
     End Sub
 
+    ' An ODBC parameter made from a SqlDbType carries the matching type and no value; only the object is needed, no driver.
+    <Fact>
+    Public Sub AnOdbcParameterGetsTheTypeOfItsSqlDbTypeAndNoValue()
+        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.Odbc)
+        Dim p = CType(Cnn.NewParameter("@p", SqlDbType.Int), Data.Common.DbParameter)
+        Assert.Null(p.Value)
+        Assert.Equal(DbType.Int32, p.DbType)
+    End Sub
+
 End Class

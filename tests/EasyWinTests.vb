@@ -104,6 +104,35 @@ Public Class EasyWinTests
         Cnn.Dispose()
     End Sub
 
+    ' Rows cleared from a grid are deleted from its table by the next Update.
+    <Fact>
+    Public Sub GridUpdateDeletesTheRowsThatClearRemoved()
+        Dim Cnn As New EasyDBConnection(EasyDBConnection.ConnectionTypeEnum.SQLITELocal, EasyDBConnection.ConnectionKeepTypeEnum.AlwaysOpen)
+        Cnn.ConnectionString = "Data Source=:memory:"
+        Cnn.Execute("create table t_Fruit (FID int primary key, FName varchar(50))")
+        Cnn.Execute("insert into t_Fruit values (1, 'Apple')")
+        Cnn.Execute("insert into t_Fruit values (2, 'Pear')")
+        Using g As New EasyGrid
+            g.Connection = Cnn
+            With g.Cols.Add
+                .Name = "FID" : .FieldName = "FID" : .FieldType = EasyGrid.Column.FieldTypeEnum.Numeric : .DBKey = True
+            End With
+            With g.Cols.Add
+                .Name = "FName" : .FieldName = "FName" : .FieldType = EasyGrid.Column.FieldTypeEnum.String
+            End With
+            g.SourceString = "Select FID,FName from t_Fruit"
+            g.UpdateTableName = "t_Fruit"
+            Assert.Equal(2, g.Retrieve())
+            g.Rows.Clear()
+            ' inside an open transaction Update throws its errors instead of showing them
+            Cnn.BeginTrans()
+            Assert.True(g.Update())
+            Cnn.CommitTrans()
+        End Using
+        Assert.Equal(0, CInt(Cnn.GetSingleValue("select count(*) from t_Fruit")))
+        Cnn.Dispose()
+    End Sub
+
     <Fact>
     Public Sub EvaluateComputesTheExpressionsThatReportsBuild()
         Assert.Equal("7", CStr(EasyFC.Evaluate("1+2*3")))
