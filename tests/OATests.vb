@@ -55,6 +55,19 @@ Public Class OATests
         Return CStr(m_Cnn.GetSingleValue(Sql))
     End Function
 
+    ' An Excel template of a basic-data class for the export of its items: cell B2 holds the given text.
+    Private Sub InsertExcelTemplate(ByVal DocInfoID As String, ByVal ClassID As String, ByVal Text As String)
+        Dim Book As New NPOI.HSSF.UserModel.HSSFWorkbook
+        Book.CreateSheet("Sheet1").CreateRow(1).CreateCell(1).SetCellValue(Text)
+        Dim Template As New MemoryStream
+        Book.Write(Template)
+        m_Cnn.Execute("Insert into t_OA_DocInfo(FDocInfoID,FDocInfoName,FSrcType,FSrcID,FNodeType) Values('" & DocInfoID & "',N'物料卡',3,'" & ClassID & "','excelexport')")
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@C", Template.ToArray(), SqlDbType.Image)
+        m_Cnn.Execute("Insert into t_OA_Files(FFileID,FDocInfoID,FFileExtension,FFileContent) Values('T" & DocInfoID & "','" & DocInfoID & "','.xls',@C)", p)
+        m_Cnn.Execute("Insert into t_OA_Files_Fields(FFileID,FFieldName,FSrcField,FFillExpress,FMultiLine,FDataType) Values('T" & DocInfoID & "','B2','FName','',0,1)")
+    End Sub
+
     ' In the window of a document pack a root folder is made, and a child folder under it.
     <Fact>
     Public Sub ADocPackGetsARootFolderAndAChildFolderUnderIt()
@@ -440,6 +453,89 @@ Public Class OATests
             Assert.Equal({"对不起，您无权删除该文书文件！"}, d.Messages.ToArray())
         End Using
         Assert.Equal("1", Value("Select cast(FIntoFolder as varchar(1)) from t_OA_Files Where FFileID='PF1-1'"))
+    End Sub
+
+    ' The receivers' tree of the notice form shows each top group once, and given a top group filter only that
+    ' group.
+    <Fact>
+    Public Sub TheOrganisationTreeShowsOnlyTheTopGroupItsFilterNames()
+        m_Cnn.Execute("Insert into t_UserGroup(FID,FGroupName,FFullName,FParentID,FIndex,FLeaderID) Values(26,N'财务部',N'财务部',0,26,'')")
+        Dim Opened As String = "", Filtered As String = ""
+        Try
+            Using d As New FormDriver
+                d.On("frmNotifyEdit", Sub(f, n)
+                                          Dim t = Ui.Find(Of TreeView)(f, "tvwReceivers")
+                                          Dim Roots = Function() String.Join(",", t.Nodes.Cast(Of TreeNode)().Select(Function(x) x.Name))
+                                          Opened = Roots()
+                                          t.GetType().GetProperty("TopGroupIDFilter").SetValue(t, "26")
+                                          Filtered = Roots()
+                                          FormDriver.Click(f, "btnCancel")
+                                      End Sub)
+                m_OA.NotifyAdd()
+                Assert.Empty(d.Messages)
+            End Using
+        Finally
+            m_Cnn.Execute("Delete from t_UserGroup Where FID=26")
+        End Try
+        Assert.Equal("G3,G26", Opened)
+        Assert.Equal("G26", Filtered)
+    End Sub
+
+    ' In a cell of the Excel template a placeholder right after one whose value is empty is filled as well.
+    <Fact>
+    Public Sub APlaceholderRightAfterAnEmptyOneIsFilledInTheExcelTemplate()
+        InsertExcelTemplate("D49", "49", "制表：[@NoSuchVariable][@LoginUserID]")
+        Dim Target = Path.Combine(m_Db.AppDir, "物料卡49.xls")
+        Using Editor As New Form, d As New FormDriver
+            m_OA.ExportToExcelForBasicEditor("49", New Easy.Win.EasyBase.BasicDataEditor(Editor), "", False, Target, False)
+            Assert.Empty(d.Messages)
+        End Using
+        Using s = IO.File.OpenRead(Target)
+            Assert.Equal("制表：2", New NPOI.HSSF.UserModel.HSSFWorkbook(s).GetSheetAt(0).GetRow(1).GetCell(1).StringCellValue)
+        End Using
+    End Sub
+
+    ' An export to the Excel template given a file name but asked to show the save dialog stops quietly when the
+    ' dialog is cancelled, and writes no file.
+    <Fact>
+    Public Sub AnExportWhoseSaveDialogIsCancelledStopsAndWritesNothing()
+        InsertExcelTemplate("D41", "41", "制表：[@LoginUserID]")
+        Dim Target = Path.Combine(m_Db.AppDir, "物料卡41.xls")
+        Using Editor As New Form, d As New FormDriver
+            d.On("DialogForm", Sub(f, n)
+                                   Dim Cancel = f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Cancel")
+                                   f.BeginInvoke(New MethodInvoker(Sub() Cancel.PerformClick()))
+                               End Sub)
+            m_OA.ExportToExcelForBasicEditor("41", New Easy.Win.EasyBase.BasicDataEditor(Editor), "", True, Target, False)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.False(IO.File.Exists(Target))
+    End Sub
+
+    ' A document pack file of a two-step document whose last step alone takes the direct leader is submitted to
+    ' the approver its first step lists.
+    <Fact>
+    Public Sub ADocPackFileIsSubmittedToTheApproverOfTheStepItGoesTo()
+        m_Cnn.Execute("Insert into t_OA_DocPacks(FDocPackID,FDocPackName,FCreatorID,FCreatorName,FCurOwnerID,FCurOwnerName) Values('P42',N'发文','G2U2','admin','G2U2','admin')")
+        m_Cnn.Execute("Insert into t_OA_Func(FFuncID,FFuncName,FParentID,FNodeType,FIndex) Values('F42',N'发文','','func',5)")
+        m_Cnn.Execute("Insert into t_OA_DocInfo(FDocInfoID,FDocInfoName,FSrcType,FSrcID,FNodeType) Values('D42',N'发文稿',0,'','word')")
+        For s As Integer = 0 To 1
+            m_Cnn.Execute("Insert into t_OA_DocChkStep(FDocInfoID,FStep,FStepName,FMustProc,FOptional,FIntoDoc,FDirectlyLeader) Values('D42'," & s & ",N'审批" & s & "',1,0,0," & s & ")")
+        Next
+        m_Cnn.Execute("Insert into t_OA_DocChkStepOrg(FDocInfoID,FStep,FOrgnizeID,FOrgnizeType,FIndex) Values('D42',0,'3','G',1)")
+        m_Cnn.Execute("Insert into t_OA_Files(FDocPackID,FFileID,FParentID,FDocInfoID,FFileDesc,FFileExtension,FFileType,FNodeType,FIntoFolder,FIndex,FCreatorID,FCreatorName) Values('P42','P42-1','','D42',N'发文稿','.doc','file',0,0,1,'G2U2','admin')")
+        Using d As New FormDriver
+            d.On("frmSelExamineLeader", Sub(f, n)
+                                            Dim t = Ui.Find(Of TreeView)(f, "tvwOperator")
+                                            t.SelectedNode = t.Nodes.Find("G3U3", True)(0)
+                                            FormDriver.Click(f, "btnOK")
+                                        End Sub)
+            ' 提交审批 is enabled once the window has asked its commands' state, after it shows
+            d.On("frmDocPackProc", Sub(f, n) If n > 0 Then Command(f, If(n = 1, "cmdRefer", "cmdClose")))
+            m_OA.OpenDocPack("P42", "F42")
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal("Examing|G3U3|0", Value("Select FCheckState+'|'+FCheckerID+'|'+cast(FCheckStep as varchar(10)) from t_OA_Files Where FFileID='P42-1'"))
     End Sub
 
 End Class
