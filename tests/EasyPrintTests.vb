@@ -248,6 +248,46 @@ Public Class EasyPrintTests
         Assert.Equal(New String() {"方案A", "方案B"}, Names)
     End Sub
 
+    ' A right-click on the blank part of the scheme tree, below its last scheme, keeps the chosen scheme, so 删除
+    ' from the context menu then deletes it.
+    <Fact>
+    Public Sub ARightClickBelowTheSchemesKeepsTheChosenOneForDelete()
+        m_Cnn.Execute("Insert into t_print_proj(FPrintID,FProjName,FIndex) Values('P01F',N'旧方案',1)")
+        Dim Failure As String = Nothing, Messages As String() = Nothing
+        Using Host As New Form
+            Dim g = StockGrid(Host)
+            Host.Show()
+            Using d As New FormDriver
+                d.Answer = Function(t) DialogResult.Yes
+                d.On("FrmAbout", Sub(f, n) f.Close())
+                d.On("frmProjMgr", Sub(f, n)
+                                       Dim Tree = Ui.Find(Of TreeView)(f, "TreeView1")
+                                       If n = 0 Then
+                                           Tree.Nodes(1).Expand()
+                                           Tree.SelectedNode = Tree.Nodes(1).Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "旧方案")
+                                           GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Tree, New Object() {New MouseEventArgs(MouseButtons.Right, 1, 5, Tree.ClientSize.Height - 5, 0)})
+                                           Dim c = f.GetType().GetProperty("cmdDeleteProj", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(f, Nothing)
+                                           f.BeginInvoke(New MethodInvoker(Sub()
+                                                                               Try
+                                                                                   GetType(C1.Win.C1Command.C1Command).GetMethod("Invoke", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, New Object() {C1.Win.C1Command.ClickSourceEnum.Mouse, Nothing})
+                                                                               Catch ex As Reflection.TargetInvocationException
+                                                                                   Failure = ex.InnerException.GetType().Name
+                                                                               End Try
+                                                                           End Sub))
+                                       Else
+                                           FormDriver.Click(f, "btnCancel")
+                                       End If
+                                   End Sub)
+                d.On("frmPreview", Sub(f, n) Ui.ClickPreviewButton(f, If(n = 0, "c1pBtnProjMgr", "c1pBtnClose")))
+                m_Print.Preview("P01F", g, "物料清单")
+                Messages = d.Messages.ToArray()
+            End Using
+        End Using
+        Assert.Null(Failure)
+        Assert.Equal(New String() {"确定删除选定方案：旧方案"}, Messages)
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_print_proj Where FPrintID='P01F'")))
+    End Sub
+
     <Fact>
     Public Sub AChosenPrintFormatIsRememberedAsDefaultAndRendersTheRecordsPaddedToItsRows()
         Dim Xml = "<Reports><Report><Name>入库单</Name><Section><Name>Header</Name><Field><Name>T</Name><Text>入库单</Text><Left>0</Left><Top>0</Top><Width>2880</Width><Height>400</Height></Field></Section>" &

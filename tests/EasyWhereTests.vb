@@ -347,6 +347,44 @@ Public Class EasyWhereTests
         Assert.Equal("螺母", CStr(m_Where.Parameters.Item("m.FName").Value))
     End Sub
 
+    ' A scheme kept on this computer renamed to the name of another one there is refused, and both keep their names.
+    <Fact>
+    Public Sub ALocalParameterSchemeRenamedToATakenNameKeepsItsName()
+        ReportDefinitions.AddParameter(m_Cnn, "Q02G", 0, 1, "m.FName", "名称", 1, "等于", "")
+        Dim Names As New Queue(Of String)({"螺母方案", "紧固件"})
+        Dim Kept As String() = Nothing
+        Using d As New FormDriver
+            d.On("frmSaveAsProj", Sub(f, n)
+                                      FormDriver.SetText(f, "txtProjName", Names.Dequeue())
+                                      Ui.Find(Of RadioButton)(f, "RadioButton1").Checked = True
+                                      FormDriver.Click(f, "btnOk")
+                                  End Sub)
+            ' the input box that asks for the new scheme name
+            d.On("Form", Sub(f, n)
+                             f.Controls.OfType(Of TextBox)().Single().Text = "紧固件"
+                             f.DialogResult = DialogResult.OK
+                         End Sub)
+            ' the reconnect question asked when a store cannot be opened
+            d.On("FrmWaitReConnect", Sub(f, n) f.Close())
+            d.On("FrmGetParameter", Sub(f, n)
+                                        Dim t = Ui.Find(Of TreeView)(f, "TreeView1")
+                                        If n < 2 Then
+                                            Ui.ClickCommand(f, "cmdSaveAsProj")
+                                        ElseIf n = 2 Then
+                                            t.SelectedNode = t.Nodes(0).Nodes("螺母方案")
+                                            Dim Cmd = f.GetType().GetProperty("cmdEditProjName", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)
+                                            f.BeginInvoke(New MethodInvoker(Sub() GetType(C1.Win.C1Command.C1Command).GetMethod("Invoke", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Cmd, New Object() {C1.Win.C1Command.ClickSourceEnum.Mouse, Nothing})))
+                                        Else
+                                            Kept = t.Nodes(0).Nodes.Cast(Of TreeNode)().Select(Function(x) x.Text).ToArray()
+                                            FormDriver.Click(f, "btnCancel")
+                                        End If
+                                    End Sub)
+            m_Where.GetParameter("Q02G", ParameterTypeEnum.Report)
+            Assert.Equal(New String() {"该方案名称已存在！"}, d.Messages.ToArray())
+        End Using
+        Assert.Equal(New String() {"默认方案", "螺母方案", "紧固件"}, Kept)
+    End Sub
+
     <Fact>
     Public Sub ChoosingASchemeWithoutSortFieldsAfterOneWithAllOfThemLetsFieldsBeAddedAgain()
         ReportDefinitions.AddStockReport(m_Cnn, "Q01F")
@@ -400,6 +438,48 @@ Public Class EasyWhereTests
             bar.Controls.OfType(Of Easy.Win.Input.ComboBox)().Single(Function(c) CStr(c.Tag) = "1").SelectedValue = "包括"
             Assert.Single(bar.Controls.OfType(Of MultiSelector)().Where(Function(m) CStr(m.Tag) = "1"))
         End Using
+    End Sub
+
+    ' The numbers the selection screen lists when F2 is pressed in the value box of a quick filter on the move bills
+    ' (template MoveBill) whose dynamic filter (the column FilterColumn of t_r_sql_para_field) is Filter; entering the
+    ' box builds that filter.
+    Private Function BillsListedByF2(ByVal QueryID As String, ByVal FilterColumn As String, ByVal Filter As String) As String()
+        ReportDefinitions.AddParameter(m_Cnn, QueryID, 0, 1, "FBillNo", "单号", 1, "等于", "", "Select FBillNo from Bill_Move_Base", "Use:1")
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@ID", QueryID, SqlDbType.NVarChar)
+        p.Add("@F", Filter, SqlDbType.NVarChar)
+        m_Cnn.Execute("Update t_r_sql_para_field Set FSrcTable='Bill_Move_Base',FSrcField='FBillNo',FFilterField='FBillNo',FDisplayField='FBillNo',FColumnInfo='Name:FBillNo'," & FilterColumn & "=@F Where FQueryID=@ID", p)
+        m_Cnn.Execute("Insert into Bill_Move_Base(FBillID,FBillNo,FBillType) Values(9001,'DB9001','MoveBill'),(9002,'DB9002','MoveBill')")
+        Dim Numbers As String() = Nothing
+        Try
+            Using d As New FormDriver, f As New Form
+                d.On("frmSelBill", Sub(x, n)
+                                       Dim g = Grid(x, "Grid")
+                                       Numbers = Enumerable.Range(0, g.Rows.Count).Select(Function(r) CStr(g.Item(r, "FBillNo"))).ToArray()
+                                       x.Close()
+                                   End Sub)
+                Dim bar As New ParasFilter With {.QueryID = QueryID, .QueryType = QueryTypeEnum.Report, .Dock = DockStyle.Fill}
+                f.Controls.Add(bar)
+                bar.InitFastFilter()
+                f.Show()
+                Dim Box = bar.Controls.OfType(Of Easy.Win.Input.EasyComboBox)().Single()
+                Box.TextBox.Focus()
+                FormDriver.Key(Box, &H100, Keys.F2)
+            End Using
+        Finally
+            m_Cnn.Execute("Delete from Bill_Move_Base Where FBillID In (9001,9002)")
+        End Try
+        Return Numbers
+    End Function
+
+    <Fact>
+    Public Sub F2OnAQuickFilterListsOnlyTheBillsOfItsDynamicTemporaryFilter()
+        Assert.Equal(New String() {"DB9002"}, BillsListedByF2("Q03E", "FDynTempAttachFilter", "Bill_Move_Base.FBillNo='DB9002'"))
+    End Sub
+
+    <Fact>
+    Public Sub F2OnAQuickFilterListsOnlyTheBillsOfItsDynamicFixedFilter()
+        Assert.Equal(New String() {"DB9002"}, BillsListedByF2("Q03F", "FDynFixedAttachFilter", "Bill_Move_Base.FBillNo='DB9002'"))
     End Sub
 
     <Fact>
