@@ -115,11 +115,11 @@ Partial Friend Class FrmGetParameter
 
     ''' <summary>
     ''' Right-click first selects the node under the pointer so that the context menu commands act
-    ''' on it.
+    ''' on it; a blank area keeps the current selection.
     ''' </summary>
     Private Sub TreeView1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreeView1.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            TreeView1.SelectedNode = TreeView1.GetNodeAt(e.X, e.Y)
+            If TreeView1.GetNodeAt(e.X, e.Y) IsNot Nothing Then TreeView1.SelectedNode = TreeView1.GetNodeAt(e.X, e.Y)
         End If
     End Sub
 
