@@ -387,6 +387,16 @@ Public Class EasyComboBox
     End Property
     Private m_UserInputed As Boolean
 
+    ''' <summary>
+    ''' True while the value shown was taken from the data: not typed and left unlooked-up, and not
+    ''' refused by the lookup.
+    ''' </summary>
+    <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> Public ReadOnly Property DataValidated() As Boolean
+        Get
+            Return Not m_UserInputed AndAlso Not m_DataError
+        End Get
+    End Property
+
     Public Sub ResetDataValidated()
         m_UserInputed = False
         m_DataError = False
