@@ -806,4 +806,39 @@ Public Class EasyBaseTests
         Assert.Equal("锯条", Preset)
     End Sub
 
+    ' An item of a class whose items make a tree (data style 1, saved by delete and insert) keeps its node key,
+    ' in its table and in t_Item, when it is renamed in the editor (it was inserted again with an empty one).
+    <Fact>
+    Public Sub ARenamedItemOfATreeClassKeepsItsNodeKey()
+        If CInt(Cnn.GetSingleValue("select count(*) from t_ItemClass where FItemClassID='49'")) = 0 Then
+            Cnn.Execute("Create table Base_Dept49(FID int not null primary key,FParentID int,FCode nvarchar(50),FName nvarchar(255),FDisabled bit default 0,FNodeKey nvarchar(500),FFullName nvarchar(500))")
+            AddClass("49", "部门49", "Base_Dept49")
+            AddProp("49", 6, "组查询码", "FNodeKey", "文本", "500", Visible:=False)
+            AddProp("49", 7, "全路径名称", "FFullName", "文本", "500", Visible:=False)
+            Cnn.Execute("Update t_ItemClass set FDataStyle=1 where FItemClassID='49'")
+            Cnn.Execute("Update t_ItemPropDesc set FSrcTable='Base_Dept49' where FItemClassID='49' and FSQLColumnName='FParentID'")
+        End If
+        Dim ID = CInt(Cnn.GetSingleValue("select isnull(max(FID),0)+1 from t_Item"))
+        Dim p As New EasyDBConnection.ParameterCollection
+        p.Add("@ID", ID, SqlDbType.Int)
+        p.Add("@Name", "销售部", SqlDbType.NVarChar)
+        Cnn.Execute("Insert into t_Item(FItemClassID,FParentID,FNodeKey,FID,FCode,FName,FFullName,FDetail,FDisabled) Values('49',0,'03',@ID,'03',@Name,@Name,1,0)", p)
+        Cnn.Execute("Insert into Base_Dept49(FID,FParentID,FCode,FName,FDisabled,FNodeKey,FFullName) Values(@ID,0,'03',@Name,0,'03',@Name)", p)
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            If n = 0 Then
+                                                SetProp(f, "FName", "营销部")
+                                                Press(f, "cmdSave")
+                                            Else
+                                                CloseForm(f)
+                                            End If
+                                        End Sub)
+            Assert.True(Base.BasicItemEdit("49", ID), String.Join("|", d.Messages))
+        End Using
+        Dim r = Cnn.GetSingleRow("select FName,FNodeKey from Base_Dept49 where FID=" & ID)
+        Assert.Equal("营销部", CStr(r("FName")))
+        Assert.Equal("03", CStr(r("FNodeKey")))
+        Assert.Equal("03", CStr(Cnn.GetSingleValue("select FNodeKey from t_Item where FID=" & ID)))
+    End Sub
+
 End Class

@@ -903,4 +903,55 @@ Public Class MiriBexTests
         End Using
         Assert.Equal(1, CInt(m_Cnn.GetSingleValue("select count(*) from Grid_TwoKeys where FA=11 and FB=2")))
     End Sub
+
+    ' StockNote: StockIn's design whose lines carry a note (text) and whose price may be edited only while the note is
+    ' not "定价": a note holding a double quote (12" pipe) leaves the price editable (the quote broke the expression).
+    <Fact>
+    Public Sub APriceStaysEditableBesideANoteHoldingADoubleQuote()
+        If CInt(m_Cnn.GetSingleValue("select count(*) from t_m_form where FTemplateID='StockNote'")) = 0 Then
+            m_Cnn.Execute("alter table Bill_StockIn_Detail add FNote nvarchar(50)")
+            For Each t In New String() {"t_m_form", "t_m_ctl_base", "t_m_ctl_grid", "t_m_ctl_gridcol"}
+                For Each r As DataRow In m_Cnn.GetDataTable("select * from " & t & " where FTemplateID='StockIn'").Rows
+                    Dim Values As New List(Of Object)
+                    For Each c As DataColumn In r.Table.Columns
+                        If IsDBNull(r(c)) Then Continue For
+                        Values.Add(c.ColumnName)
+                        Values.Add(If(c.ColumnName = "FTemplateID", "StockNote", If(c.ColumnName = "FCodeFormat", "BZ####", r(c))))
+                    Next
+                    If t = "t_m_ctl_gridcol" AndAlso CStr(r("FFieldName")) = "FPrice" Then Values.AddRange(New Object() {"FEditableExpress", "Row.FNote<>""定价"""})
+                    InsertDesignRow(t, Values.ToArray())
+                Next
+            Next
+            InsertDesignRow("t_m_ctl_gridcol", "FTemplateID", "StockNote", "FGridID", 0, "FIndex", 6, "FName", "FNote", "FFieldName", "FNote", "FCaption", "备注",
+                            "FWidth", 80, "FVisible", 1, "FAllowEdit", True, "FUpdate", 1, "FFieldType", 1, "FPrint", True,
+                            "FBackColor", Drawing.Color.White.ToArgb, "FForeColor", Drawing.Color.Black.ToArgb)
+        End If
+        Using d As New FormDriver
+            Dim f = Open("StockNote")
+            MiriBex.DoCommand(f, "cmdNew")
+            Dim g = MiriBex.DataWindow(f).Grid
+            g.Item(0, "FNote") = "12"" 管"
+            Assert.True(g.StartEditing(0, g.Cols.IndexOf("FPrice")))
+            g.FinishEditing()
+            Assert.Empty(d.Messages)
+            f.Dispose()
+        End Using
+    End Sub
+
+    ' A return bill's command (class 2) opens the stock-in bill it refers to, found by its field pairs, when that
+    ' bill exists: the first pair names a line field (Bill_StockIn_Detail.FMaterielID) and is left out of the
+    ' search (the search then began with And and the bill was not found).
+    <Fact>
+    Public Sub ACommandOpensTheBillItsSecondFieldPairFinds()
+        Dim id = NewBill("opened by return")
+        Command("StockReturn", 12, "cmdOpenIn", "打开入库单", 2, String.Join(vbTab, "StockIn", "2", "Bill_StockIn_Detail.FMaterielID", "Lines.FMaterielID", "FBillID", "FSrcBillID", "1", "0", "", ""))
+        Using d As New FormDriver
+            Dim r = Open("StockReturn")
+            Dim rdw = Enter(r, "return", {11, 1, 1.5})
+            rdw("FSrcBillID").Value = id
+            MiriBex.DoCommand(r, "cmdOpenIn")
+            Dim f = Application.OpenForms.OfType(Of BillManagerForm)().Last()
+            Assert.Equal(New Object() {"StockIn", id, OperateModeEnum.Brow}, New Object() {MiriBex.DataWindow(f).TemplateID, MiriBex.DataWindow(f).CurBillID, MiriBex.DataWindow(f).OperateMode})
+        End Using
+    End Sub
 End Class
