@@ -263,6 +263,12 @@ Partial Public Class BasicDataWindow
             If DataStyle = 1 Then
                 FullName = CType(CnnMain.GetSingleValue("Select FFullName from " + UpdateTableName + " Where FID=" + CStr(ParentID)), String)
                 NodeKey = EasyUser.GetDBKey(UpdateTableName, "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.[String], "自动", StrDup(NodeKeyLength, "#"), ParentNodeKey, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", StrDup(NodeKeyLength, "0"), "此代码已使用！")
+                ' An empty key means the level is full, which GetDBKey has told the user.
+                If NodeKey = "" Then
+                    If CnnMain.TransBegined Then CnnMain.RollbackTrans()
+                    e.Cancel = True
+                    Exit Sub
+                End If
                 CnnMain.Execute("Update t_Item Set FFullName='" + SQLEncode(CType(FullName & IIf(ParentID > 0, "\", "") & BaseItemValue("FName"), String)) + "',FNodeKey='" + NodeKey + "' Where FID=" + CStr(e.DataID))
                 CnnMain.Execute("Update " + UpdateTableName + " Set FFullName='" + SQLEncode(CType(FullName & IIf(ParentID > 0, "\", "") & BaseItemValue("FName"), String)) + "',FNodeKey='" + NodeKey + "' Where FID=" + CStr(e.DataID))
                 If Me.OperateMode = Easy.Win.MiriBex.OperateModeEnum.Edit Then

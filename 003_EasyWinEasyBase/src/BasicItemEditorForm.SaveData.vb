@@ -109,6 +109,11 @@ Partial Public Class BasicItemEditorForm
             strCode = EasyUser.GetDBKey(SQLTableName, "FCode", Easy.Win.EasyUser.DBKeyDataType.String, IIf(Trim(GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)) = "", "自动", GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), strTemp, strSrcFilterText, False, False, EditMode, IIf(Trim(GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer)) <> "", GridX.ItemOriginal(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer), GridX.Item(intRow, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)), "", "", "此代码已使用！")
             If EditMode = OperateModeEnum.Add Then
                 strNodeKey = EasyUser.GetDBKey(SQLTableName, "FNodeKey", Easy.Win.EasyUser.DBKeyDataType.String, "自动", StrDup(NodeKeyLength, "#"), strParentNodeKey, False, False, Easy.Win.EasyUser.DBKeyAddOrEdit.Add, "", "", StrDup(NodeKeyLength, "0"), "此代码已使用！")
+                ' An empty key means the level is full, which GetDBKey has told the user.
+                If strNodeKey = "" Then
+                    If CnnMain.TransBegined Then CnnMain.RollbackTrans()
+                    Exit Function
+                End If
             End If
             strParentFullName = CnnAccount.GetSingleValue("Select FFullName from " & Me.SQLTableName & " Where FID=" & ParentID)
         End If
