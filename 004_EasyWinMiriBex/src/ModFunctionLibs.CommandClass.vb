@@ -277,7 +277,7 @@ Partial Module ModFunctionLibs
                     arrInitPara = New Easy.Win.EasyWhere.InitParas
                     bInitBillInit = (EasyFC.GetSubString(strCommandDefine, vbTab, iDetailPairCount * 2 + 3) = "1")
                     If bInitBillInit Then
-                        sTableName = CnnMain.GetSingleValue("Select FSQLTableName from t_ItemClass Where FTemplateID='" & strTemplateID & "'")
+                        sTableName = CnnMain.GetSingleValue("Select FSQLTableName from t_ItemClass Where FItemClassID='" & strTemplateID & "'")
                     End If
                     For i = 1 To iDetailPairCount * 2 Step 2
                         strStartRow = EasyFC.GetSubString(strCommandDefine, vbTab, i + 3)
