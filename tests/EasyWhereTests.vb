@@ -482,6 +482,61 @@ Public Class EasyWhereTests
         Assert.Equal(New String() {"DB9002"}, BillsListedByF2("Q03F", "FDynFixedAttachFilter", "Bill_Move_Base.FBillNo='DB9002'"))
     End Sub
 
+    ' F2 in the value box of a quick filter on the goods (a basic-data class) opens the goods selection screen.
+    <Fact>
+    Public Sub F2OnAQuickFilterOverGoodsOpensTheGoodsSelection()
+        ReportDefinitions.AddParameter(m_Cnn, "Q03G", 0, 1, "m.FCode", "编码", 1, "等于", "", "Select FCode,FName from Base_Materiel", "Use:1")
+        m_Cnn.Execute("Update t_r_sql_para_field Set FSrcTable='Base_Materiel',FSrcField='FCode',FFilterField='FCode',FDisplayField='FCode',FColumnInfo='Name:FCode' Where FQueryID='Q03G'")
+        Dim Shown As New List(Of String)
+        Using d As New FormDriver, f As New Form
+            d.On("BasicItemManagerForm", Sub(x, n)
+                                             Shown.Add(x.GetType().Name)
+                                             x.Close()
+                                         End Sub)
+            Dim bar As New ParasFilter With {.QueryID = "Q03G", .QueryType = QueryTypeEnum.Report, .Dock = DockStyle.Fill}
+            f.Controls.Add(bar)
+            bar.InitFastFilter()
+            f.Show()
+            Dim Box = bar.Controls.OfType(Of Easy.Win.Input.EasyComboBox)().Single()
+            Box.TextBox.Focus()
+            FormDriver.Key(Box, &H100, Keys.F2)
+        End Using
+        Assert.Equal(New String() {"BasicItemManagerForm"}, Shown.ToArray())
+    End Sub
+
+    ' A right-click on the blank part of the scheme tree keeps the chosen shared scheme, so the context menu's
+    ' delete removes it.
+    <Fact>
+    Public Sub ARightClickBelowTheParameterSchemesKeepsTheChosenOneForDelete()
+        ReportDefinitions.AddParameter(m_Cnn, "Q02H", 0, 1, "m.FName", "名称", 1, "等于", "")
+        m_Cnn.Execute("Insert into t_filterproj(FFilterID,FProjName) Values('w-0-Q02H',N'旧方案')")
+        Dim Failure As String = Nothing
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.Yes
+            d.On("FrmGetParameter", Sub(f, n)
+                                        Dim t = Ui.Find(Of TreeView)(f, "TreeView1")
+                                        If n = 0 Then
+                                            t.Nodes(1).Expand()
+                                            t.SelectedNode = t.Nodes(1).Nodes("旧方案")
+                                            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(t, New Object() {New MouseEventArgs(MouseButtons.Right, 1, 5, t.ClientSize.Height - 5, 0)})
+                                            Dim Cmd = f.GetType().GetProperty("cmdDeleteProj", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)
+                                            f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                Try
+                                                                                    GetType(C1.Win.C1Command.C1Command).GetMethod("Invoke", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Cmd, New Object() {C1.Win.C1Command.ClickSourceEnum.Mouse, Nothing})
+                                                                                Catch ex As Reflection.TargetInvocationException
+                                                                                    Failure = ex.InnerException.GetType().Name
+                                                                                End Try
+                                                                            End Sub))
+                                        Else
+                                            FormDriver.Click(f, "btnCancel")
+                                        End If
+                                    End Sub)
+            m_Where.GetParameter("Q02H", ParameterTypeEnum.Report)
+        End Using
+        Assert.Null(Failure)
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_filterproj Where FFilterID='w-0-Q02H'")))
+    End Sub
+
     <Fact>
     Public Sub ADescriptionFormatWithAnUnclosedBracketIsKeptAsWritten()
         ReportDefinitions.AddParameter(m_Cnn, "Q02E", 0, 1, "s.FStorageID", "仓库", 2, "等于", "1")
