@@ -954,4 +954,30 @@ Public Class MiriBexTests
             Assert.Equal(New Object() {"StockIn", id, OperateModeEnum.Brow}, New Object() {MiriBex.DataWindow(f).TemplateID, MiriBex.DataWindow(f).CurBillID, MiriBex.DataWindow(f).OperateMode})
         End Using
     End Sub
+
+    ' A return bill's command (class 4, open if found) opens the goods item its field pairs find, when that item
+    ' exists: the first pair names a qualified field (Base_Materiel.FName) and is left out of the search. The class's
+    ' table was looked up by a column t_ItemClass does not have, and the search then began with And.
+    <Fact>
+    Public Sub ACommandOpensTheGoodsItemItsSecondFieldPairFinds()
+        Dim p As New EasyDBConnection.ParameterCollection
+        Dim id = CInt(m_Cnn.GetSingleValue("select isnull(max(FID),0)+1 from t_Item"))
+        p.Add("@ID", id, SqlDbType.Int)
+        p.Add("@Name", "退货钻头", SqlDbType.NVarChar)
+        m_Cnn.Execute("Insert into t_Item(FItemClassID,FParentID,FID,FCode,FName,FFullName,FDetail,FDisabled) Values('04',0,@ID,'T01',@Name,@Name,1,0)", p)
+        m_Cnn.Execute("Insert into Base_Materiel(FID,FCode,FParentID,FName,FDisabled,FName_Spell) Values(@ID,'T01',0,@Name,0,'')", p)
+        Command("StockReturn", 13, "cmdOpenGoods", "打开商品", 4, String.Join(vbTab, "04", "2", "Base_Materiel.FName", "FRemark", "FID", "Lines.FMaterielID", "1", "0"))
+        Dim Shown As Integer = -1
+        Using d As New FormDriver
+            d.On("BasicItemEditorForm", Sub(e, n)
+                                            Shown = DirectCast(e, EasyBase.BasicItemEditorForm).ItemID
+                                            e.Close()
+                                        End Sub)
+            Dim r = Open("StockReturn")
+            Enter(r, "return", {id, 1, 1.5})
+            MiriBex.DoCommand(r, "cmdOpenGoods")
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(id, Shown)
+    End Sub
 End Class
