@@ -57,7 +57,9 @@ Friend Class OrgnizeTreeView
         End Get
         Set(ByVal Value As String)
             ' LoadRoot splices this value into an IN list as written, so it must be
-            ' comma-separated numeric group IDs. The roots loaded by New are loaded again under it.
+            ' comma-separated numeric group IDs. The roots loaded by New are loaded again under a
+            ' changed value; the designer's empty value leaves them as they are.
+            If Value = m_TopGroupIDFilter Then Exit Property
             m_TopGroupIDFilter = Value
             If Not Cnn Is Nothing Then LoadRoot()
         End Set
