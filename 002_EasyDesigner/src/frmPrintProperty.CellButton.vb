@@ -439,20 +439,30 @@ Partial Public Class frmPrintProperty
                 With ofd
                     .Filter = "图片文件（*.bmp;*.jpg;*.png;*.ico;*.gif）|*.bmp;*.jpg;*.png;*.ico;*.gif|所有文件（*.*）|*.*"
                     If .ShowDialog() = DialogResult.OK Then
-                        ' The old picture is not compared here, so any confirmed file adds an undo
-                        ' step. Only ctl receives the picture, and the grid cell is not rewritten.
-                        ModDesign.AddUnDoProcess(DesignerForm, "EditProperty", ModDesign.GetProcessObjInfos(selObjs))
+                        ' The file is read and decoded before anything changes, so a file that is
+                        ' no picture (all-files filter) only gives a message and leaves the element
+                        ' and the undo list as they were.
+                        Try
+                            Dim b() As Byte = System.IO.File.ReadAllBytes(.FileName)
+                            Dim ms As New System.IO.MemoryStream(b)
 
-                        ctl.StoreFileData = System.IO.File.ReadAllBytes(.FileName)
-                        Dim ms As New System.IO.MemoryStream(CType(ctl.StoreFileData, Byte()))
+                            ' ms is not closed here, because Image.FromStream needs its stream for
+                            ' as long as the image lives. The stream wraps the same bytes that are
+                            ' kept in StoreFileData.
+                            Dim img As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                            ms = Nothing
 
-                        ' ms is not closed here, because Image.FromStream needs its stream for as
-                        ' long as the image lives. The stream wraps the same bytes that are kept
-                        ' in StoreFileData.
-                        ctl.Image = System.Drawing.Image.FromStream(ms)
-                        ms = Nothing
+                            ' The old picture is not compared here, so any confirmed picture adds an
+                            ' undo step. Only ctl receives the picture, and the grid cell is not
+                            ' rewritten.
+                            ModDesign.AddUnDoProcess(DesignerForm, "EditProperty", ModDesign.GetProcessObjInfos(selObjs))
+                            ctl.StoreFileData = b
+                            ctl.Image = img
 
-                        DesignerForm.Edited = True
+                            DesignerForm.Edited = True
+                        Catch ex As Exception
+                            MsgBox("读取图片" & .FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
+                        End Try
                     End If
                 End With
                 ofd.Dispose()
