@@ -279,14 +279,23 @@ Partial Public Class frmBillProperty
                 Using dlg As New OpenFileDialog
                     dlg.Filter = "图片文件|*.bmp;*.jpg;*.jpeg;*.gif;*.png|所有文件|*.*"
                     If dlg.ShowDialog(Me) = DialogResult.OK Then
+                        ' Read and decoded before anything changes: a file that is no picture only
+                        ' gives a message and leaves the element and the undo list as they were.
+                        Dim b() As Byte, Img As Image
+                        Try
+                            b = IO.File.ReadAllBytes(dlg.FileName)
+                            Img = Image.FromStream(New IO.MemoryStream(b))
+                        Catch ex As Exception
+                            MsgBox("读取图片" & dlg.FileName & "出错，信息：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
+                            Exit Sub
+                        End Try
                         Dim objs1() As Object = {Shown}
                         ModDesign.AddUnDoProcess(DesignerForm, "EditProperty", ModDesign.GetProcessObjInfos(objs1))
-                        Dim b() As Byte = IO.File.ReadAllBytes(dlg.FileName)
                         Try
                             Shown.StoreFileData = b
                         Catch ex As Exception
                         End Try
-                        Shown.Image = Image.FromStream(New IO.MemoryStream(b))
+                        Shown.Image = Img
                         DesignerForm.Edited = True
                         PropGrid.Item(Row, "PropValue") = "(图像)"
                     End If

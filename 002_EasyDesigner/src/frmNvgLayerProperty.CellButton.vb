@@ -236,9 +236,9 @@ Partial Public Class frmNvgLayerProperty
                                     Select Case obj.GetType.Name
                                         Case "MenuCommandAction", "EasyImage"
                                             ' The raw file bytes are kept next to the decoded
-                                            ' image.
-                                            obj.StoreFileData = b
+                                            ' image, stored only once they decode.
                                             obj.Image = Image.FromStream(New MemoryStream(b))
+                                            obj.StoreFileData = b
                                     End Select
                                 Next
                             Else
