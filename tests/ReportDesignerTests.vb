@@ -344,4 +344,39 @@ Public Class ReportDesignerTests
         Assert.Equal("Base_Storage|FName", Imported)
     End Sub
 
+    ' A file that is no picture, picked for a print template's image through the all-files filter (a double-click on
+    ' the property window's 图片 row), gives a message and leaves the image and the undo list as they were.
+    <Fact>
+    Public Sub AFileThatIsNoPictureLeavesThePrintImageAsItWas()
+        m_Cnn.Execute("Insert into t_r_main(FIndex,FReportID,FReportName,FComment,FReportStyle,FParentID,FVisible,FProtect,FRetrieveAtSelectedBasicNode,FViewableUsers,FSystemID) Values(1,'RP2',N'库存图片','',0,0,1,1,1,'2',0)")
+        Dim Txt = IO.Path.Combine(m_Db.DataDir, "不是图片.txt")
+        IO.File.WriteAllText(Txt, "不是图片")
+        Dim Undos As Integer = -1, Kept As Boolean
+        Using d As New FormDriver
+            d.On("frmPrintFormatNew", Sub(f, n)
+                                          FormDriver.SetText(f, "txtFormatID", "PT2")
+                                          FormDriver.SetText(f, "txtFormatName", "图片格式")
+                                          FormDriver.Click(f, "btnOk")
+                                      End Sub)
+            d.On("DialogForm", Sub(f, n) Ui.AnswerFileDialog(f, Txt))
+            InDesigner(d, Sub(Root)
+                              SelectNode(Root, "M1,|RP2")
+                              ClickButton(Root, "btnNew")
+                              Dim f = Root.MdiParent.MdiChildren.OfType(Of frmPrintDesigner)().Single()
+                              Command(f, "cmdAddImage")
+                              f.ShowPropertyWindow()
+                              Dim Before = f.UndoList.Count
+                              Dim Props As C1.Win.C1FlexGrid.C1FlexGrid = Member(Of Object)(Application.OpenForms.OfType(Of frmPrintProperty)().Single(), "PropGrid")
+                              Props.Row = Enumerable.Range(Props.Rows.Fixed, Props.Rows.Count - Props.Rows.Fixed).First(Function(r) CStr(Props(r, "PropName")) = "Image")
+                              GetType(Control).GetMethod("OnDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Props, New Object() {EventArgs.Empty})
+                              Dim Img As Object = Find(Of Control)(f, "Page").Controls.Cast(Of Control)().Single(Function(c) c.GetType().Name = "EasyImage")
+                              Undos = f.UndoList.Count - Before
+                              Kept = Img.StoreFileData Is Nothing AndAlso Img.Image Is Nothing
+                          End Sub)
+            Assert.Equal(1, d.Messages.Count)
+            Assert.StartsWith("读取图片" & Txt & "出错", d.Messages(0))
+        End Using
+        Assert.Equal(0, Undos)
+        Assert.True(Kept)
+    End Sub
 End Class
