@@ -236,7 +236,7 @@ Partial Friend Module ModData
                     Cnn.Execute("Delete from t_OA_Func Where FFuncID='" & Replace(FDocInfoID, "'", "''") & "'")
                     Cnn.Execute("Delete from t_OA_FuncDocs Where FFuncID='" & Replace(FDocInfoID, "'", "''") & "'")
                     If SourceCnn.GetSingleValue("Select FNodeType from t_OA_Func Where FFuncID='" & Replace(FDocInfoID, "'", "''") & "'") = 0 Then
-                        DeleteChild(FDocInfoID)
+                        frmFunction.DeleteChild(FDocInfoID)
                     End If
                 End If
                 Cnn.CopyData("t_OA_Func", SourceCnn, Cnn, "")

@@ -912,7 +912,7 @@ Public Class frmFunction
         End If
     End Sub
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-    Private Sub DeleteChild(ByVal ParentID As String)
+    Friend Shared Sub DeleteChild(ByVal ParentID As String)
         Dim t As DataTable, Row As DataRow
 
         ' This removes every descendant of ParentID but keeps ParentID's own rows.
