@@ -538,4 +538,25 @@ Public Class OATests
         Assert.Equal("Examing|G3U3|0", Value("Select FCheckState+'|'+FCheckerID+'|'+cast(FCheckStep as varchar(10)) from t_OA_Files Where FFileID='P42-1'"))
     End Sub
 
+    ' Of two Excel templates of a basic-data class the selection dialog lists both, and the one picked is exported.
+    <Fact>
+    Public Sub OfTwoExcelTemplatesOfAClassThePickedOneIsExported()
+        InsertExcelTemplate("D57", "57", "制表：[@LoginUserID]")
+        InsertExcelTemplate("D58", "57", "制表：[@LoginUserID]")
+        Dim Target = Path.Combine(m_Db.AppDir, "物料卡57.xls")
+        Dim Listed As Integer = -1
+        Using Editor As New Form, d As New FormDriver
+            d.On("frmModelSel", Sub(f, n)
+                                    Listed = Ui.Find(Of ListView)(f, "ListView1").Items.Count
+                                    FormDriver.Click(f, If(Listed > 0, "btnOk", "btnCancel"))
+                                End Sub)
+            m_OA.ExportToExcelForBasicEditor("57", New Easy.Win.EasyBase.BasicDataEditor(Editor), "", False, Target, False)
+            Assert.Empty(d.Messages)
+        End Using
+        Assert.Equal(2, Listed)
+        Using s = IO.File.OpenRead(Target)
+            Assert.Equal("制表：2", New NPOI.HSSF.UserModel.HSSFWorkbook(s).GetSheetAt(0).GetRow(1).GetCell(1).StringCellValue)
+        End Using
+    End Sub
+
 End Class

@@ -33,7 +33,7 @@ Partial Module ModOffic
             ElseIf DocTable.Rows.Count > 1 Then
                 Dim ModelSelDlg As New frmModelSel
                 ModelSelDlg.SrcID = ItemClassID
-                ModelSelDlg.SrcType = 13
+                ModelSelDlg.SrcType = 3
                 ModelSelDlg.ModelType = "excelexport"
                 If ModelSelDlg.ShowDialog = DialogResult.OK Then
                     DocInfoID = CType(ModelSelDlg.ListView1.SelectedItems(0).Tag, String)
