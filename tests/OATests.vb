@@ -559,4 +559,19 @@ Public Class OATests
         End Using
     End Sub
 
+    ' A field of the Excel template placed on an area of cells is filled from the text of the area's first cell.
+    <Fact>
+    Public Sub AFieldOnAnAreaOfCellsIsFilledInTheExcelTemplate()
+        InsertExcelTemplate("D67", "67", "制表：[@LoginUserID]")
+        m_Cnn.Execute("Update t_OA_Files_Fields set FFieldName='B2:C2' Where FFileID='TD67'")
+        Dim Target = Path.Combine(m_Db.AppDir, "物料卡67.xls")
+        Using Editor As New Form, d As New FormDriver
+            m_OA.ExportToExcelForBasicEditor("67", New Easy.Win.EasyBase.BasicDataEditor(Editor), "", False, Target, False)
+            Assert.Empty(d.Messages)
+        End Using
+        Using s = IO.File.OpenRead(Target)
+            Assert.Equal("制表：2", New NPOI.HSSF.UserModel.HSSFWorkbook(s).GetSheetAt(0).GetRow(1).GetCell(1).StringCellValue)
+        End Using
+    End Sub
+
 End Class

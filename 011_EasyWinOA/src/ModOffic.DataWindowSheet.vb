@@ -155,7 +155,7 @@ AddImage:
                 Case Else
                     ' Only empty template cells are filled directly. Cells that already hold text
                     ' are passed to SetCellTextForDataWindow with that text.
-                    If e_range.Value = Nothing Then
+                    If e_range.Item(1, 1).Value = Nothing Then
                         If drg("FSrcDataSet") = dw.UpdateTableName OrElse drg("FSrcDataSet") = "" Then
                             If drg("FExpression") = "" Then
                                 If drBill.Table.Columns.IndexOf(drg("FSrcField")) >= 0 Then
@@ -219,7 +219,7 @@ AddImage:
                             e_range.Value = GetFormatedText(ModMain.EasyWhere.GetSysVariableValue(drg("FSrcField"), True, EasyFC.FieldType.String), drg("FFillExpress"), drg("FDataType"))
                         End If
                     Else
-                        e_range.Value = SetCellTextForDataWindow(e_range.Value, drg, drBill, dw)
+                        e_range.Value = SetCellTextForDataWindow(e_range.Item(1, 1).Value, drg, drBill, dw)
                     End If
             End Select
         Next
@@ -305,7 +305,7 @@ AddRowImage:
                                 End If
                             Case Else
 
-                                If e_range.Value Is Nothing Then
+                                If e_range.Item(1, 1).Value Is Nothing Then
                                     Select Case LCase(drg("FSrcField"))
                                         ' "@rowno" writes the 1-based line number, formatted as
                                         ' data type 2.
@@ -330,7 +330,7 @@ AddRowImage:
                                 Else
                                     ' Template text in the copied cell is filled for line k of
                                     ' this grid.
-                                    e_range.Value = SetCellTextForDataWindowGrid(e_range.Value, drg, drBill, dw, ebgrid, k)
+                                    e_range.Value = SetCellTextForDataWindowGrid(e_range.Item(1, 1).Value, drg, drBill, dw, ebgrid, k)
                                 End If
                         End Select
                     Next

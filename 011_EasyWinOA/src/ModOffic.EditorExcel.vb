@@ -229,11 +229,12 @@ A:
                         End If
                     Case Else
                         ' An empty cell receives the formatted field value, while a cell with text
-                        ' is treated as a pattern that SetCellTextForBasicEditor fills.
-                        If SrcRange.Value Is Nothing Then
+                        ' is treated as a pattern that SetCellTextForBasicEditor fills. Of an area
+                        ' the top-left cell is read, as the value of an area is an array.
+                        If SrcRange.Item(1, 1).Value Is Nothing Then
                             SrcRange.Value = GetFormatedText(DataEditor.ItemValue(CType(FieldsRow("FSrcField"), String)), CType(FieldsRow("FFillExpress"), String), CType(FieldsRow("FDataType"), Integer))
                         Else
-                            SrcRange.Value = SetCellTextForBasicEditor(CType(SrcRange.Value, String), FieldsRow, DataEditor)
+                            SrcRange.Value = SetCellTextForBasicEditor(CType(SrcRange.Item(1, 1).Value, String), FieldsRow, DataEditor)
                         End If
                 End Select
             Next

@@ -208,17 +208,17 @@ Partial Module ModOffic
                             theRange.Value = FilterDesc
                         Case Left(drField("FSrcField"), 1) = "@"
                             '由于行可能会发生插入，所以如果单元格已经填入数据，先返回单元格的值，再进行数据设置
-                            If theRange.Value = Nothing Then
+                            If theRange.Item(1, 1).Value = Nothing Then
                                 If Not Paras Is Nothing AndAlso Paras.IndexOf(drField("FSrcField")) >= 0 Then
                                     theRange.Value = Paras.Item((drField("FSrcField"))).Descript
                                 Else
                                     theRange.Value = EasyWhere.GetSysVariableValue(drField("FSrcField"), True, EasyFC.FieldType.String)
                                 End If
                             Else
-                                theRange.Value = SetCellTextForGrid(theRange.Value, drField, Paras, FilterDesc, Grid, Grid.Row)
+                                theRange.Value = SetCellTextForGrid(theRange.Item(1, 1).Value, drField, Paras, FilterDesc, Grid, Grid.Row)
                             End If
                         Case Left(drField("FSrcField"), 1) = "["     '根据参数之前的描述来设置值
-                            If theRange.Value = Nothing Then
+                            If theRange.Item(1, 1).Value = Nothing Then
                                 Dim ParaName As String
                                 ' Strips the brackets, so "[Dept]" gives parameter "Dept". With no
                                 ' such parameter the cell stays empty.
@@ -227,7 +227,7 @@ Partial Module ModOffic
                                     theRange.Value = Paras(ParaName).Descript
                                 End If
                             Else
-                                theRange.Value = SetCellTextForGrid(theRange.Value, drField, Paras, FilterDesc, Grid, Grid.Row)
+                                theRange.Value = SetCellTextForGrid(theRange.Item(1, 1).Value, drField, Paras, FilterDesc, Grid, Grid.Row)
                             End If
                         Case Else
                             Select Case drField("FDataType")
@@ -283,7 +283,7 @@ Partial Module ModOffic
                                     ' Without a current grid row, ordinary single-value fields are
                                     ' left as they are.
                                     If Grid.Row >= 0 Then
-                                        If theRange.Value = Nothing Then
+                                        If theRange.Item(1, 1).Value = Nothing Then
                                             Select Case True
                                                 ' Without an expression the value comes from the
                                                 ' grid column of that name, or else from a system
@@ -336,7 +336,7 @@ Partial Module ModOffic
                                                     theRange.Value = GetFormatedText(Grid.GetExpressionValue(SetPara(drField("FExpression"), Paras), Grid.Row), drField("FFillExpress"), drField("FDataType"))
                                             End Select
                                         Else
-                                            theRange.Value = SetCellTextForGrid(theRange.Value, drField, Paras, FilterDesc, Grid, Grid.Row)
+                                            theRange.Value = SetCellTextForGrid(theRange.Item(1, 1).Value, drField, Paras, FilterDesc, Grid, Grid.Row)
                                         End If
                                     End If
                             End Select
@@ -433,7 +433,7 @@ Partial Module ModOffic
                                     Case Else
                                         ' A cell that already holds template text is filled by
                                         ' substitution rather than overwritten.
-                                        If fRange.Value Is Nothing Then
+                                        If fRange.Item(1, 1).Value Is Nothing Then
                                             Select Case LCase(drField("FExpression"))
                                                 Case "footer1()"
                                                     fRange.Value = GetFormatedText(Grid.Cols.Item(drField("FSrcField")).Footer1Value, drField("FFillExpress"), drField("FDataType"))
@@ -449,7 +449,7 @@ Partial Module ModOffic
                                                     fRange.Value = GetFormatedText(Grid.GetExpressionValue(SetPara(drField("FExpression"), Paras), RowNum), drField("FFillExpress"), drField("FDataType"))
                                             End Select
                                         Else
-                                            fRange.Value = SetCellTextForGrid(fRange.Value, drField, Paras, FilterDesc, Grid, RowNum)
+                                            fRange.Value = SetCellTextForGrid(fRange.Item(1, 1).Value, drField, Paras, FilterDesc, Grid, RowNum)
                                         End If
                                 End Select
                         End Select
