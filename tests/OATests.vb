@@ -574,4 +574,29 @@ Public Class OATests
         End Using
     End Sub
 
+    ' A basic item passed by its approver: the pass handler is told it is a basic item and gets the item in the
+    ' basic-data window of its class.
+    <Fact>
+    Public Sub ABasicItemPassedReachesThePassHandlerAsABasicItem()
+        m_Cnn.Execute("create table Base_Car (FID int not null primary key, FName nvarchar(50))")
+        m_Cnn.Execute("Insert into Base_Car(FID,FName) Values(1,N'货车')")
+        InsertDesignRow("t_ItemClass", "FItemClassID", "62", "FName", "车辆", "FSQLTableName", "Base_Car", "FUseFreeEditForm", 1)
+        InsertDesignRow("t_m_form", "FTemplateID", "62", "FTemplateName", "车辆", "FClass", 1, "FUpdateTableName", "Base_Car", "FSourceString", "Select Base_Car.* From Base_Car",
+                        "FWidth", 400, "FHeight", 300, "FPageWidth", 380, "FPageHeight", 280)
+        Dim Seen As String = ""
+        Dim Pass As Easy.Win.OA.EventHandler.AfterExaminePassEventHandler =
+            Sub(s, e) Seen = e.QueryType.ToString() & "|" & e.DataForm.GetType().Name & "|" & CStr(CType(e.DataForm, Easy.Win.MiriBex.DataWindow).CurDataID)
+        AddHandler m_OA.EventHandler.AfterExaminePass, Pass
+        Dim Msg As String = ""
+        Try
+            Using d As New FormDriver
+                Assert.True(m_OA.ExamineOKAndFinish(QueryTypeEnum.Basic, "62", 1, "G3U3", "同意", Msg), Msg)
+                Assert.Empty(d.Messages)
+            End Using
+        Finally
+            RemoveHandler m_OA.EventHandler.AfterExaminePass, Pass
+        End Try
+        Assert.Equal("Basic|BasicDataWindow|1", Seen)
+    End Sub
+
 End Class

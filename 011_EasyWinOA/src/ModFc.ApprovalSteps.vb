@@ -75,9 +75,9 @@ Module ModFc
             FillDataToFile(DocInfoID, ID, UpdateTableName, CurStep, CheckComment, True, True)
 
             Dim EventArgs As New EventHandler.ExaminePassEventArgs()
-            EventArgs.m_QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Bill
+            EventArgs.m_QueryType = QueryType
             EventArgs.m_QueryID = QueryID
-            Dim BillForm As New Easy.Win.MiriBex.BillDataWindow()
+            Dim BillForm As Easy.Win.MiriBex.DataWindow = If(QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Bill, New Easy.Win.MiriBex.BillDataWindow(), CType(New Easy.Win.EasyBase.BasicDataWindow(), Easy.Win.MiriBex.DataWindow))
             Try
                 BillForm.LoadTemplate(QueryID)
                 BillForm.SetReadOnly(True)
@@ -314,9 +314,9 @@ Module ModFc
 
         '审批通过
         Dim EventArgs As New EventHandler.ExamineSubmitEventArgs()
-        EventArgs.m_QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Bill
+        EventArgs.m_QueryType = QueryType
         EventArgs.m_QueryID = QueryID
-        Dim BillForm As New Easy.Win.MiriBex.BillDataWindow()
+        Dim BillForm As Easy.Win.MiriBex.DataWindow = If(QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Bill, New Easy.Win.MiriBex.BillDataWindow(), CType(New Easy.Win.EasyBase.BasicDataWindow(), Easy.Win.MiriBex.DataWindow))
         BillForm.LoadTemplate(QueryID)
         BillForm.SetReadOnly(True)
         BillForm.MoveToRecord(ID)
@@ -410,9 +410,9 @@ Module ModFc
 
             '单据退回
             Dim EventArgs As New EventHandler.ExamineReturnEventArgs()
-            EventArgs.m_QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Bill
+            EventArgs.m_QueryType = QueryType
             EventArgs.m_QueryID = QueryID
-            Dim BillForm As New Easy.Win.MiriBex.BillDataWindow()
+            Dim BillForm As Easy.Win.MiriBex.DataWindow = If(QueryType = Easy.Win.EasyWhere.QueryTypeEnum.Bill, New Easy.Win.MiriBex.BillDataWindow(), CType(New Easy.Win.EasyBase.BasicDataWindow(), Easy.Win.MiriBex.DataWindow))
             BillForm.LoadTemplate(QueryID)
             BillForm.SetReadOnly(True)
             BillForm.MoveToRecord(ID)

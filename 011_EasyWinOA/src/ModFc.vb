@@ -63,9 +63,9 @@ Module ModFc
             FillDataToFile(DocInfoID, ID, UpdateTableName, CheckStep, CheckComment, True, True)
 
             Dim EventArgs As New EventHandler.ExaminePassEventArgs
-            EventArgs.m_QueryType = QueryTypeEnum.BillBase
+            EventArgs.m_QueryType = QueryType
             EventArgs.m_QueryID = QueryID
-            Dim bf As New BillDataWindow
+            Dim bf As DataWindow = If(QueryType = QueryTypeEnum.BillBase, New BillDataWindow, CType(New Easy.Win.EasyBase.BasicDataWindow, DataWindow))
             Try
                 bf.LoadTemplate(QueryID)
                 bf.SetReadOnly(True)
@@ -251,9 +251,9 @@ Module ModFc
         Cnn.Execute("Update t_OA_Files set FTempChkCmt=null Where FFileID='" + SQLEncode(FileID) + "'")
 
         Dim EventArgs As New EventHandler.ExamineSubmitEventArgs
-        EventArgs.m_QueryType = QueryTypeEnum.BillBase
+        EventArgs.m_QueryType = QueryType
         EventArgs.m_QueryID = QueryID
-        Dim bf As New BillDataWindow
+        Dim bf As DataWindow = If(QueryType = QueryTypeEnum.BillBase, New BillDataWindow, CType(New Easy.Win.EasyBase.BasicDataWindow, DataWindow))
         bf.LoadTemplate(QueryID)
         bf.SetReadOnly(True)
         bf.MoveToRecord(ID)
@@ -336,9 +336,9 @@ Module ModFc
             End If
 
             Dim EventArgs As New EventHandler.ExamineReturnEventArgs
-            EventArgs.m_QueryType = QueryTypeEnum.BillBase
+            EventArgs.m_QueryType = QueryType
             EventArgs.m_QueryID = QueryID
-            Dim bf As New BillDataWindow
+            Dim bf As DataWindow = If(QueryType = QueryTypeEnum.BillBase, New BillDataWindow, CType(New Easy.Win.EasyBase.BasicDataWindow, DataWindow))
             bf.LoadTemplate(QueryID)
             bf.SetReadOnly(True)
             bf.MoveToRecord(ID)
