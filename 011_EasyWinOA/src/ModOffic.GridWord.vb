@@ -113,6 +113,7 @@ Partial Module ModOffic
         '打开文档
         Dim WordApp As Word.Application = New Word.ApplicationClass
         Dim doc As Word.Document = WordApp.Documents.Open(newFileName)
+        Dim DocClosed As Boolean
         Try
             SetWordForGrid(QueryID, QueryType, DocInfoID, doc, Grid, FilterDesc, Paras)
 
@@ -131,6 +132,7 @@ Partial Module ModOffic
                 doc.SaveAs(FileName, Word.WdSaveFormat.wdFormatDocument)
             End If
             doc.Close()
+            DocClosed = True
 
             ' The saved file is opened through its shell file association.
             If OpenPrompt Then
@@ -139,8 +141,9 @@ Partial Module ModOffic
                 End If
             End If
         Catch ex As Exception
-            ' Close the template copy even when filling or saving fails.
-            doc.Close()
+            ' Close the template copy even when filling or saving fails, unless it was closed
+            ' already (opening the saved file failed).
+            If Not DocClosed Then doc.Close()
             MsgBox("保存文档失败，原因：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
         End Try
         If System.Runtime.InteropServices.Marshal.IsComObject(doc) Then Runtime.InteropServices.Marshal.ReleaseComObject(doc)

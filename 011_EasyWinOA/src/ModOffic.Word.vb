@@ -152,6 +152,7 @@ Partial Module ModOffic
         IO.File.WriteAllBytes(TempFile, drFile("FFileContent"))
         Dim WordApp As Word.Application = New Word.ApplicationClass
         Dim doc As Word.Document = WordApp.Documents.Open(TempFile)
+        Dim DocClosed As Boolean
         Try
             Fill(doc, DocInfoID)
             If IO.Path.GetExtension(FileName) = ".docx" Then
@@ -160,11 +161,12 @@ Partial Module ModOffic
                 doc.SaveAs(FileName, Word.WdSaveFormat.wdFormatDocument)
             End If
             doc.Close()
+            DocClosed = True
             If OpenPrompt AndAlso MsgBox(EasyUser.GetLanguageText("Basic.ModBase.Prompt22", "已成功导出到文档") & FileName & EasyUser.GetLanguageText("Basic.ModBase.Prompt23", "，是否打开该文档？"), MsgBoxStyle.Information Or MsgBoxStyle.YesNo, EasyUser.GetLanguageText("MsgBoxTitle", "提示")) = MsgBoxResult.Yes Then
                 System.Diagnostics.Process.Start(FileName)
             End If
         Catch ex As Exception
-            doc.Close()
+            If Not DocClosed Then doc.Close()
             MsgBox("保存文档失败，原因：" & ex.Message, MsgBoxStyle.Exclamation, "提示")
         End Try
         If System.Runtime.InteropServices.Marshal.IsComObject(doc) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(doc)
