@@ -288,6 +288,50 @@ Public Class EasyPrintTests
         Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_print_proj Where FPrintID='P01F'")))
     End Sub
 
+    ' The last scheme of the tree, a shared one, deleted from the context menu: OK then closes the manager without a
+    ' scheme chosen.
+    <Fact>
+    Public Sub OKAfterTheLastSchemeOfTheTreeIsDeletedClosesTheManager()
+        m_Cnn.Execute("Insert into t_print_proj(FPrintID,FProjName,FIndex) Values('P01G',N'末方案',1)")
+        Dim Failure As String = Nothing, Messages As String() = Nothing, Opened As Integer
+        Using Host As New Form
+            Dim g = StockGrid(Host)
+            Host.Show()
+            Using d As New FormDriver
+                d.Answer = Function(t) DialogResult.Yes
+                d.On("FrmAbout", Sub(f, n) f.Close())
+                d.On("frmProjMgr", Sub(f, n)
+                                       Dim Tree = Ui.Find(Of TreeView)(f, "TreeView1")
+                                       Opened = n + 1
+                                       If n = 0 Then
+                                           Tree.Nodes(1).Expand()
+                                           Tree.SelectedNode = Tree.Nodes(1).Nodes.Cast(Of TreeNode)().Single(Function(x) x.Text = "末方案")
+                                           Dim c = f.GetType().GetProperty("cmdDeleteProj", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(f, Nothing)
+                                           f.BeginInvoke(New MethodInvoker(Sub() GetType(C1.Win.C1Command.C1Command).GetMethod("Invoke", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, New Object() {C1.Win.C1Command.ClickSourceEnum.Mouse, Nothing})))
+                                       ElseIf n = 1 Then
+                                           Dim b = Ui.Find(Of Button)(f, "btnOk")
+                                           f.BeginInvoke(New MethodInvoker(Sub()
+                                                                               Try
+                                                                                   b.PerformClick()
+                                                                               Catch ex As Exception
+                                                                                   Failure = ex.GetType().Name
+                                                                               End Try
+                                                                           End Sub))
+                                       Else
+                                           FormDriver.Click(f, "btnCancel")
+                                       End If
+                                   End Sub)
+                d.On("frmPreview", Sub(f, n) Ui.ClickPreviewButton(f, If(n = 0, "c1pBtnProjMgr", "c1pBtnClose")))
+                m_Print.Preview("P01G", g, "物料清单")
+                Messages = d.Messages.ToArray()
+            End Using
+        End Using
+        Assert.Null(Failure)
+        Assert.Equal(2, Opened)
+        Assert.Equal(New String() {"确定删除选定方案：末方案"}, Messages)
+        Assert.Equal(0, CInt(m_Cnn.GetSingleValue("Select count(*) from t_print_proj Where FPrintID='P01G'")))
+    End Sub
+
     <Fact>
     Public Sub AChosenPrintFormatIsRememberedAsDefaultAndRendersTheRecordsPaddedToItsRows()
         Dim Xml = "<Reports><Report><Name>入库单</Name><Section><Name>Header</Name><Field><Name>T</Name><Text>入库单</Text><Left>0</Left><Top>0</Top><Width>2880</Width><Height>400</Height></Field></Section>" &

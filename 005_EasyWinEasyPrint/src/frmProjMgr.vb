@@ -170,6 +170,8 @@ Friend Class frmProjMgr
         ElseIf Me.TreeView1.SelectedNode.Parent Is Me.TreeView1.Nodes(1) Then
             ModPrint.DeleteProj(ModMain.CnnMain, Me.TreeView1.SelectedNode.Text)
             Me.TreeView1.SelectedNode.Remove()
+            ' Mono selects no node when the removed scheme was the last one of the tree; the shared folder takes the selection then.
+            If Me.TreeView1.SelectedNode Is Nothing Then Me.TreeView1.SelectedNode = Me.TreeView1.Nodes(1)
         End If
 
     End Sub
