@@ -504,6 +504,42 @@ Public Class EasyReportTests
         Assert.Empty(Storage3)
     End Sub
 
+    ' A user-defined grid report (style 2) whose designed row lists the materials of storage 2, subtotalled by
+    ' material: 刷新 after the user's grid setting sums the quantity, and 刷新 once more, read the row and its
+    ' subtotals anew each time.
+    <Fact>
+    Public Sub AUserGridReportWithAListingRowAndSubtotalsIsRefreshedTwice()
+        m_Cnn.Execute("Insert into t_r_main(FIndex,FReportID,FReportName,FComment,FReportStyle,FParentID,FVisible,FProtect,FRetrieveAtSelectedBasicNode,FViewableUsers,FSystemID,FSourceString,FSubtotalFields) Values(1,'R12',N'物料表','',2,0,1,1,1,'2',0,'','FCode')")
+        For Each c In New String() {"1,'FCode',N'编码',1", "2,'FStockNumber',N'数量',2"}
+            m_Cnn.Execute("Insert into t_r_ud_grid_col(FIndex,FFieldName,FCaption,FFieldType,FReportID,FBackColor,FForeColor,FDynamicCaptionField,FDynamicSourceString,FDynamicTextField,FDynamicValueField,FExpress,FName,FProtect,FSourceString,FViewableUsers,FVisible,FVisibleExpress,FWidth) Values(" & c & ",'R12',-1,-16777216,'','','','','','',0,'','',1,'',80)")
+        Next
+        m_Cnn.Execute("Insert into t_r_ud_grid_row(FIndex,FReportID,FHeight,FSourceString,FStyle,FDynamicSourceString) Values(0,'R12',18,'','','Select m.FCode,s.FStockNumber from Materiel_Stock s inner join Base_Materiel m on m.FID=s.FMaterielID Where s.FStorageID=2 Order by m.FCode')")
+        Dim Rows As New List(Of String()), Failure As String = Nothing
+        Using d As New FormDriver
+            Assert.Empty(Run("R12", d, Sub(f, n)
+                                           Rows.Add(Codes(f))
+                                           If n = 0 Then Ui.Find(Of EasyGrid)(f, "Grid").Cols("FStockNumber").Footer1 = "sum"
+                                           If n < 2 AndAlso Failure Is Nothing Then
+                                               Dim c = f.GetType().GetProperty("cmdRefresh", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(f, Nothing)
+                                               f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                   Try
+                                                                                       GetType(C1.Win.C1Command.C1Command).GetMethod("Invoke", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, New Object() {C1.Win.C1Command.ClickSourceEnum.Mouse, Nothing})
+                                                                                   Catch ex As Reflection.TargetInvocationException
+                                                                                       Failure = ex.InnerException.GetType().Name
+                                                                                   End Try
+                                                                               End Sub))
+                                           Else
+                                               f.Close()
+                                           End If
+                                       End Sub))
+        End Using
+        Assert.Null(Failure)
+        Assert.Equal(New String() {"M01"}, Rows(0))
+        Dim Subtotalled = New String() {"M01", "M01小计", "合计"}
+        Assert.Equal(Subtotalled, Rows(1))
+        Assert.Equal(Subtotalled, Rows(2))
+    End Sub
+
     ' The report is subtotalled by a column whose caption is found nowhere, so the subtotal dialog cannot offer it:
     ' the dialog still opens, with the column in neither list.
     <Fact>

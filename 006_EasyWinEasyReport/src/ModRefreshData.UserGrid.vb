@@ -170,6 +170,9 @@ Partial Module ModRefreshData
 
         Form.Grid.Redraw = False
         e = Nothing
+        ' The subtotal rows of the last refresh go first: the grid keeps no state and no row information for them, and
+        ' UpdateSubtotal adds them anew below.
+        Form.Grid.FlexGrid.Subtotal(C1.Win.C1FlexGrid.AggregateEnum.Clear)
 
         Call BuildReport3Grid(Form.ReportID, Form.SystemID, Form.SourceString, Form.Grid, Form.Parameters, FullAttachFilterSQL, Filter, Form.AllowSetGrid, Form.AttachDynID, Form.AllowSetGridColFooter)
         Try
