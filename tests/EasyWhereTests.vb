@@ -177,6 +177,24 @@ Public Class EasyWhereTests
         Assert.Equal("(IsNull(m.FName,'')='螺母')", m_Where.WhereString)
     End Sub
 
+    ' A published scheme row with no description value (NULL) is copied as the default scheme.
+    <Fact>
+    Public Sub APublishedSchemeRowWithoutADescriptionBecomesTheDefaultScheme()
+        ReportDefinitions.AddStockReport(m_Cnn, "Q04B")
+        Using d As New FormDriver
+            OnCondition(d, "002-FName", "等于", "螺母")
+            Assert.True(m_Where.GetWhere("Q04B", QueryTypeEnum.Report))
+            m_Where.SaveLocalProjToPublic("Q04B", QueryTypeEnum.Report, Nothing, "公共")
+            m_Cnn.Execute("Update t_filterprojDetail Set FDescriptValue=NULL Where FFilterID='w-0-Q04B'")
+            OnCondition(d, "002-FName", "等于", "垫圈")
+            Assert.True(m_Where.GetWhere("Q04B", QueryTypeEnum.Report))
+            m_Where.LoadPublicProjToLocal("Q04B", QueryTypeEnum.Report, Nothing, "公共")
+            d.On("FrmGetWhere", Sub(f, n) FormDriver.Click(f, "btnOk"))
+            Assert.True(m_Where.GetWhere("Q04B", QueryTypeEnum.Report))
+        End Using
+        Assert.Equal("(IsNull(m.FName,'')='螺母')", m_Where.WhereString)
+    End Sub
+
     <Fact>
     Public Sub ParameterDialogHandsBackTheValuesAndTheirCondition()
         ReportDefinitions.AddParameter(m_Cnn, "Q02", 0, 1, "s.FStorageID", "仓库", 2, "等于", "1")

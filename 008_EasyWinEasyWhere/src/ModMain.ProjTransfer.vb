@@ -72,9 +72,9 @@ Partial Module ModMain
                 SQLEncode(dr("FJoin") & "") & "','" & _
                 SQLEncode(dr("FFieldAlias") & "") & "','" & _
                 SQLEncode(dr("FOperater") & "") & "','" & _
-                SQLEncode(CType(dr("FInputValue"), String)) & "','" & _
-                SQLEncode(CType(dr("FReturnValue"), String)) & "','" & _
-                SQLEncode(CType(dr("FDescriptValue"), String)) & "')")
+                SQLEncode(dr("FInputValue") & "") & "','" & _
+                SQLEncode(dr("FReturnValue") & "") & "','" & _
+                SQLEncode(dr("FDescriptValue") & "") & "')")
             Next
             TmpTB.Dispose()
         End If
@@ -101,9 +101,9 @@ Partial Module ModMain
                 SQLEncode(dr("FJoin") & "") & "','" & _
                 SQLEncode(dr("FFieldAlias") & "") & "','" & _
                 SQLEncode(dr("FOperater") & "") & "','" & _
-                SQLEncode(CType(dr("FInputValue"), String)) & "','" & _
-                SQLEncode(CType(dr("FReturnValue"), String)) & "','" & _
-                SQLEncode(CType(dr("FDescriptValue"), String)) & "')")
+                SQLEncode(dr("FInputValue") & "") & "','" & _
+                SQLEncode(dr("FReturnValue") & "") & "','" & _
+                SQLEncode(dr("FDescriptValue") & "") & "')")
             Next
             TmpTB.Dispose()
         End If
@@ -129,9 +129,9 @@ Partial Module ModMain
                 SQLEncode(dr("FJoin") & "") & "','" & _
                 SQLEncode(dr("FFieldAlias") & "") & "','" & _
                 SQLEncode(dr("FOperater") & "") & "','" & _
-                SQLEncode(CType(dr("FInputValue"), String)) & "','" & _
-                SQLEncode(CType(dr("FReturnValue"), String)) & "','" & _
-                SQLEncode(CType(dr("FDescriptValue"), String)) & "')")
+                SQLEncode(dr("FInputValue") & "") & "','" & _
+                SQLEncode(dr("FReturnValue") & "") & "','" & _
+                SQLEncode(dr("FDescriptValue") & "") & "')")
             Next
             TmpTB.Dispose()
         End If
@@ -158,9 +158,9 @@ Partial Module ModMain
                     SQLEncode(dr("FJoin") & "") & "','" & _
                     SQLEncode(dr("FFieldAlias") & "") & "','" & _
                     SQLEncode(dr("FOperater") & "") & "','" & _
-                    SQLEncode(CType(dr("FInputValue"), String)) & "','" & _
-                    SQLEncode(CType(dr("FReturnValue"), String)) & "','" & _
-                    SQLEncode(CType(dr("FDescriptValue"), String)) & "')")
+                    SQLEncode(dr("FInputValue") & "") & "','" & _
+                    SQLEncode(dr("FReturnValue") & "") & "','" & _
+                    SQLEncode(dr("FDescriptValue") & "") & "')")
                 Next
             End If
             TmpTB.Dispose()
@@ -189,9 +189,9 @@ Partial Module ModMain
                     SQLEncode(dr("FJoin") & "") & "','" & _
                     SQLEncode(dr("FFieldAlias") & "") & "','" & _
                     SQLEncode(dr("FOperater") & "") & "','" & _
-                    SQLEncode(CType(dr("FInputValue"), String)) & "','" & _
-                    SQLEncode(CType(dr("FReturnValue"), String)) & "','" & _
-                    SQLEncode(CType(dr("FDescriptValue"), String)) & "')")
+                    SQLEncode(dr("FInputValue") & "") & "','" & _
+                    SQLEncode(dr("FReturnValue") & "") & "','" & _
+                    SQLEncode(dr("FDescriptValue") & "") & "')")
                 Next
             End If
             TmpTB.Dispose()
