@@ -748,12 +748,13 @@ Public Class ParasFilter
                             Dim inByts() As Byte = Convert.FromBase64String(aryImg)
                             Dim iMStream As New System.IO.MemoryStream(inByts)
                             ' The image bytes are tried as an icon first; anything else is loaded
-                            ' as a general image from the same stream.
+                            ' as a general image from a fresh stream over the same bytes, which
+                            ' stays open for the image (the icon attempt moved the first one).
                             Try
                                 Dim ico As New System.Drawing.Icon(iMStream)
                                 img = ico.ToBitmap()
                             Catch ex As Exception
-                                img = System.Drawing.Image.FromStream(iMStream)
+                                img = System.Drawing.Image.FromStream(New System.IO.MemoryStream(inByts))
                             End Try
 
                             inByts = Nothing
