@@ -69,6 +69,8 @@ Partial Public Class BasicItemEditorForm
         Dim intRow As Integer, strCode As String, intParentIDRowIndex As Integer
 
         Dim strNodeKey As String, strSrcFilterText As String, strParentNodeKey As String, strOldCode As String, strName As String, strParentFullName As String, strTemp As String
+        ' The modify date as read, put back into the grid wherever the save stops below.
+        If Not RowItemIDGrid Is Nothing Then strOldCode = RowItemIDGrid.Item(intCount, "Value", EasyGrid.BufferNameEnum.PrimaryBuffer, True)
         intParentIDRowIndex = GridX.FindRow("FParentID", 0, "SQLColumnName", False, True, True)
         ParentID = Val(GridX.Item(intParentIDRowIndex, "SrcField", EasyGrid.BufferNameEnum.PrimaryBuffer, True))
         If (Me.DataStyle = 1) Then
