@@ -105,7 +105,7 @@ Partial Public Class BasicDataWindow
         Dim Editor As Easy.Win.Input.EasyComboBox, ParentNodeCode As String
         Dim Row As DataRow, GroupCodeRule As String
 
-        Row = CnnMain.GetSingleRow("Select FDataStyle,FCodeType,FNodeKeyLength,FGroupCodeRule from t_ItemClass Where FItemClassID='" + Me.TemplateID + "'")
+        Row = CnnMain.GetSingleRow("Select FDataStyle,FCodeType,FNodeKeyLength,FGroupCodeRule from t_ItemClass Where FItemClassID='" + m_ItemClassID + "'")
 
         If Not Row Is Nothing Then
             Editor = BaseItemComboBox("FParentID")
@@ -191,7 +191,7 @@ Partial Public Class BasicDataWindow
 
     Private Sub BasicDataWindow_BeforeAddNew(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.BeforeAddNewEventArgs) Handles Me.BeforeAddNew
         Dim Parm As EventHandler.BasicBeforeAddEventArgs
-        If Not EasyUser.CheckEnabledBasicClass(TemplateID, Easy.Win.EasyUser.Operate1Enum.Add, False, True, 0) Then e.Cancel = True : Exit Sub
+        If Not EasyUser.CheckEnabledBasicClass(m_ItemClassID, Easy.Win.EasyUser.Operate1Enum.Add, False, True, 0) Then e.Cancel = True : Exit Sub
         Parm = New EventHandler.BasicBeforeAddEventArgs
         Parm.ItemClassID = Me.TemplateID
         Parm.ParentID = ParentID
@@ -253,7 +253,7 @@ Partial Public Class BasicDataWindow
                         End If
                     End If
                 End If
-                CnnMain.Execute("Insert into t_Item(FItemClassID,FParentID,FID,FCode,FName,FFullName,FDetail,FDisabled" + IIf(Editor3 Is Nothing, "", ",FCheck") + IIf(RecordViewProtect = 2, ",FViewableUsers", "") + ")Values('" + TemplateID + "'," + CStr(ParentID) + "," + CStr(e.DataID) + ",'" + SQLEncode(CType(BaseItemValue("FCode"), String)) + "','" + SQLEncode(CType(BaseItemValue("FName"), String)) + "','" + SQLEncode(CType(BaseItemValue("FName"), String)) + "',1," + CStr(BaseItemValue("FDisabled")) + IIf(Editor3 Is Nothing, "", "," + CStr(CheckStatus)) + IIf(RecordViewProtect = 2, ",'" + UserIDs + "'", "") + ")")
+                CnnMain.Execute("Insert into t_Item(FItemClassID,FParentID,FID,FCode,FName,FFullName,FDetail,FDisabled" + IIf(Editor3 Is Nothing, "", ",FCheck") + IIf(RecordViewProtect = 2, ",FViewableUsers", "") + ")Values('" + m_ItemClassID + "'," + CStr(ParentID) + "," + CStr(e.DataID) + ",'" + SQLEncode(CType(BaseItemValue("FCode"), String)) + "','" + SQLEncode(CType(BaseItemValue("FName"), String)) + "','" + SQLEncode(CType(BaseItemValue("FName"), String)) + "',1," + CStr(BaseItemValue("FDisabled")) + IIf(Editor3 Is Nothing, "", "," + CStr(CheckStatus)) + IIf(RecordViewProtect = 2, ",'" + UserIDs + "'", "") + ")")
                 If RecordViewProtect = 2 Then CnnMain.Execute("Update " + UpdateTableName + " Set FViewableUsers='" + UserIDs + "' Where FID=" + CStr(e.DataID))
             Else '编辑模式时，修改字段
                 CnnMain.Execute("Update t_Item Set FCode='" + SQLEncode(CType(BaseItemValue("FCode"), String)) + "',FName='" + SQLEncode(CType(BaseItemValue("FName"), String)) + "',FFullName='" + SQLEncode(CType(BaseItemValue("FName"), String)) + "',FParentID=" + CStr(ParentID) + " Where FID=" + CStr(e.DataID))
@@ -340,7 +340,7 @@ Partial Public Class BasicDataWindow
                     End If
                 End If
 
-                GroupLevels = CType(CnnMain.GetSingleValue("Select FGroupLevels from t_ItemClass Where FItemClassID='" + Me.TemplateID + "'"), Integer)
+                GroupLevels = CType(CnnMain.GetSingleValue("Select FGroupLevels from t_ItemClass Where FItemClassID='" + m_ItemClassID + "'"), Integer)
                 If GroupLevels > 0 AndAlso Len(Trim(ParentNodeKey)) / NodeKeyLength >= GroupLevels Then
                     MsgBox(EasyUser.GetLanguageText("Basic.FrmBasicClassNodeEdit.Prompt5", "本基础资料数据组别设置级数不能超过 ") + CType(GroupLevels, String) + EasyUser.GetLanguageText("Basic.FrmBasicClassNodeEdit.Prompt6", " 级！"), MsgBoxStyle.Exclamation, EasyUser.GetLanguageText("MsgBoxTitle", "提示"))
                     e.Cancel = True
@@ -375,7 +375,7 @@ Partial Public Class BasicDataWindow
         Dim SubSql, CheckSql As String, Row As DataRow
         Dim Table As DataTable
 
-        Table = CnnMain.GetDataTable("Select FSQLColumnName,FDataType from t_ItemPropDesc Where FItemClassID='" + Me.TemplateID + "' And FUnique=1 And FSQLColumnName <> 'fid' And FSQLColumnName <> 'fdisabled' And FSQLColumnName <> 'fcode' Order by FIndex")
+        Table = CnnMain.GetDataTable("Select FSQLColumnName,FDataType from t_ItemPropDesc Where FItemClassID='" + m_ItemClassID + "' And FUnique=1 And FSQLColumnName <> 'fid' And FSQLColumnName <> 'fdisabled' And FSQLColumnName <> 'fcode' Order by FIndex")
         For Each Row In Table.Rows
             If SubSql <> "" Then SubSql = SubSql + " And "
             Try
