@@ -154,7 +154,7 @@ Partial Public Class BasicDataWindow
         Parm = New EventHandler.BasicBeginAddEventArgs
         DE = New BasicDataEditor(Me.ParentForm)
         Parm._DataEditor = DE
-        Parm._ItemClassID = Me.TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._IsCopy = e.IsCopy
         IEventHandler._BasicBeginAdd(Parm)
         Parm = Nothing
@@ -163,7 +163,7 @@ Partial Public Class BasicDataWindow
 
     Private Sub BasicDataWindow_BaseItemValueChanged(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.BaseItemValueChangedEventArgs) Handles Me.BaseItemValueChanged
         Dim Parm As New EventHandler.BasicItemPropChangedEventArgs
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._FieldName = e.Name
         Parm._EditMode = OperateMode
@@ -179,7 +179,7 @@ Partial Public Class BasicDataWindow
         Dim Parm As New EventHandler.BasicPropEditEventArgs
         Dim DE As BasicDataEditor = New BasicDataEditor(ParentForm)
         Parm._DataEditor = DE
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._FieldName = e.Name
         Parm._EditMode = OperateMode
@@ -193,7 +193,7 @@ Partial Public Class BasicDataWindow
         Dim Parm As EventHandler.BasicBeforeAddEventArgs
         If Not EasyUser.CheckEnabledBasicClass(m_ItemClassID, Easy.Win.EasyUser.Operate1Enum.Add, False, True, 0) Then e.Cancel = True : Exit Sub
         Parm = New EventHandler.BasicBeforeAddEventArgs
-        Parm.ItemClassID = Me.TemplateID
+        Parm.ItemClassID = m_ItemClassID
         Parm.ParentID = ParentID
         IEventHandler._BasicBeforeAdd(Parm)
         e.Cancel = Parm.Cancel
@@ -209,7 +209,7 @@ Partial Public Class BasicDataWindow
         Parm = New EventHandler.BasicPropEditEventArgs
         DE = New BasicDataEditor(ParentForm)
         Parm._DataEditor = DE
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CInt(CurDataID)
         Parm._FieldName = e.Name
         Parm._EditMode = OperateMode
@@ -300,7 +300,7 @@ Partial Public Class BasicDataWindow
         Parm = New EventHandler.BasicSaveEventArgs
         DE = New BasicDataEditor(ParentForm)
         Parm._DataEditor = DE
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._ParentID = ParentID
         Parm._EditMode = OperateMode
@@ -356,7 +356,7 @@ Partial Public Class BasicDataWindow
             Parm = New EventHandler.BasicSaveEventArgs
             DE = New BasicDataEditor(ParentForm)
             Parm._DataEditor = DE
-            Parm._ItemClassID = TemplateID
+            Parm._ItemClassID = m_ItemClassID
             Parm._ItemID = CType(CurDataID, Integer)
             If Not ParentEditor Is Nothing Then Parm._ParentID = CType(ParentEditor.Value, Integer)
             Parm._EditMode = OperateMode
@@ -411,7 +411,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridAfterDeleteRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterDeleteRowEventArgs) Handles Me.GridAfterDeleteRow
         Dim Parm As New EventHandler.GridAfterDeleteRowEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -423,7 +423,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridAfterInsertRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterInsertRowEventArgs) Handles Me.GridAfterInsertRow
         Dim Parm As New EventHandler.GridAfterInsertRowEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -435,7 +435,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridAfterRowColChange(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridAfterRowColChangeEventArgs) Handles Me.GridAfterRowColChange
         Dim Parm As New EventHandler.GridAfterRowColChangeEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -450,7 +450,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridBeforeDeleteRow(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridBeforeDeleteRowEventArgs) Handles Me.GridBeforeDeleteRow
         Dim Parm As New EventHandler.GridBeforeDeleteRowEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -466,7 +466,7 @@ Partial Public Class BasicDataWindow
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         IEventHandler._GridBeforeInsertRow(ParentForm, Parm)
         e.Cancel = Parm.Cancel
         Parm = Nothing
@@ -475,7 +475,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridBeforeRowColChange(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridBeforeRowColChangeEventArgs) Handles Me.GridBeforeRowColChange
         Dim Parm As New EventHandler.GridBeforeRowColChangeEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -491,7 +491,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridClick
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -504,7 +504,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridDoubleClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridDoubleClick
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -517,7 +517,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridEnterCell(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridEnterCell
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -530,7 +530,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemBeforeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemBeforeEditEventArgs) Handles Me.GridItemBeforeEdit
         Dim Parm As New EventHandler.GridItemBeforeEditEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -544,7 +544,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemChanged(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemChangedEventArgs) Handles Me.GridItemChanged
         Dim Parm As New EventHandler.GridItemChangedEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -560,7 +560,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemChangeEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridItemChangeEdit
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -573,7 +573,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemKeyDownEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyEventArgs) Handles Me.GridItemKeyDownEdit
         Dim Parm As New EventHandler.GridItemKeyEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -592,7 +592,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemKeyPressEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyPressEventArgs) Handles Me.GridItemKeyPressEdit
         Dim Parm As New EventHandler.GridItemKeyPressEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -606,7 +606,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemKeyUpEdit(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemKeyEventArgs) Handles Me.GridItemKeyUpEdit
         Dim Parm As New EventHandler.GridItemKeyEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -623,7 +623,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemSetDynamicFilter(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemSetDynamicFilterEventArgs) Handles Me.GridItemSetDynamicFilter
         Dim Parm As New EventHandler.GridItemSetDynamicFilterEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -639,7 +639,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemValidate(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemValidateEventArgs) Handles Me.GridItemValidate
         Dim Parm As New EventHandler.GridItemValidateEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Row = e.Row
         Parm._Col = e.Col
@@ -655,7 +655,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridLeaveCell(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridLeaveCell
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Row = e.Row
         Parm._Col = e.Col
@@ -668,7 +668,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridRetrieve(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRetrieveEventArgs) Handles Me.GridRetrieve
         Dim Parm As New EventHandler.GridRetrieveEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Grid = e.Grid
         Parm._Name = e.Name
@@ -680,7 +680,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridCellButtonClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridRowColEventArgs) Handles Me.GridCellButtonClick
         Dim Parm As New EventHandler.GridRowColEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Row = e.Row
         Parm._Col = e.Col
@@ -693,7 +693,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_GridItemDoubeClick(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.GridItemDoubleClickEventArgs) Handles Me.GridItemDoubeClick
         Dim Parm As New EventHandler.GridItemDoubleClickEventArgs
         Parm._DataWindow = Me
-        Parm.m_ItemClassID = TemplateID
+        Parm.m_ItemClassID = m_ItemClassID
         Parm._ItemID = CInt(CurDataID)
         Parm.Row = e.Row
         Parm.Col = e.Col
@@ -708,7 +708,7 @@ Partial Public Class BasicDataWindow
         Dim Parm As New EventHandler.BasicDataEditorCommandClickEventArgs
         Dim DE As BasicDataEditor = New BasicDataEditor(ParentForm)
         Parm._DataEditor = DE
-        Parm._ItemClassID = Me.TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._CommandName = e.Button.CommandName
         IEventHandler._BasicDataEditorCommandClick(ParentForm, Parm)
@@ -721,7 +721,7 @@ Partial Public Class BasicDataWindow
         Dim Parm As New EventHandler.BasicRecordChangedEventArgs
         Dim DE As BasicDataEditor = New BasicDataEditor(ParentForm)
         Parm._DataEditor = DE
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         IEventHandler._BasicRecordChanged(ParentForm, Parm)
         Parm = Nothing
@@ -732,7 +732,7 @@ Partial Public Class BasicDataWindow
         Dim Parm As New EventHandler.BasicItemSetDynamicFilterEventArgs
         Dim DE As BasicDataEditor = New BasicDataEditor(ParentForm)
         Parm._DataEditor = DE
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CInt(CurDataID)
         Parm._SrcTable = e.SrcTable
         Parm._ComboBox = e.ComboBox
@@ -746,7 +746,7 @@ Partial Public Class BasicDataWindow
 
     Private Sub BasicDataWindow_ImageDataChanged(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.BaseItemEventArgs) Handles Me.ImageDataChanged
         Dim Parm As New EventHandler.BasicItemPropChangedEventArgs
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._FieldName = e.Name
         Parm._EditMode = OperateMode
@@ -761,7 +761,7 @@ Partial Public Class BasicDataWindow
     Private Sub BasicDataWindow_BaseImagePaint(ByVal sender As Object, ByVal e As Easy.Win.MiriBex.DataWindow.BaseImagePaintEventArgs) Handles Me.BaseImagePaint
         Dim Parm As New EventHandler.BasicBaseImagePaintEventArgs
         Parm._DataWindow = Me
-        Parm._ItemClassID = TemplateID
+        Parm._ItemClassID = m_ItemClassID
         Parm._ItemID = CType(CurDataID, Integer)
         Parm._Name = e.Name
         Parm._Graphics = e.Graphics
