@@ -841,4 +841,82 @@ Public Class EasyBaseTests
         Assert.Equal("03", CStr(Cnn.GetSingleValue("select FNodeKey from t_Item where FID=" & ID)))
     End Sub
 
+    ' A data window on a template of its own for a class's table (its ID no class ID; the class is found by the
+    ' table) saves a new item with the class's next code, under the class in t_Item, and tells the handlers that
+    ' class (no code was made and the item and the handlers got the template ID).
+    <Fact>
+    Public Sub ADataWindowOnATemplateOfItsOwnSavesTheItemUnderItsClass()
+        If CInt(Cnn.GetSingleValue("select count(*) from t_ItemClass where FItemClassID='50'")) = 0 Then
+            Cnn.Execute("Create table Base_Tool50(FID int not null primary key,FParentID int,FCode nvarchar(50),FName nvarchar(255),FDisabled bit default 0)")
+            AddClass("50", "工具50", "Base_Tool50")
+            Cnn.Execute("Insert into t_m_form(FTemplateID,FTemplateName,FClass,FUpdateTableName,FSourceString,FWidth,FHeight,FPageWidth,FPageHeight,FBackColor) " &
+                "Values('Card50',N'工具卡',1,'Base_Tool50','Select Base_Tool50.* From Base_Tool50',400,300,400,300," & Drawing.SystemColors.Control.ToArgb & ")")
+            For Each c In {"FCode|1|自动", "FName|1|", "FParentID|2|0", "FDisabled|2|0"}
+                Dim v = c.Split("|"c)
+                Cnn.Execute("Insert into t_m_ctl_base(FTemplateID,FCtlClass,FName,FFieldName,FLabelText,FShowLabel,FLeft,FTop,FWidth,FHeight,FFont,FLabelFont,FForeColor,FLabelForeColor," &
+                    "FBackColor,FDataType,FDefaultValue,FVisible,FEditable,FEnabled,FUpdate,FValue1,FValue2) Values('Card50','TextBox','" & v(0) & "','" & v(0) & "','" & v(0) & "',1,10,10,215,21,N'宋体, 9pt',N'宋体, 9pt',-16777216,-16777216,-1," & v(1) & ",N'" & v(2) & "',1,1,1,1,'32767','0')")
+            Next
+            ' the designer's save leaves no column empty
+            For Each t In {"t_m_form", "t_m_ctl_base"}
+                For Each c As DataColumn In Cnn.GetDataTable("select * from " & t & " where 1=0").Columns
+                    If c.DataType Is GetType(String) OrElse c.DataType.IsPrimitive Then Cnn.Execute("Update " & t & " set " & c.ColumnName & "=" & If(c.DataType Is GetType(String), "''", "0") & " where FTemplateID='Card50' and " & c.ColumnName & " is null")
+                Next
+            Next
+        End If
+        ' one connection, as the program hands EasyUser's to the libraries (the codes are drawn inside the save's transaction)
+        Dim One = m_Db.LoginAsAdmin().Connection
+        Base.ConnectionMain = One
+        Base.ConnectionAccount = One
+        Dim Bills As New Easy.Win.MiriBex.MiriBex With {.ConnectionMain = One, .ConnectionAccount = One, .UserID = 2}
+        Dim Told As String = ""
+        Dim handler = Sub(s As Object, e As EventHandler.BasicSaveEventArgs) Told = e.ItemClassID
+        AddHandler Base.EventHandler.BasicBeforeSave, handler
+        Try
+            Using d As New FormDriver
+                Dim dw As New BasicDataWindow
+                dw.LoadTemplate("Card50")
+                Assert.True(dw.AddNew())
+                dw.BaseItemValue("FName") = "羊角锤"
+                Assert.True(dw.Save(), String.Join("|", d.Messages))
+            End Using
+        Finally
+            RemoveHandler Base.EventHandler.BasicBeforeSave, handler
+        End Try
+        Dim ID = CInt(Cnn.GetSingleValue("select FID from Base_Tool50 where FName=N'羊角锤'"))
+        Assert.Equal("00001", CStr(Cnn.GetSingleValue("select FCode from Base_Tool50 where FID=" & ID)))
+        Assert.Equal("50", CStr(Cnn.GetSingleValue("select FItemClassID from t_Item where FID=" & ID)))
+        Assert.Equal("50", Told)
+    End Sub
+
+    ' An edited item given a code in use is refused, and saved once given a free one (the refusal emptied the
+    ' modify date the editor had read, so the next save said the item had been changed by someone else).
+    <Fact>
+    Public Sub AnEditedItemRefusedACodeInUseIsSavedWithAFreeOne()
+        If CInt(Cnn.GetSingleValue("select count(*) from t_ItemClass where FItemClassID='51'")) = 0 Then
+            Cnn.Execute("Create table Base_Tool51(FID int not null primary key,FParentID int,FCode nvarchar(50),FName nvarchar(255),FDisabled bit default 0,FModifyDate datetime)")
+            AddClass("51", "工具51", "Base_Tool51")
+            AddProp("51", 6, "修改日期", "FModifyDate", "日期", "")
+        End If
+        Dim ID = 0
+        For Each Code In {"T5101", "T5102"}
+            ID = CInt(Cnn.GetSingleValue("select isnull(max(FID),0)+1 from t_Item"))
+            Cnn.Execute("Insert into t_Item(FItemClassID,FParentID,FID,FCode,FName,FFullName,FDetail,FDisabled) Values('51',0," & ID & ",'" & Code & "',N'钳" & Code & "',N'钳" & Code & "',1,0)")
+            Cnn.Execute("Insert into Base_Tool51(FID,FParentID,FCode,FName,FDisabled,FModifyDate) Values(" & ID & ",0,'" & Code & "',N'钳" & Code & "',0,'2020-01-02 03:04:05')")
+        Next
+        Using d As New FormDriver
+            d.Answer = Function(t) DialogResult.No
+            d.On("BasicItemEditorForm", Sub(f, n)
+                                            If n < 2 Then
+                                                SetProp(f, "FCode", If(n = 0, "T5101", "T5103"))
+                                                Press(f, "cmdSave")
+                                            Else
+                                                CloseForm(f)
+                                            End If
+                                        End Sub)
+            Assert.True(Base.BasicItemEdit("51", ID), String.Join("|", d.Messages))
+            Assert.Contains(d.Messages, Function(m) m.Contains("已使用"))
+        End Using
+        Assert.Equal("T5103", CStr(Cnn.GetSingleValue("select FCode from Base_Tool51 where FID=" & ID)))
+    End Sub
+
 End Class
